@@ -1,0 +1,380 @@
+Option Explicit On
+Option Strict On
+
+Imports System.Runtime.InteropServices
+Imports DrasaDex
+
+''' <summary>
+''' this class implements the WalkForward class found in the OpenTrader's basic
+''' trading system called m22.
+''' </summary>
+<ComClass(modGUIDs.CCTRLWalkForwardClassID, modGUIDs.CCTRLWalkForwardInterfaceID)> _
+Public Class CCTRLWalkForward
+    Implements IDisposable
+
+    ''' <summary>
+    ''' Every public member forwards to this reference, and Dispose sets it to Nothing. ComClass
+    ''' builds the COM interface from the public members in declaration order, so reordering,
+    ''' renaming or removing them breaks early-bound clients compiled against the fixed
+    ''' interface ID.
+    ''' </summary>
+    Private moWalkForward As IOTWalkForward
+
+    ''' <summary>
+    ''' This only drops this wrapper's reference. It does not close charts, profiles or the
+    ''' application, so callers wanting shutdown use CloseOT first.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+
+        Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                      NameOf(Dispose)
+
+        Dim lResp As MsgBoxResult
+        Dim a_strKeyStackInfo As String = String.Empty
+
+        ' Exceptions are caught only when modOTError.FilterNativeException returns True; any
+        ' others leave the method. The When filter runs before the stack unwinds, so
+        ' Marshal.GetExceptionPointers still describes the exception in flight. Inside the
+        ' Catch block it would be too late. The same pattern is repeated in every member
+        ' below.
+        Try
+
+            moWalkForward = Nothing
+            GC.SuppressFinalize(Me)
+
+        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+            ' After logging, execution falls through to the end of the method, so a COM caller
+            ' gets no error and sees only the default result.
+            lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                    ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+        End Try
+
+    End Sub
+
+    Public Sub ChangeMode(nMode As enuMode)
+
+        Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                      NameOf(ChangeMode)
+
+        Dim lResp As MsgBoxResult
+        Dim a_strKeyStackInfo As String = String.Empty
+
+        Try
+
+            moWalkForward.ChangeMode(nMode)
+        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+            lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                    ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+        End Try
+
+    End Sub
+
+    Public Sub CloseAllCharts()
+
+        Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                      NameOf(CloseAllCharts)
+
+        Dim lResp As MsgBoxResult
+        Dim a_strKeyStackInfo As String = String.Empty
+
+        Try
+
+            moWalkForward.CloseAllCharts()
+        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+            lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                    ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+        End Try
+
+    End Sub
+
+    Public Sub CloseOpenProfileWindow()
+
+        Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                      NameOf(CloseOpenProfileWindow)
+
+        Dim lResp As MsgBoxResult
+        Dim a_strKeyStackInfo As String = String.Empty
+
+        Try
+
+            moWalkForward.CloseOpenProfileWindow()
+        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+            lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                    ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+        End Try
+
+    End Sub
+
+    Public Sub CloseOT()
+
+        Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                      NameOf(CloseOT)
+
+        Dim lResp As MsgBoxResult
+        Dim a_strKeyStackInfo As String = String.Empty
+
+        Try
+
+            ' The shutdown method is fixed to PostMessageQuit, and callers cannot choose
+            ' another.
+            moWalkForward.CloseOT(enumShutdownMethod.PostMessageQuit)
+        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+            lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                    ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+        End Try
+
+    End Sub
+
+    Public Sub FreeDataReference()
+
+        Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                      NameOf(FreeDataReference)
+
+        Dim lResp As MsgBoxResult
+        Dim a_strKeyStackInfo As String = String.Empty
+
+        Try
+
+            moWalkForward.FreeDataReference()
+        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+            lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                    ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+        End Try
+
+    End Sub
+
+    Public Function GetDP(sSymbol As String, sCountry As String, sExchange As String, nSymbolType As enuSymbolType) As COTDPBase
+
+        Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                      NameOf(GetDP)
+
+        Dim lResp As MsgBoxResult
+        Dim a_strKeyStackInfo As String = String.Empty
+
+        Try
+
+            ' A caught error leaves the result as Nothing. So does an engine result that fails
+            ' the CType conversion to COTDPBase, provided the filter accepts the exception.
+            ' Callers must test for Nothing before using the returned object.
+            GetDP = CType(moWalkForward.GetDP(sSymbol, sCountry, sExchange, nSymbolType), COTDPBase)
+        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+            lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                    ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+        End Try
+
+    End Function
+
+    Public Function OpenProfile(sProfileName As String) As Boolean
+
+        Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                      NameOf(OpenProfile)
+
+        Dim lResp As MsgBoxResult
+        Dim a_strKeyStackInfo As String = String.Empty
+
+        Try
+
+            ' A caught error returns False, which looks the same as the engine refusing to
+            ' open the profile.
+            OpenProfile = moWalkForward.OpenProfile(sProfileName)
+        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+            lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                    ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+        End Try
+
+    End Function
+
+    Public Function OTInitialized() As Boolean
+
+        Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                      NameOf(OTInitialized)
+
+        Dim lResp As MsgBoxResult
+        Dim a_strKeyStackInfo As String = String.Empty
+        Dim blnCOTDBOpen As Boolean
+        Dim bIsInit As Boolean
+
+        Try
+
+            ' bIsInit is read after the call, so OTStatus must fill it through its argument.
+            ' The second flag, blnCOTDBOpen, is received but not exposed.
+            moWalkForward.OTStatus(bIsInit, blnCOTDBOpen)
+            ' If OTStatus fails and the error is caught, this line is skipped and the function
+            ' reports False, the same as an engine that is not initialized.
+            OTInitialized = bIsInit
+
+        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+            lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                    ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+        End Try
+
+    End Function
+
+    Public Function OTPath() As String
+
+        Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                      NameOf(OTPath)
+
+        Dim lResp As MsgBoxResult
+        Dim a_strKeyStackInfo As String = String.Empty
+
+        Try
+
+            ' A caught error returns Nothing rather than an empty string.
+            OTPath = moWalkForward.OTPath()
+        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+            lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                    ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+        End Try
+
+    End Function
+
+    Public Sub ProcessCommands()
+
+        Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                      NameOf(ProcessCommands)
+
+        Dim lResp As MsgBoxResult
+        Dim a_strKeyStackInfo As String = String.Empty
+
+        Try
+
+            moWalkForward.ProcessCommands()
+        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+            lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                    ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+        End Try
+
+    End Sub
+
+    Public Sub ReOpenProfile()
+
+        Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                      NameOf(ReOpenProfile)
+
+        Dim lResp As MsgBoxResult
+        Dim a_strKeyStackInfo As String = String.Empty
+
+        Try
+
+            moWalkForward.ReOpenProfile()
+        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+            lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                    ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+        End Try
+
+    End Sub
+
+    Public Sub RunToDo(bUpdateCOT As Boolean, bUpdatePortfolio As Boolean, bConfirmOrders As Boolean,
+                       bDownloadData As Boolean, bAnalyze As Boolean, bForceALL As Boolean, bTrain As Boolean)
+
+        Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                      NameOf(RunToDo)
+
+        Dim lResp As MsgBoxResult
+        Dim a_strKeyStackInfo As String = String.Empty
+
+        Try
+
+            ' Seven of the engine's thirteen arguments come from the caller. The other six are
+            ' fixed here, False at positions 5, 6, 11 and 12 and True at 9 and 13, and COM
+            ' callers cannot change them. When parameters are added, keep this order matched
+            ' to IOTWalkForward.RunToDo, because every argument is a Boolean and a shift would
+            ' still compile.
+            moWalkForward.RunToDo(bUpdateCOT, bUpdatePortfolio, bConfirmOrders, bDownloadData, False, False, bAnalyze, bForceALL, True, bTrain, False, False, True)
+        Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+            lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                    ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+        End Try
+
+    End Sub
+
+    Public ReadOnly Property FloatingBackTestPeriod As Boolean
+        Get
+
+            Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                          NameOf(FloatingBackTestPeriod)
+
+            Dim lResp As MsgBoxResult
+            Dim a_strKeyStackInfo As String = String.Empty
+
+            Try
+
+                ' A caught error returns False, so a failed read cannot be told apart from the
+                ' setting being off.
+                FloatingBackTestPeriod = moWalkForward.FloatingBackTestPeriod
+            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+                lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                        ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+            End Try
+
+        End Get
+    End Property
+
+    Public ReadOnly Property LimitDataToFTBTPeriod As Boolean
+        Get
+
+            Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                          NameOf(LimitDataToFTBTPeriod)
+
+            Dim lResp As MsgBoxResult
+            Dim a_strKeyStackInfo As String = String.Empty
+
+            Try
+
+                ' A caught error returns False, so a failed read cannot be told apart from the
+                ' setting being off.
+                LimitDataToFTBTPeriod = moWalkForward.LimitDataToFTBTPeriod
+            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+                lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                        ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+            End Try
+
+        End Get
+    End Property
+
+    Public ReadOnly Property ProfileDBPath As String
+        Get
+
+            Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                          NameOf(ProfileDBPath)
+
+            Dim lResp As MsgBoxResult
+            Dim a_strKeyStackInfo As String = String.Empty
+
+            Try
+
+                ' A caught error returns Nothing.
+                ProfileDBPath = moWalkForward.ProfileDBPath
+
+            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+                lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                        ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+            End Try
+
+        End Get
+    End Property
+
+    Public ReadOnly Property ProfileName As String
+        Get
+
+            Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
+                                          NameOf(ProfileName)
+
+            Dim lResp As MsgBoxResult
+            Dim a_strKeyStackInfo As String = String.Empty
+
+            Try
+
+                ' A caught error returns Nothing.
+                ProfileName = moWalkForward.ProfileName
+
+            Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
+                lResp = modOTError.LogError(ex, Err.Number, Err.Description,
+                                        ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)
+            End Try
+
+        End Get
+    End Property
+
+End Class

@@ -1,0 +1,57 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.Runtime.InteropServices
+
+<Guid("A17DA600-D8C0-4C61-A905-A4D7F043CFF6")> _
+Public Interface IOrderSupport
+
+    ''' <summary>
+    ''' GetAccountSupport returns the same five amounts in the same order. All are Double, so a
+    ''' swapped argument still compiles.
+    ''' </summary>
+    Sub AddAccountSupport(ByVal sAccountName As String, ByVal dMargin As Double, ByVal dCurrentEquity As Double, ByVal dCurrentBuyingPower As Double, ByVal dStartingBalance As Double, ByVal dAllocated As Double)
+    ''' <summary>
+    ''' Takes List(Of String), which COM cannot marshal, so only .NET callers can reach it.
+    ''' </summary>
+    Sub AddToEasyToBorrowList(listSymbols As List(Of String), nSymbolType As enuSymbolType)
+    Sub RemoveAccountSupport(ByVal sAccountName As String)
+    Function GetAccountName(ByVal nIndex As Integer) As String
+    Function GetAccountNames(ByRef asAccountNames() As String) As Integer
+    Sub GetAccountSupport(ByVal sAccountName As String, ByRef dMargin As Double, ByRef dCurrentEquity As Double, ByRef dCurrentBuyingPower As Double, ByRef dStartingBalance As Double, ByRef dAllocated As Double)
+    Sub GetAccountSupportByIndex(ByVal nIndex As Integer, ByRef dMargin As Double, ByRef dCurrentEquity As Double, ByRef dCurrentBuyingPower As Double, ByRef dStartingBalance As Double, ByRef dAllocated As Double)
+    Function IsAccountSupported(ByVal sAccountName As String) As Boolean
+    Function IsEasyToBorrow(ByVal sSymbol As String, ByVal nSymbolType As enuSymbolType) As Boolean
+    ''' <summary>
+    ''' Support is keyed by symbol type and order type together. The Is...Supported checks and
+    ''' GetOrderTypeSupport take the same pair.
+    ''' </summary>
+    Sub AddOrderTypeSupport(ByVal nSymbolType As enuSymbolType, ByVal nOrderType As IOrder.enuOrderType, ByVal anOrderActions() As IOrder.enuOrderAction, ByVal asOrderRoutes() As String, ByVal anOrderTIFs() As IOrder.enuTimeInForce, ByVal bAllowTimeTrigger As Boolean)
+    Sub RemoveOrderTypeSupport(ByVal nSymbolType As enuSymbolType, ByVal nOrderType As IOrder.enuOrderType)
+    Function IsOrderTypeSupported(ByVal nSymbolType As enuSymbolType, ByVal nOrderType As IOrder.enuOrderType) As Boolean
+    Function IsOrderActionSupported(ByVal nSymbolType As enuSymbolType, ByVal nOrderType As IOrder.enuOrderType, ByVal nOrderAction As IOrder.enuOrderAction) As Boolean
+    Function IsOrderRouteSupported(ByVal nSymbolType As enuSymbolType, ByVal nOrderType As IOrder.enuOrderType, ByVal sOrderRoute As String) As Boolean
+    Function IsOrderTIFSupported(ByVal nSymbolType As enuSymbolType, ByVal nOrderType As IOrder.enuOrderType, ByVal nOrderTIF As IOrder.enuTimeInForce) As Boolean
+    Function IsTimeTriggerSupported(ByVal nSymbolType As enuSymbolType, ByVal nOrderType As IOrder.enuOrderType) As Boolean
+    Function IsOptionTypeCondition(ByVal nSymbolType As enuSymbolType, ByVal oCondition As ITradeCondition) As Boolean
+    Function GetOrderType(ByVal nSymbolType As enuSymbolType, ByVal nIndex As Integer) As IOrder.enuOrderType
+    Function GetOrderTypes(ByVal nSymbolType As enuSymbolType, ByRef anOrderTypes() As IOrder.enuOrderType) As Integer
+    ''' <summary>
+    ''' Mirrors the parameters of AddOrderTypeSupport, in the same order, as ByRef outputs.
+    ''' </summary>
+    Sub GetOrderTypeSupport(ByVal nSymbolType As enuSymbolType, ByVal nOrderType As IOrder.enuOrderType, ByRef anOrderActions() As IOrder.enuOrderAction, ByRef asOrderRoutes() As String, ByRef anOrderTIFs() As IOrder.enuTimeInForce, ByRef bAllowTimeTrigger As Boolean)
+    Sub GetOrderTypeSupportByIndex(ByVal nSymbolType As enuSymbolType, ByVal nIndex As Integer, ByRef anOrderActions() As IOrder.enuOrderAction, ByRef asOrderRoutes() As String, ByRef anOrderTIFs() As IOrder.enuTimeInForce, ByRef bAllowTimeTrigger As Boolean)
+    Function SymbolTypeSupported(ByVal nSymbolType As enuSymbolType) As Boolean
+    ReadOnly Property NumSupportedAccounts() As Integer
+    ''' <summary>
+    ''' The default member is a count: oSupport(nSymbolType) yields how many order types that symbol
+    ''' type has, not an order type.
+    ''' </summary>
+    Default ReadOnly Property NumSupportedOrderTypes(ByVal nSymbolType As enuSymbolType) As Integer
+    Property Broker() As String
+    Property DefaultRoute() As String
+    Property PaperBased() As Boolean
+    Property AllorNone() As Boolean
+    Property MaxLeverage() As Single
+
+End Interface

@@ -1,0 +1,12 @@
+Imports System.Runtime.InteropServices
+
+<Guid("1682801D-EE96-48C6-ABF2-2083F4ECCBFC")>
+Public Enum enuProfileMode
+    [enuInvalid] = -1
+    ''' <summary>
+    ''' Zero is EOD, so an unset field reads as a valid mode.
+    ''' </summary>
+    [enuEOD] = 0
+    [enuRT] = 1
+    [enuTest] = 2
+End Enum

@@ -1,0 +1,10 @@
+''' <summary>
+''' Explicit values 0 to 4, with no Guid attribute.
+''' </summary>
+Public Enum enuSymPairRatioMethod
+    PriceRatio = 0
+    BetaRatio = 1
+    Division = 2
+    ATRRatio = 3
+    SDRRatio = 4
+End Enum

@@ -1,0 +1,23 @@
+Imports System.Runtime.InteropServices
+
+<Guid("38DB5E63-34C6-4DE7-9DE6-3FF0961598FE")>
+Public Enum enuSymbolType
+    ''' <summary>
+    ''' Zero is not assigned, so a default field matches no member, not even Invalid.
+    ''' </summary>
+    enuSymbolTypeInvalid = -1
+    enuSymbolTypeStock = 1
+    enuSymbolTypeGroup = 2
+    enuSymbolTypeIndex = 3
+    enuSymbolTypeStockSpread = 4
+    enuSymbolTypeCommodity = 5
+    enuSymbolTypeFuture = 6
+    enuSymbolTypeFutureSpread = 7
+    enuSymbolTypeFund = 8
+    enuSymbolTypeComposite = 9
+    enuSymbolTypeOption = 10
+    enuSymbolTypeForex = 11
+    enuSymbolTypeForexBase = 12
+    enuSymbolTypeOptionableEquity = 13
+    enuSymbolTypeOptionableEquityV2 = 14
+End Enum

@@ -1,0 +1,4 @@
+Partial Public Class frmMain
+    Inherits DrasaDex.frmBase
+
+End Class

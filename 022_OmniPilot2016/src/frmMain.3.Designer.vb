@@ -1,0 +1,4 @@
+Partial Class frmMain
+    Inherits DrasaDex.frmBase
+
+End Class

@@ -1,0 +1,5 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
+Partial Class mdiMain
+	Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,8 @@
+Option Strict Off
+Option Explicit On
+
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> Partial Class mdiMain
+#Region "Windows Form Designer generated code "	
+	Public WithEvents ImageListAnimation As System.Windows.Forms.ImageList
+#End Region 
+End Class

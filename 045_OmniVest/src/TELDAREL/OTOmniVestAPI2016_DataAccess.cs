@@ -1,0 +1,13 @@
+using System.ServiceModel;
+using System.Data.SqlClient;
+using DrasaDex;
+using OTUtility2016;
+using TELDAREL;
+using OmniVest;
+using Microsoft.CSharp;
+using System.CodeDom.Compiler;
+using System.Windows.Forms;
+
+namespace TELDAREL
+{
+}

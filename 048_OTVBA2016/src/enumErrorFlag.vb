@@ -1,0 +1,8 @@
+''' <summary>
+''' Values run 0 to 2 in declared order, so reordering renumbers them.
+''' </summary>
+Public Enum enumErrorFlag
+    DuplicatdLineName
+    MissingLineName
+    InvalidInStop
+End Enum
