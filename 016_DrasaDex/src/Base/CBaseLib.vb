@@ -1,0 +1,2 @@
+Public Class CBaseLib
+End Class

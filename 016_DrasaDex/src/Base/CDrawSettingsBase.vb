@@ -1,0 +1,2 @@
+Public Class CDrawSettingsBase
+End Class

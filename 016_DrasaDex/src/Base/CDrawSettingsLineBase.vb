@@ -1,0 +1,3 @@
+Public Class CDrawSettingsLineBase
+    Inherits CDrawSettingsTimeframeBase
+End Class

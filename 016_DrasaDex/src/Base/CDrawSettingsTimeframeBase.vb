@@ -1,0 +1,3 @@
+Public Class CDrawSettingsTimeframeBase
+    Inherits CDrawSettingsBase
+End Class

@@ -1,0 +1,2 @@
+Public Class CEquityParameters
+End Class

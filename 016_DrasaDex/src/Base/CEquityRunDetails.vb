@@ -1,0 +1,2 @@
+Public Class CEquityRunDetails
+End Class

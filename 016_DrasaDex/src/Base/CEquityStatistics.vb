@@ -1,0 +1,2 @@
+Public Class CEquityStatistics
+End Class

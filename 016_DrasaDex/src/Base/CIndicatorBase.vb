@@ -1,0 +1,3 @@
+Public MustInherit Class CIndicatorBase
+    Inherits CPlottableBase
+End Class

@@ -1,0 +1,2 @@
+Public Class CLibraryBase
+End Class

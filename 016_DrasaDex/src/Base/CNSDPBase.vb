@@ -1,0 +1,2 @@
+Public Class CNSDPBase
+End Class

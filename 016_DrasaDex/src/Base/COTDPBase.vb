@@ -1,0 +1,3 @@
+Public Class COTDPBase
+    Inherits CNSDPBase
+End Class

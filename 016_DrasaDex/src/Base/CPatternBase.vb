@@ -1,0 +1,2 @@
+Public Class CPatternBase
+End Class

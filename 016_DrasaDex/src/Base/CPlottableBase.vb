@@ -1,0 +1,2 @@
+Public Class CPlottableBase
+End Class

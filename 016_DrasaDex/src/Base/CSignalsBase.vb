@@ -1,0 +1,2 @@
+Public Class CSignalsBase
+End Class

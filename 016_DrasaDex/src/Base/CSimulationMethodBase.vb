@@ -1,0 +1,2 @@
+Public Class CSimulationMethodBase
+End Class

@@ -1,0 +1,3 @@
+Public MustInherit Class CSystemBase
+    Inherits CPlottableBase
+End Class

@@ -1,0 +1,2 @@
+Public Class CSystemPlotBase
+End Class

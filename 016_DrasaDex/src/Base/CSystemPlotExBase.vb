@@ -1,0 +1,3 @@
+Public Class CSystemPlotExBase
+    Inherits CSystemPlotBase
+End Class

@@ -1,0 +1,2 @@
+Public Class CVoteLineBase
+End Class

@@ -1,0 +1,3 @@
+Public Class ctlBase
+    Inherits System.Windows.Forms.UserControl
+End Class

@@ -1,0 +1,3 @@
+Public Class ctlVB6UserControlBase
+    Inherits System.Windows.Forms.UserControl
+End Class

@@ -1,0 +1,3 @@
+Public Class frmBase
+    Inherits System.Windows.Forms.Form
+End Class
