@@ -1,2 +1,334 @@
+' Bar series: holds the bars of one symbol in one periodicity/compression and serves them by record.
 Public Class CNSDPBase
+
+    Protected msSymbol As String = ""
+    Protected msCountry As String = ""
+    Protected msExchange As String = ""
+    Protected mnSymbolType As enuSymbolType
+    Protected mdTickSize As Double
+    Protected moPeriod As IPeriod
+    Protected mnPeriodicity As enuPeriodicity
+    Protected mnCompression As Short = 1
+    Protected moTradePeriod As INSTradePeriodPC
+    Protected moDPMgr As IOTDPMgr
+    Protected mnNumRec As Integer
+    Protected mafOpen(-1) As Single, mafHigh(-1) As Single, mafLow(-1) As Single, mafClose(-1) As Single
+    Protected mafVolume(-1) As Single, mafOpenInt(-1) As Single
+    Protected madDate(-1) As Date
+
+    Public Property Name As String = ""
+    Public Property Group As String = ""
+    Public Property ProfitData As IProfitData
+    Public Property OptionData As IOptionable
+    Public Property PairDP1 As CNSDPBase
+    Public Property PairDP2 As CNSDPBase
+
+    Public Overridable Sub Initialize(sSymbol As String, sCountry As String, sExchange As String, nSymbolType As enuSymbolType, dTickSize As Double, oPeriod As IPeriod, oTradePeriod As INSTradePeriodPC, oDPMgr As IOTDPMgr, oCOT As Object, oSeasonality As Object, Optional bRealTime As Boolean = False)
+        msSymbol = sSymbol : msCountry = sCountry : msExchange = sExchange
+        mnSymbolType = nSymbolType : mdTickSize = dTickSize
+        moPeriod = oPeriod : moTradePeriod = oTradePeriod : moDPMgr = oDPMgr
+        If oPeriod IsNot Nothing Then mnPeriodicity = oPeriod.Periodicity : mnCompression = oPeriod.Compression
+    End Sub
+
+    Public Sub SetPeriod(nPeriodicity As enuPeriodicity, nCompression As Short)
+        mnPeriodicity = nPeriodicity : mnCompression = nCompression
+    End Sub
+
+    ' Replaces all bars; nNumRec = 0 empties the series.
+    Public Overridable Sub SetPriceArr(nNumRec As Integer, afOpen() As Single, afHigh() As Single, afLow() As Single, afClose() As Single, afVolume() As Single, adDate() As Date, afOpenInt() As Single)
+        mnNumRec = 0
+        ReDim mafOpen(-1) : ReDim mafHigh(-1) : ReDim mafLow(-1) : ReDim mafClose(-1) : ReDim mafVolume(-1) : ReDim mafOpenInt(-1) : ReDim madDate(-1)
+        If nNumRec > 0 Then AddBarsToDP(nNumRec, afOpen, afHigh, afLow, afClose, afVolume, adDate, afOpenInt, False)
+    End Sub
+
+    ' Adds bars in date order: a bar with the date of an existing bar replaces it, a later one is appended.
+    ' Returns the record of the first bar added or replaced.
+    Public Overridable Function AddBarsToDP(nNumRecs As Integer, afOpen() As Single, afHigh() As Single, afLow() As Single, afClose() As Single, afVolume() As Single, adDateTime() As Date, afOpenInt() As Single, bAllowReuseOfVolumeZeroBars As Boolean) As Integer
+        Dim nFirst As Integer = -1
+        For i As Integer = 0 To nNumRecs - 1
+            Dim nRec As Integer = mnNumRec
+            If mnNumRec > 0 AndAlso adDateTime(i) <= madDate(mnNumRec - 1) Then
+                nRec = FindRecordByDate(adDateTime(i))
+                If nRec < 0 OrElse madDate(nRec) <> adDateTime(i) Then
+                    nRec = InsertAt(nRec + 1)
+                End If
+            ElseIf bAllowReuseOfVolumeZeroBars AndAlso mnNumRec > 0 AndAlso mafVolume(mnNumRec - 1) = 0 Then
+                nRec = mnNumRec - 1
+            Else
+                nRec = InsertAt(mnNumRec)
+            End If
+            mafOpen(nRec) = ValueAt(afOpen, i) : mafHigh(nRec) = ValueAt(afHigh, i) : mafLow(nRec) = ValueAt(afLow, i)
+            mafClose(nRec) = ValueAt(afClose, i) : mafVolume(nRec) = ValueAt(afVolume, i) : mafOpenInt(nRec) = ValueAt(afOpenInt, i)
+            madDate(nRec) = adDateTime(i)
+            If nFirst < 0 OrElse nRec < nFirst Then nFirst = nRec
+        Next
+        Return nFirst
+    End Function
+
+    Private Shared Function ValueAt(af() As Single, i As Integer) As Single
+        If af Is Nothing OrElse i > af.GetUpperBound(0) Then Return 0
+        Return af(i)
+    End Function
+
+    Private Function InsertAt(nRec As Integer) As Integer
+        mnNumRec += 1
+        mafOpen = Insert(mafOpen, nRec) : mafHigh = Insert(mafHigh, nRec) : mafLow = Insert(mafLow, nRec) : mafClose = Insert(mafClose, nRec)
+        mafVolume = Insert(mafVolume, nRec) : mafOpenInt = Insert(mafOpenInt, nRec) : madDate = Insert(madDate, nRec)
+        Return nRec
+    End Function
+
+    Private Function Insert(Of T)(a() As T, nRec As Integer) As T()
+        Dim b(mnNumRec - 1) As T
+        Array.Copy(a, 0, b, 0, nRec)
+        Array.Copy(a, nRec, b, nRec + 1, mnNumRec - 1 - nRec)
+        Return b
+    End Function
+
+    ' Removes the bars from nRec to the end.
+    Public Overridable Sub DeleteData(nRec As Integer)
+        If nRec < 0 OrElse nRec >= mnNumRec Then Exit Sub
+        mnNumRec = nRec
+        ReDim Preserve mafOpen(nRec - 1) : ReDim Preserve mafHigh(nRec - 1) : ReDim Preserve mafLow(nRec - 1) : ReDim Preserve mafClose(nRec - 1)
+        ReDim Preserve mafVolume(nRec - 1) : ReDim Preserve mafOpenInt(nRec - 1) : ReDim Preserve madDate(nRec - 1)
+    End Sub
+
+    ' Drops the bars dated before dStartDate; True when any was dropped.
+    Public Function ReduceDataByStartDate(dStartDate As Date) As Boolean
+        Dim nFirst As Integer = 0
+        Do While nFirst < mnNumRec AndAlso madDate(nFirst) < dStartDate : nFirst += 1 : Loop
+        If nFirst = 0 Then Return False
+        Dim oCopy As CNSDPBase = CopyRange(nFirst, mnNumRec - 1)
+        SetPriceArr(oCopy.NumRec, oCopy.mafOpen, oCopy.mafHigh, oCopy.mafLow, oCopy.mafClose, oCopy.mafVolume, oCopy.madDate, oCopy.mafOpenInt)
+        Return True
+    End Function
+
+    Public Overridable Sub ProcessDP(bRecalc As Boolean, bNotify As Boolean, nStartRec As Integer, bRealTime As Boolean)
+    End Sub
+
+    ' A series of the same symbol and period holding the first nNumRec bars.
+    Public Function Copy(nNumRec As Integer) As CNSDPBase
+        Return CopyRange(0, Math.Min(nNumRec, mnNumRec) - 1)
+    End Function
+
+    Private Function CopyRange(nFrom As Integer, nTo As Integer) As CNSDPBase
+        Dim o As CNSDPBase = CType(MemberwiseClone(), CNSDPBase)
+        Dim n As Integer = Math.Max(0, nTo - nFrom + 1)
+        o.mnNumRec = n
+        o.mafOpen = Slice(mafOpen, nFrom, n) : o.mafHigh = Slice(mafHigh, nFrom, n) : o.mafLow = Slice(mafLow, nFrom, n) : o.mafClose = Slice(mafClose, nFrom, n)
+        o.mafVolume = Slice(mafVolume, nFrom, n) : o.mafOpenInt = Slice(mafOpenInt, nFrom, n) : o.madDate = Slice(madDate, nFrom, n)
+        Return o
+    End Function
+
+    Private Shared Function Slice(Of T)(a() As T, nFrom As Integer, n As Integer) As T()
+        Dim b(n - 1) As T
+        If n > 0 Then Array.Copy(a, nFrom, b, 0, n)
+        Return b
+    End Function
+
+    Public ReadOnly Property NumRec As Integer
+        Get
+            Return mnNumRec
+        End Get
+    End Property
+
+    Public ReadOnly Property Symbol As String
+        Get
+            Return msSymbol
+        End Get
+    End Property
+    Public ReadOnly Property Country As String
+        Get
+            Return msCountry
+        End Get
+    End Property
+    Public ReadOnly Property Exchange As String
+        Get
+            Return msExchange
+        End Get
+    End Property
+    Public ReadOnly Property SymbolType As enuSymbolType
+        Get
+            Return mnSymbolType
+        End Get
+    End Property
+    Public ReadOnly Property TickSize As Single
+        Get
+            Return CSng(mdTickSize)
+        End Get
+    End Property
+    Public ReadOnly Property Period As IPeriod
+        Get
+            Return moPeriod
+        End Get
+    End Property
+    Public ReadOnly Property Periodicity As enuPeriodicity
+        Get
+            Return mnPeriodicity
+        End Get
+    End Property
+    Public ReadOnly Property Compression As Short
+        Get
+            Return mnCompression
+        End Get
+    End Property
+    Public ReadOnly Property TradePeriodPC As INSTradePeriodPC
+        Get
+            Return moTradePeriod
+        End Get
+    End Property
+    Public ReadOnly Property IsPairTrader As Boolean
+        Get
+            Return PairDP1 IsNot Nothing AndAlso PairDP2 IsNot Nothing
+        End Get
+    End Property
+
+    ' Close of the first leg over the close of the second, on the dates of this series.
+    Public ReadOnly Property ArrPairRatio As Single()
+        Get
+            Dim af(mnNumRec - 1) As Single
+            If Not IsPairTrader Then Return af
+            For i As Integer = 0 To mnNumRec - 1
+                Dim n1 As Integer = PairDP1.FindRecordByDate(madDate(i)), n2 As Integer = PairDP2.FindRecordByDate(madDate(i))
+                If n1 >= 0 AndAlso n2 >= 0 AndAlso PairDP2.Close(n2) <> 0 Then af(i) = PairDP1.Close(n1) / PairDP2.Close(n2)
+            Next
+            Return af
+        End Get
+    End Property
+
+    Public ReadOnly Property ArrOpen As Single()
+        Get
+            Return mafOpen
+        End Get
+    End Property
+    Public ReadOnly Property ArrHigh As Single()
+        Get
+            Return mafHigh
+        End Get
+    End Property
+    Public ReadOnly Property ArrLow As Single()
+        Get
+            Return mafLow
+        End Get
+    End Property
+    Public ReadOnly Property ArrClose As Single()
+        Get
+            Return mafClose
+        End Get
+    End Property
+    Public ReadOnly Property ArrVolume As Single()
+        Get
+            Return mafVolume
+        End Get
+    End Property
+    Public ReadOnly Property ArrOpenInt As Single()
+        Get
+            Return mafOpenInt
+        End Get
+    End Property
+    Public ReadOnly Property ArrDate As Date()
+        Get
+            Return madDate
+        End Get
+    End Property
+
+    Public ReadOnly Property Open(lRec As Integer) As Single
+        Get
+            Return mafOpen(lRec)
+        End Get
+    End Property
+    Public ReadOnly Property High(lRec As Integer) As Single
+        Get
+            Return mafHigh(lRec)
+        End Get
+    End Property
+    Public ReadOnly Property Low(lRec As Integer) As Single
+        Get
+            Return mafLow(lRec)
+        End Get
+    End Property
+    Public ReadOnly Property Close(lRec As Integer) As Single
+        Get
+            Return mafClose(lRec)
+        End Get
+    End Property
+    Public ReadOnly Property Volume(lRec As Integer) As Single
+        Get
+            Return mafVolume(lRec)
+        End Get
+    End Property
+    Public ReadOnly Property OpenInt(lRec As Integer) As Single
+        Get
+            Return mafOpenInt(lRec)
+        End Get
+    End Property
+    Public ReadOnly Property [Date](lRec As Integer) As Date
+        Get
+            Return madDate(lRec)
+        End Get
+    End Property
+
+    ' Average true range of the lPeriods bars ending at lRec (fewer at the start of the series).
+    Public ReadOnly Property ATREx(lRec As Integer, lPeriods As Integer) As Single
+        Get
+            If lRec < 0 OrElse lRec >= mnNumRec OrElse lPeriods < 1 Then Return 0
+            Dim fSum As Single, n As Integer
+            For i As Integer = Math.Max(0, lRec - lPeriods + 1) To lRec
+                Dim fHigh As Single = mafHigh(i), fLow As Single = mafLow(i)
+                If i > 0 Then fHigh = Math.Max(fHigh, mafClose(i - 1)) : fLow = Math.Min(fLow, mafClose(i - 1))
+                fSum += fHigh - fLow : n += 1
+            Next
+            Return fSum / n
+        End Get
+    End Property
+
+    ' Last record dated on or before dDate; -1 when dDate is before the first bar.
+    Public Function FindRecordByDate(dDate As Date) As Integer
+        Dim nLo As Integer = 0, nHi As Integer = mnNumRec - 1, nFound As Integer = -1
+        Do While nLo <= nHi
+            Dim nMid As Integer = (nLo + nHi) \ 2
+            If madDate(nMid) <= dDate Then nFound = nMid : nLo = nMid + 1 Else nHi = nMid - 1
+        Loop
+        Return nFound
+    End Function
+
+    ' The time-based offset of a bar is its place on the chart's x axis: the record itself.
+    Public ReadOnly Property TBO(lRec As Integer) As Integer
+        Get
+            Return lRec
+        End Get
+    End Property
+    Public ReadOnly Property ArrTBO As Single()
+        Get
+            Dim af(mnNumRec - 1) As Single
+            For i As Integer = 0 To mnNumRec - 1 : af(i) = i : Next
+            Return af
+        End Get
+    End Property
+    Public Function FindRecordByTBO(lTBO As Integer) As Integer
+        Return Math.Max(-1, Math.Min(lTBO, mnNumRec - 1))
+    End Function
+
+    ' Average spacing of the bars, used to place dates and offsets beyond either end of the series.
+    Private ReadOnly Property BarSpan As Double
+        Get
+            If mnNumRec < 2 Then Return 1
+            Return Math.Max((madDate(mnNumRec - 1) - madDate(0)).TotalDays / (mnNumRec - 1), 1.0E-06)
+        End Get
+    End Property
+
+    Public Function ConvertDateToTBO(dDate As Date, nPeriodicity As enuPeriodicity, nCompression As Short) As Single
+        If mnNumRec = 0 Then Return 0
+        If dDate < madDate(0) Then Return CSng(-(madDate(0) - dDate).TotalDays / BarSpan)
+        If dDate > madDate(mnNumRec - 1) Then Return CSng(mnNumRec - 1 + (dDate - madDate(mnNumRec - 1)).TotalDays / BarSpan)
+        Return FindRecordByDate(dDate)
+    End Function
+
+    Public Function ConvertTBOToDate(fTBO As Single, nPeriodicity As enuPeriodicity, nCompression As Short) As Date
+        If mnNumRec = 0 Then Return Date.MinValue
+        Dim nRec As Integer = CInt(Math.Floor(fTBO))
+        If nRec < 0 Then Return madDate(0).AddDays(fTBO * BarSpan)
+        If nRec >= mnNumRec Then Return madDate(mnNumRec - 1).AddDays((fTBO - (mnNumRec - 1)) * BarSpan)
+        Return madDate(nRec)
+    End Function
+
 End Class

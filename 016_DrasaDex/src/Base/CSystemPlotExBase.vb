@@ -1,3 +1,32 @@
+' The plot of an indicator: adds a pane scale with named levels, heat-map rows, colours and the canvas.
 Public Class CSystemPlotExBase
     Inherits CSystemPlotBase
+
+    Protected manPalette() As Integer = New Integer(30) {}
+
+    Public Property GraphManager As IOTPicture
+
+    Public Overridable Property Palette(nIndex As enuPCDPalette) As Integer
+        Get
+            Return manPalette(nIndex)
+        End Get
+        Set(value As Integer)
+            manPalette(nIndex) = value
+        End Set
+    End Property
+
+    ' nLines fixed levels (afLines, named asNames) across the pane scaled by afMin/afMax.
+    Public Overridable Sub PlotFullScaleCustom(nLines As Integer, afLines() As Single, asNames() As String, afMin() As Single, afMax() As Single, bLabels As Boolean, nColor As Integer)
+        With AddItem(enuPlotItemKind.FullScaleCustom, 0, nLines - 1)
+            .afValues = afLines : .asNames = asNames : .afMin = afMin : .afMax = afMax : .nColor = nColor
+        End With
+    End Sub
+
+    ' One heat-map row for parameter value fParam (of fMin..fMax, nCount rows), one colour per bar.
+    Public Overridable Sub PlotFullHeatmap(fParam As Single, fMin As Single, fMax As Single, nCount As Integer, nStartRec As Integer, nEndRec As Integer, anColors() As Integer)
+        With AddItem(enuPlotItemKind.FullHeatmap, nStartRec, nEndRec)
+            .fY1 = fParam : .afMin = New Single() {fMin} : .afMax = New Single() {fMax} : .nWidth = CShort(nCount) : .anColors = anColors
+        End With
+    End Sub
+
 End Class
