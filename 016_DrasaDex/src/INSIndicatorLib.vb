@@ -1,0 +1,5 @@
+Option Explicit On
+
+<System.Runtime.InteropServices.Guid(INSIndicatorLibGUID)>
+Public Interface INSIndicatorLib
+End Interface

@@ -1,0 +1,16 @@
+Option Explicit On
+
+<System.Runtime.InteropServices.Guid(INSMouseGUID)>
+Public Interface INSMouse
+    Property DefaultMousePointer() As enuMousePointers
+    Sub Reset()
+    Sub Done()
+    Sub Busy()
+    Sub HourGlass()
+    Property Pointer() As enuMousePointers
+    Property MouseIcon() As System.Windows.Forms.Cursor
+    Property Dragging() As Boolean
+    Property DropSupported() As Boolean
+    Sub AddNotify(ByVal oMouseCB As INSMouseCB, ByVal sKey As String)
+    Sub RemoveNotify(ByVal sKey As String)
+End Interface

@@ -1,0 +1,6 @@
+Option Explicit On
+
+<System.Runtime.InteropServices.Guid(IOTDPGUID)>
+Public Interface IOTDP
+    Inherits INSDP
+End Interface

@@ -1,0 +1,5 @@
+Option Explicit On
+
+<System.Runtime.InteropServices.Guid(IOTSignalWatch_GUID)>
+Public Interface IOTSignalWatch
+End Interface

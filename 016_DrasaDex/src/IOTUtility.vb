@@ -1,0 +1,5 @@
+Option Explicit On
+
+<System.Runtime.InteropServices.Guid(IOTUtility_GUID)>
+Public Interface IOTUtility
+End Interface

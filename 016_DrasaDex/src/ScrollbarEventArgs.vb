@@ -1,0 +1,5 @@
+Option Explicit On
+
+Public Class ScrollbarEventArgs
+    Inherits EventArgs
+End Class
