@@ -50,7 +50,8 @@ Public Class CSignalsBase
         Return 0
     End Function
 
-    ' The first trade whose entry signal comes after bar nStartRec. Entry and exit are filled on the bar
+    ' The first trade whose entry signal comes after bar nStartRec; an entry in the direction of the one
+    ' before it adds to that position and opens no trade. Entry and exit are filled on the bar
     ' after their signal (the signal bar itself at the end of the series).
     Public Overridable Function GetNextTrade(nStartRec As Integer, ByRef nEntryTradeBar As Integer, ByRef nExitTradeBar As Integer, ByRef nEntryBar As Integer, ByRef nExitBar As Integer, ByRef fEntryPrice As Single, ByRef bLong As Boolean) As Boolean
         Dim nLast As Integer = If(DP Is Nothing, Integer.MaxValue, DP.NumRec - 1)
@@ -58,6 +59,9 @@ Public Class CSignalsBase
             Dim tEntry As TypeSignal = mcolSignals(i)
             Dim nDir As Integer = Direction(tEntry.nSignal)
             If tEntry.nRec <= nStartRec OrElse nDir = 0 Then Continue For
+            Dim nPrev As Integer = i - 1
+            Do While nPrev >= 0 AndAlso Direction(mcolSignals(nPrev).nSignal) = 0 AndAlso (mcolSignals(nPrev).nSignal And enuSignals.enuSignalsExit) = 0 : nPrev -= 1 : Loop
+            If nPrev >= 0 AndAlso Direction(mcolSignals(nPrev).nSignal) = nDir Then Continue For
             nEntryBar = tEntry.nRec
             bLong = nDir > 0
             nEntryTradeBar = Math.Min(nEntryBar + 1, nLast)
