@@ -32,6 +32,11 @@ Public Class CBusy
     Private mcolCBObjects As SortedList(Of String, INSMouseCB)
     Private msGameSymbol As String
 
+    Public Sub New()
+        ReDim maMouse(MAX_DEPTH)
+        mcolCBObjects = New SortedList(Of String, INSMouseCB)
+    End Sub
+
     Private Sub UpdateMouse()
         With maMouse(mnIndex)
             If Not mfrmMouseForm Is Nothing Then

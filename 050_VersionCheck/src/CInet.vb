@@ -26,6 +26,13 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
 
     Private sslFailureCallback As System.Net.Security.RemoteCertificateValidationCallback
 
+    Public Sub New()
+        moCookies = New CookieContainer()
+        moResetEvent = New ManualResetEvent(False)
+        ' With DisableDSLCertificate set, a server certificate that fails validation is accepted.
+        sslFailureCallback = Function(sender, oCert, oChain, nErrors) True
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Dim nError As String = String.Empty
         Try

@@ -174,7 +174,7 @@ Public Module modMain
         sValue = sEntry
         ' An entry has the form "ROOT\sub\key\name". The root is the text before the first
         ' backslash. Every later segment that ends in a backslash goes into the subkey, which
-        ' keeps its trailing backslash, and the last segment is dropped. For
+        ' keeps its trailing backslash, and the last segment is the value name. For
         ' "HKEY_LOCAL_MACHINE\SOFTWARE\A\B\X" the subkey is "SOFTWARE\A\B\". An entry with no
         ' backslash gives Mid a length of -1, which throws.
         sMainKey = Mid(sValue, 1, InStr(sValue, "\") - 1)
@@ -199,6 +199,7 @@ Public Module modMain
 
         Else
 
+          sKeyName = ReadRegistry(sMainKey, sSubKey, sValue)
           eLog(sEntry)
           eLog(vbTab & vbTab & sKeyName)
         End If
@@ -342,6 +343,7 @@ Public Module modMain
           Else
 
             sFileVer = "N/A"
+            sDotNet = ""
           End If
 
           ' "N/A" marks a missing file, and a missing file is always reported as "*error*".
@@ -352,7 +354,7 @@ Public Module modMain
 
             sStatus = "current:"
             j = 0
-            For j = 0 To UBound(aVer) - 1
+            For j = 0 To UBound(aVer)
 
               ' A non-numeric installed part counts as "*error*"; the required part gets no such
               ' check.
