@@ -44,4 +44,21 @@ Public Interface IAnalyze
     Sub GetPatternInfo(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef oPatternInfo() As TypePatternInfo)
     Function CurrentSignal(nPeriodicity As enuPeriodicity, nCompression As Short) As Integer
 
+
+    ' Implemented by 015 CAnalyze.
+    Property MarketDate() As Date
+    ReadOnly Property BacktestEndDate() As Date
+    Sub AddReference(ByVal oNotify As IOTAnalyzeNotify)
+    Sub FreeReference(ByVal oNotify As IOTAnalyzeNotify)
+    ReadOnly Property ReferenceCount() As Integer
+    Function DataObjectExists() As Boolean
+    Sub GetDataObject()
+    Function ReleaseDataObject() As Boolean
+    Function NeedToTest() As Boolean
+    Sub RunAnalysis(bForce As Boolean, bForceOptimize As Boolean, nTrainingPass As enuNeuralNetworkPass, bCalcGroupStats As Boolean)
+    Sub UpdateDSSStatsData(ByVal nDSSRank As Integer, ByVal sStrategy As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short)
+    Function PreviousSignal(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Integer
+    Sub Destroy()
+    Sub SaveOrders(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef tSettings As TypeAnalyzeSettings)
+    Function LoadSignals(ByVal oData As IOTRTData, ByVal bCheckOutdated As Boolean, ByVal bFromServer As Boolean, ByVal bDSS As Boolean) As Boolean
 End Interface

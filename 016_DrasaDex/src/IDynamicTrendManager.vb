@@ -46,4 +46,13 @@ Imports DrasaDex.CIndicatorLibBase
     'UICOMPLETED
     Function ExtractDrawInfo(ByVal nActivePeriodicity As enuPeriodicity, ByVal nActiveCompression As Integer, ByVal sDynamicTrendData As String, ByRef bDisplayNumericValues As Boolean, ByRef anColors() As Integer, ByRef anValues() As Integer) As Integer
 
+
+    ' Implemented by 041 CDynamicTrendManager.
+    Sub SetTrend(oTrend As IDynamicTrend)
+    Sub Add(oTrend As IDynamicTrend)
+    Sub Remove(sName As String)
+    Sub Delete(sName As String)
+    Sub Rename(sOldName As String, sNewName As String)
+    Function Contains(sName As String) As Boolean
+    Function IsValidTrendName(sTrendName As String) As Boolean
 End Interface

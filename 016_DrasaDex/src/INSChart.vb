@@ -57,4 +57,28 @@ Option Explicit On
     'UICOMPLETED
     Property SelectedTab() As Integer
 
+
+    ' Implemented by 041 CChart.
+    Property ColorDataValuesText() As Integer
+    Property ColorBTMarks() As Integer
+    Property ColorCrossHairs() As Integer
+    Property ShowBidAsk() As Boolean
+    Property Font() As System.Drawing.Font
+    Property ScaleAtLeft() As Boolean
+    Property SignalsVisible() As Boolean
+    Property TitlebarVisible() As Boolean
+    Property ShowReinforcedSignals() As Boolean
+    Property TemplateDropdownVisible() As Boolean
+    Property VolumeVisible() As Boolean
+    Property MarkEarnings() As Boolean
+    Property LockZoomVisible() As Boolean
+    Property LockTradeVisible() As Boolean
+    Property LockTrade() As Boolean
+    Property LockZoom() As Boolean
+    Property LockSymbolVisible() As Boolean
+    Property LockTimeframeVisible() As Boolean
+    Property LockSynchronizationVisible() As Boolean
+    Property GroupLockVisible() As Boolean
+    Property LockSymbol() As Boolean
+    Property LockType() As enuLockType
 End Interface
