@@ -19,6 +19,19 @@ Public Module modOTError
 
     Private Const ANY_ERROR As Integer = Integer.MinValue
 
+    ' Mono has no Marshal.GetExceptionPointers (it throws NotImplementedException), and every Catch
+    ' filter of the program calls it before FilterNativeException: under Mono it answers IntPtr.Zero.
+    Sub New()
+        If Type.GetType("Mono.Runtime") Is Nothing Then Return
+        Dim oPrefix As New HarmonyLib.HarmonyMethod(GetType(modOTError).GetMethod("NoExceptionPointers", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic))
+        Call New HarmonyLib.Harmony("DrasaDex.modOTError").Patch(GetType(Runtime.InteropServices.Marshal).GetMethod("GetExceptionPointers"), oPrefix)
+    End Sub
+
+    Private Function NoExceptionPointers(ByRef __result As IntPtr) As Boolean
+        __result = IntPtr.Zero
+        Return False
+    End Function
+
     Public ReadOnly Property LogFile() As String
         Get
             If String.IsNullOrEmpty(msLogFile) Then

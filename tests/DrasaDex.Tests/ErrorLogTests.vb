@@ -1,6 +1,5 @@
 Imports System.IO
 
-' Mono 6.8 throws NotImplementedException from Marshal.GetExceptionPointers(), so the filters here get IntPtr.Zero.
 Imports Xunit
 
 Public Class ErrorLogTests
@@ -9,14 +8,19 @@ Public Class ErrorLogTests
         Inherits Exception
     End Class
 
+    Private ReadOnly sDir As String = Path.Combine(Path.GetTempPath(), "drasadex-" & Guid.NewGuid().ToString("N"))
+
+    ' As the program's start does, the error log is set up before the code that catches runs.
+    Public Sub New()
+        modOTError.InitError(sDir, "Logs\Test.log")
+    End Sub
+
     <Fact>
     Public Sub LogErrorWritesTheEntryToTheLogFile()
-        Dim sDir As String = Path.Combine(Path.GetTempPath(), "drasadex-" & Guid.NewGuid().ToString("N"))
         Dim sNative As String = String.Empty
-        modOTError.InitError(sDir, "Logs\Test.log")
         Try
             Throw New InvalidOperationException("disk on fire")
-        Catch ex As Exception When modOTError.FilterNativeException(IntPtr.Zero, sNative)
+        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNative)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNative, False)
         End Try
         Dim sLog As String = File.ReadAllText(Path.Combine(sDir, "Logs", "Test.log"))
@@ -36,7 +40,7 @@ Public Class ErrorLogTests
             Try
                 Try
                     Throw oEx
-                Catch ex As Exception When modOTError.FilterNativeException(IntPtr.Zero, sNative)
+                Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNative)
                     sCaughtBy &= "filter:" & ex.GetType().Name & ";"
                 End Try
             Catch ex As Exception
