@@ -1,5 +1,6 @@
 ' Bar series: holds the bars of one symbol in one periodicity/compression and serves them by record.
 Public Class CNSDPBase
+    Implements IOTDP
 
     Protected msSymbol As String = ""
     Protected msCountry As String = ""
@@ -19,11 +20,11 @@ Public Class CNSDPBase
     Public Property Name As String = ""
     Public Property Group As String = ""
     Public Property ProfitData As IProfitData
-    Public Property OptionData As IOptionable
+    Public Property OptionData As IOptionable Implements INSDP.OptionData
     Public Property PairDP1 As CNSDPBase
     Public Property PairDP2 As CNSDPBase
 
-    Public Overridable Sub Initialize(sSymbol As String, sCountry As String, sExchange As String, nSymbolType As enuSymbolType, dTickSize As Double, oPeriod As IPeriod, oTradePeriod As INSTradePeriodPC, oDPMgr As IOTDPMgr, oCOT As Object, oSeasonality As Object, Optional bRealTime As Boolean = False)
+    Public Overridable Sub Initialize(sSymbol As String, sCountry As String, sExchange As String, nSymbolType As enuSymbolType, dTickSize As Double, oPeriod As IPeriod, oTradePeriod As INSTradePeriodPC, oDPMgr As IOTDPMgr, oCOT As Object, oSeasonality As Object, Optional bRealTime As Boolean = False) Implements IOTDP.Initialize
         msSymbol = sSymbol : msCountry = sCountry : msExchange = sExchange
         mnSymbolType = nSymbolType : mdTickSize = dTickSize
         moPeriod = oPeriod : moTradePeriod = oTradePeriod : moDPMgr = oDPMgr
@@ -93,7 +94,7 @@ Public Class CNSDPBase
     End Sub
 
     ' Drops the bars dated before dStartDate; True when any was dropped.
-    Public Function ReduceDataByStartDate(dStartDate As Date) As Boolean
+    Public Function ReduceDataByStartDate(dStartDate As Date) As Boolean Implements IOTDP.ReduceDataByStartDate
         Dim nFirst As Integer = 0
         Do While nFirst < mnNumRec AndAlso madDate(nFirst) < dStartDate : nFirst += 1 : Loop
         If nFirst = 0 Then Return False
@@ -102,7 +103,7 @@ Public Class CNSDPBase
         Return True
     End Function
 
-    Public Overridable Sub ProcessDP(bRecalc As Boolean, bNotify As Boolean, nStartRec As Integer, bRealTime As Boolean)
+    Public Overridable Sub ProcessDP(bRecalc As Boolean, bNotify As Boolean, nStartRec As Integer, bRealTime As Boolean) Implements IOTDP.ProcessDP
     End Sub
 
     ' A series of the same symbol and period holding the first nNumRec bars.
@@ -125,28 +126,28 @@ Public Class CNSDPBase
         Return b
     End Function
 
-    Public ReadOnly Property NumRec As Integer
+    Public ReadOnly Property NumRec As Integer Implements IOTDP.NumRec
         Get
             Return mnNumRec
         End Get
     End Property
 
-    Public ReadOnly Property Symbol As String
+    Public ReadOnly Property Symbol As String Implements IOTDP.Symbol
         Get
             Return msSymbol
         End Get
     End Property
-    Public ReadOnly Property Country As String
+    Public ReadOnly Property Country As String Implements IOTDP.Country
         Get
             Return msCountry
         End Get
     End Property
-    Public ReadOnly Property Exchange As String
+    Public ReadOnly Property Exchange As String Implements IOTDP.Exchange
         Get
             Return msExchange
         End Get
     End Property
-    Public ReadOnly Property SymbolType As enuSymbolType
+    Public ReadOnly Property SymbolType As enuSymbolType Implements IOTDP.SymbolType
         Get
             Return mnSymbolType
         End Get
@@ -156,22 +157,22 @@ Public Class CNSDPBase
             Return CSng(mdTickSize)
         End Get
     End Property
-    Public ReadOnly Property Period As IPeriod
+    Public ReadOnly Property Period As IPeriod Implements INSDP.Period
         Get
             Return moPeriod
         End Get
     End Property
-    Public ReadOnly Property Periodicity As enuPeriodicity
+    Public ReadOnly Property Periodicity As enuPeriodicity Implements IOTDP.Periodicity
         Get
             Return mnPeriodicity
         End Get
     End Property
-    Public ReadOnly Property Compression As Short
+    Public ReadOnly Property Compression As Short Implements IOTDP.Compression
         Get
             Return mnCompression
         End Get
     End Property
-    Public ReadOnly Property TradePeriodPC As INSTradePeriodPC
+    Public ReadOnly Property TradePeriodPC As INSTradePeriodPC Implements IOTDP.TradePeriodPC
         Get
             Return moTradePeriod
         End Get
@@ -195,37 +196,37 @@ Public Class CNSDPBase
         End Get
     End Property
 
-    Public ReadOnly Property ArrOpen As Single()
+    Public ReadOnly Property ArrOpen As Single() Implements INSDP.ArrOpen
         Get
             Return mafOpen
         End Get
     End Property
-    Public ReadOnly Property ArrHigh As Single()
+    Public ReadOnly Property ArrHigh As Single() Implements INSDP.ArrHigh
         Get
             Return mafHigh
         End Get
     End Property
-    Public ReadOnly Property ArrLow As Single()
+    Public ReadOnly Property ArrLow As Single() Implements INSDP.ArrLow
         Get
             Return mafLow
         End Get
     End Property
-    Public ReadOnly Property ArrClose As Single()
+    Public ReadOnly Property ArrClose As Single() Implements INSDP.ArrClose
         Get
             Return mafClose
         End Get
     End Property
-    Public ReadOnly Property ArrVolume As Single()
+    Public ReadOnly Property ArrVolume As Single() Implements INSDP.ArrVolume
         Get
             Return mafVolume
         End Get
     End Property
-    Public ReadOnly Property ArrOpenInt As Single()
+    Public ReadOnly Property ArrOpenInt As Single() Implements INSDP.ArrOpenInt
         Get
             Return mafOpenInt
         End Get
     End Property
-    Public ReadOnly Property ArrDate As Date()
+    Public ReadOnly Property ArrDate As Date() Implements INSDP.ArrDate
         Get
             Return madDate
         End Get
@@ -236,39 +237,39 @@ Public Class CNSDPBase
             Return mafOpen(lRec)
         End Get
     End Property
-    Public ReadOnly Property High(lRec As Integer) As Single
+    Public ReadOnly Property High(lRec As Integer) As Single Implements INSDP.High
         Get
             Return mafHigh(lRec)
         End Get
     End Property
-    Public ReadOnly Property Low(lRec As Integer) As Single
+    Public ReadOnly Property Low(lRec As Integer) As Single Implements INSDP.Low
         Get
             Return mafLow(lRec)
         End Get
     End Property
-    Public ReadOnly Property Close(lRec As Integer) As Single
+    Public ReadOnly Property Close(lRec As Integer) As Single Implements INSDP.Close
         Get
             Return mafClose(lRec)
         End Get
     End Property
-    Public ReadOnly Property Volume(lRec As Integer) As Single
+    Public ReadOnly Property Volume(lRec As Integer) As Single Implements INSDP.Volume
         Get
             Return mafVolume(lRec)
         End Get
     End Property
-    Public ReadOnly Property OpenInt(lRec As Integer) As Single
+    Public ReadOnly Property OpenInt(lRec As Integer) As Single Implements INSDP.OpenInt
         Get
             Return mafOpenInt(lRec)
         End Get
     End Property
-    Public ReadOnly Property [Date](lRec As Integer) As Date
+    Public ReadOnly Property [Date](lRec As Integer) As Date Implements INSDP.Date, IOTDP.Date
         Get
             Return madDate(lRec)
         End Get
     End Property
 
     ' Average true range of the lPeriods bars ending at lRec (fewer at the start of the series).
-    Public ReadOnly Property ATREx(lRec As Integer, lPeriods As Integer) As Single
+    Public ReadOnly Property ATREx(lRec As Integer, lPeriods As Integer) As Single Implements INSDP.ATREx
         Get
             If lRec < 0 OrElse lRec >= mnNumRec OrElse lPeriods < 1 Then Return 0
             Dim fSum As Single, n As Integer
@@ -282,7 +283,7 @@ Public Class CNSDPBase
     End Property
 
     ' Last record dated on or before dDate; -1 when dDate is before the first bar.
-    Public Function FindRecordByDate(dDate As Date) As Integer
+    Public Function FindRecordByDate(dDate As Date) As Integer Implements INSDP.FindRecordByDate
         Dim nLo As Integer = 0, nHi As Integer = mnNumRec - 1, nFound As Integer = -1
         Do While nLo <= nHi
             Dim nMid As Integer = (nLo + nHi) \ 2
@@ -316,19 +317,73 @@ Public Class CNSDPBase
         End Get
     End Property
 
-    Public Function ConvertDateToTBO(dDate As Date, nPeriodicity As enuPeriodicity, nCompression As Short) As Single
+    Public Function ConvertDateToTBO(dDate As Date, nPeriodicity As enuPeriodicity, nCompression As Short) As Single Implements IOTDP.ConvertDateToTBO
         If mnNumRec = 0 Then Return 0
         If dDate < madDate(0) Then Return CSng(-(madDate(0) - dDate).TotalDays / BarSpan)
         If dDate > madDate(mnNumRec - 1) Then Return CSng(mnNumRec - 1 + (dDate - madDate(mnNumRec - 1)).TotalDays / BarSpan)
         Return FindRecordByDate(dDate)
     End Function
 
-    Public Function ConvertTBOToDate(fTBO As Single, nPeriodicity As enuPeriodicity, nCompression As Short) As Date
+    Public Function ConvertTBOToDate(fTBO As Single, nPeriodicity As enuPeriodicity, nCompression As Short) As Date Implements IOTDP.ConvertTBOToDate
         If mnNumRec = 0 Then Return Date.MinValue
         Dim nRec As Integer = CInt(Math.Floor(fTBO))
         If nRec < 0 Then Return madDate(0).AddDays(fTBO * BarSpan)
         If nRec >= mnNumRec Then Return madDate(mnNumRec - 1).AddDays((fTBO - (mnNumRec - 1)) * BarSpan)
         Return madDate(nRec)
     End Function
+
+    Private Const ATR_PERIODS As Integer = 14
+
+    Public ReadOnly Property ATR(lRec As Integer) As Single Implements INSDP.ATR
+        Get
+            Return ATREx(lRec, ATR_PERIODS)
+        End Get
+    End Property
+
+    ' Bars are stamped with the time they close.
+    Public ReadOnly Property CloseDate(lRec As Integer) As Date Implements INSDP.CloseDate
+        Get
+            Return madDate(lRec)
+        End Get
+    End Property
+    Public Function FindRecordByCloseDate(dDate As Date) As Integer Implements INSDP.FindRecordByCloseDate
+        Return FindRecordByDate(dDate)
+    End Function
+
+    Public ReadOnly Property SupportsOptions As Boolean Implements INSDP.SupportsOptions
+        Get
+            Return OptionData IsNot Nothing
+        End Get
+    End Property
+
+    ' Other series come from the data manager; this series' symbol is the reference for relative symbols.
+    Public Function GetDPExEx(sSymbol As String, sCountry As String, sExchange As String, nSymbolType As enuSymbolType, nPeriodicity As enuPeriodicity, nCompression As Short, bKeepReference As Boolean) As INSDP Implements INSDP.GetDPExEx
+        If moDPMgr Is Nothing Then Return Nothing
+        Dim tRef As New tSymbol With {.sSymbol = msSymbol, .sCountry = msCountry, .sExchange = msExchange, .nSymbolType = mnSymbolType}
+        Return moDPMgr.GetDPExEx(sSymbol, sCountry, sExchange, nSymbolType, tRef, nPeriodicity, nCompression, False, bKeepReference)
+    End Function
+    Public Function GetDPEx(sSymbol As String, Optional sCountry As String = "", Optional sExchange As String = "", Optional nSymbolType As enuSymbolType = 0, Optional nPeriodicity As enuPeriodicity = 0, Optional nCompression As Short = 0) As INSDP
+        Return GetDPExEx(sSymbol, sCountry, sExchange, nSymbolType, nPeriodicity, nCompression, False)
+    End Function
+    Private Function INSDP_GetDPEx(sSymbol As String, sCountry As String, sExchange As String, nSymbolType As enuSymbolType, nPeriodicity As enuPeriodicity, nCompression As Short) As INSDP Implements INSDP.GetDPEx
+        Return GetDPEx(sSymbol, sCountry, sExchange, nSymbolType, nPeriodicity, nCompression)
+    End Function
+    ' The series of the symbol that confirms this one (its index, sector ...); Nothing when there is none.
+    Public Function GetDP(nType As enuDPConfirmation, nPeriodicity As enuPeriodicity, nCompression As Short) As INSDP Implements INSDP.GetDP
+        If moDPMgr Is Nothing Then Return Nothing
+        Dim sSymbol As String = "", sCountry As String = "", sExchange As String = "", nSymbolType As enuSymbolType
+        moDPMgr.GetConfirmingSymbolOT(nType, msSymbol, msCountry, msExchange, mnSymbolType, sSymbol, sCountry, sExchange, nSymbolType)
+        If String.IsNullOrEmpty(sSymbol) Then Return Nothing
+        Return GetDPEx(sSymbol, sCountry, sExchange, nSymbolType, nPeriodicity, nCompression)
+    End Function
+
+    ' The trading calendar of this symbol in a timeframe: the series' own one for its own timeframe.
+    Public ReadOnly Property TradePeriod(nPeriodicity As enuPeriodicity, nCompression As Short) As INSTradePeriodPC Implements INSDP.TradePeriod
+        Get
+            If nPeriodicity = mnPeriodicity AndAlso nCompression = mnCompression AndAlso moTradePeriod IsNot Nothing Then Return moTradePeriod
+            If moDPMgr Is Nothing Then Return Nothing
+            Return moDPMgr.GetTradePeriod(msSymbol, msCountry, msExchange, nPeriodicity, nCompression)
+        End Get
+    End Property
 
 End Class

@@ -73,6 +73,26 @@ Public MustInherit Class CPlottableBase
         End Set
     End Property
 
+    ' An enumeration parameter holds the name of its chosen item.
+    Public Property ParameterValueEnum(nParam As Integer) As String
+        Get
+            Return masParamValueString(nParam)
+        End Get
+        Set(value As String)
+            masParamValueString(nParam) = value
+        End Set
+    End Property
+
+    ' What kind of plot the chart makes of it.
+    Public Overridable ReadOnly Property PlotType As enuPlotType
+        Get
+            If TypeOf Me Is CIndicatorBase Then Return enuPlotType.enuPlotTypeIndicator
+            If TypeOf Me Is CSystemBase Then Return enuPlotType.enuPlotTypeSystem
+            If TypeOf Me Is CStopBase Then Return enuPlotType.enuPlotTypeStops
+            Return enuPlotType.enuPlotTypeNone
+        End Get
+    End Property
+
     Public ReadOnly Property NumLines As Integer
         Get
             Return manLineColor.Length
