@@ -2,6 +2,7 @@ Option Strict On
 Option Explicit On
 
 Imports DrasaDex
+Imports DrasaDex.CDrawSettingsBase
 Imports OTUtility2016
 Imports System.Runtime.InteropServices.Marshal
 

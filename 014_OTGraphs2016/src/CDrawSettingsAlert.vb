@@ -14,16 +14,12 @@ Friend Class CDrawSettingsAlert
 
     Private Const CURRENT_VERSION As Short = VERSION_1
 
-    Friend nPeriod As enuPeriodicity
     Friend nRealLine As Byte
     Friend lTag As Integer = -1
     Friend bEnabled As Boolean
     Friend nChartZone As enuPCDChartZone
-    Friend nCompression As Short
 
     Friend sTPExchange As String = ""
-
-    Friend bShowAcrossTimeframes As Boolean
 
     Public Sub New()
 

@@ -3,6 +3,7 @@ Option Explicit On
 <System.Runtime.InteropServices.Guid(INSTradePeriodPCGUID)>
 Public Interface INSTradePeriodPC
     ReadOnly Property NumBarsPerYear() As Integer
+    ReadOnly Property Exchange() As String
     Function ConvertDateToTBO(ByVal dDate As Date) As Single
     Function MakeTradeDate(ByVal dDate As Date) As Date
     Function MakeOpenDate(ByVal dDate As Date) As Date
