@@ -93,4 +93,29 @@ Public Class BaseTests
         Assert.False(oSignals.GetNextTrade(4, nEntryTrade, nExitTrade, nEntry, nExit, fPrice, bLong))
     End Sub
 
+    Private Class CLineSettings
+        Inherits CDrawSettingsLineBase
+        Public Sub New(nType As enuGraphType)
+            mnGraphType = nType
+        End Sub
+        Protected Overrides Function CheckGraphType() As Boolean
+            Return mnGraphType = enuGraphType.enuGraphTypeLine
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub DrawSettings_RoundTripAndRefuseAnotherGraphType()
+        Dim oSaved As New CLineSettings(enuGraphType.enuGraphTypeLine) With {.dX1 = #1/7/2015#, .fY2 = 12.5F, .lColor = &HFF00, .lLineWidth = 3}
+        Dim oLoaded As New CLineSettings(enuGraphType.enuGraphTypeLine)
+        oLoaded.LoadFromBinary(oSaved.WriteToBinary())
+        Assert.Equal(#1/7/2015#, oLoaded.dX1)
+        Assert.Equal(12.5F, oLoaded.fY2)
+        Assert.Equal(&HFF00, oLoaded.lColor)
+        Assert.Equal(3, oLoaded.lLineWidth)
+        Dim abyRay() As Byte = New CLineSettings(enuGraphType.enuGraphTypeRay) With {.lColor = 1}.WriteToBinary()
+        Assert.Throws(Of IO.InvalidDataException)(Sub() oLoaded.LoadFromBinary(abyRay))
+        Assert.Equal(enuGraphType.enuGraphTypeLine, oLoaded.GraphType)
+        Assert.Equal(&HFF00, oLoaded.lColor)
+    End Sub
+
 End Class

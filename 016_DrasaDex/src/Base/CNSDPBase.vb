@@ -103,6 +103,8 @@ Public Class CNSDPBase
         Return True
     End Function
 
+    ' Redoes what a series derives from its bars after they changed from nStartRec on. A plain series derives
+    ' nothing (its time offsets are its records), so only series that keep derived data override it.
     Public Overridable Sub ProcessDP(bRecalc As Boolean, bNotify As Boolean, nStartRec As Integer, bRealTime As Boolean) Implements IOTDP.ProcessDP
     End Sub
 
