@@ -3,7 +3,6 @@ using System.CodeDom.Compiler;
 using System.ServiceModel;
 using System.Collections.Generic;
 
-using OTGateway2016;
 using TELDAREL;
 
 namespace OmniVest

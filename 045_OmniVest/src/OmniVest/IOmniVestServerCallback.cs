@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using System.ServiceModel;
 
-using OTGateway2016;
 using TELDAREL;
 
 namespace OmniVest

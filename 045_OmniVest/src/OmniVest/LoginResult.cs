@@ -2,7 +2,6 @@ using System.Runtime.Serialization;
 using System.ServiceModel;
 using System.Collections.Generic;
 
-using OTGateway2016;
 
 namespace OmniVest
 {

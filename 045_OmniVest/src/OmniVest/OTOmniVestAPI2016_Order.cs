@@ -221,7 +221,7 @@ namespace OmniVest
         /// </summary>
         public bool EntryOrder
         {
-            get { return Action == IOrder.enuOrderAction.enuOpenLong || Action == IOrder.enuOrderAction.enuOpenShort; }
+            get { return Action == IOrder.enuOrderAction.enuBuy || Action == IOrder.enuOrderAction.enuSellShort; }
         }
 
         #endregion

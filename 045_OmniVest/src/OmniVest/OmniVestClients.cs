@@ -3,10 +3,7 @@ using System.Security.Cryptography.X509Certificates;
 using System.ServiceModel;
 using System.ServiceModel.Channels;
 using TELDAREL;
-using TELDAREL.Schemas;
 using DrasaDex;
-using OTBaseFramework.UI;
-using OTBaseFramework.Gateway;
 
 namespace OmniVest
 {

@@ -4,7 +4,6 @@ using System.Data.SqlClient;
 using System.Runtime.Serialization;
 using System.ServiceModel;
 
-using OTGateway2016;
 
 namespace OmniVest
 {

@@ -1,7 +1,6 @@
 using System.ServiceModel;
 using System.Data.SqlClient;
 using DrasaDex;
-using OTUtility2016;
 using TELDAREL;
 using OmniVest;
 using Microsoft.CSharp;

@@ -3,7 +3,6 @@ using System.Data.OleDb;
 using OmniVest;
 using TELDAREL;
 using DrasaDex;
-using OTUtility2016;
 using Microsoft.CSharp;
 using System.CodeDom.Compiler;
 using System.Windows.Forms;
