@@ -11,11 +11,17 @@ namespace StrategyRunner
     [DataContract]
     public class StrategyRunnerResult : OmniVestResult
     {
+        /// <summary>The strategy the operation was about; UploadStrategy gives here the id that FinalizeStrategyUpload takes.</summary>
+        [DataMember]
+        public int StrategyId;
     }
 
     [DataContract]
     public class StrategyDataResult : StrategyRunnerResult
     {
+        /// <summary>The strategy with its opening and closing orders and open positions.</summary>
+        [DataMember]
+        public StrategyInfo Strategy;
     }
 
     [DataContract]
