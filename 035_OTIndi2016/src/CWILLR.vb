@@ -34,7 +34,7 @@ Public NotInheritable Class CWILLR
 					' and oversold levels. Each name must sit at the same index as its value.
 					afLines(1) = -80 : afLines(0) = -20
 					afLineNames(1) = "-80" : afLineNames(0) = "-20"
-					oPlot.PlotFullScaleCustom(2, afLines, afLineNames, afWILLR, afWILLR, False, oPlot.Palette(enuPCDPalette.enuIntermediate))
+					oPlot.PlotFullScaleCustom(2, afLines, afLineNames, afWILLR, afWILLR, False, oPlot.Palette(enuPCDPalette.enuPalGridlines))
 				End If
 			End With
 

@@ -111,7 +111,7 @@ Module modMain
 	''' </summary>
 	Public Function GetClose(ByVal oMainDP As CNSDPBase, ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String) As Single()
 
-		Return moDataArraysCache.GetData(oMainDP, sSymbol, sCountry, sExchange, enuSymbolType.enuUnknown, CCustomDataCache.enuField.fldClose)
+		Return moDataArraysCache.GetData(oMainDP, sSymbol, sCountry, sExchange, enuSymbolType.enuSymbolTypeInvalid, CCustomDataCache.enuField.fldClose)
 
 	End Function
 
