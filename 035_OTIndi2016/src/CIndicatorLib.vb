@@ -317,7 +317,7 @@ Public Class CIndicatorLib
         Dim s = St(lStart), afTP = Combine(afHigh, afLow, afClose, s, Function(h, l, c) (h + l + c) / 3), afAvg = Sma(afTP, nPeriods, s)
         afOut = NewArr(afClose)
         For i = s To afClose.Length - 1
-            Dim fDev As Double, j0 = WinStart(i, nPeriods, s)
+            Dim fDev As Double = 0, j0 = WinStart(i, nPeriods, s)
             For j = j0 To i : fDev += Math.Abs(afTP(j) - afAvg(i)) : Next
             fDev /= (i - j0 + 1)
             If fDev > 0 Then afOut(i) = CSng((afTP(i) - afAvg(i)) / (0.015 * fDev))
@@ -622,7 +622,7 @@ Public Class CIndicatorLib
         If Not Ok(lStart, afData) OrElse nPeriods < 1 Then Return False
         afOut = NewArr(afData)
         For i = St(lStart) To afData.Length - 1
-            Dim oCount As New Dictionary(Of Double, Integer), fBest As Double, nBest As Integer
+            Dim oCount As New Dictionary(Of Double, Integer), fBest As Double = 0, nBest As Integer = 0
             For j = WinStart(i, nPeriods, St(lStart)) To i
                 Dim f = Math.Round(afData(j), Math.Max(0, Math.Min(15, nType)))
                 oCount(f) = If(oCount.ContainsKey(f), oCount(f), 0) + 1
@@ -656,7 +656,7 @@ Public Class CIndicatorLib
         Dim s = St(lStart), fFast = 2.0 / (nFastPeriods + 1), fSlow = 2.0 / (nSlowPeriods + 1), f As Double = afData(s)
         afOut = NewArr(afData) : afOut(s) = afData(s)
         For i = s + 1 To afData.Length - 1
-            Dim j0 = Math.Max(s, i - nEffPeriods), fNoise As Double
+            Dim j0 = Math.Max(s, i - nEffPeriods), fNoise As Double = 0
             For j = j0 + 1 To i : fNoise += Math.Abs(afData(j) - afData(j - 1)) : Next
             Dim fER = If(fNoise = 0, 0, Math.Abs(afData(i) - afData(j0)) / fNoise)
             f += (fER * (fFast - fSlow) + fSlow) ^ 2 * (afData(i) - f)
@@ -774,14 +774,13 @@ Public Class CIndicatorLib
         afHighOut = NewArr(afClose) : afLowOut = NewArr(afClose) : afCum = NewArr(afClose)
         For i = s To afClose.Length - 1
             For k = nLBMin To Math.Min(nLBMax, i - s)
-                Dim fATR As Double
+                Dim fATR As Double = 0
                 For j = i - k + 1 To i : fATR += afTR(j) : Next
                 fATR = fATR / k * Math.Sqrt(k)
                 If fATR > 0 Then
                     afHighOut(i) = CSng(Math.Max(afHighOut(i), (afHigh(i) - afLow(i - k)) / fATR))
                     afLowOut(i) = CSng(Math.Max(afLowOut(i), (afHigh(i - k) - afLow(i)) / fATR))
                 End If
-                fATR = 0
             Next
             afCum(i) = afHighOut(i) - afLowOut(i)
         Next
@@ -834,7 +833,7 @@ Public Class CIndicatorLib
         If Not indLinearRegressionCurve(lStart, lNumRec, afData, nLRPeriods, afLR) OrElse nSmoothingPeriods < 1 Then Return False
         Dim s = St(lStart), afSE = NewArr(afData)
         For i = s To afData.Length - 1
-            Dim b, e, f As Double, j0 = WinStart(i, nLRPeriods, s)
+            Dim b, e As Double, f As Double = 0, j0 = WinStart(i, nLRPeriods, s)
             LinReg(afData, i, nLRPeriods, s, b, e)
             For j = j0 To i : f += (afData(j) - (e - b * (i - j))) ^ 2 : Next
             If i - j0 > 1 Then afSE(i) = CSng(Math.Sqrt(f / (i - j0 - 1)))

@@ -12,6 +12,12 @@ Public NotInheritable Class CWILLR
 
 	Inherits CIndicatorBase
 
+	Public Sub New()
+		Name = "Williams %R" : ShortName = "WILR" : MenuCategory = "Indicator"
+		AddParameter("Periods", enuParamType.enuParamTypeInteger, 14)
+		AddLine("%R", &HFF0000, enuLineStyle.enuLineStyleSolid, 1)
+	End Sub
+
 	Public Overrides Sub Plot(
 		ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase,
 		ByVal oSignals As DrasaDex.CVoteLineBase)

@@ -13,6 +13,12 @@ Public NotInheritable Class CZeroLagExpMovAvg
 
 	Inherits CIndicatorBase
 
+	Public Sub New()
+		Name = "Zero Lag Exponential Moving Average" : ShortName = "ZMA" : MenuCategory = "Indicator"
+		AddParameter("Periods", enuParamType.enuParamTypeInteger, 20)
+		AddLine("ZMA", &HFF0000, enuLineStyle.enuLineStyleSolid, 1)
+	End Sub
+
 	Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase, ByVal oSignals As DrasaDex.CVoteLineBase)
 
 		Const sPROCEDURE_NAME As String = "Plot"

@@ -28,7 +28,7 @@ Friend Module modIndicatorMath
     Friend Function Total(a() As Single, n As Integer, s As Integer) As Single()
         Dim r = NewArr(a)
         For i = s To a.Length - 1
-            Dim f As Double
+            Dim f As Double = 0
             For j = WinStart(i, n, s) To i : f += a(j) : Next
             r(i) = CSng(f)
         Next
@@ -56,7 +56,7 @@ Friend Module modIndicatorMath
     Friend Function Wma(a() As Single, n As Integer, s As Integer) As Single()
         Dim r = NewArr(a)
         For i = s To a.Length - 1
-            Dim f As Double, w As Double, k As Integer = 0
+            Dim f As Double = 0, w As Double = 0, k As Integer = 0
             For j = WinStart(i, n, s) To i : k += 1 : f += k * a(j) : w += k : Next
             r(i) = CSng(f / w)
         Next
@@ -66,7 +66,7 @@ Friend Module modIndicatorMath
     Friend Function StdDev(a() As Single, n As Integer, s As Integer) As Single()
         Dim r = NewArr(a), m = Sma(a, n, s)
         For i = s To a.Length - 1
-            Dim f As Double, j0 = WinStart(i, n, s)
+            Dim f As Double = 0, j0 = WinStart(i, n, s)
             For j = j0 To i : f += (a(j) - m(i)) ^ 2 : Next
             r(i) = CSng(Math.Sqrt(f / (i - j0 + 1)))
         Next
@@ -185,7 +185,7 @@ Friend Module modIndicatorMath
         Dim r = NewArr(a)
         For i = s To Math.Min(a.Length, b.Length) - 1
             Dim j0 = WinStart(i, n, s), m = i - j0 + 1
-            Dim sa, sb, sab, saa, sbb As Double
+            Dim sa As Double = 0, sb As Double = 0, sab As Double = 0, saa As Double = 0, sbb As Double = 0
             For j = j0 To i
                 sa += a(j) : sb += b(j) : sab += a(j) * b(j) : saa += a(j) * a(j) : sbb += b(j) * b(j)
             Next
