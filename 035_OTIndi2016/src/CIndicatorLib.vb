@@ -867,7 +867,35 @@ Public Class CIndicatorLib
     End Function
 
     Public Overrides Function indTSA(oDP As CNSDPBase, afData() As Single, nSegmentPeriod As Integer, nPeriodsInSegment As Integer, nMethod As Integer, bAutoScale As Boolean, nAutomaticBars As Integer, fMinScale As Single, fMaxScale As Single, nSegmentsLookback As Integer, ByRef afOut() As Single) As Boolean
-        Return False
+        ' Time segmented analysis: each bar gets the value of the segment of nPeriodsInSegment bars
+        ' ending nSegmentsLookback segments back (its last value, change per bar, average or median),
+        ' scaled 0 to 100 between the scale limits (automatic: the lowest and highest of the data, or
+        ' of its bar-to-bar change for the change method, over the last nAutomaticBars bars).
+        If Not Ok(0, afData) OrElse nPeriodsInSegment < 1 OrElse nSegmentsLookback < 0 Then Return False
+        Dim nLast = afData.Length - 1, nKind = CType(nMethod, enuDynamicTrendMethod)
+        If bAutoScale Then
+            If nAutomaticBars < 1 Then Return False
+            Dim afScale = If(nKind = enuDynamicTrendMethod.dtrChange, Change(afData, 1, 0, False), afData)
+            fMinScale = Lowest(afScale, nAutomaticBars, 0)(nLast) : fMaxScale = Highest(afScale, nAutomaticBars, 0)(nLast)
+        End If
+        If fMinScale >= fMaxScale Then Return False
+        Dim afAverage = Sma(afData, nPeriodsInSegment, 0)
+        afOut = NewArr(afData)
+        For i = 0 To nLast
+            Dim e = i - nSegmentsLookback * nPeriodsInSegment, b = Math.Max(0, e - nPeriodsInSegment + 1)
+            If e < 0 Then Continue For
+            Dim fValue As Double
+            Select Case nKind
+                Case enuDynamicTrendMethod.dtrRecent : fValue = afData(e)
+                Case enuDynamicTrendMethod.dtrChange : fValue = (afData(e) - afData(b)) / (e - b + 1)
+                Case enuDynamicTrendMethod.dtrAverage : fValue = afAverage(e)
+                Case Else
+                    Dim afSorted = afData.Skip(b).Take(e - b + 1).OrderBy(Function(x) x).ToArray(), m = afSorted.Length \ 2
+                    fValue = If(afSorted.Length Mod 2 = 1, afSorted(m), (afSorted(m) + afSorted(m - 1)) / 2)
+            End Select
+            afOut(i) = CSng(Math.Max(0, Math.Min(100, 100 * (fValue - fMinScale) / (fMaxScale - fMinScale))))
+        Next
+        Return True
     End Function
 
     Public Overrides Function indTimeSeriesForecast(lStart As Integer, lNumRec As Integer, nPeriods As Integer, afData() As Single, ByRef afOut() As Single) As Boolean
