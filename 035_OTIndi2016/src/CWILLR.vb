@@ -12,6 +12,12 @@ Public NotInheritable Class CWILLR
 
 	Inherits CIndicatorBase
 
+	Public Sub New()
+		Name = "Williams %R" : ShortName = "WILR" : MenuCategory = "Indicator"
+		AddParameter("Periods", enuParamType.enuParamTypeInteger, 14)
+		AddLine("%R", &HFF0000, enuLineStyle.enuLineStyleSolid, 1)
+	End Sub
+
 	Public Overrides Sub Plot(
 		ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotExBase,
 		ByVal oSignals As DrasaDex.CVoteLineBase)
@@ -34,7 +40,7 @@ Public NotInheritable Class CWILLR
 					' and oversold levels. Each name must sit at the same index as its value.
 					afLines(1) = -80 : afLines(0) = -20
 					afLineNames(1) = "-80" : afLineNames(0) = "-20"
-					oPlot.PlotFullScaleCustom(2, afLines, afLineNames, afWILLR, afWILLR, False, oPlot.Palette(enuPCDPalette.enuIntermediate))
+					oPlot.PlotFullScaleCustom(2, afLines, afLineNames, afWILLR, afWILLR, False, oPlot.Palette(enuPCDPalette.enuPalGridlines))
 				End If
 			End With
 
