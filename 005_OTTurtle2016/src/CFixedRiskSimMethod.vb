@@ -61,10 +61,10 @@ ProcExit:
         'Calculates risk per unit (e.g. per share if underlying is shares, per Euro, per pound, per lead futures contract etc.)
         Dim fRisk As Single
 
-        If oDP.SymbolType = enuSymbolType.kStock Or oDP.SymbolType = enuSymbolType.kCommodity Then
+        If oDP.SymbolType = enuSymbolType.enuSymbolTypeStock Or oDP.SymbolType = enuSymbolType.enuSymbolTypeCommodity Then
             'Underlying is shares
             fRisk = oDP.ATREx(nEntryRec - 1, nATRPeriods) * fATRs
-        ElseIf oDP.SymbolType = enuSymbolType.kCurrency Or oDP.SymbolType = enuSymbolType.kBond Or oDP.SymbolType = enuSymbolType.kFuturesContinuous Then
+        ElseIf oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Or oDP.SymbolType = enuSymbolType.enuSymbolTypeFuture Then
             'Underlying is based on points
             fRisk = oDP.ProfitData.PriceFactor * fATRs * oDP.ATREx(nEntryRec - 1, nATRPeriods)
         Else
@@ -82,7 +82,7 @@ ProcExit:
             Try
                 ' The unit is shares, so CalculateInvestment's result is read as a count of units,
                 ' not a money amount.
-                PositionUnit = enuPositionUnit.kShares
+                PositionUnit = enuPositionUnit.enuShares
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sExInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sExInfo, False)
             End Try

@@ -66,9 +66,9 @@ Public Class COriginalTurtle
         For lRec = nPeriods + 1 To nEndRec
             'Rule 1: Enter long when N1 (number of days for breakout) days high is reached. Long signal if price closes above then day before closed below.
             If oDP.ArrClose(lRec) > afHigh(lRec - 1) And oDP.ArrClose(lRec - 1) <= afHigh(lRec - 2) Then
-                oSignals.AddSignal(enuSignals.kLongEntrySignal, lRec)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lRec)
             ElseIf oDP.ArrClose(lRec) < afLow(lRec - 1) And oDP.ArrClose(lRec - 1) >= afLow(lRec - 2) Then
-                oSignals.AddSignal(enuSignals.kShortEntrySignal, lRec)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lRec)
             End If
         Next
 

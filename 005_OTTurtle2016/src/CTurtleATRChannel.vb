@@ -57,8 +57,8 @@ Public Class CTurtleATRChannel
         Const sFUNC_NAME As String = "CTurtleATRChannel.WarmupPeriod"
         Dim sErr As String = String.Empty
         Try
-            ' The warmup reported to the host comes from the first maximum parameter only.
-            WarmupPeriod = CInt(afMaxParam(0))
+            ' The warmup is driven by the longer of the SMA and ATR periods (parameters 0 and 3).
+            WarmupPeriod = CInt(Math.Max(afMaxParam(0), afMaxParam(3)))
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErr)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
@@ -125,12 +125,12 @@ Public Class CTurtleATRChannel
             If (oDP.ArrClose()(lRec) > alUATRC(lRec)) And
                (oDP.ArrClose()(lRec - 1) <= alUATRC(lRec - 1)) Then
                 ' A new long entry
-                oSignals.AddSignal(enuSignals.snLONGENTRY, lRec)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lRec)
 
             ElseIf (oDP.ArrClose()(lRec) < alLATRC(lRec)) _
                         And (oDP.ArrClose()(lRec - 1) >= alLATRC(lRec - 1)) Then
                 ' A new short entry
-                oSignals.AddSignal(enuSignals.snSHORTENTRY, lRec)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lRec)
             Else
                 ' No signal exists
             End If

@@ -112,12 +112,12 @@ Public Class CTurtleBollingerBreak
             If (oDP.ArrClose()(lRec) > alUBand(lRec)) And
                (oDP.ArrClose()(lRec - 1) <= alUBand(lRec - 1)) Then
                 ' A new long entry
-                oSignals.AddSignal(enuSignals.snLONGENTRY, lRec)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lRec)
 
             ElseIf (oDP.ArrClose()(lRec) < alLBand(lRec)) _
                         And (oDP.ArrClose()(lRec - 1) >= alLBand(lRec - 1)) Then
                 ' A new short entry
-                oSignals.AddSignal(enuSignals.snSHORTENTRY, lRec)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lRec)
             Else
                 ' No signal exists
             End If

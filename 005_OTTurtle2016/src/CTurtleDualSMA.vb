@@ -53,8 +53,8 @@ Public Class CTurtleDualSMA
         Const sFUNC_NAME As String = "CTurtleDualSMA.WarmupPeriod"
         Dim sErr As String = String.Empty
         Try
-            ' The warmup reported to the host comes from the first maximum parameter only.
-            WarmupPeriod = CInt(afMaxParam(0))
+            ' The warmup is driven by the slow period (parameter 1).
+            WarmupPeriod = CInt(afMaxParam(1))
 
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErr)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
@@ -107,9 +107,9 @@ Public Class CTurtleDualSMA
             ' gives exactly one signal. Both sides of each And are always evaluated.
             If alFastSMA(lRec) > alSlowSMA(lRec) And alFastSMA(lRec - 1) <= alSlowSMA(lRec - 1) Then
                 ' PLace the long signal
-                oSignals.AddSignal(enuSignals.snLONGENTRY, lRec)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, lRec)
             ElseIf alFastSMA(lRec) < alSlowSMA(lRec) And alFastSMA(lRec - 1) >= alSlowSMA(lRec - 1) Then
-                oSignals.AddSignal(enuSignals.snSHORTENTRY, lRec)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, lRec)
             Else
                 ' Not a signal - do nothing
             End If

@@ -75,7 +75,7 @@ Public Class CTurtleStop
                         'This is an exit bar
                         tExitInfo.nExitBar = lRec
                         ' The exit reason tells the host that this stop closed the trade.
-                        tExitInfo.nSigExit = enuStops.slTurtleStop
+                        tExitInfo.nSigExit = enuStops.enuStopSystemDefined
                         'Exit the Calc Function here
                         Exit Sub
                     End If
@@ -99,7 +99,7 @@ Public Class CTurtleStop
                     If alControl(lRec) >= tExitInfo.fCurrentLossLevel Then
                         'This is an exit bar
                         tExitInfo.nExitBar = lRec
-                        tExitInfo.nSigExit = enuStops.slTurtleStop
+                        tExitInfo.nSigExit = enuStops.enuStopSystemDefined
                         'Exit the Calc Function here
                         Exit Sub
                     End If
