@@ -132,10 +132,11 @@ Public NotInheritable Class CPairCorrelation
 
                 ' Preserve keeps the computed values and grows the array to one slot per bar of
                 ' the data range. Callers can then index every bar.
+                Dim nCalcLen As Integer = afIndicator.Length
                 ReDim Preserve afIndicator(0 To oDP.NumRec - 1)
 
                 Dim i1 As Integer
-                For i1 = iStartBar + iLastBar To oDP.NumRec - 1
+                For i1 = nCalcLen To oDP.NumRec - 1
                     afIndicator(i1) = Single.MinValue
 
                     If i1 > 0 Then

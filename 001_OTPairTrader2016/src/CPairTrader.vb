@@ -81,9 +81,9 @@ Public Class CPairTrader
             tsDateEnd = oDP.Date(iEndBar - 1)
 
             'Adjust the time for intraday data 
-            Dim bIsIntraday As Boolean = oDP.SymbolType = DrasaDex.enuSymbolType.stShares AndAlso _
-                                         oDP.Periodicity <> enuPeriodicity.pdPeriodic_EndOfDay AndAlso _
-                                         oDP.Periodicity <> enuPeriodicity.pdDaily
+            Dim bIsIntraday As Boolean = oDP.SymbolType = DrasaDex.enuSymbolType.enuSymbolTypeStock AndAlso _
+                                         oDP.Periodicity <> enuPeriodicity.enuPeriodDaily AndAlso _
+                                         oDP.Periodicity <> enuPeriodicity.enuPeriodDaily
 
             ' For intraday share data, both ends of the range take the later of the two legs'
             ' first-bar times of day. This lets both legs start at a time both have. For example,
@@ -172,22 +172,22 @@ Public Class CPairTrader
 
                 'PlotText    1 based
                 'Write name for the first stock
-                .PlotFullText(1, dMinClose, "-" & oDP.PairDP1.Symbol, afMin, afMax, oGraph.TextWidth("-" & oDP.PairDP1.Symbol), oGraph.TextHeight("-" & oDP.PairDP1.Symbol), manLineColor(0), , enuTextFormat.xLeft_YBottom)
+                .PlotFullText(1, dMinClose, "-" & oDP.PairDP1.Symbol, afMin, afMax, oGraph.TextWidth("-" & oDP.PairDP1.Symbol), oGraph.TextHeight("-" & oDP.PairDP1.Symbol), manLineColor(0), , enuTextFormat.enuTextFormatLeftBottom)
 
                 'Write name for the second stock
                 If CInt(1 + oGraph.TextWidth("-" & oDP.PairDP1.Symbol)) < iEndBar - 1 Then
                     ' The second label starts right after the first label's width, at the same y.
-                    .PlotFullText(CInt(1 + oGraph.TextWidth("-" & oDP.PairDP1.Symbol)), dMinClose, "-" & oDP.PairDP2.Symbol, afMin, afMax, oGraph.TextWidth("-" & oDP.PairDP2.Symbol), oGraph.TextHeight("-" & oDP.PairDP2.Symbol), manLineColor(1), , enuTextFormat.xLeft_YBottom)
+                    .PlotFullText(CInt(1 + oGraph.TextWidth("-" & oDP.PairDP1.Symbol)), dMinClose, "-" & oDP.PairDP2.Symbol, afMin, afMax, oGraph.TextWidth("-" & oDP.PairDP2.Symbol), oGraph.TextHeight("-" & oDP.PairDP2.Symbol), manLineColor(1), , enuTextFormat.enuTextFormatLeftBottom)
 
                 Else
                     'Manual fix.  In case that the text is longer than the data range.
-                    Dim dDeltaX As Single = oGraph.XDevToUser(oGraph.TextWidth("-" & oDP.PairDP1.Symbol), oGraph.GetScale(enuPCDChartZone.PCDPlotZone)) - oGraph.XDevToUser(1, oGraph.GetScale(enuPCDChartZone.PCDPlotZone)) + 1
+                    Dim dDeltaX As Single = oGraph.XDevToUser(oGraph.TextWidth("-" & oDP.PairDP1.Symbol), oGraph.GetScale(enuPCDChartZone.enuChartZonePricePlot)) - oGraph.XDevToUser(1, oGraph.GetScale(enuPCDChartZone.enuChartZonePricePlot)) + 1
                     ' The first label's width is converted from device to user units before being
                     ' used as the x offset. The label is drawn only if it still starts inside the
                     ' plotted bars.
                     If CInt(1 + dDeltaX) <= iEndBar - 1 Then
 
-                        .PlotFullText(CInt(1 + dDeltaX), dMinClose, "-" & oDP.PairDP2.Symbol, afMin, afMax, oGraph.TextWidth("-" & oDP.PairDP2.Symbol), oGraph.TextHeight("-" & oDP.PairDP2.Symbol), manLineColor(1), , enuTextFormat.xLeft_YBottom)
+                        .PlotFullText(CInt(1 + dDeltaX), dMinClose, "-" & oDP.PairDP2.Symbol, afMin, afMax, oGraph.TextWidth("-" & oDP.PairDP2.Symbol), oGraph.TextHeight("-" & oDP.PairDP2.Symbol), manLineColor(1), , enuTextFormat.enuTextFormatLeftBottom)
 
                     End If
                 End If

@@ -47,8 +47,7 @@ Public Class CSystemBOLOnClose
     Private Sub RunPTBOL(nStartRec As Integer, nEndRec As Integer, oDP As CNSDPBase, oSignals As CSignalsBase, oIndicators As CIndicatorLibBase, oPlot As CSystemPlotBase, bPlot As Boolean)
 
         Dim nLength As Integer = Math.Round(ParameterValue(0))
-        ' CInt rounds to the nearest integer, ties to even, so 2.5 gives a multiplier of 2.
-        Dim fMulti As Single = CInt(ParameterValue(1))
+        Dim fMulti As Single = ParameterValue(1)
         Dim nNumRec As Integer = nEndRec - nStartRec + 1
         Dim arrTop As Single()
         Dim arrBot As Single()
@@ -90,11 +89,11 @@ Public Class CSystemBOLOnClose
             ' mirror case at the bottom band. Markers go at the high or low on the price chart and
             ' at the band value in the indicator zone.
             If arrClose(i - 1) >= arrTop(i - 1) AndAlso arrClose(i) < arrTop(i) Then
-                oSignals.AddSignalToPlot(enuSignals.SellShort, i, arrHigh(i), enuPCDChartZone.z1)
-                oSignals.AddSignalToPlot(enuSignals.SellShort, i, arrTop(i), enuPCDChartZone.zInd1)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, i, arrHigh(i), enuPCDChartZone.enuChartZonePricePlot)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsShort, i, arrTop(i), enuPCDChartZone.enuChartZonePlot1)
             ElseIf arrClose(i - 1) <= arrBot(i - 1) AndAlso arrClose(i) > arrBot(i) Then
-                oSignals.AddSignalToPlot(enuSignals.Buy, i, arrLow(i), enuPCDChartZone.z1)
-                oSignals.AddSignalToPlot(enuSignals.Buy, i, arrBot(i), enuPCDChartZone.zInd1)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, i, arrLow(i), enuPCDChartZone.enuChartZonePricePlot)
+                oSignals.AddSignalToPlot(enuSignals.enuSignalsLong, i, arrBot(i), enuPCDChartZone.enuChartZonePlot1)
             End If
         Next
 
