@@ -38,7 +38,7 @@ Public Class CRS1IntelligentStop
             If lEntryRec <= 0 Then Return
 
             'Check for invalid stop values
-            If mafParamValue(3) <= 0 AndAlso mnUnit = enuPriceUnit.ATR Then Return
+            If mafParamValue(3) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Return
 
 
             'Set flag
@@ -64,10 +64,10 @@ Public Class CRS1IntelligentStop
 
 
             ' afClose receives trend intensity values, not closes. They run from 90 bars before
-            ' entry (or bar 0) through the current exit bar, with periods 60 and 30. Example:
-            ' entry 200 and exit 300 give start 110 and count 191. On failure the stop stays
+            ' entry (or bar 0) through the last bar scanned (j), with periods 60 and 30. Example:
+            ' entry 200 and j 300 give start 110 and count 191. On failure the stop stays
             ' active but no exit is set.
-            If oIndicators.indTrendIntensityIndex(System.Math.Max(0, lEntryRec - 90), tExitInfo.nExitBar - System.Math.Max(0, lEntryRec - 90) + 1, oDP.ArrClose(), 60, 30, afClose) = False Then Exit Sub
+            If oIndicators.indTrendIntensityIndex(System.Math.Max(0, lEntryRec - 90), j - System.Math.Max(0, lEntryRec - 90) + 1, oDP.ArrClose(), 60, 30, afClose) = False Then Exit Sub
 
 
             'Look for exit
@@ -123,7 +123,7 @@ Public Class CRS1IntelligentStop
 
                             ' The fixed threshold is tested first, so it wins on a bar that breaks
                             ' both levels.
-                            tExitInfo.nSigExit = enuStops.IndexSystemStop
+                            tExitInfo.nSigExit = enuStops.enuStopSystemDefined
                             tExitInfo.nExitBar = i
 
                             ' With no hit, tExitInfo keeps its exit bar and only bActive changes.
@@ -135,7 +135,7 @@ Public Class CRS1IntelligentStop
                                 ' are rebuilt from the next bar instead.
                                 bHaveEntry = False
                             Else
-                                tExitInfo.nSigExit = enuStops.IndexSystemStop
+                                tExitInfo.nSigExit = enuStops.enuStopSystemDefined
                                 tExitInfo.nExitBar = i
                                 Exit Sub
                             End If
@@ -189,7 +189,7 @@ Public Class CRS1IntelligentStop
                         If afUpperBand(i) > fThresholdValue Then
 
 
-                            tExitInfo.nSigExit = enuStops.IndexSystemStop
+                            tExitInfo.nSigExit = enuStops.enuStopSystemDefined
                             tExitInfo.nExitBar = i
 
                             Exit Sub
@@ -199,7 +199,7 @@ Public Class CRS1IntelligentStop
                             If afClose(i) < 20 Then
                                 bHaveEntry = False
                             Else
-                                tExitInfo.nSigExit = enuStops.IndexSystemStop
+                                tExitInfo.nSigExit = enuStops.enuStopSystemDefined
                                 tExitInfo.nExitBar = i
                                 Exit Sub
                             End If
@@ -227,7 +227,7 @@ Public Class CRS1IntelligentStop
         Dim fReturn As Single
 
         'Calculate the stop value
-        If mnUnit = enuPriceUnit.ATR Then
+        If mnUnit = enuPriceUnit.enuPriceUnitATR Then
             ' The ATR uses parameter 3 as its period and is read at the bar before the given bar.
             fATRValue = oDP.ATREx(lEntryRec - 1, CInt(mafParamValue(3)))
 
@@ -238,9 +238,9 @@ Public Class CRS1IntelligentStop
             Else
                 fReturn = fEntryValue * 0.01!
             End If
-        ElseIf mnUnit = enuPriceUnit.Percent Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPercent Then
             fReturn = fEntryValue * fValue / 100
-        ElseIf mnUnit = enuPriceUnit.Pip AndAlso oDP.SymbolType = enuSymbolType.Forex Then
+        ElseIf mnUnit = enuPriceUnit.enuPriceUnitPip AndAlso oDP.SymbolType = enuSymbolType.enuSymbolTypeForex Then
             fReturn = fValue * CType(oDP.ProfitData.Pip, Single)
         Else
             fReturn = fValue
@@ -289,7 +289,7 @@ Public Class CRS1IntelligentStop
 
 
             'Check for invalid stop values
-            If mafParamValue(3) <= 0 AndAlso mnUnit = enuPriceUnit.ATR Then Return
+            If mafParamValue(3) <= 0 AndAlso mnUnit = enuPriceUnit.enuPriceUnitATR Then Return
 
 
             'Get arrays
@@ -480,13 +480,13 @@ Public Class CRS1IntelligentStop
             Dim msTrace As String = String.Empty
             Try
                 Select Case mnUnit
-                    Case enuPriceUnit.Points
+                    Case enuPriceUnit.enuPriceUnitPoints
                         Return "RS1I Stop with a threshold of " & mafParamValue(0).ToString() & " points, a Trailing stop of " & mafParamValue(1).ToString() & " points, and a Fixed stop of " & mafParamValue(2).ToString() & " points."
-                    Case enuPriceUnit.Percent
+                    Case enuPriceUnit.enuPriceUnitPercent
                         Return "RS1I Stop with a threshold of " & mafParamValue(0).ToString() & " percent, a Trailing  stop of " & mafParamValue(1).ToString() & " percent, and a Fixed stop of " & mafParamValue(2).ToString() & " percent."
-                    Case enuPriceUnit.ATR
+                    Case enuPriceUnit.enuPriceUnitATR
                         Return "RS1I Stop with a threshold of " & mafParamValue(0).ToString() & " ATR, a Trailing stop of " & mafParamValue(1).ToString() & " ATR,  and a Fixed stop of " & mafParamValue(2).ToString() & " ATR."
-                    Case enuPriceUnit.Pip
+                    Case enuPriceUnit.enuPriceUnitPip
                         Return "RS1I Stop with a threshold of " & mafParamValue(0).ToString() & " PIP, a Trailing stop of " & mafParamValue(1).ToString() & " PIP,  and a Fixed stop of " & mafParamValue(2).ToString() & " PIP."
                     Case Else
                         Return "RS1I Stop with a threshold of " & mafParamValue(0).ToString() & ", a Trailing stop of " & mafParamValue(1).ToString() & ", and a Fixed stop of " & mafParamValue(2).ToString() & "."

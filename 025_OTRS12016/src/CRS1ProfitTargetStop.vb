@@ -47,7 +47,7 @@ Public Class CRS1ProfitTargetStop
                 For i = lEntryRec To tExitInfo.nExitBar
                     If afClose(i) > afMovingAvg(i) Then
                         tExitInfo.nExitBar = i
-                        tExitInfo.nSigExit = enuStops.IndexSystemStop
+                        tExitInfo.nSigExit = enuStops.enuStopSystemDefined
                         Exit Sub
                     End If
                 Next i
@@ -56,7 +56,7 @@ Public Class CRS1ProfitTargetStop
                 For i = lEntryRec To tExitInfo.nExitBar
                     If afClose(i) < afMovingAvg(i) Then
                         tExitInfo.nExitBar = i
-                        tExitInfo.nSigExit = enuStops.IndexSystemStop
+                        tExitInfo.nSigExit = enuStops.enuStopSystemDefined
                         Exit Sub
                     End If
                 Next i
@@ -72,7 +72,7 @@ Public Class CRS1ProfitTargetStop
         Dim oCalc As CCalculationsBase
 
         ' Period and field are passed as Single values, so the enum is converted.
-        oCalc = CType(oDP, COTDPBase).GetDPCalculation(enuDPCalculationType.SingleVector, enuTerm.Long, New Single() {nParam, CType(enuDPField.High, Single)})
+        oCalc = CType(oDP, COTDPBase).GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeSimpleMovAvg, enuTerm.enuTermLong, New Single() {nParam, CType(enuDPField.High, Single)})
 
         afMovAvg = oCalc.ArraySingleData(0)
 

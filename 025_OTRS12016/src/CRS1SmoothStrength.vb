@@ -55,9 +55,9 @@ Public NotInheritable Class CRS1SmoothStrength
                 Exit Function
             End If
 
-            ' The unit must lie between utCurrUnits and utCurrPercent inclusive, so this check
+            ' The unit must lie between enuUnitPrice and enuUnitReturn inclusive, so this check
             ' depends on the order of the enum.
-            If (ParameterValue(mnPARAM_UNIT) < CInt(enuUnitType.utCurrUnits)) Or (ParameterValue(mnPARAM_UNIT) > CInt(enuUnitType.utCurrPercent)) Then
+            If (ParameterValue(mnPARAM_UNIT) < CInt(enuUnitType.enuUnitPrice)) Or (ParameterValue(mnPARAM_UNIT) > CInt(enuUnitType.enuUnitReturn)) Then
                 sErrorDescription = "Invalid Unit value!"
                 Exit Function
             End If
@@ -138,7 +138,7 @@ Public NotInheritable Class CRS1SmoothStrength
 
         ' The index is fetched with the chart's own periodicity and compression, so both
         ' series have the same bar size.
-        Dim oDP2 As CNSDPBase = oDP.GetDPEx(ParameterValueString(mnPARAM_SYMBOL), "US", "", enuSymbolType.stIndex, oDP.Periodicity, oDP.Compression)
+        Dim oDP2 As CNSDPBase = oDP.GetDPEx(ParameterValueString(mnPARAM_SYMBOL), "US", "", enuSymbolType.enuSymbolTypeIndex, oDP.Periodicity, oDP.Compression)
 
         If (IsNothing(oDP2) = True) Then
             Return (False)

@@ -76,9 +76,9 @@ Public Class CRS1System
             ' A value exactly equal to the previous one counts as continuing, but a value of
             ' exactly 80 does not trigger. The same applies to 20 for shorts.
             If atPercentRes(nCount) > 80 And atPercentRes(nCount) >= atPercentRes(nCount - 1) Then
-                oSignals.AddSignal(enuSignals.lmtLongEntry, nCount)
+                oSignals.AddSignal(enuSignals.enuSignalsLong, nCount)
             ElseIf atPercentRes(nCount) < 20 And atPercentRes(nCount) <= atPercentRes(nCount - 1) Then
-                oSignals.AddSignal(enuSignals.lmtShortEntry, nCount)
+                oSignals.AddSignal(enuSignals.enuSignalsShort, nCount)
             End If
         Next nCount
 
