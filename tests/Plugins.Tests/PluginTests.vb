@@ -1,0 +1,62 @@
+Imports DrasaDex
+Imports Xunit
+
+' Each plug-in library run on bars made here, through the indicator library the host hands in.
+Public Class PluginTests
+
+    Private Shared Function MakeDP(afClose() As Single) As CNSDPBase
+        Dim adDate(afClose.Length - 1) As Date
+        For i As Integer = 0 To afClose.Length - 1 : adDate(i) = #1/5/2015#.AddDays(i) : Next
+        Dim oDP As New CNSDPBase
+        oDP.SetPriceArr(afClose.Length, afClose, afClose, afClose, afClose, Nothing, adDate, Nothing)
+        Return oDP
+    End Function
+
+    Private Shared Function Recs(oSignals As CSignalsBase) As String
+        Dim s As String = ""
+        For i As Integer = 0 To oSignals.NumSignals - 1
+            s &= If(oSignals.Signal(i).nSignal = enuSignals.enuSignalsLong, "L", "S") & oSignals.Signal(i).nRec & " "
+        Next
+        Return s.Trim
+    End Function
+
+    ' 001: Bollinger re-entry on closes; the 1.5 multiplier must not be rounded to 2 (which misses the short at bar 7).
+    <Fact>
+    Public Sub PairTrader_BollingerOnClose_SignalsReentry()
+        Dim oSys As New OTPairTrader2016.CSystemBOLOnClose
+        oSys.AddParameter("Length", enuParamType.enuParamTypeInteger, 4)
+        oSys.AddParameter("Deviations", enuParamType.enuParamTypeFloat, 1.5)
+        Dim oSignals As New CSignalsBase
+        oSys.RunSignals(MakeDP(New Single() {10, 10.5, 10, 10.5, 10, 10.5, 13, 11, 10.5}), oSignals, New OTIndi2016.CIndicatorLib)
+        Assert.Equal("S1 S1 S7 S7", Recs(oSignals))
+    End Sub
+
+    ' 005: dual SMA cross (2 over 4) goes long once at bar 7; the warm-up follows the slow period.
+    <Fact>
+    Public Sub Turtle_DualSMA_CrossAndWarmup()
+        Dim oSys As New OTTurtle2016.CTurtleDualSMA
+        oSys.AddParameter("Fast", enuParamType.enuParamTypeInteger, 2)
+        oSys.AddParameter("Slow", enuParamType.enuParamTypeInteger, 4)
+        Dim oSignals As New CSignalsBase
+        oSys.RunSignals(MakeDP(New Single() {10, 9, 8, 7, 6, 5, 6, 7, 8, 9, 10, 11}), oSignals, New OTIndi2016.CIndicatorLib)
+        Assert.Equal("L7", Recs(oSignals))
+        Assert.Equal(4, oSys.WarmupPeriod(New Single() {2, 4}))
+        Assert.Equal(30, New OTTurtle2016.CTurtleATRChannel().WarmupPeriod(New Single() {20, 1, 1, 30}))
+    End Sub
+
+    ' 025: with no exit found yet the stop scans to the last bar; the drop to 90 breaks the fixed threshold (101 - 8).
+    <Fact>
+    Public Sub RS1_IntelligentStop_ExitsAtThreshold()
+        Dim afClose(99) As Single
+        For i As Integer = 0 To 99 : afClose(i) = 100 + (i Mod 2) : Next
+        afClose(98) = 90 : afClose(99) = 91
+        Dim oStop As New OTRS12016.CRS1IntelligentStop
+        For Each f As Single In New Single() {5, 3, 8, 14} : oStop.AddParameter("", enuParamType.enuParamTypeFloat, f) : Next
+        Dim tExit As INSStops.TypeExitInfo
+        oStop.CalculateExit(True, MakeDP(afClose), New OTIndi2016.CIndicatorLib, 95, 101, False, Nothing, Nothing, tExit)
+        Assert.True(tExit.bActive)
+        Assert.Equal(98, tExit.nExitBar)
+        Assert.Equal(enuStops.enuStopSystemDefined, tExit.nSigExit)
+    End Sub
+
+End Class
