@@ -290,12 +290,12 @@ Public Class CDrawAlert
             ' chart's current timeframe and exchange are then stamped on it.
             If mbRealLine = False Then
                 Dim abySettings As Byte(), vArray As Object = Nothing
-                If moPCD.GetDefaultSettings(enuGraphType.enuGTAlert, vArray) Then
+                If moPCD.GetDefaultSettings(enuGraphType.enuGraphTypeAlert, vArray) Then
                     abySettings = CType(vArray, Byte())
                     SetDefaultSettings(abySettings)
                     vArray = abySettings
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalAlert)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphAlert)
                 End If
 
                 moSettings.nPeriod = CType(moDP, CNSDPBase).Periodicity
@@ -371,12 +371,12 @@ Public Class CDrawAlert
             ' While a drag is in progress the line is drawn in XOR mode, so drawing the same line
             ' twice erases it. MouseMove and MouseUp rely on this: they call Draw once to erase
             ' the old position and once to paint the new one.
-            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuXOR, enuPCDDrawMode.enuCopy), enuPCDDrawMode)
+            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
             moPCD.ForeColor = moSettings.lColor
             moPCD.LineStyle = CType(moSettings.lLineStyle, enuLineStyle)
             moPCD.LineWidth = CShort(moSettings.lLineWidth)
 
-            MyBase.DrawTrendLine(enuGraphType.enuGTTrendLine, moPCD, fOri_X, fOri_Y, fWidth, fHeight, mfX1, mfY1, mfX2, mfY2, enuLineStyle.enuLSSolid, moSettings.lColor)
+            MyBase.DrawTrendLine(enuGraphType.enuGraphTypeSegment, moPCD, fOri_X, fOri_Y, fWidth, fHeight, mfX1, mfY1, mfX2, mfY2, enuLineStyle.enuLineStyleSolid, moSettings.lColor)
 
             ' The alert icon is skipped during a drag, so it never has to be erased in XOR mode.
             ' It reappears on the first Draw after MouseUp clears mbMouseIn.
@@ -427,7 +427,7 @@ Public Class CDrawAlert
 
             ' Only the left button starts a drag. Other buttons still select but leave the points
             ' unchanged.
-            If 0 <> (nButton And enuMouseButtons.enuLeft) Then
+            If 0 <> (nButton And enuMouseButtons.enuLeftButton) Then
                 ' Saved so MouseUp can tell whether the line actually moved.
                 mfX1Orig = mfX1
                 mfX2Orig = mfX2
@@ -692,15 +692,15 @@ Public Class CDrawAlert
         nSavedLineWidth = moPCD.LineWidth
         nSavedScale = moPCD.DrawScale
 
-        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuXOR, enuPCDDrawMode.enuCopy), enuPCDDrawMode)
+        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
         ' Grips always use a solid 1-pixel pen. Style, width and mode are restored afterwards, and
         ' the scale is left at 0.
-        moPCD.LineStyle = enuLineStyle.enuLSSolid
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
         moPCD.DrawScale = 0
-        moPCD.Line(enuPCDObjectID.enuObjGrip, x1 - 3, y1 - 3, x1 + 3, y1 + 3, HighLightColor(moPCD.BackColor))
-        moPCD.Line(enuPCDObjectID.enuObjGrip, x2 - 3, y2 - 3, x2 + 3, y2 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, x1 - 3, y1 - 3, x1 + 3, y1 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, x2 - 3, y2 - 3, x2 + 3, y2 + 3, HighLightColor(moPCD.BackColor))
 
         moPCD.LineStyle = nSavedLineStyle
         moPCD.LineWidth = nSavedLineWidth
@@ -732,7 +732,7 @@ Public Class CDrawAlert
     Private mfWidth As Single, mfHeight As Single
 
     '' Contains Type and Owner of selected object and the last recently drawn picture
-    Private moSettings As CDrawSettingsAlert
+    Private moSettings As New CDrawSettingsAlert
 #End Region
 
 #Region "Selection"

@@ -49,7 +49,7 @@ Public Class CDrawArrow
     ''' True during a drag that started on the arrow. This switches drawing to the inverting mode.
     ''' </summary>
     Private mbMouseIn As Boolean
-    Private moSettings As CDrawSettingsArrow
+    Private moSettings As New CDrawSettingsArrow
 
     'Points from Settings (Time By Position)
     Private mfX1 As Single      'X1 Coordinate
@@ -117,7 +117,7 @@ Public Class CDrawArrow
             nDrawModeBack = moPCD.DrawMode
             nLineStyleBack = moSettings.lLineStyle
             'set color
-            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuPCDModeInvX, enuPCDDrawMode.enuPCDModeCopyPen)
+            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
             'set picturebox to scale used in graph
             moPCD.DrawScale = mlScale
             moPCD.ForeColor = moSettings.lColor
@@ -282,7 +282,7 @@ Public Class CDrawArrow
                 If moPCD.GetDefaultSettings(moSettings.GraphType, oSettings) Then
                     SetDefaultSettings(oSettings)
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPaletteViolationLine)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
 
                 moSettings.nPeriod = moDP.Periodicity
@@ -372,7 +372,7 @@ Public Class CDrawArrow
 
             ' Only the left button starts a drag or places the arrow. Other buttons still report
             ' the hit and change the selection.
-            If (nButton And enuMouseButtons.enuMouseButtonLeft) Then
+            If (nButton And enuMouseButtons.enuLeftButton) Then
                 'Click: Start of Arrow (newly defined here!)
                 'or select line with mousedown
                 mfX1Orig = mfX1
@@ -628,7 +628,7 @@ Public Class CDrawArrow
         Get
             Dim sProc As String = String.Empty
             Try
-                Type = enuGraphType.enuArrow
+                Type = enuGraphType.enuGraphTypeArrow
             Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProc)
                 ' Error trapping. This module uses standard VBA 
                 ' error trapping in VBA events, and OTError for
@@ -693,7 +693,7 @@ Public Class CDrawArrow
         nLineStyleBack = moPCD.LineStyle
         nLineWidthBack = moPCD.LineWidth
 
-        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuPCDModeInvX, enuPCDDrawMode.enuPCDModeCopyPen)
+        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
         moPCD.LineStyle = 0
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor

@@ -26,7 +26,7 @@ Imports DrasaDex
 	''' True while a point or the whole tool is being dragged.
 	''' </summary>
 	Private mbMouseIn As Boolean
-	Private moSettings As CDrawSettingsCycleLines
+	Private moSettings As New CDrawSettingsCycleLines
 	Private mfX1 As Single, mfX2 As Single, mfY1 As Single, mfY2 As Single
 	''' <summary>
 	''' Point positions at mouse down, compared in MouseUp.
@@ -82,7 +82,7 @@ Imports DrasaDex
 			' While a drag is active the XOR pen is used, so drawing the same lines twice erases
 			' them; MouseMove and MouseUp rely on this by calling Draw once before and once after
 			' changing the points.
-			moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDmXorPen, enuPCDDrawMode.enuDmCopyPen)
+			moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
 			moPCD.DrawScale = mlScale
 			moPCD.ForeColor = moSettings.lColor
 			moPCD.LineStyle = nPeriodicityUser
@@ -132,44 +132,44 @@ Imports DrasaDex
 		Dim sSource As String = String.Empty
 		Try
 			Select Case nPropId
-				Case enuProperties.enuLineStyle
+				Case enuTrendlineProp.enuLinePropStyle
 					GetProperties = moSettings.lLineStyle
-				Case enuProperties.enuLineWidth
+				Case enuTrendlineProp.enuLinePropWidth
 					GetProperties = moSettings.lLineWidth
-				Case enuProperties.enuColor
+				Case enuTrendlineProp.enuLinePropColor
 					GetProperties = moSettings.lColor
-				Case enuProperties.enuXLeft
+				Case enuTrendlineProp.enuLinePropDate1
 					If Not (moDP Is Nothing) Then
 						GetProperties = ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
 					Else
 						' Without a data provider the X properties return the current time.
 						GetProperties = Now
 					End If
-				Case enuProperties.enuXRight
+				Case enuTrendlineProp.enuLinePropDate2
 					If Not (moDP Is Nothing) Then
 						GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
 					Else
 						GetProperties = Now
 					End If
-				Case enuProperties.enuYLeft
+				Case enuTrendlineProp.enuLinePropPrice1
 					GetProperties = mfY1
-				Case enuProperties.enuYRight
+				Case enuTrendlineProp.enuLinePropPrice2
 					GetProperties = mfY2
-				Case enuProperties.enuTag
+				Case enuTrendlineProp.enuLinePropTag
 					GetProperties = moSettings.lTag
-				Case enuProperties.enuType
+				Case enuGraphProp.enuGraphType
 					GetProperties = moSettings.GraphType
-				Case enuProperties.enuChartZone
+				Case enuGraphProp.enuGraphPropChartZone
 					GetProperties = moSettings.nChartZone
-				Case enuProperties.enuPeriodicity
+				Case enuGraphProp.enuGraphPropDataPeriod
 					GetProperties = moSettings.nPeriod
-				Case enuProperties.enuCompression
+				Case enuGraphProp.enuGraphPropDataCompression
 					GetProperties = moSettings.nCompression
-				Case enuProperties.enuTradePeriodPCExchange
+				Case enuGraphProp.enuGraphTPExchange
 					GetProperties = moSettings.sTPExchange
-				Case enuProperties.enuShowAcrossTimeframes
+				Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
 					GetProperties = moSettings.bShowAcrossTimeframes
-				Case enuProperties.enuIsPaintable
+				Case enuGraphProp.enuGraphPropPaintable
 					' This tool is never paintable.
 					GetProperties = False
 				Case Else
@@ -230,7 +230,7 @@ Imports DrasaDex
 				Else
 					' Without stored defaults the colour falls back to the chart's foreground
 					' colour.
-					moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPPForeground)
+					moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
 				End If
 				moSettings.nPeriod = moDP.Periodicity
 				moSettings.nCompression = moDP.Compression
@@ -293,7 +293,7 @@ Imports DrasaDex
 				mbMouseIn = False
 			End If
 			nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
-			If (nButton And enuMouseButtons.enuLeft) Then
+			If (nButton And enuMouseButtons.enuLeftButton) Then
 				' Starting points are kept so MouseUp can tell whether anything moved.
 				mfX1Orig = mfX1
 				mfX2Orig = mfX2
@@ -418,37 +418,37 @@ Imports DrasaDex
 		Dim bGraphChange As Boolean
 		Try
 			Select Case nPropId
-				Case enuProperties.enuLineStyle
+				Case enuTrendlineProp.enuLinePropStyle
 					moSettings.lLineStyle = Value
-				Case enuProperties.enuLineWidth
+				Case enuTrendlineProp.enuLinePropWidth
 					moSettings.lLineWidth = Value
-				Case enuProperties.enuColor
+				Case enuTrendlineProp.enuLinePropColor
 					moSettings.lColor = Value
-				Case enuProperties.enuXLeft
+				Case enuTrendlineProp.enuLinePropDate1
 					If moDP IsNot Nothing Then
 						mfX1 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
 					End If
-				Case enuProperties.enuXRight
+				Case enuTrendlineProp.enuLinePropDate2
 					If moDP IsNot Nothing Then
 						mfX2 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
 					End If
-				Case enuProperties.enuYLeft
+				Case enuTrendlineProp.enuLinePropPrice1
 					mfY1 = CSng(Value)
-				Case enuProperties.enuYRight
+				Case enuTrendlineProp.enuLinePropPrice2
 					mfY2 = CSng(Value)
-				Case enuProperties.enuTag
+				Case enuTrendlineProp.enuLinePropTag
 					moSettings.lTag = CInt(Value)
-				Case enuProperties.enuType
+				Case enuGraphProp.enuGraphType
 					moSettings.GraphType = CType(Value, enuGraphType)
-				Case enuProperties.enuChartZone
+				Case enuGraphProp.enuGraphPropChartZone
 					moSettings.nChartZone = CType(Value, enuPCDChartZone)
-				Case enuProperties.enuPeriodicity
+				Case enuGraphProp.enuGraphPropDataPeriod
 					moSettings.nPeriod = CType(Value, enuPeriodicity)
-				Case enuProperties.enuCompression
+				Case enuGraphProp.enuGraphPropDataCompression
 					moSettings.nCompression = CShort(Value)
-				Case enuProperties.enuTradePeriodPCExchange
+				Case enuGraphProp.enuGraphTPExchange
 					moSettings.sTPExchange = CStr(Value)
-				Case enuProperties.enuShowAcrossTimeframes
+				Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
 					moSettings.bShowAcrossTimeframes = CBool(Value)
 					' Only this property triggers a chart change, since it is passed to every
 					' date/X conversion.
@@ -493,7 +493,7 @@ Imports DrasaDex
 		Get
 			Dim sSource As String = String.Empty
 			Try
-				Type = enuGraphType.enuGtCLINES
+				Type = enuGraphType.enuGraphTypeCycleLines
 			Catch xException As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
 				LogError(xException, Err.Number, Err.Description, xException.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSource, False)
 			End Try
@@ -539,15 +539,15 @@ Imports DrasaDex
 		nDrawModeOrig = moPCD.DrawMode
 		nLineStyleOrig = moPCD.LineStyle
 		nPenWidthOrig = moPCD.LineWidth
-		moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDmXorPen, enuPCDDrawMode.enuDmCopyPen)
-		moPCD.LineStyle = enuLineStyle.enuLsNormal
+		moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
+		moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
 		moPCD.LineWidth = 1
 		moPCD.ForeColor = moSettings.lColor
 		moPCD.DrawScale = 0
 		' 7x7 pixel boxes around each point in device coordinates, matching the 3 pixel hit test
 		' in DoSelection.
-		moPCD.Line(enuPCDOptions.enuPCDOBox, fX1Dev - 3, fY1Dev - 3, fX1Dev + 3, fY1Dev + 3, HighLightColor(moPCD.BackColor))
-		moPCD.Line(enuPCDOptions.enuPCDOBox, fX2Dev - 3, fY2Dev - 3, fX2Dev + 3, fY2Dev + 3, HighLightColor(moPCD.BackColor))
+		moPCD.Line(enuLineFlags.B, fX1Dev - 3, fY1Dev - 3, fX1Dev + 3, fY1Dev + 3, HighLightColor(moPCD.BackColor))
+		moPCD.Line(enuLineFlags.B, fX2Dev - 3, fY2Dev - 3, fX2Dev + 3, fY2Dev + 3, HighLightColor(moPCD.BackColor))
 		moPCD.LineStyle = nLineStyleOrig
 		moPCD.LineWidth = nPenWidthOrig
 		moPCD.DrawMode = nDrawModeOrig

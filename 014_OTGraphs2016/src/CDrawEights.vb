@@ -53,7 +53,7 @@ Imports OTUtility2016
     Private mfOri_Y As Single
     Private mfWidth As Single
     Private mfHeight As Single
-    Private moSettings As CDrawSettingsEights
+    Private moSettings As New CDrawSettingsEights
 
     Public Overrides ReadOnly Property Name() As String
         Get
@@ -72,38 +72,38 @@ Imports OTUtility2016
         Dim sNativeInfo As String = String.Empty
         Try
             Select Case nPropId
-                Case CDraw.enuPropLineStyle : GetProperties = moSettings.lLineStyle
-                Case CDraw.enuPropLineWidth : GetProperties = moSettings.lLineWidth
-                Case CDraw.enuPropColor : GetProperties = moSettings.lColor
-                Case CDraw.enuPropTag : GetProperties = moSettings.lTag
+                Case enuTrendlineProp.enuLinePropStyle : GetProperties = moSettings.lLineStyle
+                Case enuTrendlineProp.enuLinePropWidth : GetProperties = moSettings.lLineWidth
+                Case enuTrendlineProp.enuLinePropColor : GetProperties = moSettings.lColor
+                Case enuTrendlineProp.enuLinePropTag : GetProperties = moSettings.lTag
                 ' Without data the current time is returned in place of the stored position.
-                Case CDraw.enuPropDate1
+                Case enuTrendlineProp.enuLinePropDate1
                     If Not moDP Is Nothing Then
                         GetProperties = ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         GetProperties = Now
                     End If
-                Case CDraw.enuPropDate2
+                Case enuTrendlineProp.enuLinePropDate2
                     If Not moDP Is Nothing Then
                         GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         GetProperties = Now
                     End If
-                Case CDraw.enuPropPrice1 : GetProperties = mfY1
-                Case CDraw.enuPropPrice2 : GetProperties = mfY2
+                Case enuTrendlineProp.enuLinePropPrice1 : GetProperties = mfY1
+                Case enuTrendlineProp.enuLinePropPrice2 : GetProperties = mfY2
 
                 Case CDrawEights.enuEightsProp.enuEightsPropDivideBy : GetProperties = moSettings.nDivideBy
                 Case CDrawEights.enuEightsProp.enuEightsPropExtendLines : GetProperties = moSettings.bExtendLines
                 Case CDrawEights.enuEightsProp.enuEightsPropPriceLabels : GetProperties = moSettings.bPriceLabels
                 Case CDrawEights.enuEightsProp.enuEightsPropWidth : GetProperties = moSettings.fWidth
 
-                Case CDraw.enuPropChartZone : GetProperties = moSettings.nChartZone
-                Case CDraw.enuPropPeriod : GetProperties = moSettings.nPeriod
-                Case CDraw.enuPropCompression : GetProperties = moSettings.nCompression
-                Case CDraw.enuPropTPExchange : GetProperties = moSettings.sTPExchange
-                Case CDraw.enuPropShowAcrossTimeframes : GetProperties = moSettings.bShowAcrossTimeframes
-                Case CDraw.enuPropAlert : GetProperties = moSettings.bAlert
-                Case CDraw.enuPropAlertEnabled : GetProperties = moSettings.bAlertEnabled
+                Case enuGraphProp.enuGraphPropChartZone : GetProperties = moSettings.nChartZone
+                Case enuGraphProp.enuGraphPropDataPeriod : GetProperties = moSettings.nPeriod
+                Case enuGraphProp.enuGraphPropDataCompression : GetProperties = moSettings.nCompression
+                Case enuGraphProp.enuGraphTPExchange : GetProperties = moSettings.sTPExchange
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes : GetProperties = moSettings.bShowAcrossTimeframes
+                Case enuTrendlineProp.enuLinePropAlert : GetProperties = moSettings.bAlert
+                Case enuTrendlineProp.enuLinePropAlertEnabled : GetProperties = moSettings.bAlertEnabled
                 Case CDrawEights.enuEightsProp.enuEightsPropAlertLine : GetProperties = moSettings.nAlertLine
                 Case CDrawEights.enuEightsProp.enuEightsPropAlertAutoCalc : GetProperties = moSettings.bAutoCalcAlert
                 Case CDrawEights.enuEightsProp.enuEightsPropAlertAbove : GetProperties = moSettings.bAlertAbove
@@ -122,37 +122,37 @@ Imports OTUtility2016
         Dim bReDraw As Boolean
         Try
             Select Case nPropID
-                Case CDraw.enuPropLineStyle : moSettings.lLineStyle = Value
-                Case CDraw.enuPropLineWidth : moSettings.lLineWidth = Value
-                Case CDraw.enuPropColor : moSettings.lColor = Value
-                Case CDraw.enuPropTag : moSettings.lTag = Value
+                Case enuTrendlineProp.enuLinePropStyle : moSettings.lLineStyle = Value
+                Case enuTrendlineProp.enuLinePropWidth : moSettings.lLineWidth = Value
+                Case enuTrendlineProp.enuLinePropColor : moSettings.lColor = Value
+                Case enuTrendlineProp.enuLinePropTag : moSettings.lTag = Value
                 ' Date properties are ignored until data is attached, because they need it to map
                 ' dates to X positions.
-                Case CDraw.enuPropDate1 : If Not moDP Is Nothing Then mfX1 = ConvertDateToTBO(Value, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
-                Case CDraw.enuPropDate2 : If Not moDP Is Nothing Then mfX2 = ConvertDateToTBO(Value, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
-                Case CDraw.enuPropPrice1 : mfY1 = Value
-                Case CDraw.enuPropPrice2 : mfY2 = Value
+                Case enuTrendlineProp.enuLinePropDate1 : If Not moDP Is Nothing Then mfX1 = ConvertDateToTBO(Value, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
+                Case enuTrendlineProp.enuLinePropDate2 : If Not moDP Is Nothing Then mfX2 = ConvertDateToTBO(Value, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
+                Case enuTrendlineProp.enuLinePropPrice1 : mfY1 = Value
+                Case enuTrendlineProp.enuLinePropPrice2 : mfY2 = Value
                 Case CDrawEights.enuEightsProp.enuEightsPropDivideBy : moSettings.nDivideBy = Value
                 Case CDrawEights.enuEightsProp.enuEightsPropExtendLines : moSettings.bExtendLines = Value
                 Case CDrawEights.enuEightsProp.enuEightsPropPriceLabels : moSettings.bPriceLabels = Value
                 Case CDrawEights.enuEightsProp.enuEightsPropWidth : moSettings.fWidth = Value
-                Case CDraw.enuPropChartZone : moSettings.nChartZone = Value
-                Case CDraw.enuPropPeriod : moSettings.nPeriod = Value
-                Case CDraw.enuPropCompression : moSettings.nCompression = Value
-                Case CDraw.enuPropTPExchange : moSettings.sTPExchange = Value
+                Case enuGraphProp.enuGraphPropChartZone : moSettings.nChartZone = Value
+                Case enuGraphProp.enuGraphPropDataPeriod : moSettings.nPeriod = Value
+                Case enuGraphProp.enuGraphPropDataCompression : moSettings.nCompression = Value
+                Case enuGraphProp.enuGraphTPExchange : moSettings.sTPExchange = Value
                 ' Redraws only when the alert flag actually changes. A timeframe-visibility change
                 ' below always redraws.
-                Case CDraw.enuPropAlert : bReDraw = (moSettings.bAlert <> CBool(Value)) : moSettings.bAlert = Value
-                Case CDraw.enuPropAlertEnabled : moSettings.bAlertEnabled = Value
+                Case enuTrendlineProp.enuLinePropAlert : bReDraw = (moSettings.bAlert <> CBool(Value)) : moSettings.bAlert = Value
+                Case enuTrendlineProp.enuLinePropAlertEnabled : moSettings.bAlertEnabled = Value
                 Case CDrawEights.enuEightsProp.enuEightsPropAlertLine : moSettings.nAlertLine = Value
                 Case CDrawEights.enuEightsProp.enuEightsPropAlertAutoCalc : moSettings.bAutoCalcAlert = Value
                 Case CDrawEights.enuEightsProp.enuEightsPropAlertAbove : moSettings.bAlertAbove = Value
                 ' IsValidLine picks this subtype's levels by their index out of eight, so the
                 ' division count is forced to 8.
-                Case CDrawEights.enuEightsProp.enuEightsPropSubtype : moSettings.nSubType = Value : If moSettings.nSubType = enuGraphType.enuGraphType_RetracementRatio38 Then moSettings.nDivideBy = 8
+                Case CDrawEights.enuEightsProp.enuEightsPropSubtype : moSettings.nSubType = Value : If moSettings.nSubType = enuGraphType.enuGraphTypeEights Then moSettings.nDivideBy = 8
                 Case CDrawEights.enuScaleType.enuScaleTypeAbsValue : moSettings.nScaleType = Value
                 Case CDrawEights.enuScaleType.enuScaleTypePercentage : moSettings.nScaleType = Value
-                Case CDraw.enuPropShowAcrossTimeframes : moSettings.bShowAcrossTimeframes = Value : bReDraw = True
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes : moSettings.bShowAcrossTimeframes = Value : bReDraw = True
                 Case Else
             End Select
             If bReDraw And Not moPCD Is Nothing Then moPCD.GraphChange(Me)
@@ -287,7 +287,7 @@ Imports OTUtility2016
                     SetDefaultSettings(abyDefSettings)
                     vDefSettings = abyDefSettings
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPalette_UserDefinedColor1)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphEights)
                     moSettings.bExtendLines = True
                 End If
                 moSettings.nPeriod = oDP.Periodicity
@@ -357,7 +357,7 @@ Imports OTUtility2016
             ' With mlScale set, Line takes user (X unit, price) coordinates. Text and textures
             ' below switch back to pixels.
             moPCD.DrawScale = mlScale
-            nNewDrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawMode_XorPen, enuPCDDrawMode.enuPCDDrawMode_CopyPen)
+            nNewDrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
 
             moPCD.ForeColor = moSettings.lColor
             moPCD.DrawMode = nNewDrawMode
@@ -463,7 +463,7 @@ Imports OTUtility2016
             nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight, True)
             ' Only the left button starts a drag. The snapshot lets MouseUp tell whether anything
             ' moved.
-            If nButton And enuMouseButtons.enuMouseButtons_Left Then
+            If nButton And enuMouseButtons.enuLeftButton Then
                 mfX1Orig = mfX1
                 mfX2Orig = mfX2
                 mfY1Orig = mfY1
@@ -582,7 +582,7 @@ Imports OTUtility2016
             cSet.Initialize(Me, moPCD)
             ' The dialog title depends on the subtype. The method returns whether the user changed
             ' settings.
-            cSet.Text = TL(CStr(IIf(moSettings.nSubType = enuGraphType.enuGraphType_RetracementRatio, "Eights Study Settings", "Fibonacci Retracement Settings")))
+            cSet.Text = TL(CStr(IIf(moSettings.nSubType = enuGraphType.enuGraphTypeEights, "Eights Study Settings", "Fibonacci Retracement Settings")))
             cSet.ShowDialog()
             DoSettings = cSet.SettingsChanged
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
@@ -721,8 +721,8 @@ Imports OTUtility2016
         nOldLineStyle = moPCD.LineStyle
         nOldLineWidth = moPCD.LineWidth
         ' Marks are XOR-drawn during a drag so the paired Draw calls erase them too.
-        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawMode_XorPen, enuPCDDrawMode.enuPCDDrawMode_CopyPen)
-        moPCD.LineStyle = enuLineStyle.enuLineStyle_Solid
+        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
         moPCD.DrawScale = 0
@@ -848,9 +848,9 @@ Imports OTUtility2016
 
     Private Function IsValidLine(ByVal fHigh As Single, ByVal fLow As Single, ByVal nLine As Short) As Boolean
         Select Case moSettings.nSubType
-            Case enuGraphType.enuGraphType_RetracementRatio
+            Case enuGraphType.enuGraphTypeEights
                 IsValidLine = True
-            Case enuGraphType.enuGraphType_RetracementRatio38
+            Case enuGraphType.enuGraphTypeEights
                 ' Of eight divisions only levels 0, 3, 4, 5 and 8 are kept (0, 37.5%, 50%, 62.5%,
                 ' 100%). Subtypes not listed return False and draw no levels.
                 IsValidLine = nLine = 0 Or nLine = 3 Or nLine = 4 Or nLine = 5 Or nLine = 8
@@ -874,7 +874,7 @@ Imports OTUtility2016
         fX1 = moPCD.XUserToDev(fX - fDeltaX, mlScale)
         fY1 = moPCD.YUserToDev(fY + fDeltaY, mlScale)
 
-        moPCD.Text(sLabel, fX1, fY1, 0, 0, moPCD.Palette(enuPCDPalette.enuPCDPalette_Text), Nothing, enuTextFormat.enuTextFormat_Default)
+        moPCD.Text(sLabel, fX1, fY1, 0, 0, moPCD.Palette(enuPCDPalette.enuPalGraphText), Nothing, enuTextFormat.enuTextFormatLeftTop)
         moPCD.DrawScale = lScale
     End Sub
 

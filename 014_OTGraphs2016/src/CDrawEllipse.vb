@@ -33,7 +33,7 @@ Public Class CDrawEllipse
     ''' </summary>
     Private mbMouseIn As Boolean
 
-    Private moSettings As CDrawSettingsEllipse
+    Private moSettings As New CDrawSettingsEllipse
 
     Private mbArc As Boolean
     ''' <summary>
@@ -95,7 +95,7 @@ Public Class CDrawEllipse
             nLineStyle = CType(moSettings.lLineStyle, DrasaDex.enuLineStyle)
 
             ' Draw in XOR mode if drawing the temp ellipse, and set everything
-            moPCD.DrawMode = DirectCast(IIf(mbMouseIn, DrasaDex.enuPCDDrawMode.PCD_DRAW_XOR_PEN, DrasaDex.enuPCDDrawMode.PCD_DRAW_COPY_PEN), DrasaDex.enuPCDDrawMode)
+            moPCD.DrawMode = DirectCast(IIf(mbMouseIn, DrasaDex.enuPCDDrawMode.enuDrawXorPen, DrasaDex.enuPCDDrawMode.enuDrawCopyPen), DrasaDex.enuPCDDrawMode)
             moPCD.DrawScale = mlScale
             moPCD.ForeColor = moSettings.lColor
             moPCD.LineStyle = nLineStyle
@@ -126,7 +126,7 @@ Public Class CDrawEllipse
 
             ' Draw the selection overlay if the line is selected
             If mbSelected Then
-                moPCD.LineStyle = DrasaDex.enuLineStyle.PCD_LS_DASH
+                moPCD.LineStyle = DrasaDex.enuLineStyle.enuLineStyleDash
                 moPCD.Line(0, mfX1, mfY1, mfX2, mfY2, moSettings.lColor)
             End If
 
@@ -265,7 +265,7 @@ Public Class CDrawEllipse
                     SetDefaultSettings(abyDefSettings)
                     vDefSettings = abyDefSettings
                 Else
-                    moSettings.lColor = moPCD.Palette(DrasaDex.enuPCDPalette.PCD_PE_TEMP_ELLIPSE)
+                    moSettings.lColor = moPCD.Palette(DrasaDex.enuPCDPalette.enuPalGraphLine)
                 End If
 
                 moSettings.nPeriod = moDP.Periodicity
@@ -455,7 +455,7 @@ Public Class CDrawEllipse
 
             ' Only the left button starts a drag; other buttons still select through the result
             ' below.
-            If ((nButton And DrasaDex.enuMouseButtons.MK_LEFT_BUTTON) <> 0) Then
+            If ((nButton And DrasaDex.enuMouseButtons.enuLeftButton) <> 0) Then
 
                 ' Save current settings
                 mfX1Orig = mfX1
@@ -727,10 +727,10 @@ Public Class CDrawEllipse
 
             Try
                 If mbArc Then
-                    Type = enuGraphType.enuGTArc
+                    Type = enuGraphType.enuGraphTypeArc
                     Exit Property
                 Else
-                    Type = enuGraphType.enuGTEllipse
+                    Type = enuGraphType.enuGraphTypeEllipse
                 End If
 
             Catch ex As Exception When FilterNativeException(GetExceptionPointers, sFn)
@@ -809,16 +809,16 @@ Public Class CDrawEllipse
         nLineWidth = moPCD.LineWidth
 
         ' Draw the selectors in solid line, width 1
-        moPCD.DrawMode = DirectCast(IIf(mbMouseIn, DrasaDex.enuPCDDrawMode.PCD_DRAW_XOR_PEN, DrasaDex.enuPCDDrawMode.PCD_DRAW_COPY_PEN), DrasaDex.enuPCDDrawMode)
-        moPCD.LineStyle = DrasaDex.enuLineStyle.PCD_LS_SOLID
+        moPCD.DrawMode = DirectCast(IIf(mbMouseIn, DrasaDex.enuPCDDrawMode.enuDrawXorPen, DrasaDex.enuPCDDrawMode.enuDrawCopyPen), DrasaDex.enuPCDDrawMode)
+        moPCD.LineStyle = DrasaDex.enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
         ' Scale 0 keeps the handles in device units. Each marker spans 3 units either side of its
         ' point, matching the hit tolerance in DoSelection.
         moPCD.DrawScale = 0
 
-        moPCD.Line(CType(DrasaDex.enuPCDOverlayMode.PCD_OVL_BLT, Short), fGrX1 - 3, fGrY1 - 3, fGrX1 + 3, fGrY1 + 3, HighLightColor(moPCD.BackColor))
-        moPCD.Line(CType(DrasaDex.enuPCDOverlayMode.PCD_OVL_BLT, Short), fGrX2 - 3, fGrY2 - 3, fGrX2 + 3, fGrY2 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(CType(enuLineFlags.B, Short), fGrX1 - 3, fGrY1 - 3, fGrX1 + 3, fGrY1 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(CType(enuLineFlags.B, Short), fGrX2 - 3, fGrY2 - 3, fGrX2 + 3, fGrY2 + 3, HighLightColor(moPCD.BackColor))
 
         ' Restore old settings
         moPCD.LineStyle = nLineStyle

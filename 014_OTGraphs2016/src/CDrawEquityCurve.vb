@@ -31,7 +31,7 @@ Public Class CDrawEquityCurve
     ''' </summary>
     Private mnSelectedMethod As Integer
 
-    Private moSettings As CDrawSettingsEquityCurve
+    Private moSettings As New CDrawSettingsEquityCurve
 #End Region
 
 #Region "_COTGraph Members"
@@ -60,7 +60,7 @@ Public Class CDrawEquityCurve
         Get
             Dim sErrString As String = ""
             Try
-                Type = enuGraphType.gtEquity
+                Type = enuGraphType.enuGraphTypeEquityCurve
 
             Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sErrString)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrString)
@@ -150,7 +150,7 @@ Public Class CDrawEquityCurve
             If moPicture Is Nothing Or moDP Is Nothing Then Exit Function
 
             ' Only the left button selects a curve; any other button clears the selection.
-            If nButton = enuMouseButtons.mbLeft Then
+            If nButton = enuMouseButtons.enuLeftButton Then
                 mnSelectedMethod = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
                 ' The click is reported as handled only when a curve was hit.
                 MouseDown = (mnSelectedMethod >= 0)
@@ -194,7 +194,7 @@ Public Class CDrawEquityCurve
 
         DoSelection = -1
 
-        nScale = moPicture.GetScale(enuPCDChartZone.pcdChart)
+        nScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
         fUserX = moPicture.XDevToUser(fX, nScale)
         fUserY = moPicture.YDevToUser(fY, nScale)
 
@@ -232,7 +232,7 @@ Public Class CDrawEquityCurve
             ' mnMethod equal to mnNumMethods means all methods are shown, so every curve is
             ' tested; otherwise only the one method is. The first method that matches wins.
             If nMethod = mnMethod Or mnMethod = mnNumMethods Then
-                With moDP.GetDPCalculation(enuDPCalculationType.pcEquity, enuTerm.eBlank, New Single() {nMethod})
+                With moDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationEquityCurve, enuTerm.enuTermNone, New Single() {nMethod})
                     afEquity = .ArraySingleData(1)
                     If nRecTBO1 < afEquity.Length AndAlso nRecTBO2 < afEquity.Length Then
                         fDevY1 = moPicture.YUserToDev(afEquity(nRecTBO1), nScale)
@@ -288,21 +288,21 @@ Public Class CDrawEquityCurve
                 ' out above.
                 Case 0
                     GetProperties = mnMethod
-                Case enuGraphProperties.gpLineStyle
+                Case enuTrendlineProp.enuLinePropStyle
                     GetProperties = moSettings.LineStyle(nMethod)
-                Case enuGraphProperties.gpLineWidth
+                Case enuTrendlineProp.enuLinePropWidth
                     GetProperties = moSettings.LineWidth(nMethod)
-                Case enuGraphProperties.gpForegroundColor
+                Case enuTrendlineProp.enuLinePropColor
                     GetProperties = moSettings.Color(nMethod)
-                Case enuGraphProperties.gpboChartZone
+                Case enuGraphProp.enuGraphPropChartZone
                     GetProperties = moSettings.nChartZone
-                Case enuGraphProperties.gpsTimePeriodicity
+                Case enuGraphProp.enuGraphPropDataPeriod
                     GetProperties = moSettings.nPeriodicity
-                Case enuGraphProperties.gpsCompression
+                Case enuGraphProp.enuGraphPropDataCompression
                     GetProperties = moSettings.nCompression
-                Case enuGraphProperties.gpsTPExchange
+                Case enuGraphProp.enuGraphTPExchange
                     GetProperties = moSettings.sTPExchange
-                Case enuGraphProperties.gpbTextUseBaseFont
+                Case enuGraphProp.enuGraphPropTextUseBaseFont
                     GetProperties = False
                 Case Else
                     GetProperties = 0
@@ -327,22 +327,22 @@ Public Class CDrawEquityCurve
             Select Case nPropId
                 Case 0
                     mnMethod = oValue
-                Case enuGraphProperties.gpLineStyle
+                Case enuTrendlineProp.enuLinePropStyle
                     moSettings.LineStyle(nMethod) = oValue
-                Case enuGraphProperties.gpLineWidth
+                Case enuTrendlineProp.enuLinePropWidth
                     moSettings.LineWidth(nMethod) = oValue
-                Case enuGraphProperties.gpForegroundColor
+                Case enuTrendlineProp.enuLinePropColor
                     moSettings.Color(nMethod) = oValue
-                Case enuGraphProperties.gpboChartZone
+                Case enuGraphProp.enuGraphPropChartZone
                     moSettings.nChartZone = oValue
-                Case enuGraphProperties.gpsTimePeriodicity
+                Case enuGraphProp.enuGraphPropDataPeriod
                     moSettings.nPeriodicity = oValue
-                Case enuGraphProperties.gpsCompression
+                Case enuGraphProp.enuGraphPropDataCompression
                     moSettings.nCompression = oValue
-                Case enuGraphProperties.gpsTPExchange
+                Case enuGraphProp.enuGraphTPExchange
                     moSettings.sTPExchange = oValue
-                Case enuGraphProperties.gpbTextUseBaseFont
-                Case enuGraphProperties.gpnTextFontSize
+                Case enuGraphProp.enuGraphPropTextUseBaseFont
+                Case enuGraphProp.enuGraphPropTextFontSize
             End Select
 
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sErrString)
@@ -383,7 +383,7 @@ Public Class CDrawEquityCurve
             If moPicture Is Nothing Or moDP Is Nothing Then Exit Sub
 
             ' pcdNotCopyPen is used for all curves drawn in this pass.
-            moPicture.DrawMode = enuPCDDrawMode.pcdNotCopyPen
+            moPicture.DrawMode = enuPCDDrawMode.enuDrawNotCopyPen
 
             ' All-methods mode: every curve is drawn and its caption is placed to the right of the
             ' previous one.
@@ -415,7 +415,7 @@ Public Class CDrawEquityCurve
         Dim afTBO() As Single
         Dim nColor As Integer
 
-        With moDP.GetDPCalculation(enuDPCalculationType.pcEquity, enuTerm.eBlank, New Single() {nMethod})
+        With moDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationEquityCurve, enuTerm.enuTermNone, New Single() {nMethod})
             ' A calculation flagged invalid by BooleanValue(0) draws nothing.
             If Not .BooleanValue(0) Then Exit Sub
 
@@ -446,10 +446,10 @@ Public Class CDrawEquityCurve
 
             ' The second series uses the volume-area scale and the equity uses the chart scale;
             ' each pass sets DrawScale just before it plots.
-            moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.pcdVolume)
+            moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.enuChartZoneVolumePlot)
             moPicture.PolyLine(afTempTBO, afTBO, afTBO.Length, nColor)
 
-            moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.pcdChart)
+            moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
             moPicture.PolyLine(afTempTBO, afEquity, afEquity.Length, nColor)
 
             If mbSelected And nMethod = mnSelectedMethod Then
@@ -471,9 +471,9 @@ Public Class CDrawEquityCurve
         Dim sCaption As String
         Dim fnt As stdole.IFontDisp
 
-        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.pcdChart)
+        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
 
-        With moDP.GetDPCalculation(enuDPCalculationType.pcEquity, enuTerm.eBlank, New Single() {nMethod})
+        With moDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationEquityCurve, enuTerm.enuTermNone, New Single() {nMethod})
             If Not .BooleanValue(0) Then Return 0
             If bSummary And Not .BooleanValue(1) Then Return 0
 
@@ -485,7 +485,7 @@ Public Class CDrawEquityCurve
             ' The 15 units added become the gap before the next caption in all-methods mode.
             fLenght = moPicture.TextWidthEx(sCaption, fnt) + 15
 
-            moPicture.Text(sCaption, fUserX, fUserY, fLenght, 0, moSettings.Color(nMethod), fnt, enuTextFormat.pcdTextTransparent)
+            moPicture.Text(sCaption, fUserX, fUserY, fLenght, 0, moSettings.Color(nMethod), fnt, enuTextFormat.enuTextFormatNoClip)
 
         End With
 
@@ -532,11 +532,11 @@ Public Class CDrawEquityCurve
         nOldDrawMode = moPicture.DrawMode
         nOldLineStyle = moPicture.LineStyle
         nOldLineWidth = moPicture.LineWidth
-        moPicture.LineStyle = enuLineStyle.enuLSSolid
+        moPicture.LineStyle = enuLineStyle.enuLineStyleSolid
         moPicture.LineWidth = 1
         ' DrawScale is left at pixels after this call; later drawing sets its own scale first.
-        moPicture.DrawScale = enuPCDScale.pcdPixels
-        nScale = moPicture.GetScale(enuPCDChartZone.pcdChart)
+        moPicture.DrawScale = 0
+        nScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
         fDevX = moPicture.XUserToDev(fUserX, nScale)
         fDevY = moPicture.YUserToDev(fUserY, nScale)
 

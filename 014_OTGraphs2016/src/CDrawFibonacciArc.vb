@@ -29,7 +29,7 @@ Public Class CDrawFibonacciArc
     Private mbRealLine As Boolean
     Private mbMouseIn As Boolean
 
-    Private moSettings As CDrawsettingsFibonacciArc
+    Private moSettings As New CDrawsettingsFibonacciArc
     Private mfX1 As Single, mfX2 As Single
     Private mfY1 As Single, mfY2 As Single
     Private mafRatios() As Single
@@ -89,7 +89,7 @@ Public Overrides Sub Draw(ByVal fOri_X As Single, ByVal fOri_Y As Single, ByVal 
             
       ' While a drag is active the figure is drawn in XOR, where drawing the same state twice
       ' restores the background. MouseMove and MouseUp rely on that to erase the previous image.
-      moPCD.DrawMode = DirectCast(IIf(mbMouseIn, DrasaDex.enuPCDDrawMode.PCD_XOR, DrasaDex.enuPCDDrawMode.PCD_COPY), DrasaDex.enuPCDDrawMode)
+      moPCD.DrawMode = DirectCast(IIf(mbMouseIn, DrasaDex.enuPCDDrawMode.enuDrawXorPen, DrasaDex.enuPCDDrawMode.enuDrawCopyPen), DrasaDex.enuPCDDrawMode)
       moPCD.DrawScale = mlScale
       moPCD.ForeColor = moSettings.lColor
       moPCD.LineStyle = lLine
@@ -130,7 +130,7 @@ Public Overrides Sub Draw(ByVal fOri_X As Single, ByVal fOri_Y As Single, ByVal 
             moPCD.Arc(dX1, dY1, dX2, dY2, CType(Math.PI, Single), 0, moSettings.lColor, 0, 0, 0)
          End If
       Next
-      moPCD.LineStyle = DrasaDex.enuLineStyle.PS_DASH
+      moPCD.LineStyle = DrasaDex.enuLineStyle.enuLineStyleDash
        ' DrawScale is still mlScale, so this line takes user coordinates. The dashed style is set
        ' only for this line.
        moPCD.Line(0, mfX1, mfY1, mfX2, mfY2, moSettings.lColor)
@@ -257,7 +257,7 @@ Public Overrides Sub Initialize(ByVal oPicture As DrasaDex.IOTPicture, ByVal oGr
             Call SetDefaultSettings(CType(vDefSettings, Byte()))
             vDefSettings = CType(vDefSettings, Byte())
          Else
-            moSettings.lColor = moPCD.Palette(DrasaDex.enuPCDPalette.orange)
+            moSettings.lColor = moPCD.Palette(DrasaDex.enuPCDPalette.enuPalGraphLine)
          End If
          moSettings.nPeriod = moDP.Periodicity
          moSettings.nCompression = moDP.Compression
@@ -432,7 +432,7 @@ Public Overrides Function MouseDown(ByVal nButton As DrasaDex.enuMouseButtons, B
       ' The hit test runs on the coordinates as they were before this press changes them.
       nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
 
-      If nButton = DrasaDex.enuMouseButtons.LEFT_BUTTON Then
+      If nButton = DrasaDex.enuMouseButtons.enuLeftButton Then
          ' This snapshot lets MouseUp tell whether the drag changed anything.
          mfX1Orig = mfX1
          mfX2Orig = mfX2
@@ -699,7 +699,7 @@ Public Overrides ReadOnly Property Type() As DrasaDex.enuGraphType
   Get
    Dim sNativeInfo As String = String.Empty
    Try
-      Type = DrasaDex.enuGraphType.GRAPH_FIBONACCI_ARC
+      Type = DrasaDex.enuGraphType.enuGraphTypeFibonacciArc
    Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
       Call modOTError.LogError(ex, Err.Number, Err.Description, _
                                ex.StackTrace & ControlChars.CrLf & _
@@ -762,9 +762,9 @@ Private Sub DrawSelection()
 
     ' This uses the same XOR/COPY choice as Draw, so markers drawn during a drag erase together
     ' with the figure.
-    moPCD.DrawMode = DirectCast(IIf(mbMouseIn, DrasaDex.enuPCDDrawMode.PCD_XOR, DrasaDex.enuPCDDrawMode.PCD_COPY), DrasaDex.enuPCDDrawMode)
+    moPCD.DrawMode = DirectCast(IIf(mbMouseIn, DrasaDex.enuPCDDrawMode.enuDrawXorPen, DrasaDex.enuPCDDrawMode.enuDrawCopyPen), DrasaDex.enuPCDDrawMode)
 
-    moPCD.LineStyle = DrasaDex.enuLineStyle.PS_SOLID
+    moPCD.LineStyle = DrasaDex.enuLineStyle.enuLineStyleSolid
     moPCD.LineWidth = 1
     moPCD.ForeColor = moSettings.lColor
     ' Markers are drawn at DrawScale 0 using the device coordinates computed above.

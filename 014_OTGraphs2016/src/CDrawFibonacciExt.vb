@@ -40,7 +40,7 @@ Imports DrasaDex
     ''' </summary>
     Private mbMouseIn As Boolean '  // Flag for MouseEnter and MouseLeave events
 
-    Private moSettings As CDrawSettingsFibonacciExt
+    Private moSettings As New CDrawSettingsFibonacciExt
 
     ' RealPoints
     Private mfX1 As Single
@@ -115,7 +115,7 @@ Imports DrasaDex
             nLLineStyle = moSettings.lLineStyle
             ' In XOR mode a second identical draw erases the first, which the drag relies on;
             ' otherwise lines are painted normally.
-            moPCD.DrawMode = IIf(mbMouseIn, DrasaDex.enuPCDDrawMode.enuPCDDMXORPen, DrasaDex.enuPCDDrawMode.enuPCDDMCopyPen)
+            moPCD.DrawMode = IIf(mbMouseIn, DrasaDex.enuPCDDrawMode.enuDrawXorPen, DrasaDex.enuPCDDrawMode.enuDrawCopyPen)
             moPCD.DrawScale = mlScale
             moPCD.ForeColor = moSettings.lColor
             moPCD.LineStyle = nLLineStyle
@@ -134,7 +134,7 @@ Imports DrasaDex
                 moPCD.Line(0, mfX2, mafY(i), _
                            mfX3, mafY(i), moSettings.lColor)
             Next i
-            moPCD.LineStyle = DrasaDex.enuLineStyle.enuLSDash
+            moPCD.LineStyle = DrasaDex.enuLineStyle.enuLineStyleDash
             ' The move from point 1 to point 2 is drawn dashed after the levels.
             moPCD.Line(0, mfX1, mfY1, _
                        mfX2, mfY2, moSettings.lColor)
@@ -153,13 +153,13 @@ Imports DrasaDex
 
         Try
             Select Case nPropId
-                Case StudyPropertiesFibonacciExt.Style
+                Case enuPitchforkProp.enuLinePropLinetyle
                     GetProperties = moSettings.lLineStyle
-                Case StudyPropertiesFibonacciExt.Width
+                Case enuPitchforkProp.enuLinePropLineWidth
                     GetProperties = moSettings.lLineWidth
-                Case StudyPropertiesFibonacciExt.Color
+                Case enuPitchforkProp.enuLinePropLineColor
                     GetProperties = moSettings.lColor
-                Case StudyPropertiesFibonacciExt.ConvertedDateX1
+                Case enuPitchforkProp.enuLinePropDate1
                     If moDP IsNot Nothing Then
                         GetProperties = ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
@@ -167,38 +167,38 @@ Imports DrasaDex
                         ' current time is returned.
                         GetProperties = Now
                     End If
-                Case StudyPropertiesFibonacciExt.ConvertedDateX2
+                Case enuPitchforkProp.enuLinePropDate2
                     If moDP IsNot Nothing Then
                         GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         GetProperties = Now
                     End If
-                Case StudyPropertiesFibonacciExt.ConvertedDateX3
+                Case enuPitchforkProp.enuLinePropDate3
                     If moDP IsNot Nothing Then
                         GetProperties = ConvertTBOToDate(mfX3, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         GetProperties = Now
                     End If
-                Case StudyPropertiesFibonacciExt.PriceY1
+                Case enuPitchforkProp.enuLinePropPrice1
                     GetProperties = mfY1
-                Case StudyPropertiesFibonacciExt.PriceY2
+                Case enuPitchforkProp.enuLinePropPrice2
                     GetProperties = mfY2
-                Case StudyPropertiesFibonacciExt.PriceY3
+                Case enuPitchforkProp.enuLinePropPrice3
                     GetProperties = mfY3
 
-                Case StudyPropertiesFibonacciExt.Tag
+                Case enuPitchforkProp.enuLinePropTag
                     GetProperties = moSettings.lTag
-                Case StudyPropertiesFibonacciExt.GraphType
+                Case enuGraphProp.enuGraphType
                     GetProperties = moSettings.GraphType
-                Case StudyPropertiesFibonacciExt.nChartZone
+                Case enuGraphProp.enuGraphPropChartZone
                     GetProperties = moSettings.nChartZone
-                Case StudyPropertiesFibonacciExt.nPeriod
+                Case enuGraphProp.enuGraphPropDataPeriod
                     GetProperties = moSettings.nPeriod
-                Case StudyPropertiesFibonacciExt.nCompression
+                Case enuGraphProp.enuGraphPropDataCompression
                     GetProperties = moSettings.nCompression
-                Case StudyPropertiesFibonacciExt.TPExchange
+                Case enuGraphProp.enuGraphTPExchange
                     GetProperties = moSettings.sTPExchange
-                Case StudyPropertiesFibonacciExt.bShowAcrossTimeframes
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     GetProperties = moSettings.bShowAcrossTimeframes
                 Case Else
                     GetProperties = 0
@@ -278,7 +278,7 @@ Imports DrasaDex
                     SetDefaultSettings(abySettings)
                     oData = abySettings
                 Else
-                    moSettings.lColor = moPCD.Palette(DrasaDex.enuPCDPalette.enuPCDPFibonacciLineEtxension)
+                    moSettings.lColor = moPCD.Palette(DrasaDex.enuPCDPalette.enuPalGraphLine)
                 End If
 
                 moSettings.nPeriod = moDP.Periodicity
@@ -331,7 +331,7 @@ Imports DrasaDex
             nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
 
             ' On a left press the coordinates are kept so MouseUp can tell whether anything moved.
-            If (nButton And DrasaDex.enuMouseButtons.enuLeftBtn) Then
+            If (nButton And DrasaDex.enuMouseButtons.enuLeftButton) Then
 
                 ' Saves space for points in case we undo
                 mfX1Orig = mfX1
@@ -502,40 +502,40 @@ Imports DrasaDex
 
         Try
             Select Case nPropId
-                Case StudyPropertiesFibonacciExt.Style
+                Case enuPitchforkProp.enuLinePropLinetyle
                     moSettings.lLineStyle = Value
-                Case StudyPropertiesFibonacciExt.Width
+                Case enuPitchforkProp.enuLinePropLineWidth
                     moSettings.lLineWidth = Value
-                Case StudyPropertiesFibonacciExt.Color
+                Case enuPitchforkProp.enuLinePropLineColor
                     moSettings.lColor = Value
-                Case StudyPropertiesFibonacciExt.ConvertedDateX1
+                Case enuPitchforkProp.enuLinePropDate1
                     ' Dates are converted to bar positions only while a data provider exists;
                     ' without one the value is dropped. Unknown ids are ignored.
                     If moDP IsNot Nothing Then mfX1 = ConvertDateToTBO(Value, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
-                Case StudyPropertiesFibonacciExt.ConvertedDateX2
+                Case enuPitchforkProp.enuLinePropDate2
                     If moDP IsNot Nothing Then mfX2 = ConvertDateToTBO(Value, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
-                Case StudyPropertiesFibonacciExt.ConvertedDateX3
+                Case enuPitchforkProp.enuLinePropDate3
                     If moDP IsNot Nothing Then mfX3 = ConvertDateToTBO(Value, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
-                Case StudyPropertiesFibonacciExt.PriceY1
+                Case enuPitchforkProp.enuLinePropPrice1
                     mfY1 = Value
-                Case StudyPropertiesFibonacciExt.PriceY2
+                Case enuPitchforkProp.enuLinePropPrice2
                     mfY2 = Value
-                Case StudyPropertiesFibonacciExt.PriceY3
+                Case enuPitchforkProp.enuLinePropPrice3
                     mfY3 = Value
 
-                Case StudyPropertiesFibonacciExt.Tag
+                Case enuPitchforkProp.enuLinePropTag
                     moSettings.lTag = Value
-                Case StudyPropertiesFibonacciExt.GraphType
+                Case enuGraphProp.enuGraphType
                     moSettings.GraphType = Value
-                Case StudyPropertiesFibonacciExt.nChartZone
+                Case enuGraphProp.enuGraphPropChartZone
                     moSettings.nChartZone = Value
-                Case StudyPropertiesFibonacciExt.nPeriod
+                Case enuGraphProp.enuGraphPropDataPeriod
                     moSettings.nPeriod = Value
-                Case StudyPropertiesFibonacciExt.nCompression
+                Case enuGraphProp.enuGraphPropDataCompression
                     moSettings.nCompression = Value
-                Case StudyPropertiesFibonacciExt.TPExchange
+                Case enuGraphProp.enuGraphTPExchange
                     moSettings.sTPExchange = Value
-                Case StudyPropertiesFibonacciExt.bShowAcrossTimeframes
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     moSettings.bShowAcrossTimeframes = Value
                     bRefreshGraph = True
             End Select
@@ -593,7 +593,7 @@ Imports DrasaDex
             Dim sProcName As String = String.Empty
 
             Try
-                Type = enuGraphType.enuGraphFibonacciExt
+                Type = enuGraphType.enuGraphTypeFibonacciExt
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sProcName)
                 Call LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + sProcName)
@@ -794,8 +794,8 @@ Imports DrasaDex
         nPrevDrawMode = moPCD.DrawMode
         nPrevLineStyle = moPCD.LineStyle
         nPrevLineWidth = moPCD.LineWidth
-        moPCD.DrawMode = IIf(mbMouseIn, DrasaDex.enuPCDDrawMode.enuPCDDMXORPen, DrasaDex.enuPCDDrawMode.enuPCDDMCopyPen)
-        moPCD.LineStyle = DrasaDex.enuLineStyle.enuLSSolid
+        moPCD.DrawMode = IIf(mbMouseIn, DrasaDex.enuPCDDrawMode.enuDrawXorPen, DrasaDex.enuPCDDrawMode.enuDrawCopyPen)
+        moPCD.LineStyle = DrasaDex.enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
         ' Marks are drawn in device pixels, 3 pixels each side of every point, in the highlight of
@@ -960,11 +960,11 @@ Imports DrasaDex
         If bShowAtLeft Then
             nTX = moPCD.XUserToDev(fX - nOffset, mlScale)
             nTY = moPCD.YUserToDev(fY + nDiffY, mlScale)
-            moPCD.Text(sLabel, nTX, nTY, 0, 0, moPCD.Palette(enuPCDPalette.enuPCDPFibonacciLine), , enuTextFormat.enuTFFlatRight)
+            moPCD.Text(sLabel, nTX, nTY, 0, 0, moPCD.Palette(enuPCDPalette.enuPalGraphText), , enuTextFormat.enuTextFormatRight)
         Else
             nTX = moPCD.XUserToDev(fX + nOffset, mlScale)
             nTY = moPCD.YUserToDev(fY + nDiffY, mlScale)
-            moPCD.Text(sLabel, nTX, nTY, 0, 0, moPCD.Palette(enuPCDPalette.enuPCDPFibonacciLine), , enuTextFormat.enuTFFlatLeft)
+            moPCD.Text(sLabel, nTX, nTY, 0, 0, moPCD.Palette(enuPCDPalette.enuPalGraphText), , enuTextFormat.enuTextFormatLeft)
         End If
         moPCD.DrawScale = nDrawScale
     End Sub

@@ -63,7 +63,7 @@ Public Class CDrawFibonacciRetracements
     Dim mfWidth As Single
     Dim mfHeight As Single
 
-    Dim moSettings As CDrawSettingsFibonacciRetracements
+    Dim moSettings As New CDrawSettingsFibonacciRetracements
 
 #End Region
 
@@ -233,16 +233,16 @@ Public Class CDrawFibonacciRetracements
                 Case enuFibonacciRetracementsProp.enuPriceLabels
                     GetProperties = moSettings.bPriceLabels
 
-                Case enuGraphProp.enuLineStyle
+                Case enuTrendlineProp.enuLinePropStyle
                     GetProperties = moSettings.lLineStyle
-                Case enuGraphProp.enuLineWidth
+                Case enuTrendlineProp.enuLinePropWidth
                     GetProperties = moSettings.lLineWidth
-                Case enuGraphProp.enuColor
+                Case enuTrendlineProp.enuLinePropColor
                     GetProperties = moSettings.lColor
-                Case enuGraphProp.enuTag
+                Case enuTrendlineProp.enuLinePropTag
                     GetProperties = moSettings.lTag
 
-                Case enuGraphProp.enuX1
+                Case enuTrendlineProp.enuLinePropDate1
                     If Not moDP Is Nothing Then
                         ' Anchors are kept as bar offsets and exposed as dates. Without data the
                         ' current time is returned.
@@ -250,15 +250,15 @@ Public Class CDrawFibonacciRetracements
                     Else
                         GetProperties = Now()
                     End If
-                Case enuGraphProp.enuX2
+                Case enuTrendlineProp.enuLinePropDate2
                     If Not moDP Is Nothing Then
                         GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         GetProperties = Now()
                     End If
-                Case enuGraphProp.enuY1
+                Case enuTrendlineProp.enuLinePropPrice1
                     GetProperties = mfY1
-                Case enuGraphProp.enuY2
+                Case enuTrendlineProp.enuLinePropPrice2
                     GetProperties = mfY2
                 Case -9999
                     GetProperties = moSettings.nChartZone
@@ -274,10 +274,10 @@ Public Class CDrawFibonacciRetracements
                 Case -9992
                     GetProperties = moSettings.bShowAcrossTimeframes
 
-                Case enuGraphProp.enuAlert
+                Case enuTrendlineProp.enuLinePropAlert
                     GetProperties = moSettings.bAlert
 
-                Case enuGraphProp.enuAlertEnabled
+                Case enuTrendlineProp.enuLinePropAlertEnabled
                     GetProperties = moSettings.bAlertEnabled
 
                 Case Else
@@ -300,28 +300,28 @@ Public Class CDrawFibonacciRetracements
         Try
             'Functional properties.
             Select Case nPropID
-                Case enuGraphProp.enuLineStyle
+                Case enuTrendlineProp.enuLinePropStyle
                     moSettings.lLineStyle = Value
-                Case enuGraphProp.enuLineWidth
+                Case enuTrendlineProp.enuLinePropWidth
                     moSettings.lLineWidth = Value
-                Case enuGraphProp.enuColor
+                Case enuTrendlineProp.enuLinePropColor
                     moSettings.lColor = Value
-                Case enuGraphProp.enuTag
+                Case enuTrendlineProp.enuLinePropTag
                     moSettings.lTag = Value
 
                 ' Dates given from outside are stored as bar offsets. Without data the value is
                 ' dropped.
-                Case enuGraphProp.enuX1
+                Case enuTrendlineProp.enuLinePropDate1
                     If Not moDP Is Nothing Then
                         mfX1 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     End If
-                Case enuGraphProp.enuX2
+                Case enuTrendlineProp.enuLinePropDate2
                     If Not moDP Is Nothing Then
                         mfX2 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     End If
-                Case enuGraphProp.enuY1
+                Case enuTrendlineProp.enuLinePropPrice1
                     mfY1 = Value
-                Case enuGraphProp.enuY2
+                Case enuTrendlineProp.enuLinePropPrice2
                     mfY2 = Value
 
                 Case enuFibonacciRetracementsProp.enuExtendLines
@@ -339,13 +339,13 @@ Public Class CDrawFibonacciRetracements
 
                 Case -9993
                     moSettings.sTPExchange = Value
-                Case enuGraphProp.enuAlert
+                Case enuTrendlineProp.enuLinePropAlert
                     ' A change notice is raised only when the alert flag actually flips, or
                     ' whenever the across-timeframes flag is written.
                     bNeedNotify = (moSettings.bAlert <> CBool(Value))
                     moSettings.bAlert = Value
 
-                Case enuGraphProp.enuAlertEnabled
+                Case enuTrendlineProp.enuLinePropAlertEnabled
                     moSettings.bAlertEnabled = Value
                 Case enuFibonacciRetracementsProp.enuAlertLine
                     moSettings.nAlertLine = Value
@@ -358,7 +358,7 @@ Public Class CDrawFibonacciRetracements
                     moSettings.nSubType = Value
                     ' Only the 8-division subtype sets nDivideBy. Other subtypes keep whatever
                     ' nDivideBy already holds, and zero makes the object empty.
-                    If moSettings.nSubType = enuGraphType.enuGraphTypeDrawFibonacciRetracements8 Then
+                    If moSettings.nSubType = enuGraphType.enuGraphTypeEights Then
                         moSettings.nDivideBy = 8
                     End If
 
@@ -644,7 +644,7 @@ Public Class CDrawFibonacciRetracements
                 If moPCD.GetDefaultSettings(moSettings.nSubType, abySettings) Then
                     SetDefaultSettings(abySettings)
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPaletteLine1)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                     moSettings.bExtendLines = True
                 End If
 
@@ -740,7 +740,7 @@ Public Class CDrawFibonacciRetracements
             moPCD.DrawScale = mlScale
             Dim lStyle As enuPCDDrawMode
             ' Pen mode differs while dragging and while idle.
-            lStyle = CInt(IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawModeCopyPen, enuPCDDrawMode.enuPCDDrawModeCopyNotPen))
+            lStyle = CInt(IIf(mbMouseIn, enuPCDDrawMode.enuDrawCopyPen, enuPCDDrawMode.enuDrawNotCopyPen))
             moPCD.ForeColor = moSettings.lColor
             moPCD.DrawMode = lStyle
             moPCD.LineStyle = moSettings.lLineStyle
@@ -878,7 +878,7 @@ Public Class CDrawFibonacciRetracements
 
             ' Only the left button starts a drag and takes the undo snapshot. Other buttons still
             ' report a hit through the return value.
-            If (nButton And enuMouseButtons.enuMouseButtonLeft) Then
+            If (nButton And enuMouseButtons.enuLeftButton) Then
                 mfX1Orig = mfX1
                 mfX2Orig = mfX2
                 mfY1Orig = mfY1
@@ -1210,7 +1210,7 @@ Public Class CDrawFibonacciRetracements
         End If
         lMode = moPCD.DrawMode
         Dim lStyle As enuPCDDrawMode
-        lStyle = CInt(IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawModeCopyPen, enuPCDDrawMode.enuPCDDrawModeCopyNotPen))
+        lStyle = CInt(IIf(mbMouseIn, enuPCDDrawMode.enuDrawCopyPen, enuPCDDrawMode.enuDrawNotCopyPen))
         nLinStyle = moPCD.LineStyle
         nLinWidth = moPCD.LineWidth
 
@@ -1224,11 +1224,11 @@ Public Class CDrawFibonacciRetracements
 
         ' XOR drawing means a second call at the same place removes the boxes. This is why the
         ' Selected setter redraws only when the value actually changes.
-        moPCD.Line(enuPCDDrawMode.enuPCDDrawModeXORPen, (fX1 - 3), (fY1 - 3), (fX1 + 3), (fY1 + 3), lColor)
-        moPCD.Line(enuPCDDrawMode.enuPCDDrawModeXORPen, (fX2 - 3), (fY2 - 3), (fX2 + 3), (fY2 + 3), lColor)
+        moPCD.Line(enuLineFlags.B, (fX1 - 3), (fY1 - 3), (fX1 + 3), (fY1 + 3), lColor)
+        moPCD.Line(enuLineFlags.B, (fX2 - 3), (fY2 - 3), (fX2 + 3), (fY2 + 3), lColor)
         If Not moSettings.bExtendLines Then
-            moPCD.Line(enuPCDDrawMode.enuPCDDrawModeXORPen, (fX4 - 3), (fY1 - 3), (fX4 + 3), (fY1 + 3), lColor)
-            moPCD.Line(enuPCDDrawMode.enuPCDDrawModeXORPen, (fX4 - 3), (fY2 - 3), (fX4 + 3), (fY2 + 3), lColor)
+            moPCD.Line(enuLineFlags.B, (fX4 - 3), (fY1 - 3), (fX4 + 3), (fY1 + 3), lColor)
+            moPCD.Line(enuLineFlags.B, (fX4 - 3), (fY2 - 3), (fX4 + 3), (fY2 + 3), lColor)
 
         End If
         ' Line style, width and draw mode are restored for the next drawer.
@@ -1366,7 +1366,7 @@ Public Class CDrawFibonacciRetracements
         Dim nSubType As Int16 = moSettings.nSubType
 
         Select Case nSubType
-            Case enuGraphType.enuGraphTypeDrawFibonacciRetracements8
+            Case enuGraphType.enuGraphTypeEights
                 'We need the lines here.
                 IsValidLine = ((nLine = 0) Or (nLine = 3) Or (nLine = 4) Or (nLine = 5) Or (nLine = 8))
 
@@ -1401,7 +1401,7 @@ Public Class CDrawFibonacciRetracements
         fTY = moPCD.YUserToDev((fY + fTHeight), mlScale)
 
 
-        moPCD.Text(sLabel, fTX, fTY, 0, 0, moPCD.Palette(enuPCDPalette.enuPCDPaletteText), Nothing, enuTextFormat.enuTextFormatLeft_Align)
+        moPCD.Text(sLabel, fTX, fTY, 0, 0, moPCD.Palette(enuPCDPalette.enuPalGraphText), Nothing, enuTextFormat.enuTextFormatLeft)
         moPCD.DrawScale = lScale
 
     End Sub

@@ -61,7 +61,7 @@ Public Class CDrawFulcrum
     Private mfHeight As Single
     Private mbEditingTradeParams As Boolean
     Private mbGraphDisabled As Boolean
-    Private moSettings As CDrawSettingsFulcrum
+    Private moSettings As New CDrawSettingsFulcrum
 
     Private mfTradingCushion As Single
     Private mfFulcrumCushion As Single
@@ -577,7 +577,7 @@ Public Class CDrawFulcrum
                 If moPCD.GetDefaultSettings(moSettings.GraphType, abyKey) Then
                     SetDefaultSettings(abyKey)
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuBlack)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
                 moSettings.nPeriod = CType(moDP, CNSDPBase).Periodicity
                 moSettings.nCompression = CType(moDP, CNSDPBase).Compression
@@ -673,7 +673,7 @@ Public Class CDrawFulcrum
 
             ' The draw mode follows mbMouseIn. Merge is used during a drag and invert at other
             ' times.
-            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawMerge, enuPCDDrawMode.enuDrawInvert)
+            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
             moPCD.DrawScale = mlScale
             moPCD.LineStyle = moSettings.lLineStyle
             moPCD.LineWidth = moSettings.lLineWidth
@@ -688,24 +688,24 @@ Public Class CDrawFulcrum
             ' Every band level is computed against the same record nCalcRec. Each end of a band
             ' therefore gets the same distance, and both bands run parallel to the support line.
             fY_LoSupFirst = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, mfFulcrumCushion, _
-                        IOrder.enuOffsetDirection.enuOffsetDownBelow, mnFulcrumCushionUnit, mfY1, False) 'below support first
+                        IOrder.enuOffsetDirection.enuBelowPriorFill, mnFulcrumCushionUnit, mfY1, False) 'below support first
             fY_LoSupSecond = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, mfFulcrumCushion, _
-                        IOrder.enuOffsetDirection.enuOffsetDownBelow, mnFulcrumCushionUnit, mfY2, False) 'below support second
+                        IOrder.enuOffsetDirection.enuBelowPriorFill, mnFulcrumCushionUnit, mfY2, False) 'below support second
 
             fY_HiSupFirst = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, mfFulcrumCushion, _
-                        IOrder.enuOffsetDirection.enuOffsetUpAbove, mnFulcrumCushionUnit, mfY1, False) 'above support first
+                        IOrder.enuOffsetDirection.enuAbovePriorFill, mnFulcrumCushionUnit, mfY1, False) 'above support first
             fY_HiSupSecond = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, mfFulcrumCushion, _
-                        IOrder.enuOffsetDirection.enuOffsetUpAbove, mnFulcrumCushionUnit, mfY2, False) 'above support second
+                        IOrder.enuOffsetDirection.enuAbovePriorFill, mnFulcrumCushionUnit, mfY2, False) 'above support second
 
             fY_LoAfterSupFirst = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, mfTradingCushion, _
-                        IOrder.enuOffsetDirection.enuOffsetDownBelow, mnTradingCushionUnit, mfY1, False) 'below resistance first
+                        IOrder.enuOffsetDirection.enuBelowPriorFill, mnTradingCushionUnit, mfY1, False) 'below resistance first
             fY_LoAfterSupSecond = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, mfTradingCushion, _
-                        IOrder.enuOffsetDirection.enuOffsetDownBelow, mnTradingCushionUnit, mfY2, False) 'below resistance second
+                        IOrder.enuOffsetDirection.enuBelowPriorFill, mnTradingCushionUnit, mfY2, False) 'below resistance second
 
             fY_HiAfterSupFirst = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, mfTradingCushion, _
-                        IOrder.enuOffsetDirection.enuOffsetUpAbove, mnTradingCushionUnit, mfY1, False) 'above resistance first
+                        IOrder.enuOffsetDirection.enuAbovePriorFill, mnTradingCushionUnit, mfY1, False) 'above resistance first
             fY_HiAfterSupSecond = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, mfTradingCushion, _
-                        IOrder.enuOffsetDirection.enuOffsetUpAbove, mnTradingCushionUnit, mfY2, False) 'above resistance second
+                        IOrder.enuOffsetDirection.enuAbovePriorFill, mnTradingCushionUnit, mfY2, False) 'above resistance second
 
             'draw support line
             Call DrawFulcrumLine(mfX1, mfY1, mfX2, mfY2, mfX2, _
@@ -851,7 +851,7 @@ Public Class CDrawFulcrum
             Select Case mnSelect
                 Case enuSelect.enuSelectTradingAbove
                     fY_LoSup = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, mfFulcrumCushion, _
-                                IOrder.enuOffsetDirection.enuOffsetDownBelow, _
+                                IOrder.enuOffsetDirection.enuBelowPriorFill, _
                                 mnFulcrumCushionUnit, fLineY, False)
 
                     ' The trading band may only be dragged beyond the fulcrum band, or beyond the
@@ -862,13 +862,13 @@ Public Class CDrawFulcrum
                                 Or (Not mbFulcrumCushionActive And (fUserY - fLineY > 0!)) Then
                         mfTradingCushion = Math.Abs( _
                                     CalculateOffset(moDP, nCalcRec, _
-                                    IOrder.enuOffsetDirection.enuOffsetDownBelow, _
+                                    IOrder.enuOffsetDirection.enuBelowPriorFill, _
                                     mnTradingCushionUnit, mnATRPeriods, fLineY, fUserY, CType(moDP, CNSDPBase).TickSize, False))
                     End If
 
                 Case enuSelect.enuSelectTradingBelow
                     fY_HiSup = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, mfFulcrumCushion, _
-                                            IOrder.enuOffsetDirection.enuOffsetUpAbove, _
+                                            IOrder.enuOffsetDirection.enuAbovePriorFill, _
                                             mnFulcrumCushionUnit, fLineY, False)
 
                     ' This mirrors the case above on the other side. The cursor must stay beyond
@@ -878,13 +878,13 @@ Public Class CDrawFulcrum
 
                         mfTradingCushion = Math.Abs( _
                                     CalculateOffset(moDP, nCalcRec, _
-                                    IOrder.enuOffsetDirection.enuOffsetUpAbove, _
+                                    IOrder.enuOffsetDirection.enuAbovePriorFill, _
                                     mnTradingCushionUnit, mnATRPeriods, fLineY, fUserY, CType(moDP, CNSDPBase).TickSize, False))
                     End If
 
                 Case enuSelect.enuSelectFulcrumAbove
                     fY_LoAfterSup = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, mfTradingCushion, _
-                                                IOrder.enuOffsetDirection.enuOffsetDownBelow, _
+                                                IOrder.enuOffsetDirection.enuBelowPriorFill, _
                                                 mnTradingCushionUnit, fLineY, False) 'below resistance fY_LoAfterSup
 
                     ' The fulcrum band must stay on the same side as the cursor and inside the
@@ -896,13 +896,13 @@ Public Class CDrawFulcrum
 
                         mfFulcrumCushion = Math.Abs( _
                                     CalculateOffset(moDP, nCalcRec, _
-                                    IOrder.enuOffsetDirection.enuOffsetDownBelow, _
+                                    IOrder.enuOffsetDirection.enuBelowPriorFill, _
                                     mnFulcrumCushionUnit, mnATRPeriods, fLineY, fUserY, CType(moDP, CNSDPBase).TickSize, False))
                     End If
 
                 Case enuSelect.enuSelectFulcrumBelow
                     fY_HiAfterSup = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, mfTradingCushion, _
-                                                IOrder.enuOffsetDirection.enuOffsetUpAbove, _
+                                                IOrder.enuOffsetDirection.enuAbovePriorFill, _
                                                 mnTradingCushionUnit, fLineY, False) 'above resistance fY_HiAfterSup
 
                     ' This mirrors the case above for the other side of the line.
@@ -912,7 +912,7 @@ Public Class CDrawFulcrum
 
                         mfFulcrumCushion = Math.Abs( _
                                     CalculateOffset(moDP, nCalcRec, _
-                                        IOrder.enuOffsetDirection.enuOffsetUpAbove, _
+                                        IOrder.enuOffsetDirection.enuAbovePriorFill, _
                                         mnFulcrumCushionUnit, mnATRPeriods, fLineY, fUserY, CType(moDP, CNSDPBase).TickSize, False))
                     End If
 
@@ -1206,24 +1206,24 @@ Public Class CDrawFulcrum
         If nRecord < 0 Then nRecord = nLastRec
 
         fY_LoSupFirst = GetPriceFromOffset(moDP, nRecord, mnATRPeriods, mfFulcrumCushion, _
-                    IOrder.enuOffsetDirection.enuOffsetDownBelow, mnFulcrumCushionUnit, mfY1, False) 'below support first
+                    IOrder.enuOffsetDirection.enuBelowPriorFill, mnFulcrumCushionUnit, mfY1, False) 'below support first
         fY_HiSupFirst = GetPriceFromOffset(moDP, nRecord, mnATRPeriods, mfFulcrumCushion, _
-                    IOrder.enuOffsetDirection.enuOffsetUpAbove, mnFulcrumCushionUnit, mfY1, False) 'above support first
+                    IOrder.enuOffsetDirection.enuAbovePriorFill, mnFulcrumCushionUnit, mfY1, False) 'above support first
 
         fY_LoAfterSupFirst = GetPriceFromOffset(moDP, nRecord, mnATRPeriods, mfTradingCushion, _
-                    IOrder.enuOffsetDirection.enuOffsetDownBelow, mnTradingCushionUnit, mfY1, False) 'below resistance first
+                    IOrder.enuOffsetDirection.enuBelowPriorFill, mnTradingCushionUnit, mfY1, False) 'below resistance first
         fY_HiAfterSupFirst = GetPriceFromOffset(moDP, nRecord, mnATRPeriods, mfTradingCushion, _
-                    IOrder.enuOffsetDirection.enuOffsetUpAbove, mnTradingCushionUnit, mfY1, False) 'above resistance first
+                    IOrder.enuOffsetDirection.enuAbovePriorFill, mnTradingCushionUnit, mfY1, False) 'above resistance first
 
         fY_LoSupSecond = GetPriceFromOffset(moDP, nRecord, mnATRPeriods, mfFulcrumCushion, _
-                    IOrder.enuOffsetDirection.enuOffsetDownBelow, mnFulcrumCushionUnit, mfY2, False) 'below support second
+                    IOrder.enuOffsetDirection.enuBelowPriorFill, mnFulcrumCushionUnit, mfY2, False) 'below support second
         fY_HiSupSecond = GetPriceFromOffset(moDP, nRecord, mnATRPeriods, mfFulcrumCushion, _
-                    IOrder.enuOffsetDirection.enuOffsetUpAbove, mnFulcrumCushionUnit, mfY2, False) 'above support second
+                    IOrder.enuOffsetDirection.enuAbovePriorFill, mnFulcrumCushionUnit, mfY2, False) 'above support second
 
         fY_LoAfterSupSecond = GetPriceFromOffset(moDP, nRecord, mnATRPeriods, mfTradingCushion, _
-                    IOrder.enuOffsetDirection.enuOffsetDownBelow, mnTradingCushionUnit, mfY2, False) 'below resistance second
+                    IOrder.enuOffsetDirection.enuBelowPriorFill, mnTradingCushionUnit, mfY2, False) 'below resistance second
         fY_HiAfterSupSecond = GetPriceFromOffset(moDP, nRecord, mnATRPeriods, mfTradingCushion, _
-                    IOrder.enuOffsetDirection.enuOffsetUpAbove, mnTradingCushionUnit, mfY2, False) 'above resistance second
+                    IOrder.enuOffsetDirection.enuAbovePriorFill, mnTradingCushionUnit, mfY2, False) 'above resistance second
 
         'convert to screen values
         fX1 = moPCD.XUserToDev(mfX1, mlScale)
@@ -1246,8 +1246,8 @@ Public Class CDrawFulcrum
         nOldMode = moPCD.DrawMode
         lOldStyle = moPCD.LineStyle
         nOldWidth = moPCD.LineWidth
-        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawMerge, enuPCDDrawMode.enuDrawInvert)
-        moPCD.LineStyle = enuLineStyle.enuPCDLineSolid
+        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         ' Coordinates here are already in device pixels, so scaling is turned off. Mode, style and
         ' width are restored afterwards, but DrawScale is not.
@@ -1255,51 +1255,51 @@ Public Class CDrawFulcrum
 
         If mbFulcrumCushionActive Then
             'draw expanded actual cushion range
-            moPCD.Line(enuPCDObjCode.enuPCDObjCodeDSelectBox, _
+            moPCD.Line(enuLineFlags.B, _
                                     fX1 - 3, fY_LoSupFirst - 3, fX1 + 3, fY_LoSupFirst + 3, _
                                     HighLightColor(moPCD.BackColor))
-            moPCD.Line(enuPCDObjCode.enuPCDObjCodeDSelectBox, _
+            moPCD.Line(enuLineFlags.B, _
                                     fX1 - 3, fY_HiSupFirst - 3, fX1 + 3, fY_HiSupFirst + 3, _
                                     HighLightColor(moPCD.BackColor))
             'draw expanded cushion pivots
             fMidSupFirst = CalculateY(fX1, fX2, fX2, fY_LoSupFirst, fY_LoSupSecond)
             fMidSupSecond = CalculateY(fX1, fX2, fX2, fY_HiSupFirst, fY_HiSupSecond)
 
-            moPCD.Line(enuPCDObjCode.enuPCDObjCodeDSelectBox, _
+            moPCD.Line(enuLineFlags.B, _
                                     fX2 - 3, fMidSupFirst - 3, fX2 + 3, fMidSupFirst + 3, _
                                     HighLightColor(moPCD.BackColor))
-            moPCD.Line(enuPCDObjCode.enuPCDObjCodeDSelectBox, _
+            moPCD.Line(enuLineFlags.B, _
                                     fX2 - 3, fMidSupSecond - 3, fX2 + 3, fMidSupSecond + 3, _
                                     HighLightColor(moPCD.BackColor))
         End If
 
         If mbTradingCushionActive Then
             'draw expanded actual cushion range
-            moPCD.Line(enuPCDObjCode.enuPCDObjCodeDSelectBox, _
+            moPCD.Line(enuLineFlags.B, _
                                     fX1 - 3, fY_LoAfterSupFirst - 3, fX1 + 3, fY_LoAfterSupFirst + 3, _
                                     HighLightColor(moPCD.BackColor))
-            moPCD.Line(enuPCDObjCode.enuPCDObjCodeDSelectBox, _
+            moPCD.Line(enuLineFlags.B, _
                                     fX1 - 3, fY_HiAfterSupFirst - 3, fX1 + 3, fY_HiAfterSupFirst + 3, _
                                     HighLightColor(moPCD.BackColor))
             'draw expanded cushion pivots
             fMidAfterSupFirst = CalculateY(fX1, fX2, fX2, fY_LoAfterSupFirst, fY_LoAfterSupSecond)
             fMidAfterSupSecond = CalculateY(fX1, fX2, fX2, fY_HiAfterSupFirst, fY_HiAfterSupSecond)
 
-            moPCD.Line(enuPCDObjCode.enuPCDObjCodeDSelectBox, _
+            moPCD.Line(enuLineFlags.B, _
                                     fX2 - 3, fMidAfterSupFirst - 3, fX2 + 3, fMidAfterSupFirst + 3, _
                                     HighLightColor(moPCD.BackColor))
-            moPCD.Line(enuPCDObjCode.enuPCDObjCodeDSelectBox, _
+            moPCD.Line(enuLineFlags.B, _
                                     fX2 - 3, fMidAfterSupSecond - 3, fX2 + 3, fMidAfterSupSecond + 3, _
                                     HighLightColor(moPCD.BackColor))
         End If
 
-        moPCD.Line(enuPCDObjCode.enuPCDObjCodeDSelectBox, _
+        moPCD.Line(enuLineFlags.B, _
                                 fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, _
                                 OTUtility2016.modGraphUtils.HighLightColor(moPCD.BackColor))
-        moPCD.Line(enuPCDObjCode.enuPCDObjCodeDSelectBox, _
+        moPCD.Line(enuLineFlags.B, _
                                 fXMid - 3, fYMid - 3, fXMid + 3, fYMid + 3, _
                                 OTUtility2016.modGraphUtils.HighLightColor(moPCD.BackColor))
-        moPCD.Line(enuPCDObjCode.enuPCDObjCodeDSelectBox, _
+        moPCD.Line(enuLineFlags.B, _
                                 fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, _
                                 OTUtility2016.modGraphUtils.HighLightColor(moPCD.BackColor))
 
@@ -1346,24 +1346,24 @@ Public Class CDrawFulcrum
             If nCalcRec < 0 Then nCalcRec = nLastRec
 
             fY_LoSupFirst = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, Me.mfFulcrumCushion, _
-                        IOrder.enuOffsetDirection.enuOffsetDownBelow, mnFulcrumCushionUnit, mfY1, False) 'below support first
+                        IOrder.enuOffsetDirection.enuBelowPriorFill, mnFulcrumCushionUnit, mfY1, False) 'below support first
             fY_HiSupFirst = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, Me.mfFulcrumCushion, _
-                        IOrder.enuOffsetDirection.enuOffsetUpAbove, mnFulcrumCushionUnit, mfY1, False) 'above support first
+                        IOrder.enuOffsetDirection.enuAbovePriorFill, mnFulcrumCushionUnit, mfY1, False) 'above support first
 
             fY_LoAfterSupFirst = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, Me.mfTradingCushion, _
-                        IOrder.enuOffsetDirection.enuOffsetDownBelow, mnTradingCushionUnit, mfY1, False) 'below resistance first
+                        IOrder.enuOffsetDirection.enuBelowPriorFill, mnTradingCushionUnit, mfY1, False) 'below resistance first
             fY_HiAfterSupFirst = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, Me.mfTradingCushion, _
-                        IOrder.enuOffsetDirection.enuOffsetUpAbove, mnTradingCushionUnit, mfY1, False) 'above resistance first
+                        IOrder.enuOffsetDirection.enuAbovePriorFill, mnTradingCushionUnit, mfY1, False) 'above resistance first
 
             fY_LoSupSecond = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, Me.mfFulcrumCushion, _
-                        IOrder.enuOffsetDirection.enuOffsetDownBelow, mnFulcrumCushionUnit, mfY2, False) 'below support second
+                        IOrder.enuOffsetDirection.enuBelowPriorFill, mnFulcrumCushionUnit, mfY2, False) 'below support second
             fY_HiSupSecond = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, Me.mfFulcrumCushion, _
-                        IOrder.enuOffsetDirection.enuOffsetUpAbove, mnFulcrumCushionUnit, mfY2, False) 'above support second
+                        IOrder.enuOffsetDirection.enuAbovePriorFill, mnFulcrumCushionUnit, mfY2, False) 'above support second
 
             fY_LoAfterSupSecond = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, Me.mfTradingCushion, _
-                        IOrder.enuOffsetDirection.enuOffsetDownBelow, mnTradingCushionUnit, mfY2, False) 'below resistance second
+                        IOrder.enuOffsetDirection.enuBelowPriorFill, mnTradingCushionUnit, mfY2, False) 'below resistance second
             fY_HiAfterSupSecond = GetPriceFromOffset(moDP, nCalcRec, mnATRPeriods, Me.mfTradingCushion, _
-                        IOrder.enuOffsetDirection.enuOffsetUpAbove, mnTradingCushionUnit, mfY2, False) 'above resistance second
+                        IOrder.enuOffsetDirection.enuAbovePriorFill, mnTradingCushionUnit, mfY2, False) 'above resistance second
 
             fX1 = moPCD.XUserToDev(mfX1, mlScale)
             fY1 = moPCD.YUserToDev(mfY1, mlScale)
@@ -1512,7 +1512,7 @@ lblReturn:
 
         moPCD.LineStyle = nStyle
         moPCD.LineWidth = nWidth
-        moPCD.Line(enuPCDObjCode.enuPCDObjCodeDScaleBold, fX1, fY1, fExpiredTBO, fY2, nColor)
+        moPCD.Line(enuLineFlags.B, fX1, fY1, fExpiredTBO, fY2, nColor)
 
         moPCD.LineStyle = nOldStyle
         moPCD.LineWidth = nOldWidth
@@ -1629,42 +1629,42 @@ lblReturn:
                 fATR = (dOffset / 100) * oDP.Close(nCalcRec - 1)
             Case IOrder.enuOffsetUnit.enuOffsetUnitPoints
                 fATR = dOffset
-            Case IOrder.enuOffsetUnit.enuOffsetUnitTicks, IOrder.enuOffsetUnit.enuOffsetUnitUnknown
+            Case IOrder.enuOffsetUnit.enuOffsetUnitPip, IOrder.enuOffsetUnit.enuOffsetUnitNone
                 dOffsetValue = dOffset
         End Select
 
 
         ' For tick or unknown units this block is skipped, so the result is the raw offset itself
         ' and is not added to or taken from the entry.
-        If nUnit <> IOrder.enuOffsetUnit.enuOffsetUnitTicks And nUnit <> IOrder.enuOffsetUnit.enuOffsetUnitUnknown Then
+        If nUnit <> IOrder.enuOffsetUnit.enuOffsetUnitPip And nUnit <> IOrder.enuOffsetUnit.enuOffsetUnitNone Then
             Select Case nDirection
-                Case IOrder.enuOffsetDirection.enuOffsetAboveClose
+                Case IOrder.enuOffsetDirection.enuAboveClose
                     dOffsetValue = oDP.Close(nCalcRec) + fATR
-                Case IOrder.enuOffsetDirection.enuOffsetAboveHigh
+                Case IOrder.enuOffsetDirection.enuAboveHigh
                     dOffsetValue = oDP.High(nCalcRec) + fATR
-                Case IOrder.enuOffsetDirection.enuOffsetBelowClose
+                Case IOrder.enuOffsetDirection.enuBelowClose
                     dOffsetValue = oDP.Close(nCalcRec) - fATR
-                Case IOrder.enuOffsetDirection.enuOffsetBelowLow
+                Case IOrder.enuOffsetDirection.enuBelowLow
                     dOffsetValue = oDP.Low(nCalcRec) - fATR
-                Case IOrder.enuOffsetDirection.enuOffsetDownBelow
+                Case IOrder.enuOffsetDirection.enuBelowPriorFill
                     ' DownBelow returns the entry plus the offset and UpAbove returns the entry
                     ' minus it. With entry 100 and a 2-point offset, DownBelow gives 102 and
                     ' UpAbove gives 98. So the "Lo" band variables in this class hold the level
                     ' above the line.
                     dOffsetValue = dEntry + fATR
-                Case IOrder.enuOffsetDirection.enuOffsetUpAbove
+                Case IOrder.enuOffsetDirection.enuAbovePriorFill
                     dOffsetValue = dEntry - fATR
-                Case IOrder.enuOffsetDirection.enuOffsetAboveYestClose
+                Case IOrder.enuOffsetDirection.enuAboveClosePrior
                     dOffsetValue = oDP.Close(nCalcRec - 1) + fATR
-                Case IOrder.enuOffsetDirection.enuOffsetAboveYestHigh
+                Case IOrder.enuOffsetDirection.enuAboveHighPrior
                     dOffsetValue = oDP.High(nCalcRec - 1) + fATR
-                Case IOrder.enuOffsetDirection.enuOffsetBelowYestClose
+                Case IOrder.enuOffsetDirection.enuBelowClosePrior
                     dOffsetValue = oDP.Close(nCalcRec - 1) - fATR
-                Case IOrder.enuOffsetDirection.enuOffsetBelowYestLow
+                Case IOrder.enuOffsetDirection.enuBelowLowPrior
                     dOffsetValue = oDP.Low(nCalcRec - 1) - fATR
-                Case IOrder.enuOffsetDirection.enuOffsetAboveOpen
+                Case IOrder.enuOffsetDirection.enuAboveOpen
                     dOffsetValue = oDP.Open(nCalcRec) + fATR
-                Case IOrder.enuOffsetDirection.enuOffsetBelowOpen
+                Case IOrder.enuOffsetDirection.enuBelowOpen
                     dOffsetValue = oDP.Open(nCalcRec) - fATR
             End Select
 
@@ -1689,29 +1689,29 @@ lblReturn:
         Dim dBasis As Double
 
         Select Case nDirection
-            Case IOrder.enuOffsetDirection.enuOffsetAboveClose
+            Case IOrder.enuOffsetDirection.enuAboveClose
                 dBasis = oDP.Close(nRec)
-            Case IOrder.enuOffsetDirection.enuOffsetAboveHigh
+            Case IOrder.enuOffsetDirection.enuAboveHigh
                 dBasis = oDP.High(nRec)
-            Case IOrder.enuOffsetDirection.enuOffsetBelowClose
+            Case IOrder.enuOffsetDirection.enuBelowClose
                 dBasis = oDP.Close(nRec)
-            Case IOrder.enuOffsetDirection.enuOffsetBelowLow
+            Case IOrder.enuOffsetDirection.enuBelowLow
                 dBasis = oDP.Low(nRec)
-            Case IOrder.enuOffsetDirection.enuOffsetDownBelow
+            Case IOrder.enuOffsetDirection.enuBelowPriorFill
                 dBasis = dEntry
-            Case IOrder.enuOffsetDirection.enuOffsetUpAbove
+            Case IOrder.enuOffsetDirection.enuAbovePriorFill
                 dBasis = dEntry
-            Case IOrder.enuOffsetDirection.enuOffsetAboveYestClose
+            Case IOrder.enuOffsetDirection.enuAboveClosePrior
                 dBasis = oDP.Close(nRec - 1)
-            Case IOrder.enuOffsetDirection.enuOffsetBelowYestClose
+            Case IOrder.enuOffsetDirection.enuBelowClosePrior
                 dBasis = oDP.Close(nRec - 1)
-            Case IOrder.enuOffsetDirection.enuOffsetAboveYestHigh
+            Case IOrder.enuOffsetDirection.enuAboveHighPrior
                 dBasis = oDP.High(nRec - 1)
-            Case IOrder.enuOffsetDirection.enuOffsetBelowYestLow
+            Case IOrder.enuOffsetDirection.enuBelowLowPrior
                 dBasis = oDP.Low(nRec - 1)
-            Case IOrder.enuOffsetDirection.enuOffsetBelowOpen
+            Case IOrder.enuOffsetDirection.enuBelowOpen
                 dBasis = oDP.Open(nRec)
-            Case IOrder.enuOffsetDirection.enuOffsetAboveOpen
+            Case IOrder.enuOffsetDirection.enuAboveOpen
                 dBasis = oDP.Open(nRec)
         End Select
 
@@ -1729,7 +1729,7 @@ lblReturn:
                 CalculateOffset = CalculatePercentOffset(nDirection, dLevel, dBasis)
             Case IOrder.enuOffsetUnit.enuOffsetUnitPoints
                 CalculateOffset = CalculatePointsOffset(nDirection, dLevel, dBasis)
-            Case IOrder.enuOffsetUnit.enuOffsetUnitTicks, IOrder.enuOffsetUnit.enuOffsetUnitUnknown
+            Case IOrder.enuOffsetUnit.enuOffsetUnitPip, IOrder.enuOffsetUnit.enuOffsetUnitNone
                 ' For tick or unknown units the level itself is returned, not a distance.
                 CalculateOffset = dLevel
         End Select
@@ -1743,29 +1743,29 @@ lblReturn:
                 ByVal dATR As Single, ByVal dLevel As Double, ByVal dBasis As Double) As Double
 
         Select Case nDirection
-            Case IOrder.enuOffsetDirection.enuOffsetAboveClose
+            Case IOrder.enuOffsetDirection.enuAboveClose
                 CalculateATROffset = (dLevel - dBasis) / dATR
-            Case IOrder.enuOffsetDirection.enuOffsetAboveYestClose
+            Case IOrder.enuOffsetDirection.enuAboveClosePrior
                 CalculateATROffset = (dLevel - dBasis) / dATR
-            Case IOrder.enuOffsetDirection.enuOffsetAboveHigh
+            Case IOrder.enuOffsetDirection.enuAboveHigh
                 CalculateATROffset = (dLevel - dBasis) / dATR
-            Case IOrder.enuOffsetDirection.enuOffsetAboveYestHigh
+            Case IOrder.enuOffsetDirection.enuAboveHighPrior
                 CalculateATROffset = (dLevel - dBasis) / dATR
-            Case IOrder.enuOffsetDirection.enuOffsetBelowClose
+            Case IOrder.enuOffsetDirection.enuBelowClose
                 CalculateATROffset = (dBasis - dLevel) / dATR
-            Case IOrder.enuOffsetDirection.enuOffsetBelowYestClose
+            Case IOrder.enuOffsetDirection.enuBelowClosePrior
                 CalculateATROffset = (dBasis - dLevel) / dATR
-            Case IOrder.enuOffsetDirection.enuOffsetBelowLow
+            Case IOrder.enuOffsetDirection.enuBelowLow
                 CalculateATROffset = (dBasis - dLevel) / dATR
-            Case IOrder.enuOffsetDirection.enuOffsetBelowYestLow
+            Case IOrder.enuOffsetDirection.enuBelowLowPrior
                 CalculateATROffset = (dBasis - dLevel) / dATR
-            Case IOrder.enuOffsetDirection.enuOffsetDownBelow
+            Case IOrder.enuOffsetDirection.enuBelowPriorFill
                 CalculateATROffset = (dLevel - dBasis) / dATR
-            Case IOrder.enuOffsetDirection.enuOffsetUpAbove
+            Case IOrder.enuOffsetDirection.enuAbovePriorFill
                 CalculateATROffset = (dBasis - dLevel) / dATR
-            Case IOrder.enuOffsetDirection.enuOffsetBelowOpen
+            Case IOrder.enuOffsetDirection.enuBelowOpen
                 CalculateATROffset = (dBasis - dLevel) / dATR
-            Case IOrder.enuOffsetDirection.enuOffsetAboveOpen
+            Case IOrder.enuOffsetDirection.enuAboveOpen
                 CalculateATROffset = (dLevel - dBasis) / dATR
         End Select
 
@@ -1778,29 +1778,29 @@ lblReturn:
             dLevel As Double, dBasis As Double) As Double
 
         Select Case nDirection
-            Case IOrder.enuOffsetDirection.enuOffsetAboveClose
+            Case IOrder.enuOffsetDirection.enuAboveClose
                 CalculatePercentOffset = (dLevel - dBasis) / dBasis * 100
-            Case IOrder.enuOffsetDirection.enuOffsetAboveYestClose
+            Case IOrder.enuOffsetDirection.enuAboveClosePrior
                 CalculatePercentOffset = (dLevel - dBasis) / dBasis * 100
-            Case IOrder.enuOffsetDirection.enuOffsetAboveHigh
+            Case IOrder.enuOffsetDirection.enuAboveHigh
                 CalculatePercentOffset = (dLevel - dBasis) / dBasis * 100
-            Case IOrder.enuOffsetDirection.enuOffsetAboveYestHigh
+            Case IOrder.enuOffsetDirection.enuAboveHighPrior
                 CalculatePercentOffset = (dLevel - dBasis) / dBasis * 100
-            Case IOrder.enuOffsetDirection.enuOffsetBelowClose
+            Case IOrder.enuOffsetDirection.enuBelowClose
                 CalculatePercentOffset = (dBasis - dLevel) / dBasis * 100
-            Case IOrder.enuOffsetDirection.enuOffsetBelowYestClose
+            Case IOrder.enuOffsetDirection.enuBelowClosePrior
                 CalculatePercentOffset = (dBasis - dLevel) / dBasis * 100
-            Case IOrder.enuOffsetDirection.enuOffsetBelowLow
+            Case IOrder.enuOffsetDirection.enuBelowLow
                 CalculatePercentOffset = (dBasis - dLevel) / dBasis * 100
-            Case IOrder.enuOffsetDirection.enuOffsetBelowYestLow
+            Case IOrder.enuOffsetDirection.enuBelowLowPrior
                 CalculatePercentOffset = (dBasis - dLevel) / dBasis * 100
-            Case IOrder.enuOffsetDirection.enuOffsetDownBelow
+            Case IOrder.enuOffsetDirection.enuBelowPriorFill
                 CalculatePercentOffset = (dLevel - dBasis) / dBasis * 100
-            Case IOrder.enuOffsetDirection.enuOffsetUpAbove
+            Case IOrder.enuOffsetDirection.enuAbovePriorFill
                 CalculatePercentOffset = (dBasis - dLevel) / dBasis * 100
-            Case IOrder.enuOffsetDirection.enuOffsetBelowOpen
+            Case IOrder.enuOffsetDirection.enuBelowOpen
                 CalculatePercentOffset = (dBasis - dLevel) / dBasis * 100
-            Case IOrder.enuOffsetDirection.enuOffsetAboveOpen
+            Case IOrder.enuOffsetDirection.enuAboveOpen
                 CalculatePercentOffset = (dLevel - dBasis) / dBasis * 100
         End Select
 
@@ -1813,29 +1813,29 @@ lblReturn:
     Private Function CalculatePointsOffset(ByVal nDirection As IOrder.enuOffsetDirection, ByVal dLevel As Double, ByVal dBasis As Double) As Double
 
         Select Case nDirection
-            Case IOrder.enuOffsetDirection.enuOffsetAboveClose
+            Case IOrder.enuOffsetDirection.enuAboveClose
                 CalculatePointsOffset = dLevel - dBasis
-            Case IOrder.enuOffsetDirection.enuOffsetAboveYestClose
+            Case IOrder.enuOffsetDirection.enuAboveClosePrior
                 CalculatePointsOffset = dLevel - dBasis
-            Case IOrder.enuOffsetDirection.enuOffsetAboveHigh
+            Case IOrder.enuOffsetDirection.enuAboveHigh
                 CalculatePointsOffset = dLevel - dBasis
-            Case IOrder.enuOffsetDirection.enuOffsetAboveYestHigh
+            Case IOrder.enuOffsetDirection.enuAboveHighPrior
                 CalculatePointsOffset = dLevel - dBasis
-            Case IOrder.enuOffsetDirection.enuOffsetBelowClose
+            Case IOrder.enuOffsetDirection.enuBelowClose
                 CalculatePointsOffset = dBasis - dLevel
-            Case IOrder.enuOffsetDirection.enuOffsetBelowYestClose
+            Case IOrder.enuOffsetDirection.enuBelowClosePrior
                 CalculatePointsOffset = dBasis - dLevel
-            Case IOrder.enuOffsetDirection.enuOffsetBelowLow
+            Case IOrder.enuOffsetDirection.enuBelowLow
                 CalculatePointsOffset = dBasis - dLevel
-            Case IOrder.enuOffsetDirection.enuOffsetBelowYestLow
+            Case IOrder.enuOffsetDirection.enuBelowLowPrior
                 CalculatePointsOffset = dBasis - dLevel
-            Case IOrder.enuOffsetDirection.enuOffsetDownBelow
+            Case IOrder.enuOffsetDirection.enuBelowPriorFill
                 CalculatePointsOffset = dLevel - dBasis
-            Case IOrder.enuOffsetDirection.enuOffsetUpAbove
+            Case IOrder.enuOffsetDirection.enuAbovePriorFill
                 CalculatePointsOffset = dBasis - dLevel
-            Case IOrder.enuOffsetDirection.enuOffsetBelowOpen
+            Case IOrder.enuOffsetDirection.enuBelowOpen
                 CalculatePointsOffset = dBasis - dLevel
-            Case IOrder.enuOffsetDirection.enuOffsetAboveOpen
+            Case IOrder.enuOffsetDirection.enuAboveOpen
                 CalculatePointsOffset = dLevel - dBasis
         End Select
 

@@ -32,7 +32,7 @@ Public Class CDrawGannFan
     ''' </summary>
     Private mbRealLine As Boolean
     Private mbMouseIn As Boolean
-    Private moSettings As CDrawSettingsGannFan
+    Private moSettings As New CDrawSettingsGannFan
 
     Private mfX1 As Single
     Private mfX2 As Single
@@ -116,7 +116,7 @@ Public Class CDrawGannFan
             ' While dragging, the XOR pen makes a second identical Draw erase the first. MouseMove
             ' and MouseUp depend on this by drawing once before changing the anchors and once
             ' after.
-            moPCD.DrawMode = DirectCast(IIf(mbMouseIn, enuPCDDrawMode.PCD_XORPEN, enuPCDDrawMode.PCD_COPYPEN), enuPCDDrawMode)
+            moPCD.DrawMode = DirectCast(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
             moPCD.DrawScale = mlScale
             moPCD.ForeColor = moSettings.lColor
             moPCD.LineStyle = nLineStyle
@@ -284,7 +284,7 @@ Public Class CDrawGannFan
                     SetDefaultSettings(abySettings)
                     oArgs = abySettings
                 Else
-                    moSettings.lColor = CInt(moPCD.Palette(enuPCDPalette.PCD_TICK_LINE))
+                    moSettings.lColor = CInt(moPCD.Palette(enuPCDPalette.enuPalGraphLine))
                 End If
                 moSettings.nPeriod = moDP.Periodicity
                 moSettings.nCompression = moDP.Compression
@@ -392,7 +392,7 @@ Public Class CDrawGannFan
                 ' Either anchor being visible is enough to keep the fan.
                 If bPt1Inside Or bPt2Inside Then
                     Return False
-                ElseIf moSettings.GraphType = enuGraphType.gtFIBFAN Then
+                ElseIf moSettings.GraphType = enuGraphType.enuGraphTypeFibonacciFan Then
                     If Not (bPt1Inside Or bPt2Inside) Then
                         If moSettings.nPeriod <> oDP.Periodicity OrElse moSettings.nCompression <> oDP.Compression Then
                             Return False
@@ -463,7 +463,7 @@ Public Class CDrawGannFan
             nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
 
             ' The button value is a bit mask, and only the left bit starts a drag.
-            If nButton And enuMouseButtons.MOUSEBUTTON_LEFT Then
+            If nButton And enuMouseButtons.enuLeftButton Then
                 ' left mouse button (selection & beginning of drag)
                 mfX1Orig = mfX1
                 mfX2Orig = mfX2
@@ -743,7 +743,7 @@ Public Class CDrawGannFan
         Get
             Dim sExInfo As String = String.Empty
             Try
-                Type = enuGraphType.gtGANNFAN
+                Type = enuGraphType.enuGraphTypeGannFan
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sExInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sExInfo, False)
@@ -813,7 +813,7 @@ Public Class CDrawGannFan
 
         ' The same pen rule as Draw applies: XOR while dragging, so drawing the markers again
         ' removes them.
-        moPCD.DrawMode = DirectCast(IIf(mbMouseIn, enuPCDDrawMode.PCD_XORPEN, enuPCDDrawMode.PCD_COPYPEN), enuPCDDrawMode)
+        moPCD.DrawMode = DirectCast(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
         moPCD.LineStyle = 0
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
@@ -822,11 +822,11 @@ Public Class CDrawGannFan
 
         ' Each marker is a 7 by 7 pixel cross centred on an anchor, colored against the
         ' background.
-        moPCD.Line(enuLineStyle.LS_X_CROSS, _
+        moPCD.Line(enuLineFlags.B, _
                    x1 - 3, y1 - 3, x1 + 3, y1 + 3, _
                    HighLightColor(moPCD.BackColor))
 
-        moPCD.Line(enuLineStyle.LS_X_CROSS, _
+        moPCD.Line(enuLineFlags.B, _
                    x2 - 3, y2 - 3, x2 + 3, y2 + 3, _
                    HighLightColor(moPCD.BackColor))
 
@@ -964,7 +964,7 @@ Public Class CDrawGannFan
         fTextY = moPCD.YUserToDev(fY + fTextVOffset, mlScale)
         ' Right-aligned and vertically centred, so the text ends just left of the main line's end.
         moPCD.Text(sLabel, fTextX, fTextY, 0, 0, _
-                   moPCD.Palette(enuPCDPalette.PCD_FOOTER), Nothing, enuTextFormat.DT_RIGHT + enuTextFormat.DT_VCENTER)
+                   moPCD.Palette(enuPCDPalette.enuPalGraphText), Nothing, enuTextFormat.enuTextFormatRight + enuTextFormat.enuTextFormatVCenter)
 
         ' Unlike Draw, this restores the caller's scale.
         moPCD.DrawScale = nScaleOrig

@@ -41,7 +41,7 @@ Public Class CDrawOutsideRange
     ''' </summary>
     Private mbRealLine As Boolean
     Private mbMouseIn As Boolean
-    Private moSettings As CDrawSettingsOutsideRange
+    Private moSettings As New CDrawSettingsOutsideRange
 
     Private mfX1 As Single
     Private mfX2 As Single
@@ -108,7 +108,7 @@ Public Class CDrawOutsideRange
             nStyle = moSettings.nStyle
 
             ' XOR is used while dragging, so each Draw can be undone by the next one.
-            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawModeXOR, enuPCDDrawMode.enuPCDDrawModeMergePenNot)
+            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
             moPCD.DrawScale = mlScale
 
             moPCD.ForeColor = moSettings.nColor
@@ -139,7 +139,7 @@ Public Class CDrawOutsideRange
             End If
             moPCD.LineIntoMargin(0, mfX1, mfYR1, mfX2, mfYR1, moSettings.nColor)
             moPCD.LineIntoMargin(0, mfX1, mfYR2, mfX2, mfYR2, moSettings.nColor)
-            moPCD.LineStyle = enuLineStyle.enuLineStyleDotted
+            moPCD.LineStyle = enuLineStyle.enuLineStyleDot
 
             ' The dotted guides are a horizontal line halfway between Y1 and YR1 and a vertical
             ' line at the box centre from Y1 to YR1, then the same for Y2 and YR2. With X1 = 10,
@@ -196,19 +196,19 @@ Public Class CDrawOutsideRange
                     GetProperties = mfYR2
                 Case 9
                     GetProperties = moSettings.lTag
-                Case GraphPropertyID.enuPropGraphType
+                Case enuGraphProp.enuGraphType
                     GetProperties = moSettings.GraphType
-                Case GraphPropertyID.enuPropChartZone
+                Case enuGraphProp.enuGraphPropChartZone
                     GetProperties = moSettings.nChartZone
-                Case GraphPropertyID.enuPropPeriod
+                Case enuGraphProp.enuGraphPropDataPeriod
                     GetProperties = moSettings.nPeriod
-                Case GraphPropertyID.enuPropCompression
+                Case enuGraphProp.enuGraphPropDataCompression
                     GetProperties = moSettings.nCompression
-                Case GraphPropertyID.enuPropExchange
+                Case enuGraphProp.enuGraphTPExchange
                     GetProperties = moSettings.sTPExchange
-                Case GraphPropertyID.enuPropShowAcrossTimeframes
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     GetProperties = moSettings.bShowAcrossTimeframes
-                Case GraphPropertyID.enuPropGraphPoints
+                Case enuOutRangeProp.enuGraphPoints
                     GetProperties = GraphPoints()
                 Case Else
                     GetProperties = 0
@@ -272,7 +272,7 @@ Public Class CDrawOutsideRange
                 If moPCD.GetDefaultSettings(moSettings.GraphType, yVal) Then
                     SetDefaultSettings(yVal)
                 Else
-                    moSettings.nColor = moPCD.Palette(enuPCDPalette.enuPCDPaletteColor5)
+                    moSettings.nColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
                 moSettings.nPeriod = moDP.Periodicity
                 moSettings.nCompression = moDP.Compression
@@ -333,7 +333,7 @@ Public Class CDrawOutsideRange
 
             Dim nRes As enuSelect
             nRes = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
-            If (nButton And enuMouseButtons.enuMouseButtonLeft) Then
+            If (nButton And enuMouseButtons.enuLeftButton) Then
                 ' Snapshot of every coordinate. MouseUp compares against it to decide whether to
                 ' raise GraphChange.
                 mfX1Orig = mfX1
@@ -544,17 +544,17 @@ Public Class CDrawOutsideRange
                     mbInit = True
                 Case 9
                     moSettings.lTag = Value
-                Case GraphPropertyID.enuPropGraphType
+                Case enuGraphProp.enuGraphType
                     moSettings.GraphType = Value
-                Case GraphPropertyID.enuPropChartZone
+                Case enuGraphProp.enuGraphPropChartZone
                     moSettings.nChartZone = Value
-                Case GraphPropertyID.enuPropPeriod
+                Case enuGraphProp.enuGraphPropDataPeriod
                     moSettings.nPeriod = Value
-                Case GraphPropertyID.enuPropCompression
+                Case enuGraphProp.enuGraphPropDataCompression
                     moSettings.nCompression = Value
-                Case GraphPropertyID.enuPropExchange
+                Case enuGraphProp.enuGraphTPExchange
                     moSettings.sTPExchange = Value
-                Case GraphPropertyID.enuPropShowAcrossTimeframes
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     ' Changing across-timeframe display changes how the stored dates map to bars,
                     ' so GraphChange is raised after the Select.
                     moSettings.bShowAcrossTimeframes = Value
@@ -825,16 +825,16 @@ Public Class CDrawOutsideRange
         nOldStyle = moPCD.LineStyle
         nOldWidth = moPCD.LineWidth
 
-        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawModeXOR, enuPCDDrawMode.enuPCDDrawModeMergePenNot)
+        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
         moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.nColor
         moPCD.DrawScale = 0
 
-        moPCD.LineIntoMargin(enuPCDColorIndex.enuPCDHandleColor, x1 - 3, y1 - 3, x1 + 3, y1 + 3, OTUtility2016.modGraphUtils.HighLightColor(moPCD.BackColor))
-        moPCD.LineIntoMargin(enuPCDColorIndex.enuPCDHandleColor, x2 - 3, y2 - 3, x2 + 3, y2 + 3, OTUtility2016.modGraphUtils.HighLightColor(moPCD.BackColor))
-        moPCD.LineIntoMargin(enuPCDColorIndex.enuPCDHandleColor, x2 - 3, y1Ori - 3, x2 + 3, y1Ori + 3, OTUtility2016.modGraphUtils.HighLightColor(moPCD.BackColor))
-        moPCD.LineIntoMargin(enuPCDColorIndex.enuPCDHandleColor, x2 - 3, y2Ori - 3, x2 + 3, y2Ori + 3, OTUtility2016.modGraphUtils.HighLightColor(moPCD.BackColor))
+        moPCD.LineIntoMargin(enuLineFlags.B, x1 - 3, y1 - 3, x1 + 3, y1 + 3, OTUtility2016.modGraphUtils.HighLightColor(moPCD.BackColor))
+        moPCD.LineIntoMargin(enuLineFlags.B, x2 - 3, y2 - 3, x2 + 3, y2 + 3, OTUtility2016.modGraphUtils.HighLightColor(moPCD.BackColor))
+        moPCD.LineIntoMargin(enuLineFlags.B, x2 - 3, y1Ori - 3, x2 + 3, y1Ori + 3, OTUtility2016.modGraphUtils.HighLightColor(moPCD.BackColor))
+        moPCD.LineIntoMargin(enuLineFlags.B, x2 - 3, y2Ori - 3, x2 + 3, y2Ori + 3, OTUtility2016.modGraphUtils.HighLightColor(moPCD.BackColor))
 
         moPCD.LineStyle = nOldStyle
         moPCD.LineWidth = nOldWidth

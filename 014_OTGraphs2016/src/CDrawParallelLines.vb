@@ -16,7 +16,7 @@ Public Class CDrawParallelLines
     Private mbSelected As Boolean
     Private mbRealLine As Boolean
     Private mbMouseIn As Boolean
-    Private moSettings As CDrawSettingsParallelLines
+    Private moSettings As New CDrawSettingsParallelLines
     ''' <summary>
     ''' Ends of the base line in chart user units: X as produced by ConvertDateToTBO, Y as price.
     ''' </summary>
@@ -82,7 +82,7 @@ Public Class CDrawParallelLines
             nLineStyle = CType(moSettings.lLineStyle, enuLineStyle)
             ' OR mode is used while dragging and NOTOR at all other times; DrawSelection follows
             ' the same rule.
-            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawOR, enuPCDDrawMode.enuPCDDrawNOTOR), enuPCDDrawMode)
+            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
             moPCD.DrawScale = mlScale
             moPCD.ForeColor = moSettings.lColor
             moPCD.LineStyle = nLineStyle
@@ -225,7 +225,7 @@ Public Class CDrawParallelLines
                     SetDefaultSettings(abySettings)
                     oPropertyBag = abySettings
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.PCDYellow)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
                 moSettings.nPeriod = moDP.Periodicity
                 moSettings.nCompression = moDP.Compression
@@ -298,7 +298,7 @@ Public Class CDrawParallelLines
             End If
 
             nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
-            If nButton And enuMouseButtons.enuMouseLeft Then
+            If nButton And enuMouseButtons.enuLeftButton Then
                 ' Snapshot of the ends taken at press time; MouseUp compares against it to decide
                 ' whether to raise GraphChange.
                 mfX1Orig = mfX1
@@ -545,7 +545,7 @@ Public Class CDrawParallelLines
             Dim strExcelInfo As String = String.Empty
 
             Try
-                Type = enuGraphType.enuCDrawParallelLines
+                Type = enuGraphType.enuGraphTypeParallelLines
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
             End Try
@@ -605,7 +605,7 @@ Public Class CDrawParallelLines
         lLineWidth = moPCD.LineWidth
 
         ' Markers use the same draw mode as the lines, so they follow the same drag state.
-        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawOR, enuPCDDrawMode.enuPCDDrawNOTOR), enuPCDDrawMode)
+        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
         moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor

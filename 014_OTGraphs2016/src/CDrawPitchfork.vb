@@ -50,7 +50,7 @@ Public Class CDrawPitchfork
     ''' </summary>
     Private mbEditing As Boolean
 
-    Private moSettings As CDrawSettingsPitchfork
+    Private moSettings As New CDrawSettingsPitchfork
     'Step values in TBOs can be real numbers if itemization occur
     'during calmer periods
     Private mfX1 As Single
@@ -180,23 +180,23 @@ Public Class CDrawPitchfork
 
         Try
             Select Case nPropId
-                Case DrasaDex.enuGraphProp.mnenuStyle : GetProperties = moSettings.nStyle
-                Case DrasaDex.enuGraphProp.mnenuWidth : GetProperties = moSettings.nWidth
-                Case DrasaDex.enuGraphProp.mnenuColor : GetProperties = moSettings.nColor
+                Case DrasaDex.enuPitchforkProp.enuLinePropLinetyle : GetProperties = moSettings.nStyle
+                Case DrasaDex.enuPitchforkProp.enuLinePropLineWidth : GetProperties = moSettings.nWidth
+                Case DrasaDex.enuPitchforkProp.enuLinePropLineColor : GetProperties = moSettings.nColor
                 ' X values are reported as dates. Without data, the current time is returned.
-                Case DrasaDex.enuGraphProp.dnenuX1 : If Not moDP Is Nothing Then GetProperties = ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression) Else GetProperties = Now
-                Case DrasaDex.enuGraphProp.dnenuX2 : If Not moDP Is Nothing Then GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression) Else GetProperties = Now
-                Case DrasaDex.enuGraphProp.dnenuX3 : If Not moDP Is Nothing Then GetProperties = ConvertTBOToDate(mfX3, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression) Else GetProperties = Now
-                Case DrasaDex.enuGraphProp.mnenuY1 : GetProperties = mfY1
-                Case DrasaDex.enuGraphProp.mnenuY2 : GetProperties = mfY2
-                Case DrasaDex.enuGraphProp.mnenuY3 : GetProperties = mfY3
-                Case DrasaDex.enuGraphProp.mnenuTag : GetProperties = moSettings.lTag
-                Case DrasaDex.enuGraphProp.mnenuGraphType : GetProperties = moSettings.GraphType
-                Case DrasaDex.enuGraphProp.mnenuChartZone : GetProperties = moSettings.nChartZone
-                Case DrasaDex.enuGraphProp.mnenuPeriod : GetProperties = moSettings.nPeriod
-                Case DrasaDex.enuGraphProp.mnenuCompression : GetProperties = moSettings.nCompression
-                Case DrasaDex.enuGraphProp.mnenuTPExchange : GetProperties = moSettings.sTPExchange
-                Case DrasaDex.enuGraphProp.mnenuShowAcrossTimeframes : GetProperties = moSettings.bShowAcrossTimeframes
+                Case DrasaDex.enuPitchforkProp.enuLinePropDate1 : If Not moDP Is Nothing Then GetProperties = ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression) Else GetProperties = Now
+                Case DrasaDex.enuPitchforkProp.enuLinePropDate2 : If Not moDP Is Nothing Then GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression) Else GetProperties = Now
+                Case DrasaDex.enuPitchforkProp.enuLinePropDate3 : If Not moDP Is Nothing Then GetProperties = ConvertTBOToDate(mfX3, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression) Else GetProperties = Now
+                Case DrasaDex.enuPitchforkProp.enuLinePropPrice1 : GetProperties = mfY1
+                Case DrasaDex.enuPitchforkProp.enuLinePropPrice2 : GetProperties = mfY2
+                Case DrasaDex.enuPitchforkProp.enuLinePropPrice3 : GetProperties = mfY3
+                Case DrasaDex.enuPitchforkProp.enuLinePropTag : GetProperties = moSettings.lTag
+                Case DrasaDex.enuGraphProp.enuGraphType : GetProperties = moSettings.GraphType
+                Case DrasaDex.enuGraphProp.enuGraphPropChartZone : GetProperties = moSettings.nChartZone
+                Case DrasaDex.enuGraphProp.enuGraphPropDataPeriod : GetProperties = moSettings.nPeriod
+                Case DrasaDex.enuGraphProp.enuGraphPropDataCompression : GetProperties = moSettings.nCompression
+                Case DrasaDex.enuGraphProp.enuGraphTPExchange : GetProperties = moSettings.sTPExchange
+                Case DrasaDex.enuGraphProp.enuGraphPropShowAcrossAllTimeframes : GetProperties = moSettings.bShowAcrossTimeframes
                 Case Else : GetProperties = 0
             End Select
 
@@ -268,7 +268,7 @@ Public Class CDrawPitchfork
                     SetDefaultSettings(CType(objDefaultSettingsVar, Byte()))
                     objDefaultSettingsVar = CType(objDefaultSettingsVar, Byte())
                 Else
-                    moSettings.nColor = moPCD.Palette(enuPCDPalette.enuDefaultColor)
+                    moSettings.nColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
                 ' A new drawing records the timeframe and exchange of the data it was made on.
                 ' These are later used for date conversion.
@@ -323,7 +323,7 @@ Public Class CDrawPitchfork
             End If
 
             nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
-            If nButton And DrasaDex.enuMouseButtons.enuMouseLeft Then
+            If nButton And DrasaDex.enuMouseButtons.enuLeftButton Then
                 ' Snapshot for the change test in MouseUp.
                 mfX1Orig = mfX1
                 mfX2Orig = mfX2
@@ -509,24 +509,24 @@ Public Class CDrawPitchfork
 
         Try
             Select Case nPropId
-            Case DrasaDex.enuGraphProp.mnenuStyle : moSettings.nStyle = Value
-            Case DrasaDex.enuGraphProp.mnenuWidth : moSettings.nWidth = Value
-            Case DrasaDex.enuGraphProp.mnenuColor : moSettings.nColor = Value
+            Case DrasaDex.enuPitchforkProp.enuLinePropLinetyle : moSettings.nStyle = Value
+            Case DrasaDex.enuPitchforkProp.enuLinePropLineWidth : moSettings.nWidth = Value
+            Case DrasaDex.enuPitchforkProp.enuLinePropLineColor : moSettings.nColor = Value
             ' X values arrive as dates and are stored as bar offsets. They are ignored when no
             ' data is attached.
-            Case DrasaDex.enuGraphProp.dnenuX1 : If Not moDP Is Nothing Then mfX1 = ConvertDateToTBO(Value, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
-            Case DrasaDex.enuGraphProp.dnenuX2 : If Not moDP Is Nothing Then mfX2 = ConvertDateToTBO(Value, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
-            Case DrasaDex.enuGraphProp.dnenuX3 : If Not moDP Is Nothing Then mfX3 = ConvertDateToTBO(Value, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
-            Case DrasaDex.enuGraphProp.mnenuY1 : mfY1 = Value
-            Case DrasaDex.enuGraphProp.mnenuY2 : mfY2 = Value
-            Case DrasaDex.enuGraphProp.mnenuY3 : mfY3 = Value
-            Case DrasaDex.enuGraphProp.mnenuTag : moSettings.lTag = Value
-            Case DrasaDex.enuGraphProp.mnenuGraphType : moSettings.GraphType = CType(Value, DrasaDex.enuGraphType)
-            Case DrasaDex.enuGraphProp.mnenuChartZone : moSettings.nChartZone = CType(Value, DrasaDex.enuPCDChartZone)
-            Case DrasaDex.enuGraphProp.mnenuPeriod : moSettings.nPeriod = CType(Value, DrasaDex.enuPeriodicity)
-            Case DrasaDex.enuGraphProp.mnenuCompression : moSettings.nCompression = CType(Value, Short)
-            Case DrasaDex.enuGraphProp.mnenuTPExchange : moSettings.sTPExchange = CType(Value, String)
-            Case DrasaDex.enuGraphProp.mnenuShowAcrossTimeframes : moSettings.bShowAcrossTimeframes = Value : bChanged = True
+            Case DrasaDex.enuPitchforkProp.enuLinePropDate1 : If Not moDP Is Nothing Then mfX1 = ConvertDateToTBO(Value, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
+            Case DrasaDex.enuPitchforkProp.enuLinePropDate2 : If Not moDP Is Nothing Then mfX2 = ConvertDateToTBO(Value, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
+            Case DrasaDex.enuPitchforkProp.enuLinePropDate3 : If Not moDP Is Nothing Then mfX3 = ConvertDateToTBO(Value, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
+            Case DrasaDex.enuPitchforkProp.enuLinePropPrice1 : mfY1 = Value
+            Case DrasaDex.enuPitchforkProp.enuLinePropPrice2 : mfY2 = Value
+            Case DrasaDex.enuPitchforkProp.enuLinePropPrice3 : mfY3 = Value
+            Case DrasaDex.enuPitchforkProp.enuLinePropTag : moSettings.lTag = Value
+            Case DrasaDex.enuGraphProp.enuGraphType : moSettings.GraphType = CType(Value, DrasaDex.enuGraphType)
+            Case DrasaDex.enuGraphProp.enuGraphPropChartZone : moSettings.nChartZone = CType(Value, DrasaDex.enuPCDChartZone)
+            Case DrasaDex.enuGraphProp.enuGraphPropDataPeriod : moSettings.nPeriod = CType(Value, DrasaDex.enuPeriodicity)
+            Case DrasaDex.enuGraphProp.enuGraphPropDataCompression : moSettings.nCompression = CType(Value, Short)
+            Case DrasaDex.enuGraphProp.enuGraphTPExchange : moSettings.sTPExchange = CType(Value, String)
+            Case DrasaDex.enuGraphProp.enuGraphPropShowAcrossAllTimeframes : moSettings.bShowAcrossTimeframes = Value : bChanged = True
 
             End Select
 
@@ -582,7 +582,7 @@ Public Class CDrawPitchfork
             Dim sNSErrText As String = String.Empty
 
             Try
-                Type = enuGraphType.enuPitchFork
+                Type = enuGraphType.enuGraphTypePitchfork
 
             Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNSErrText)
                 ' Handle all graceful errors here

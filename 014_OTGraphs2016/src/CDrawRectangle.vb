@@ -28,7 +28,7 @@ Inherits CGraphBase
   ''' </summary>
   Private mbMouseIn As Boolean
 
-  Private moSettings As CDrawSettingsRectangle
+  Private moSettings As New CDrawSettingsRectangle
 
   Private mfX1 As Single
   Private mfX2 As Single
@@ -93,7 +93,7 @@ Inherits CGraphBase
       Dim nPCDDrawModeOrig As enuPCDDrawMode = moPCD.DrawMode
       Dim nLineStyleOrig As enuLineStyle = moSettings.lLineStyle
 
-      moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuPCDDR_Comp, enuPCDDrawMode.enuPCDDR_Copy)
+      moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
 
       moPCD.DrawScale = mlScale
       moPCD.ForeColor = moSettings.lColor
@@ -112,7 +112,7 @@ Inherits CGraphBase
           For i = 0 To 3
             moPCD.LineIntoMargin(0, afX(i), afY(i), afX(i + 1), afY(i + 1), moSettings.lColor)
           Next
-          moPCD.LineStyle = enuLineStyle.enuLSDot
+          moPCD.LineStyle = enuLineStyle.enuLineStyleDot
           ' The dotted lines cross at the midpoints of the zone, for example the price midline of
           ' 100 and 110 is 105.
           moPCD.LineIntoMargin(0, mfX1, (mfY1 + mfY2) / 2, mfX2, (mfY1 + mfY2) / 2, moSettings.lColor)
@@ -140,44 +140,44 @@ Inherits CGraphBase
 
     Try
       Select Case nPropId
-        Case enuGraphProperties.enuGPLineStyle
+        Case enuTrendlineProp.enuLinePropStyle
           GetProperties = moSettings.lLineStyle
-        Case enuGraphProperties.enuGPLineWidth
+        Case enuTrendlineProp.enuLinePropWidth
           GetProperties = moSettings.lLineWidth
-        Case enuGraphProperties.enuGPColor
+        Case enuTrendlineProp.enuLinePropColor
           GetProperties = moSettings.lColor
-        Case enuGraphProperties.enuGPValueX1
+        Case enuTrendlineProp.enuLinePropDate1
           If Not moDP Is Nothing Then
             GetProperties = ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
           Else
             ' Without a data object, the current time is returned in place of the X date.
             GetProperties = Now()
           End If
-        Case enuGraphProperties.enuGPValueX2
+        Case enuTrendlineProp.enuLinePropDate2
           If Not moDP Is Nothing Then
             GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
           Else
             GetProperties = Now()
           End If
-        Case enuGraphProperties.enuGPValueY1
+        Case enuTrendlineProp.enuLinePropPrice1
           GetProperties = mfY1
-        Case enuGraphProperties.enuGPValueY2
+        Case enuTrendlineProp.enuLinePropPrice2
           GetProperties = mfY2
-        Case enuGraphProperties.enuGPTag
+        Case enuTrendlineProp.enuLinePropTag
           GetProperties = moSettings.lTag
-        Case enuGraphProperties.enuGPInternalType
+        Case enuGraphProp.enuGraphType
           GetProperties = moSettings.GraphType
-        Case enuGraphProperties.enuGPInternalChartZone
+        Case enuGraphProp.enuGraphPropChartZone
           GetProperties = moSettings.nChartZone
-        Case enuGraphProperties.enuGPInternalPeriod
+        Case enuGraphProp.enuGraphPropDataPeriod
           GetProperties = moSettings.nPeriod
-        Case enuGraphProperties.enuGPInternalCompression
+        Case enuGraphProp.enuGraphPropDataCompression
           GetProperties = moSettings.nCompression
-        Case enuGraphProperties.enuGPInternalExchange
+        Case enuGraphProp.enuGraphTPExchange
           GetProperties = moSettings.sTPExchange
-        Case enuGraphProperties.enuGPInternalAcrossTF
+        Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
           GetProperties = moSettings.bShowAcrossTimeframes
-        Case enuGraphProperties.enuGPPoints
+        Case enuGraphProp.enuGraphPoints
           GetProperties = GraphPoints()
         Case 108 'enuGPMax
           GetProperties = False
@@ -259,7 +259,7 @@ Inherits CGraphBase
         If moPCD.GetDefaultSettings(moSettings.GraphType, oTag) Then
           SetDefaultSettings(oTag)
         Else
-          moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPL_Drawings)
+          moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
         End If
 
         ' Records the chart's periodicity, compression and exchange at placement. Later date and
@@ -342,7 +342,7 @@ Inherits CGraphBase
 
       nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
 
-      If (nButton And enuMouseButtons.enuMBButtonLeft) Then
+      If (nButton And enuMouseButtons.enuLeftButton) Then
         mfX1Orig = mfX1
         mfX2Orig = mfX2
         mfY1Orig = mfY1
@@ -504,46 +504,46 @@ Inherits CGraphBase
 
     Try
       Select Case nPropId
-        Case enuGraphProperties.enuGPLineStyle
+        Case enuTrendlineProp.enuLinePropStyle
           moSettings.lLineStyle = Value
-        Case enuGraphProperties.enuGPLineWidth
+        Case enuTrendlineProp.enuLinePropWidth
           moSettings.lLineWidth = Value
-        Case enuGraphProperties.enuGPColor
+        Case enuTrendlineProp.enuLinePropColor
           moSettings.lColor = Value
-        Case enuGraphProperties.enuGPValueX1
+        Case enuTrendlineProp.enuLinePropDate1
           ' X values arrive as dates and are converted to bar positions in the stored periodicity.
           ' They are ignored while no data object is attached.
           If Not moDP Is Nothing Then
             mfX1 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, enuPeriodicity), moSettings.nCompression)
           End If
-        Case enuGraphProperties.enuGPValueX2
+        Case enuTrendlineProp.enuLinePropDate2
           If Not moDP Is Nothing Then
             mfX2 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, enuPeriodicity), moSettings.nCompression)
           End If
-        Case enuGraphProperties.enuGPValueY1
+        Case enuTrendlineProp.enuLinePropPrice1
           mfY1 = Value
-        Case enuGraphProperties.enuGPValueY2
+        Case enuTrendlineProp.enuLinePropPrice2
           mfY2 = Value
-        Case enuGraphProperties.enuGPTag
+        Case enuTrendlineProp.enuLinePropTag
           moSettings.lTag = Value
-        Case enuGraphProperties.enuGPInRange
+        Case enuTrendlineProp.enuInRange
           mbInRange = True
           moSettings.InRange = True
-        Case enuGraphProperties.enuGPInternalType
+        Case enuGraphProp.enuGraphType
           moSettings.GraphType = Value
-        Case enuGraphProperties.enuGPInternalChartZone
+        Case enuGraphProp.enuGraphPropChartZone
           moSettings.nChartZone = Value
-        Case enuGraphProperties.enuGPInternalPeriod
+        Case enuGraphProp.enuGraphPropDataPeriod
           moSettings.nPeriod = Value
-        Case enuGraphProperties.enuGPInternalCompression
+        Case enuGraphProp.enuGraphPropDataCompression
           moSettings.nCompression = Value
-        Case enuGraphProperties.enuGPInternalExchange
+        Case enuGraphProp.enuGraphTPExchange
           moSettings.sTPExchange = Value
-        Case enuGraphProperties.enuGPInternalAcrossTF
+        Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
           ' Only the across-timeframes flag raises GraphChange from here. Other properties change
           ' silently.
           moSettings.bShowAcrossTimeframes = Value : bChanged = True
-        Case enuGraphProperties.enuGPInternalRealRect
+        Case enuGraphProp.enuGraphPropRealLine
           mbRealLine = Value
       End Select
 
@@ -606,9 +606,9 @@ Inherits CGraphBase
         ' The graph type reported to the host depends on the InRange flag, so both kinds share
         ' this class.
         If mbInRange Then
-          Type = enuGraphType.enuGTInRangeZone
+          Type = enuGraphType.enuGraphTypeInsideRange
         Else
-          Type = enuGraphType.enuGTDrawRectangle
+          Type = enuGraphType.enuGraphTypeRectangle
         End If
 
         Exit Property
@@ -684,9 +684,9 @@ Inherits CGraphBase
 
     ' This follows the same complement-mode rule as Draw, so the selection marks are also removed
     ' by a repeated call during a drag.
-    moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuPCDDR_Comp, enuPCDDrawMode.enuPCDDR_Copy)
+    moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
 
-    moPCD.LineStyle = enuLineStyle.enuLSSolid
+    moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
     moPCD.LineWidth = 1
 
     moPCD.ForeColor = moSettings.lColor
@@ -697,11 +697,11 @@ Inherits CGraphBase
       ' Each mark is a short diagonal stroke 3 pixels either side of a corner, which matches the
       ' ±3 hit box in DoSelection. The coordinates are already converted to device units with
       ' XUserToDev.
-      moPCD.LineIntoMargin(enuPCDDrawLayers.enuPCDDL_SelectionMark, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, modGraphUtils.HighLightColor(moPCD.BackColor))
-      moPCD.LineIntoMargin(enuPCDDrawLayers.enuPCDDL_SelectionMark, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, modGraphUtils.HighLightColor(moPCD.BackColor))
+      moPCD.LineIntoMargin(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, modGraphUtils.HighLightColor(moPCD.BackColor))
+      moPCD.LineIntoMargin(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, modGraphUtils.HighLightColor(moPCD.BackColor))
     Else
-      moPCD.Line(enuPCDDrawLayers.enuPCDDL_SelectionMark, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, modGraphUtils.HighLightColor(moPCD.BackColor))
-      moPCD.Line(enuPCDDrawLayers.enuPCDDL_SelectionMark, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, modGraphUtils.HighLightColor(moPCD.BackColor))
+      moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, modGraphUtils.HighLightColor(moPCD.BackColor))
+      moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, modGraphUtils.HighLightColor(moPCD.BackColor))
     End If
     moPCD.LineStyle = nLineStyleOrig
     moPCD.LineWidth = nLineWidthOrig

@@ -5,9 +5,7 @@ Imports OTUtility2016
 ''' <summary>
 ''' The COM class and interface GUIDs identify this class to COM clients and must stay fixed.
 ''' </summary>
-<Guid("3AA186C0-ECD3-42B4-9B7C-56672F81976B"), _
-ComClass("3AA186C0-ECD3-42B4-9B7C-56672F81976B", "0EAF7C09-0080-48C0-A0B1-036BEB26E54B"), _
-ClassInterface(ClassInterfaceType.None)> _
+<ComClass("3AA186C0-ECD3-42B4-9B7C-56672F81976B", "0EAF7C09-0080-48C0-A0B1-036BEB26E54B")> _
 Public Class CDrawRegressionChannel
     Inherits CGraphBase
 #Region "Variables"
@@ -25,7 +23,7 @@ Public Class CDrawRegressionChannel
     Private mbSelected As Boolean
     Private mbRealLine As Boolean
     Private mbMouseIn As Boolean
-    Private moSettings As CDrawSettingsRegressionChannel
+    Private moSettings As New CDrawSettingsRegressionChannel
 
     ''' <summary>
     ''' Ends in user coordinates: X in bar offsets, Y in price.
@@ -90,7 +88,7 @@ Public Class CDrawRegressionChannel
             ' While dragging, the XOR pen is used so that drawing the same channel a second time
             ' erases it; MouseMove and MouseUp rely on this by drawing once before and once after
             ' changing coordinates.
-            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDXorPen, enuPCDDrawMode.enuPCDCopyPen), enuPCDDrawMode)
+            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
 
             moPCD.DrawScale = mlScale
             moPCD.ForeColor = moSettings.lColor
@@ -235,7 +233,7 @@ Public Class CDrawRegressionChannel
                     SetDefaultSettings(bySettings)
                     settings = bySettings
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPaletteObjectLines)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
                 moSettings.nPeriod = moDP.Periodicity
                 moSettings.nCompression = moDP.Compression
@@ -403,7 +401,7 @@ Public Class CDrawRegressionChannel
             End If
 
             Dim nSelect As enuSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
-            If (nButton And enuMouseButtons.enuMouseLeft) <> 0 Then
+            If (nButton And enuMouseButtons.enuLeftButton) <> 0 Then
 
                 mfX1Orig = mfX1
                 mfX2Orig = mfX2
@@ -644,7 +642,7 @@ Public Class CDrawRegressionChannel
             Dim sSource As String = ""
 
             Try
-                Type = enuGraphType.enuRegressionChannel
+                Type = enuGraphType.enuGraphTypeRegressionChannel
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
                 ' For a native exception, the log info goes in the extra info param
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
@@ -714,19 +712,19 @@ Public Class CDrawRegressionChannel
         nLineWidth = moPCD.LineWidth
 
         'Get requested Color
-        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDXorPen, enuPCDDrawMode.enuPCDCopyPen), enuPCDDrawMode)
+        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
 
-        moPCD.LineStyle = enuLineStyle.enuPCDLSSolid
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
         moPCD.DrawScale = 0
 
-        moPCD.Line(enuShapeType.enuRectangle, fX1u - 3, fY1u - 3, fX1u + 3, _
+        moPCD.Line(enuLineFlags.B, fX1u - 3, fY1u - 3, fX1u + 3, _
                     fY1u + 3, HighLightColor(moPCD.BackColor))
 
         ' A horizontal-line graph type gets only the first handle.
-        If moSettings.GraphType <> enuGraphType.enuHorizontalLine Then
-            moPCD.Line(enuShapeType.enuRectangle, fX2u - 3, fY2u - 3, fX2u + 3, _
+        If moSettings.GraphType <> enuGraphType.enuGraphTypeHLine Then
+            moPCD.Line(enuLineFlags.B, fX2u - 3, fY2u - 3, fX2u + 3, _
                         fY2u + 3, HighLightColor(moPCD.BackColor))
         End If
         moPCD.LineStyle = nLineStyle

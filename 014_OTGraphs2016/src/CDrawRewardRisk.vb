@@ -53,7 +53,7 @@ Public Class CDrawRewardRisk
   Private mfWidth As Single
   Private mfHeight As Single
   '
-  Private moSettings As CDrawSettingsRewardRisk
+  Private moSettings As New CDrawSettingsRewardRisk
 
   Private Enum enuSelect
     enuSelectNone = 0
@@ -481,7 +481,7 @@ Public Class CDrawRewardRisk
         If moPCD.GetDefaultSettings(enuGraphType.enuGraphTypeRewardRisk, vSettings) Then
           SetDefaultSettings(CType(vSettings, Byte()))
         Else
-          moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPaletteColor23)
+          moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
         End If
         'line width is set when the first line is actually drawn
         moSettings.nPeriod = moDP.Periodicity
@@ -613,7 +613,7 @@ Public Class CDrawRewardRisk
 
       ' XOR while mouse-in, so drawing the same image twice removes it. MouseMove and MouseUp rely
       ' on this.
-      nDrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawModeXor, enuPCDDrawMode.enuPCDDrawModeCopy), enuPCDDrawMode)
+      nDrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
 
       moPCD.ForeColor = moSettings.lColor
       moPCD.DrawMode = nDrawMode
@@ -636,7 +636,7 @@ Public Class CDrawRewardRisk
                           Math.Min(Math.Max(mfXR, Math.Max(mfX1, mfX2)) + moSettings.fWidth, nExtendedWidth)))
       ' Slanted line from point 2 through point 1 to the ratio point.
       DrawTrendLine( _
-        enuGraphType.enuGraphTypeTrendLines, _
+        enuGraphType.enuGraphTypeSegment, _
         moPCD, _
         fOri_X, _
         fOri_Y, _
@@ -745,7 +745,7 @@ Public Class CDrawRewardRisk
       ' The drag that follows stretches point 2 away from point 1.
       nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
       ' Only the left button starts a drag. The return value and Selected are set for any button.
-      If (nButton And enuMouseButtons.enuMouseButtonLeft) = enuMouseButtons.enuMouseButtonLeft Then
+      If (nButton And enuMouseButtons.enuLeftButton) = enuMouseButtons.enuLeftButton Then
         ' Snapshot compared in MouseUp to decide whether the client must be told to save.
         mfX1Orig = mfX1
         mfX2Orig = mfX2
@@ -1164,7 +1164,7 @@ Public Class CDrawRewardRisk
     nLineWidth = moPCD.LineWidth
 
     ' XOR while dragging, so the handles are erased by the next call.
-    nDrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawModeXor, enuPCDDrawMode.enuPCDDrawModeCopy), enuPCDDrawMode)
+    nDrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
 
     moPCD.DrawMode = nDrawMode
     moPCD.LineStyle = enuLineStyle.enuLineStyleSolid

@@ -23,7 +23,7 @@ Friend Class CDrawSettingsAlert
 
     Public Sub New()
 
-        MyBase.mnGraphType = enuGraphType.PercentLine
+        MyBase.mnGraphType = enuGraphType.enuGraphTypeAlert
         MyBase.mnVersion = VERSION_1
 
     End Sub
@@ -67,7 +67,7 @@ Friend Class CDrawSettingsAlert
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return (mnGraphType = enuGraphType.PercentLine)
+        Return (mnGraphType = enuGraphType.enuGraphTypeAlert)
     End Function
 
 End Class

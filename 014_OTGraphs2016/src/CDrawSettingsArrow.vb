@@ -27,7 +27,7 @@ Friend Class CDrawSettingsArrow
 
     Public Sub New()
 
-        MyBase.mnGraphType = enuGraphType.Arrows
+        MyBase.mnGraphType = enuGraphType.enuGraphTypeArrow
         MyBase.mnVersion = VERSION_1
 
     End Sub
@@ -69,7 +69,7 @@ Friend Class CDrawSettingsArrow
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return (mnGraphType = enuGraphType.Arrows)
+        Return (mnGraphType = enuGraphType.enuGraphTypeArrow)
     End Function
 
 End Class

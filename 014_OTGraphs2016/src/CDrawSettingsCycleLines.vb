@@ -26,7 +26,7 @@ Friend Class CDrawSettingsCycleLines
 
     Public Sub New()
 
-        MyBase.mnGraphType = enuGraphType.CycleLines
+        MyBase.mnGraphType = enuGraphType.enuGraphTypeCycleLines
         MyBase.mnVersion = VERSION_1
 
     End Sub
@@ -68,7 +68,7 @@ Friend Class CDrawSettingsCycleLines
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return (mnGraphType = enuGraphType.CycleLines)
+        Return (mnGraphType = enuGraphType.enuGraphTypeCycleLines)
     End Function
 
 End Class

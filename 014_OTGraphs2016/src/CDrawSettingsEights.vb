@@ -48,14 +48,14 @@ Friend Class CDrawSettingsEights
 
     Public Sub New()
 
-        Me.mnGraphType = enuGraphType.Eights
+        Me.mnGraphType = enuGraphType.enuGraphTypeEights
         Me.lTag = -1
         Me.nDivideBy = 8
         Me.fWidth = 0
         Me.bExtendLines = False
         Me.bPriceLabels = True
         ' nScaleType is an Integer holding an enuScaleType value and is stored as Int32.
-        Me.nScaleType = enuScaleType.Percent
+        Me.nScaleType = CDrawEights.enuScaleType.enuScaleTypePercentage
         Me.mnVersion = VERSION_1
 
         ' The effective default width is 14, because this assignment replaces the 0 set above.
@@ -63,7 +63,7 @@ Friend Class CDrawSettingsEights
         Me.nAlertLine = 0
         Me.bAlertEnabled = True
         Me.bAutoCalcAlert = True
-        Me.nSubType = CShort(enuGannSubType.Default)
+        Me.nSubType = CShort(enuGraphType.enuGraphTypeEights)
 
     End Sub
 
@@ -97,7 +97,7 @@ Friend Class CDrawSettingsEights
 
         ' A stored Unknown subtype is replaced by Default, so later code always sees a
         ' concrete subtype.
-        If Me.nSubType = enuGannSubType.Unknown Then Me.nSubType = CShort(enuGannSubType.Default)
+        If Me.nSubType = enuGraphType.enuGraphTypeOther Then Me.nSubType = CShort(enuGraphType.enuGraphTypeEights)
 
     End Sub
 
@@ -130,7 +130,7 @@ Friend Class CDrawSettingsEights
     Protected Overrides Function CheckGraphType() As Boolean
         ' Accepts both the Eights and the FibonacciRetracement graph types. Or evaluates both
         ' comparisons.
-        Return (mnGraphType = enuGraphType.Eights) Or (mnGraphType = enuGraphType.FibonacciRetracement)
+        Return (mnGraphType = enuGraphType.enuGraphTypeEights) Or (mnGraphType = enuGraphType.enuGraphTypeFibonacciRetracement)
     End Function
 
 End Class

@@ -46,7 +46,7 @@ Public Class CDrawSettingsEllipse
 
             ' Only True changes the graph type. Setting False leaves mnGraphType as it was.
             If bValue Then
-                Me.mnGraphType = enuGraphType.EllipticalArc
+                Me.mnGraphType = enuGraphType.enuGraphTypeArc
             End If
 
         End Set
@@ -92,9 +92,9 @@ Public Class CDrawSettingsEllipse
         ' The result depends on mbArc as set on this instance, not on anything read from the
         ' stream.
         If mbArc Then
-            Return (mnGraphType = enuGraphType.EllipticalArc)
+            Return (mnGraphType = enuGraphType.enuGraphTypeArc)
         Else
-            Return (mnGraphType = enuGraphType.Ellipse)
+            Return (mnGraphType = enuGraphType.enuGraphTypeEllipse)
         End If
     End Function
 

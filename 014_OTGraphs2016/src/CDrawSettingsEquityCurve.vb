@@ -121,7 +121,7 @@ Public Class CDrawSettingsEquityCurve
 
     Public Sub New()
         MyBase.mnVersion = CURRENT_VERSION
-        MyBase.mnGraphType = enuGraphType.EquityCurve
+        MyBase.mnGraphType = enuGraphType.enuGraphTypeEquityCurve
     End Sub
 
     Protected Overrides Sub FromBinary(ByVal oReader As System.IO.BinaryReader)
@@ -194,7 +194,7 @@ Public Class CDrawSettingsEquityCurve
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return MyBase.mnGraphType = enuGraphType.EquityCurve
+        Return MyBase.mnGraphType = enuGraphType.enuGraphTypeEquityCurve
     End Function
 
 End Class

@@ -105,7 +105,7 @@ Public Class CDrawSettingsFibonacciExt
     Protected Overrides Function CheckGraphType() As Boolean
         ' No constructor here sets mnGraphType, so this passes only once it is set to
         ' FibonacciExtension.
-        Return (Me.mnGraphType = enuGraphType.FibonacciExtension)
+        Return (Me.mnGraphType = enuGraphType.enuGraphTypeFibonacciExt)
     End Function
 
 End Class

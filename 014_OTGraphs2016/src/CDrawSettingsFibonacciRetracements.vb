@@ -65,14 +65,14 @@ Friend Class CDrawSettingsFibonacciRetracements
 
     Public Sub New()
 
-        MyBase.mnGraphType = enuGraphType.FibonacciRetracement
+        MyBase.mnGraphType = enuGraphType.enuGraphTypeFibonacciRetracement
         Me.lTag = -1
         Me.nDivideBy = 8
         Me.fWidth = 0
         Me.bExtendLines = False
         Me.bPriceLabels = True
         Me.bDrawVerticalLine = True
-        Me.nScaleType = enuScaleType.Percent
+        Me.nScaleType = CDrawFibonacciRetracements.enuScaleType.enuScaleTypePercentage
         Me.mnVersion = 2
 
         Me.fWidth = 14
@@ -81,7 +81,7 @@ Friend Class CDrawSettingsFibonacciRetracements
         Me.bAutoCalcAlert = True
         ' New objects default to the FibonacciRetracements subtype, but FromBinary maps a
         ' stored Unknown to Default instead.
-        Me.nSubType = CShort(enuGannSubType.FibonacciRetracements)
+        Me.nSubType = CShort(enuGraphType.enuGraphTypeFibonacciRetracement)
 
         ReDim Me.abDrawLevel(NUM_LEVELS - 1)
         ReDim Me.afLevelValue(NUM_LEVELS - 1)
@@ -175,7 +175,7 @@ Me.abDrawLevel(5) = True
             Me.alLevelColor(i) = oReader.ReadInt32
         Next i
 
-        If Me.nSubType = enuGannSubType.Unknown Then Me.nSubType = CShort(enuGannSubType.Default)
+        If Me.nSubType = enuGraphType.enuGraphTypeOther Then Me.nSubType = CShort(enuGraphType.enuGraphTypeEights)
 
     End Sub
 
@@ -217,7 +217,7 @@ Me.abDrawLevel(5) = True
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return (Me.mnGraphType = enuGraphType.FibonacciRetracement)
+        Return (Me.mnGraphType = enuGraphType.enuGraphTypeFibonacciRetracement)
     End Function
 
 End Class

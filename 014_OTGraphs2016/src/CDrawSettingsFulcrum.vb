@@ -32,19 +32,19 @@ Friend Class CDrawSettingsFulcrum
 
     Public Sub New()
         MyBase.New()
-        mnGraphType = enuGraphType.Fulcrum
+        mnGraphType = enuGraphType.enuGraphTypeFulcrum
         lTag = -1
         mnVersion = VERSION_1
         nTradingCushionWidth = 1
         nFulcrumCushionWidth = 1
         nFulcrumWidth = 1
-        nTradingCushionStyle = enuLineStyle.Dash
+        nTradingCushionStyle = enuLineStyle.enuLineStyleDash
         ' Colours are kept as CGDIPlus.ReverseColor returns them, not as raw ToArgb values, so new
         ' defaults should go through the same call.
         nTradingCushionColor = OTUtility2016.CGDIPlus.ReverseColor(Drawing.Color.Goldenrod.ToArgb)
-        nFulcrumCushionStyle = enuLineStyle.Dash
+        nFulcrumCushionStyle = enuLineStyle.enuLineStyleDash
         nFulcrumCushionColor = OTUtility2016.CGDIPlus.ReverseColor(Drawing.Color.Goldenrod.ToArgb)
-        nFulcrumStyle = enuLineStyle.Solid
+        nFulcrumStyle = enuLineStyle.enuLineStyleSolid
         nFulcrumColor = OTUtility2016.CGDIPlus.ReverseColor(Drawing.Color.Goldenrod.ToArgb)
         sTPExchange = ""
     End Sub
@@ -79,7 +79,7 @@ Friend Class CDrawSettingsFulcrum
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return (mnGraphType = enuGraphType.Fulcrum)
+        Return (mnGraphType = enuGraphType.enuGraphTypeFulcrum)
     End Function
 
 End Class

@@ -43,7 +43,7 @@ Public Class CDrawSettingsGannFan
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = enuGraphType.GannFan
+        Return mnGraphType = enuGraphType.enuGraphTypeGannFan
     End Function
 
 End Class

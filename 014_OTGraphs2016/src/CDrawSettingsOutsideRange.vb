@@ -30,11 +30,11 @@ Friend Class CDrawSettingsOutsideRange
 
     Public Sub New()
         MyBase.New()
-        mnGraphType = enuGraphType.OutsideRange
+        mnGraphType = enuGraphType.enuGraphTypeOutsideRange
         lTag = -1
         mnVersion = VERSION_1
         nWidth = 1
-        nStyle = enuLineStyle.Solid
+        nStyle = enuLineStyle.enuLineStyleSolid
         ' Empty rather than Nothing, because BinaryWriter.Write(String) throws on Nothing.
         sTPExchange = ""
         bShowAcrossTimeframes = True
@@ -84,7 +84,7 @@ Friend Class CDrawSettingsOutsideRange
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = enuGraphType.OutsideRange
+        Return mnGraphType = enuGraphType.enuGraphTypeOutsideRange
     End Function
 
 End Class

@@ -22,7 +22,7 @@ Friend Class CDrawSettingsParallelLines
 
     Public Sub New()
         MyBase.New()
-        mnGraphType = enuGraphType.ParallelLines
+        mnGraphType = enuGraphType.enuGraphTypeParallelLines
         mnVersion = VERSION_1
         lTag = -1
         bShowAcrossTimeframes = True
@@ -56,6 +56,6 @@ Friend Class CDrawSettingsParallelLines
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = enuGraphType.ParallelLines
+        Return mnGraphType = enuGraphType.enuGraphTypeParallelLines
     End Function
 End Class

@@ -72,7 +72,7 @@ Public Class CDrawSettingsPitchfork
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = enuGraphType.Pitchfork
+        Return mnGraphType = enuGraphType.enuGraphTypePitchfork
     End Function
 
 End Class

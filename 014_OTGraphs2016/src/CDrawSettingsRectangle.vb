@@ -36,7 +36,7 @@ Public Class CDrawSettingsRectangle
             ' Setting True switches the graph type to CorrectionInRange, while setting False
             ' leaves mnGraphType unchanged.
             If mbInRange = True Then
-                mnGraphType = enuGraphType.CorrectionInRange
+                mnGraphType = enuGraphType.enuGraphTypeInsideRange
             End If
         End Set
     End Property
@@ -67,9 +67,9 @@ Public Class CDrawSettingsRectangle
         ' The accepted type follows mbInRange, which comes from the InRange setter and not from
         ' the binary data.
         If mbInRange = True Then
-            Return (mnGraphType = enuGraphType.CorrectionInRange)
+            Return (mnGraphType = enuGraphType.enuGraphTypeInsideRange)
         Else
-            Return (mnGraphType = enuGraphType.Rectangle)
+            Return (mnGraphType = enuGraphType.enuGraphTypeRectangle)
         End If
     End Function
 End Class

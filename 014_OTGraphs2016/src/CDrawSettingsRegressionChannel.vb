@@ -22,7 +22,7 @@ Friend Class CDrawSettingsRegressionChannel
 
     Public Sub New()
         MyBase.New()
-        mnGraphType = enuGraphType.RegressionChannel
+        mnGraphType = enuGraphType.enuGraphTypeRegressionChannel
         mnVersion = VERSION_1
         bShowAcrossTimeframes = True
         lTag = -1
@@ -59,7 +59,7 @@ Friend Class CDrawSettingsRegressionChannel
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return (mnGraphType = enuGraphType.RegressionChannel)
+        Return (mnGraphType = enuGraphType.enuGraphTypeRegressionChannel)
     End Function
 
 End Class

@@ -27,7 +27,7 @@ Friend Class CDrawSettingsRewardRisk
 
     Public Sub New()
         MyBase.New()
-        mnGraphType = enuGraphType.RewardRisk
+        mnGraphType = enuGraphType.enuGraphTypeRewardRisk
         lTag = -1
         bExtendLines = False
         bPriceLabels = True
@@ -61,7 +61,7 @@ Friend Class CDrawSettingsRewardRisk
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return (mnGraphType = enuGraphType.RewardRisk)
+        Return (mnGraphType = enuGraphType.enuGraphTypeRewardRisk)
     End Function
 
 End Class

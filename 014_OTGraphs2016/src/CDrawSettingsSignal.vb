@@ -24,7 +24,7 @@ Friend Class CDrawSettingsSignal
 
     Public Sub New()
         MyBase.New()
-        mnGraphType = enuGraphType.Signal
+        mnGraphType = enuGraphType.enuGraphTypeSignal
         lTag = -1
         mnVersion = VERSION_1
         fWidth = 1
@@ -52,7 +52,7 @@ Friend Class CDrawSettingsSignal
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return (mnGraphType = enuGraphType.Signal)
+        Return (mnGraphType = enuGraphType.enuGraphTypeSignal)
     End Function
 
 End Class

@@ -60,7 +60,7 @@ Public Class CDrawSettingsSineWave
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return mnGraphType = enuGraphType.SineWave
+        Return mnGraphType = enuGraphType.enuGraphTypeSineWave
     End Function
 
 End Class

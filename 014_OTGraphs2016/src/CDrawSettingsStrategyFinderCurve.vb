@@ -163,7 +163,7 @@ Public Class CDrawSettingsStrategyFinderCurve
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        Return (mnGraphType = enuGraphType.StrategyFinder)
+        Return (mnGraphType = enuGraphType.enuGraphTypeStrategyFinderCurve)
     End Function
 
 End Class

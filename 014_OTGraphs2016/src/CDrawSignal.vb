@@ -39,7 +39,7 @@ Public Class CDrawSignal
     Private mfOri_Y As Single
     Private mfWidth As Single
     Private mfHeight As Single
-    Private moSettings As CDrawSettingsSignal
+    Private moSettings As New CDrawSettingsSignal
     Private Enum enuSelect
         enuSelectNone = 0
         enuSelectPoint1
@@ -92,15 +92,15 @@ Public Class CDrawSignal
                 GetProperties = moSettings.lTag
             ' Select Case takes the first matching Case, so a chart property id equal to a signal
             ' property id is read as the signal property.
-            Case enuChartProps.enuChartZone
+            Case enuGraphProp.enuGraphPropChartZone
                 GetProperties = moSettings.nChartZone
-            Case enuChartProps.enuPeriodicity
+            Case enuGraphProp.enuGraphPropDataPeriod
                 GetProperties = moSettings.nPeriod
-            Case enuChartProps.enuCompression
+            Case enuGraphProp.enuGraphPropDataCompression
                 GetProperties = moSettings.nCompression
-            Case enuChartProps.enuPCDExchange
+            Case enuGraphProp.enuGraphTPExchange
                 GetProperties = moSettings.sTPExchange
-            Case enuChartProps.enuShowAcrossTimeframes
+            Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                 GetProperties = moSettings.bShowAcrossTimeframes
             ' Unknown ids return 0.
             Case Else
@@ -129,15 +129,15 @@ Public Class CDrawSignal
                 moSettings.bNoClip = CBool(Value)
             Case enuSignalProp.enuSignalPropReal
                 mbRealSignal = CBool(Value)
-            Case enuChartProps.enuChartZone
+            Case enuGraphProp.enuGraphPropChartZone
                 moSettings.nChartZone = DirectCast(Value, enuPCDChartZone)
-            Case enuChartProps.enuPeriodicity
+            Case enuGraphProp.enuGraphPropDataPeriod
                 moSettings.nPeriod = CInt(Value)
-            Case enuChartProps.enuCompression
+            Case enuGraphProp.enuGraphPropDataCompression
                 moSettings.nCompression = CShort(Value)
-            Case enuChartProps.enuPCDExchange
+            Case enuGraphProp.enuGraphTPExchange
                 moSettings.sTPExchange = CStr(Value)
-            Case enuChartProps.enuShowAcrossTimeframes
+            Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                 moSettings.bShowAcrossTimeframes = CBool(Value)
             ' Unknown ids are ignored.
             Case Else
@@ -320,7 +320,7 @@ Public Class CDrawSignal
             ' While dragging, the marker is drawn in XOR mode so that drawing it a second time in
             ' the same place erases it. MouseMove and MouseUp rely on this by calling Draw once
             ' before and once after changing the coordinates.
-            nDrawMode = DirectCast(IIf(mbMouseIn, enuPCDDrawMode.enuML_XOR, enuPCDDrawMode.enuCopyPen), enuPCDDrawMode)
+            nDrawMode = DirectCast(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
             moPCD.DrawMode = nDrawMode
             moPCD.UseClip = Not moSettings.bNoClip
             moPCD.LineWidth = 1
@@ -349,7 +349,7 @@ Public Class CDrawSignal
                 nYPoints(3) = nYPoints(0)
             End If
 
-            If moSettings.nSignal = enuSignals.enuSignalBuy Or moSettings.nSignal = enuSignals.enuSignalSell Then
+            If moSettings.nSignal = enuSignals.enuSignalsLong Or moSettings.nSignal = enuSignals.enuSignalsShort Then
                 nColor = &HFFFFFF
             Else
                 nColor = ColorTranslator.ToOle(GetLineColor(moSettings.nSignal))
@@ -401,7 +401,7 @@ Public Class CDrawSignal
 
             nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight, True)
 
-            If (nButton And enuMouseButtons.enuMouseLeft) <> 0 Then
+            If (nButton And enuMouseButtons.enuLeftButton) <> 0 Then
                 ' Snapshot used by MouseUp to decide whether anything actually changed.
                 mfX1Orig = mfX1
                 mfY1Orig = mfY1
@@ -600,8 +600,8 @@ Public Class CDrawSignal
         lDrawMode = moPCD.DrawMode
         nOldLineStyle = CShort(moPCD.LineStyle)
         nOldLineWidth = moPCD.LineWidth
-        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuML_XOR, enuPCDDrawMode.enuCopyPen)
-        moPCD.LineStyle = enuLineStyle.enuSolid
+        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
 
         ' Handles are 6x6 boxes centred on each vertex, matching the 3 px hit test in DoSelection.
@@ -650,11 +650,11 @@ Public Class CDrawSignal
 
     Private Function GetFillColor(nSignal As enuSignals) As Color
         Select Case nSignal
-        Case enuSignals.enuSignalBuy
+        Case enuSignals.enuSignalsLong
             GetFillColor = ColorTranslator.FromOle(RGB(0, 192, 0))
-        Case enuSignals.enuSignalSell
-            GetFillColor = ColorTranslator.FromOle(moPCD.Palette(enuPCDPalette.enuPalRed))
-        Case enuSignals.enuSignalTPBuy, enuSignals.enuSignalTPSell
+        Case enuSignals.enuSignalsShort
+            GetFillColor = ColorTranslator.FromOle(moPCD.Palette(enuPCDPalette.enuPalSigShort))
+        Case enuSignals.enuSignalsTradingLong, enuSignals.enuSignalsTradingShort
             GetFillColor = Color.White
         ' Any other signal value returns the default Color.
         Case Else
@@ -666,16 +666,16 @@ Public Class CDrawSignal
         Dim bBackground As Integer
 
         Select Case nSignal
-        Case enuSignals.enuSignalTPBuy
-            GetLineColor = ColorTranslator.FromOle(moPCD.Palette(enuPCDPalette.enuPalLightGreen))
-        Case enuSignals.enuSignalTPSell
-            GetLineColor = ColorTranslator.FromOle(moPCD.Palette(enuPCDPalette.enuPalRed))
-        Case enuSignals.enuSignalBuy, enuSignals.enuSignalSell
+        Case enuSignals.enuSignalsTradingLong
+            GetLineColor = ColorTranslator.FromOle(moPCD.Palette(enuPCDPalette.enuPalSigLong))
+        Case enuSignals.enuSignalsTradingShort
+            GetLineColor = ColorTranslator.FromOle(moPCD.Palette(enuPCDPalette.enuPalSigShort))
+        Case enuSignals.enuSignalsLong, enuSignals.enuSignalsShort
             ' make signals set outside of NSA show the opposite color of the background
-            bBackground = moPCD.Palette(enuPCDPalette.enuPalBlack) And &HFF000000
+            bBackground = moPCD.Palette(enuPCDPalette.enuPalBackground) And &HFF000000
             ' Inverts the RGB bits of the palette black and keeps its high byte. For example,
             ' &H00202020 becomes &H00DFDFDF, and &H00000000 becomes &H00FFFFFF.
-            bForeground = moPCD.Palette(enuPCDPalette.enuPalBlack) And &HFFFFFF
+            bForeground = moPCD.Palette(enuPCDPalette.enuPalBackground) And &HFFFFFF
             bForeground = (Not bForeground) And &HFFFFFF
             bForeground = bForeground Or bBackground
             GetLineColor = ColorTranslator.FromOle(bForeground)
@@ -723,7 +723,7 @@ Public Class CDrawSignal
     Private Function SigSign(nSignal As enuSignals) As Single
         ' +1 for Buy and TPBuy, -1 for every other value. The sign sets which side of the apex the
         ' base lies on.
-        SigSign = IIf((nSignal = enuSignals.enuSignalBuy) Or (nSignal = enuSignals.enuSignalTPBuy), 1, -1)
+        SigSign = IIf((nSignal = enuSignals.enuSignalsLong) Or (nSignal = enuSignals.enuSignalsTradingLong), 1, -1)
     End Function
 
 End Class

@@ -15,9 +15,7 @@ Imports DrasaDex.modOTError
 ''' are held in moSettings, and the end points in mfX1/mfY1/mfX2/mfY2, with X as a bar index in the
 ''' current timeframe and Y in price.
 ''' </summary>
-<Guid("52A508F6-749D-49A7-9FA5-6CE31F79621C"), _
-ComClass("52A508F6-749D-49A7-9FA5-6CE31F79621C", "DA9CC422-456F-45B7-89F4-A6E2581C459C"), _
-ClassInterface(ClassInterfaceType.None)> _
+<ComClass("52A508F6-749D-49A7-9FA5-6CE31F79621C", "DA9CC422-456F-45B7-89F4-A6E2581C459C")> _
 Public Class CDrawSineWave
     Inherits CGraphBase
 
@@ -44,7 +42,7 @@ Public Class CDrawSineWave
 	Private mbSelected As Boolean
 	Private mbRealLine As Boolean
 	Private mbMouseIn As Boolean
-	Private moSettings As CDrawSettingsSineWave
+	Private moSettings As New CDrawSettingsSineWave
 
 	'//Variables that are used when drawing
 	Private mfX1 As Single
@@ -109,7 +107,7 @@ Public Class CDrawSineWave
             eLineStyle = moSettings.lLineStyle
             ' XOR while a drag is active, so a repeated draw removes the previous one. Otherwise
             ' the copy pen draws permanently.
-            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuXorPen, enuPCDDrawMode.enuCopyPen)
+            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
             moPCD.DrawScale = mlScale
 
             'Setup all other drawing attributes...
@@ -259,7 +257,7 @@ Public Class CDrawSineWave
                     abySettings = abyDefaultSettings
                 Else
                     'if no default settings : use PCD default drawing values
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalette_ForeColor)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
 
                 ' in both cases : if lines created with keys, periodicity remains, cx_end too
@@ -695,7 +693,7 @@ Public Class CDrawSineWave
             Dim sNativeExceptionInfo As String = String.Empty
             Try
 
-                Return enuGraphType.enuSineWave
+                Return enuGraphType.enuGraphTypeSineWave
 
             Catch oExc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
                 LogError(oExc, Err().Number, Err().Description, oExc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
@@ -762,8 +760,8 @@ Public Class CDrawSineWave
         'And set a new one
         eLineStyle = moPCD.LineStyle
         nWidth = moPCD.LineWidth
-        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuXorPen, enuPCDDrawMode.enuCopyPen)
-        moPCD.LineStyle = enuLineStyle.enuPlain
+        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
         moPCD.DrawScale = 0

@@ -23,7 +23,7 @@ Public Class CDrawStrategyFinderCurve
 
     Private mtRunResults As TypeHotStrategyFinderRunResults
 
-    Private moSettings As CDrawSettingsStrategyFinderCurve
+    Private moSettings As New CDrawSettingsStrategyFinderCurve
 
     Public Overrides ReadOnly Property Name() As String
 
@@ -517,7 +517,7 @@ Public Class CDrawStrategyFinderCurve
 
         ' A box 3 device units each side of the point, in a highlight colour derived from the
         ' background.
-        moPicture.Line(enuLineTypes.PCD_BF, Fix(fX - 3), fY - 3, Fix(fX + 3), fY + 3, _
+        moPicture.Line(enuLineFlags.BF, Fix(fX - 3), fY - 3, Fix(fX + 3), fY + 3, _
             OTUtility2016.modGraphUtils.HighLightColor(moPicture.BackColor))
 
         moPicture.LineStyle = nOldLineStyle

@@ -34,7 +34,7 @@ Public Class CDrawTarget
    '*
    '* Graph settings
    '*
-   Private moSettings As CDrawSettingsTarget
+   Private moSettings As New CDrawSettingsTarget
    '*
    Private mfX1 As Single           'end point coordinates
    Private mfY1 As Single
@@ -115,8 +115,8 @@ Public Class CDrawTarget
          ' XOR pen while dragging: drawing the same shape twice restores the pixels underneath.
          ' MouseMove relies on this by calling Draw once to erase and once to redraw. With copy
          ' pen the first call would paint a second marker instead of erasing.
-         moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawModeXORPen, _
-                                     enuPCDDrawMode.enuPCDDrawModeCopyPen)
+         moPCD.DrawMode = IIf(mbMouseIn, enuLineFlags.B, _
+                                     enuPCDDrawMode.enuDrawCopyPen)
          moPCD.DrawScale = mlScale
          moPCD.ForeColor = moSettings.lColor
          moPCD.LineStyle = lStyle
@@ -178,21 +178,21 @@ Public Class CDrawTarget
                GetProperties = 0
             Case 107           'tag
                GetProperties = moSettings.lTag
-            Case enuGraphPropsReadOnly.enuTypeProp
+            Case enuGraphProp.enuGraphType
                GetProperties = moSettings.GraphType
-            Case enuGraphPropsReadOnly.enuZoneProp
+            Case enuGraphProp.enuGraphPropChartZone
                GetProperties = moSettings.nChartZone
-            Case enuGraphPropsReadOnly.enuPeriodProp
+            Case enuGraphProp.enuGraphPropDataPeriod
                GetProperties = moSettings.nPeriod
-            Case enuGraphPropsReadOnly.enuCompressionProp
+            Case enuGraphProp.enuGraphPropDataCompression
                GetProperties = moSettings.nCompression
-            Case enuGraphPropsReadOnly.enuExchangeProp
+            Case enuGraphProp.enuGraphTPExchange
                GetProperties = moSettings.sTPExchange
-            Case enuGraphPropsReadOnly.enuShowAcrossProp
+            Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                GetProperties = moSettings.bShowAcrossTimeframes
-            Case enuGraphPropsReadOnly.enuGraphPoints
+            Case enuGraphProp.enuGraphPoints
                GetProperties = GraphPoints()
-            Case enuGraphPropsInternal.enuSelectedProp
+            Case enuGraphProp.enuGraphPropSelected
                GetProperties = False
             Case Else
                GetProperties = 0
@@ -290,7 +290,7 @@ Public Class CDrawTarget
             Else
                ' If no stored defaults exist, the colour comes from the palette's drawing
                ' suggestion and the other settings keep their current values.
-               moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPaletteLineDrawSuggestion)
+               moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                v = Nothing
             End If
             '*
@@ -637,19 +637,19 @@ Public Class CDrawTarget
                '*
             Case 107           'tag
                moSettings.lTag = CInt(Value)
-            Case enuGraphPropsReadOnly.enuTypeProp
+            Case enuGraphProp.enuGraphType
                moSettings.GraphType = Value
-            Case enuGraphPropsReadOnly.enuZoneProp
+            Case enuGraphProp.enuGraphPropChartZone
                moSettings.nChartZone = Value
-            Case enuGraphPropsReadOnly.enuPeriodProp
+            Case enuGraphProp.enuGraphPropDataPeriod
                moSettings.nPeriod = Value
-            Case enuGraphPropsReadOnly.enuCompressionProp
+            Case enuGraphProp.enuGraphPropDataCompression
                moSettings.nCompression = Value
-            Case enuGraphPropsReadOnly.enuExchangeProp
+            Case enuGraphProp.enuGraphTPExchange
                moSettings.sTPExchange = Value
-            Case enuGraphPropsInternal.enuRealLine
+            Case enuGraphProp.enuGraphPropRealLine
                mbRealLine = CBool(Value)
-            Case enuGraphPropsReadOnly.enuShowAcrossProp
+            Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                moSettings.bShowAcrossTimeframes = Value
                bOK = True
             Case Else
@@ -708,7 +708,7 @@ Public Class CDrawTarget
       Get
          Dim sNativeErrInfo As String = String.Empty
          Try
-            Type = enuGraphType.enuGraphTypeTargetLine
+            Type = enuGraphType.enuGraphTypeTarget
          Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeErrInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeErrInfo, False)
          End Try
@@ -791,14 +791,14 @@ Public Class CDrawTarget
       lStyle = moPCD.LineStyle
       nWidth = moPCD.LineWidth
       '*
-      moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuPCDDrawModeXORPen, _
-                                enuPCDDrawMode.enuPCDDrawModeCopyPen)
+      moPCD.DrawMode = IIf(mbMouseIn, enuLineFlags.B, _
+                                enuPCDDrawMode.enuDrawCopyPen)
       moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
       moPCD.LineWidth = 1
       moPCD.ForeColor = moSettings.lColor
       ' Scale 0 is used because the handle corners are already in device coordinates.
       moPCD.DrawScale = 0
-      Call moPCD.LineIntoMargin(enuOTLineSpecial.enuOTDrawSelRect, lX - 3, lY - 3, lX + 3, lY + 3, _
+      Call moPCD.LineIntoMargin(enuLineFlags.B, lX - 3, lY - 3, lX + 3, lY + 3, _
                                 HighLightColor(moPCD.BackColor))
       moPCD.LineStyle = lStyle
       moPCD.LineWidth = nWidth

@@ -5,8 +5,7 @@ Imports System.Runtime.InteropServices
 Imports DrasaDex
 Imports OTUtility2016
 
-<Guid("696E5054-1968-44A9-8859-73909A3AB360"), _
- ComClass("696E5054-1968-44A9-8859-73909A3AB360", "3BC5D974-9B5A-4682-A345-16DAD695C924")> _
+<ComClass("696E5054-1968-44A9-8859-73909A3AB360", "3BC5D974-9B5A-4682-A345-16DAD695C924")> _
 Public Class CDrawTironeLevels
     Inherits DrasaDex.CGraphBase
 
@@ -25,7 +24,7 @@ Public Class CDrawTironeLevels
     ''' </summary>
     Private mbRealLine As Boolean
     Private mbMouseIn As Boolean
-    Private moSettings As CDrawSettingsTironeLevels
+    Private moSettings As New CDrawSettingsTironeLevels
     Private mfX1 As Single
     Private mfX2 As Single
     Private mfY1 As Single
@@ -85,7 +84,7 @@ Public Class CDrawTironeLevels
 
             ' XOr while dragging lets each repaint undo the previous one. Copy mode draws the
             ' final image.
-            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuXOr, enuPCDDrawMode.enuCopy), enuPCDDrawMode)
+            moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
             ' User-unit scaling is needed for price coordinates. It is reset to 0 below because
             ' DrawSelection draws in device pixels.
             moPCD.DrawScale = mlScale
@@ -233,7 +232,7 @@ Public Class CDrawTironeLevels
                     SetDefaultSettings(abySettings)
                     vbySettings = abySettings
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPrimaryPalette9)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
 
                 moSettings.nPeriod = moDP.Periodicity
@@ -642,7 +641,7 @@ Public Class CDrawTironeLevels
         Get
             Dim sNativeStack As String = String.Empty
             Try
-                Type = enuGraphType.enuGRTironeLevels
+                Type = enuGraphType.enuGraphTypeTironeLevels
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
             End Try
@@ -704,7 +703,7 @@ Public Class CDrawTironeLevels
         nDrawMode = moPCD.DrawMode
         nLineStyle = moPCD.LineStyle
         nLineWidth = moPCD.LineWidth
-        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuXOr, enuPCDDrawMode.enuCopy), enuPCDDrawMode)
+        moPCD.DrawMode = CType(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)
         moPCD.LineStyle = CType(0, enuLineStyle)
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
@@ -712,10 +711,10 @@ Public Class CDrawTironeLevels
         ' Scale 0 means the device pixel offsets below are drawn unscaled. Draw mode, style and
         ' width are restored afterwards for the next caller.
         moPCD.DrawScale = 0
-        moPCD.Line(CType(enuPCDLineType.enuPCDCrossLine, Short), fDevX1 - 3, fDevY1 - 3, fDevX1 + 3, fDevY1 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(CType(enuLineFlags.B, Short), fDevX1 - 3, fDevY1 - 3, fDevX1 + 3, fDevY1 + 3, HighLightColor(moPCD.BackColor))
         ' The second marker is skipped for the envelope type.
-        If moSettings.GraphType <> enuGraphType.enuGREnvelope Then
-            moPCD.Line(CType(enuPCDLineType.enuPCDCrossLine, Short), fDevX2 - 3, fDevY2 - 3, fDevX2 + 3, fDevY2 + 3, HighLightColor(moPCD.BackColor))
+        If moSettings.GraphType <> enuGraphType.enuGraphTypeEnvelope Then
+            moPCD.Line(CType(enuLineFlags.B, Short), fDevX2 - 3, fDevY2 - 3, fDevX2 + 3, fDevY2 + 3, HighLightColor(moPCD.BackColor))
         End If
         moPCD.LineStyle = nLineStyle
         moPCD.LineWidth = nLineWidth

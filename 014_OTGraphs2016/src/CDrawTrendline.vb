@@ -9,8 +9,7 @@ Imports OTUtility2016
 ''' Trend line drawing tool exposed to COM. It keeps its endpoints as bar offsets and values, and
 ''' saves them as dates and prices.
 ''' </summary>
-<Guid("9C2D5568-46D2-41D8-A2F2-B07F91721DB2"), _
-ComClass("9C2D5568-46D2-41D8-A2F2-B07F91721DB2", "7445DD59-8DDD-435C-966F-27888492153F")>
+<ComClass("9C2D5568-46D2-41D8-A2F2-B07F91721DB2", "7445DD59-8DDD-435C-966F-27888492153F")>
 Public Class CDrawTrendline
     Inherits CGraphBase
 
@@ -62,7 +61,7 @@ Public Class CDrawTrendline
     Private mfOri_Y As Single                   'Graph drawing origin Y values
     Private mfWidth As Single                   'Graph drawing height and width
     Private mfHeight As Single
-    Private moSettings As CDrawSettingsTrendline    'Graph settings
+    Private moSettings As New CDrawSettingsTrendline    'Graph settings
 #End Region
 
 #Region "Methods That Need An IOTGraph Wrapper For COM"
@@ -422,7 +421,7 @@ Public Class CDrawTrendline
 
                 Else
 
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPCDPT_TRENDLINEWEAK)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
 
                 End If
 
@@ -501,7 +500,7 @@ Public Class CDrawTrendline
             ' Dragging draws with the XOR pen, so drawing the same line twice restores the pixels
             ' under it. MouseMove and MouseUp rely on this to erase the old position before the
             ' coordinates change.
-            moPCD.DrawMode = DirectCast(IIf(mbMouseIn, enuPCDDrawMode.vbXorPen, enuPCDDrawMode.vbCopyPen), enuPCDDrawMode)   'Set Draw Mode based on tool being used
+            moPCD.DrawMode = DirectCast(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)   'Set Draw Mode based on tool being used
             moPCD.DrawScale = mlScale               'Set draw scale based on tool currently being used
             moPCD.ForeColor = moSettings.lColor     'Get color from settings
             moPCD.LineStyle = nLineStyle            'Get line style from settings
@@ -563,7 +562,7 @@ Public Class CDrawTrendline
             nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight, True)
 
             'If left mouse button then begin drawing
-            If (nButton And DrasaDex.enuMouseButtons.enuMouseButtonLeft) <> 0 Then
+            If (nButton And DrasaDex.enuMouseButtons.enuLeftButton) <> 0 Then
                 ' Snapshot of the points before the drag. MouseUp raises GraphChange only if a
                 ' coordinate differs from this snapshot, and a change caused only by bar rounding
                 ' still counts.
@@ -797,7 +796,7 @@ Public Class CDrawTrendline
 
             ' A boxed line with both ends outside the view is current only when the chart's
             ' timeframe differs from the line's.
-            If moSettings.GraphType = enuGraphType.enuGraphTypeBoxedLine Then
+            If moSettings.GraphType = enuGraphType.enuGraphTypeSegment Then
                 'Endpoints outside of the view area.  Decide based on the current period and compression.
                 If Not (bX1InRange Or bX2InRange) Then
                     If moSettings.nPeriod <> oDP.Periodicity OrElse moSettings.nCompression <> oDP.Compression Then
@@ -885,8 +884,8 @@ Public Class CDrawTrendline
         nDrawStyle = moPCD.LineStyle
         nDrawWidth = moPCD.LineWidth
 
-        moPCD.DrawMode = DirectCast(IIf(mbMouseIn, enuPCDDrawMode.vbXorPen, enuPCDDrawMode.vbCopyPen), enuPCDDrawMode)   'Set Draw Mode based on tool being used
-        moPCD.LineStyle = enuLineStyle.enuPCDLS_SOLID
+        moPCD.DrawMode = DirectCast(IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen), enuPCDDrawMode)   'Set Draw Mode based on tool being used
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = CType(1, Int16)
         moPCD.ForeColor = moSettings.lColor
         ' The boxes are drawn in device pixels, 3 pixels either side of each endpoint.
@@ -940,7 +939,7 @@ Public Class CDrawTrendline
         ' Sets the device-pixel box that a click must fall inside before the finer tests run. The
         ' box depends on how far each graph type extends.
         Select Case moSettings.GraphType
-            Case enuGraphType.enuGraphTypeBoxedLine
+            Case enuGraphType.enuGraphTypeSegment
                 Ori_XMin = Math.Min(X_1, X_2) - 3
                 Ori_YMin = Math.Min(Y_1, Y_2) - 3
                 Ori_XMax = Math.Max(X_1, X_2) + 3

@@ -29,7 +29,7 @@ Public Class CDrawVLine
     Private mbRealLine As Boolean
     Private mbMouseIn As Boolean
 
-    Private moSettings As CDrawSettingsVLine
+    Private moSettings As New CDrawSettingsVLine
 
     Private mfX1 As Single  'Date in TBO
     Private mfY1 As Single
@@ -77,7 +77,7 @@ Public Class CDrawVLine
             ' MouseMove and MouseUp call Draw once at the old position and again at the new one,
             ' and that pairing depends on the mode chosen here while mbMouseIn is True.
             ' DrawSelection uses the same rule.
-            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.DrawMode7, enuPCDDrawMode.DrawMode13)
+            moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
 
             moPCD.DrawScale = mlScale
             moPCD.ForeColor = moSettings.lColor
@@ -227,7 +227,7 @@ Public Class CDrawVLine
                     'settings di default
                     SetDefaultSettings(vDefaultSettings)
                 Else
-                    moSettings.lColor = moPCD.Palette(enuPCDPalette.PCDPaletteForeground)
+                    moSettings.lColor = moPCD.Palette(enuPCDPalette.enuPalGraphLine)
                 End If
 
                 moSettings.nPeriod = moDP.Periodicity
@@ -300,7 +300,7 @@ Public Class CDrawVLine
             nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight)
             ' Only the left button records the start point and begins a drag. A hit with any
             ' button still returns True and selects the line.
-            If (nButton And enuMouseButtons.enuLeftMouse) > 0 Then
+            If (nButton And enuMouseButtons.enuLeftButton) > 0 Then
                 mfX1Orig = mfX1
                 mfY1Orig = mfY1
                 mnSelect = nSelect
@@ -535,7 +535,7 @@ Public Class CDrawVLine
             Dim sNativeInfo As String = String.Empty
 
             Try
-                Return enuGraphType.enuGraphVline
+                Return enuGraphType.enuGraphTypeVLine
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -593,11 +593,11 @@ Public Class CDrawVLine
         ls = moPCD.LineStyle
         lw = moPCD.LineWidth
 
-        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.DrawMode7, enuPCDDrawMode.DrawMode13)
+        moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
 
         ' A solid 1-unit style is forced for the marker; style, width and mode are restored
         ' afterwards, but ForeColor and DrawScale are not.
-        moPCD.LineStyle = enuLineStyle.enuLSSolid
+        moPCD.LineStyle = enuLineStyle.enuLineStyleSolid
         moPCD.LineWidth = 1
         moPCD.ForeColor = moSettings.lColor
 

@@ -65,7 +65,7 @@ Public Class CDrawsettingsFibonacciArc
        End Sub
 
        Protected Overrides Function CheckGraphType() As Boolean
-           Return (mnGraphType = enuGraphType.FibonacciArc)
+           Return (mnGraphType = enuGraphType.enuGraphTypeFibonacciArc)
        End Function
 
    End Class

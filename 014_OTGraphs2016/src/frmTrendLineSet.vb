@@ -50,7 +50,7 @@ Friend Class frmTrendLineSet
         lblStyle.Text = DrasaDex.modLocalize.TL("&Style:")
         ' This reads moGraph, so it fails with NullReferenceException if it runs before Initialize
         ' has set it.
-        If moGraph.Type = DrasaDex.enuGraphType.enuReward Then
+        If moGraph.Type = DrasaDex.enuGraphType.enuGraphTypeRewardRisk Then
             fraEights.Text = DrasaDex.modLocalize.TL("Reward Risk Properties")
             lblDivideBy.Text = DrasaDex.modLocalize.TL("&Reward Risk Ratio:")
         Else
@@ -97,7 +97,7 @@ Friend Class frmTrendLineSet
         ' The style, width and colour indices depend on the type. PitchFork and FibExt use 2, 0
         ' and 1. OutsideRange uses 0, 1 and 2. Every other type uses 100, 101 and 102.
         ' SetGraphSettings must use the same layout.
-        If moGraph.Type = DrasaDex.enuGraphType.enuPitchFork OrElse moGraph.Type = DrasaDex.enuGraphType.enuFibExt Then
+        If moGraph.Type = DrasaDex.enuGraphType.enuGraphTypePitchfork OrElse moGraph.Type = DrasaDex.enuGraphType.enuGraphTypeFibonacciExt Then
             ' The mask clears the top byte that SetGraphSettings adds. &HFF0000FF becomes
             ' &H0000FF, which FromOle reads as red.
             txtColor.BackColor = System.Drawing.ColorTranslator.FromOle(CInt(moGraph.GetProperties(1)) And &HFFFFFF)
@@ -106,9 +106,9 @@ Friend Class frmTrendLineSet
             ' The value must be 1 to 10, or NumericUpDown throws ArgumentOutOfRangeException.
             UdLineWidth.Value = CDec(moGraph.GetProperties(0))
             ' Type is never enuReward in this branch, so both labels end up hidden.
-            lblSlash.Visible = moGraph.Type = enuGraphType.enuReward
-            lblDivisor.Visible = moGraph.Type = enuGraphType.enuReward
-        ElseIf moGraph.Type = enuGraphType.enuOutsideRange Then
+            lblSlash.Visible = moGraph.Type = enuGraphType.enuGraphTypeRewardRisk
+            lblDivisor.Visible = moGraph.Type = enuGraphType.enuGraphTypeRewardRisk
+        ElseIf moGraph.Type = enuGraphType.enuGraphTypeOutsideRange Then
             txtColor.BackColor = System.Drawing.ColorTranslator.FromOle(CInt(moGraph.GetProperties(2)) And &HFFFFFF)
             cboStyle.SelectedIndex = moGraph.GetProperties(0)
             UdLineWidth.Value = CDec(moGraph.GetProperties(1))
@@ -118,8 +118,8 @@ Friend Class frmTrendLineSet
             txtColor.BackColor = System.Drawing.ColorTranslator.FromOle(CInt(moGraph.GetProperties(102)) And &HFFFFFF)
             cboStyle.SelectedIndex = moGraph.GetProperties(100)
             UdLineWidth.Value = CDec(moGraph.GetProperties(101))
-            lblSlash.Visible = moGraph.Type = enuGraphType.enuReward
-            lblDivisor.Visible = moGraph.Type = enuGraphType.enuReward
+            lblSlash.Visible = moGraph.Type = enuGraphType.enuGraphTypeRewardRisk
+            lblDivisor.Visible = moGraph.Type = enuGraphType.enuGraphTypeRewardRisk
         End If
 
         ' Property -9992 holds whether the line is shown on all timeframes, for every type.
@@ -127,15 +127,15 @@ Friend Class frmTrendLineSet
 
         Select Case moGraph.Type
 
-            Case DrasaDex.enuGraphType.enu8th, DrasaDex.enuGraphType.enuSquareRoot
+            Case DrasaDex.enuGraphType.enuGraphTypeEights, DrasaDex.enuGraphType.enuGraphTypeSquareRoot
 
                 'chkAlert sichtbar oder nicht
                 chkAlert.Visible = False
 
                 ' Only eighths and square root reach this case, so the divide-by row is enabled
                 ' only for eighths.
-                lblDivideBy.Enabled = moGraph.Type = enuGraphType.enu8th
-                txtDivideBy.Enabled = moGraph.Type = enuGraphType.enu8th
+                lblDivideBy.Enabled = moGraph.Type = enuGraphType.enuGraphTypeEights
+                txtDivideBy.Enabled = moGraph.Type = enuGraphType.enuGraphTypeEights
 
                 txtNumExtendBars.Text = moGraph.GetProperties(53)
                 optExtendLinesToLastBar.Checked = moGraph.GetProperties(51)
@@ -144,8 +144,8 @@ Friend Class frmTrendLineSet
 
                 fraEights.Visible = True
 
-                lblDivideBy.Visible = moGraph.Type = enuGraphType.enu8th
-                txtDivideBy.Visible = moGraph.Type = enuGraphType.enu8th
+                lblDivideBy.Visible = moGraph.Type = enuGraphType.enuGraphTypeEights
+                txtDivideBy.Visible = moGraph.Type = enuGraphType.enuGraphTypeEights
                 optAbsValues.Visible = True
                 optPercentage.Visible = True
                 ' Absolute and percentage are read from two separate properties. If neither
@@ -158,7 +158,7 @@ Friend Class frmTrendLineSet
 
                 ' Square root hides the divide-by row, so the frame ends at that row's top. With
                 ' Top 63 the frame is 73 high for square root and 63 + 20 + 10 = 93 for eighths.
-                If moGraph.Type <> enuGraphType.enu8th Then
+                If moGraph.Type <> enuGraphType.enuGraphTypeEights Then
                     fraExtn.Height = lblDivideBy.Top + 10
                 Else
                     fraExtn.Height = lblDivideBy.Top + lblDivideBy.Height + 10
@@ -169,7 +169,7 @@ Friend Class frmTrendLineSet
                 fraEights.Height = fraExtn.Top + fraExtn.Height + 10
                 Me.Height = (Me.Top + fraEights.Top + fraEights.Height) + 20
 
-            Case DrasaDex.enuGraphType.enuTrendLine, DrasaDex.enuGraphType.enuReturnLine, DrasaDex.enuGraphType.enuAbzweigung
+            Case DrasaDex.enuGraphType.enuGraphTypeSegment, DrasaDex.enuGraphType.enuGraphTypeReturnLine, DrasaDex.enuGraphType.enuGraphTypeBranchLine
 
                 lblDivideBy.Visible = False
                 txtDivideBy.Visible = False
@@ -180,14 +180,14 @@ Friend Class frmTrendLineSet
                 chkAlert.Enabled = True
                 chkAlert.CheckState = IIf(CBool(moGraph.GetProperties(108)), CheckState.Checked, CheckState.Unchecked)
 
-            Case DrasaDex.enuGraphType.enuArrow, DrasaDex.enuGraphType.enuInsideRange, DrasaDex.enuGraphType.enuOutsideRange, DrasaDex.enuGraphType.enuTarget, DrasaDex.enuGraphType.enuRectangle, DrasaDex.enuGraphType.enuRegChannel, DrasaDex.enuGraphType.enuGann, DrasaDex.enuGraphType.enuPitchFork, DrasaDex.enuGraphType.enuFibArcs, DrasaDex.enuGraphType.enuEllipse, DrasaDex.enuGraphType.enuArc, DrasaDex.enuGraphType.enuFibExt, DrasaDex.enuGraphType.enuCycleLines, DrasaDex.enuGraphType.enuParallelLines, DrasaDex.enuGraphType.enuVline, DrasaDex.enuGraphType.enuTironeLevels, DrasaDex.enuGraphType.enuSine
+            Case DrasaDex.enuGraphType.enuGraphTypeArrow, DrasaDex.enuGraphType.enuGraphTypeInsideRange, DrasaDex.enuGraphType.enuGraphTypeOutsideRange, DrasaDex.enuGraphType.enuGraphTypeTarget, DrasaDex.enuGraphType.enuGraphTypeRectangle, DrasaDex.enuGraphType.enuGraphTypeRegressionChannel, DrasaDex.enuGraphType.enuGraphTypeGannFan, DrasaDex.enuGraphType.enuGraphTypePitchfork, DrasaDex.enuGraphType.enuGraphTypeFibonacciArc, DrasaDex.enuGraphType.enuGraphTypeEllipse, DrasaDex.enuGraphType.enuGraphTypeArc, DrasaDex.enuGraphType.enuGraphTypeFibonacciExt, DrasaDex.enuGraphType.enuGraphTypeCycleLines, DrasaDex.enuGraphType.enuGraphTypeParallelLines, DrasaDex.enuGraphType.enuGraphTypeVLine, DrasaDex.enuGraphType.enuGraphTypeTironeLevels, DrasaDex.enuGraphType.enuGraphTypeSineWave
                 lblDivideBy.Visible = False
                 txtDivideBy.Visible = False
                 fraEights.Visible = False
                 Me.Height = (Me.Top + fraEights.Top) + 10
                 chkAlert.Visible = False
 
-            Case DrasaDex.enuGraphType.enuELine, DrasaDex.enuGraphType.enuHLine, DrasaDex.enuGraphType.enuOutsideBar, DrasaDex.enuGraphType.enuText
+            Case DrasaDex.enuGraphType.enuGraphTypeELine, DrasaDex.enuGraphType.enuGraphTypeHLine, DrasaDex.enuGraphType.enuGraphTypeOutsideBar, DrasaDex.enuGraphType.enuGraphTypeText
                 lblDivideBy.Visible = False
                 txtDivideBy.Visible = False
                 fraEights.Visible = False
@@ -195,16 +195,16 @@ Friend Class frmTrendLineSet
                 chkAlert.Visible = False
                 ' The button is hidden for Text and OutsideBar because cmdSetAsDefault_Click has
                 ' no class to build for them.
-                cmdSetAsDefault.Visible = moGraph.Type <> enuGraphType.enuText And moGraph.Type <> enuGraphType.enuOutsideBar
+                cmdSetAsDefault.Visible = moGraph.Type <> enuGraphType.enuGraphTypeText And moGraph.Type <> enuGraphType.enuGraphTypeOutsideBar
 
-            Case DrasaDex.enuGraphType.enuReward
+            Case DrasaDex.enuGraphType.enuGraphTypeRewardRisk
                 chkAlert.Visible = False
 
                 'lblDivideBy, txtDivideBy immer enabled
-                lblDivideBy.Enabled = moGraph.Type = enuGraphType.enuReward
-                txtDivideBy.Enabled = moGraph.Type = enuGraphType.enuReward
-                lblSlash.Enabled = moGraph.Type = enuGraphType.enuReward
-                lblDivisor.Enabled = moGraph.Type = enuGraphType.enuReward
+                lblDivideBy.Enabled = moGraph.Type = enuGraphType.enuGraphTypeRewardRisk
+                txtDivideBy.Enabled = moGraph.Type = enuGraphType.enuGraphTypeRewardRisk
+                lblSlash.Enabled = moGraph.Type = enuGraphType.enuGraphTypeRewardRisk
+                lblDivisor.Enabled = moGraph.Type = enuGraphType.enuGraphTypeRewardRisk
 
                 ' This replaces the label text set by TranslateForm, which has a trailing colon.
                 lblDivideBy.Text = DrasaDex.modLocalize.TL("Reward Risk Ratio")
@@ -222,9 +222,9 @@ Friend Class frmTrendLineSet
 
                 fraEights.Visible = True
                 fraEights.Text = DrasaDex.modLocalize.TL("Reward Risk Properties")
-                lblDivideBy.Visible = moGraph.Type = enuGraphType.enuReward
-                txtDivideBy.Visible = moGraph.Type = enuGraphType.enuReward
-                txtDivideBy.Visible = moGraph.Type = enuGraphType.enuReward
+                lblDivideBy.Visible = moGraph.Type = enuGraphType.enuGraphTypeRewardRisk
+                txtDivideBy.Visible = moGraph.Type = enuGraphType.enuGraphTypeRewardRisk
+                txtDivideBy.Visible = moGraph.Type = enuGraphType.enuGraphTypeRewardRisk
                 txtDivideBy.Text = moGraph.GetProperties(1)
 
                 ' The divisor is always 1, so the ratio reads as "x / 1".
@@ -336,72 +336,72 @@ Friend Class frmTrendLineSet
 
             Select Case moGraph.Type
 
-                Case DrasaDex.enuGraphType.enuTrendLine, DrasaDex.enuGraphType.enuELine, DrasaDex.enuGraphType.enuReturnLine, DrasaDex.enuGraphType.enuAbzweigung
+                Case DrasaDex.enuGraphType.enuGraphTypeSegment, DrasaDex.enuGraphType.enuGraphTypeELine, DrasaDex.enuGraphType.enuGraphTypeReturnLine, DrasaDex.enuGraphType.enuGraphTypeBranchLine
                     oGraph = New CDrawTrendline
                     ' Several types share CDrawTrendline, so the edited type is set on the fresh
                     ' object before its settings are stored as the default.
                     oGraph.SetProperties(-9996, moGraph.Type)
 
-                Case DrasaDex.enuGraphType.enuHLine
+                Case DrasaDex.enuGraphType.enuGraphTypeHLine
                     oGraph = New CDrawAlert
 
-                Case DrasaDex.enuGraphType.enu8th, DrasaDex.enuGraphType.enuSquareRoot
+                Case DrasaDex.enuGraphType.enuGraphTypeEights, DrasaDex.enuGraphType.enuGraphTypeSquareRoot
                     oGraph = New CDrawEights
                     ' CDrawEights serves both eighths and square root, so the edited type is
                     ' copied the same way.
                     oGraph.SetProperties(57, moGraph.Type)
 
-                Case DrasaDex.enuGraphType.enuReward
+                Case DrasaDex.enuGraphType.enuGraphTypeRewardRisk
                     oGraph = New CDrawRewardRisk
 
-                Case DrasaDex.enuGraphType.enuEllipse, DrasaDex.enuGraphType.enuArc
+                Case DrasaDex.enuGraphType.enuGraphTypeEllipse, DrasaDex.enuGraphType.enuGraphTypeArc
                     oGraph = New CDrawEllipse
-                    If moGraph.Type = enuGraphType.enuArc Then CType(oGraph, CDrawEllipse).Arc = True
+                    If moGraph.Type = enuGraphType.enuGraphTypeArc Then CType(oGraph, CDrawEllipse).Arc = True
 
-                Case DrasaDex.enuGraphType.enuCycleLines
+                Case DrasaDex.enuGraphType.enuGraphTypeCycleLines
                     oGraph = New CDrawCycleLines
 
-                Case DrasaDex.enuGraphType.enuFibArcs
+                Case DrasaDex.enuGraphType.enuGraphTypeFibonacciArc
                     oGraph = New CDrawFibonacciArc
 
-                Case DrasaDex.enuGraphType.enuFibExt
+                Case DrasaDex.enuGraphType.enuGraphTypeFibonacciExt
                     oGraph = New CDrawFibonacciExt
 
-                Case DrasaDex.enuGraphType.enuGann
+                Case DrasaDex.enuGraphType.enuGraphTypeGannFan
                     oGraph = New CDrawGannFan
 
-                Case DrasaDex.enuGraphType.enuParallelLines
+                Case DrasaDex.enuGraphType.enuGraphTypeParallelLines
                     oGraph = New CDrawParallelLines
 
-                Case DrasaDex.enuGraphType.enuPitchFork
+                Case DrasaDex.enuGraphType.enuGraphTypePitchfork
                     oGraph = New CDrawPitchfork
 
-                Case DrasaDex.enuGraphType.enuRectangle
+                Case DrasaDex.enuGraphType.enuGraphTypeRectangle
                     oGraph = New CDrawRectangle
 
-                Case DrasaDex.enuGraphType.enuRegChannel
+                Case DrasaDex.enuGraphType.enuGraphTypeRegressionChannel
                     oGraph = New CDrawRegressionChannel
 
-                Case DrasaDex.enuGraphType.enuTironeLevels
+                Case DrasaDex.enuGraphType.enuGraphTypeTironeLevels
                     oGraph = New CDrawTironeLevels
 
-                Case DrasaDex.enuGraphType.enuVline
+                Case DrasaDex.enuGraphType.enuGraphTypeVLine
                     oGraph = New CDrawVLine
 
-                Case DrasaDex.enuGraphType.enuArrow
+                Case DrasaDex.enuGraphType.enuGraphTypeArrow
                     oGraph = New CDrawArrow
 
-                Case DrasaDex.enuGraphType.enuInsideRange
+                Case DrasaDex.enuGraphType.enuGraphTypeInsideRange
                     oGraph = New CDrawRectangle
                     CType(oGraph, CDrawRectangle).InRange = True
 
-                Case DrasaDex.enuGraphType.enuOutsideRange
+                Case DrasaDex.enuGraphType.enuGraphTypeOutsideRange
                     oGraph = New CDrawOutsideRange
 
-                Case DrasaDex.enuGraphType.enuTarget
+                Case DrasaDex.enuGraphType.enuGraphTypeTarget
                     oGraph = New CDrawTarget
 
-                Case DrasaDex.enuGraphType.enuSine
+                Case DrasaDex.enuGraphType.enuGraphTypeSineWave
                     oGraph = New CDrawSineWave
 
                 Case Else
@@ -441,14 +441,14 @@ Friend Class frmTrendLineSet
 
     Private Sub SetGraphSettings(ByVal oGraph As DrasaDex.IOTGraph)
 
-        If oGraph.Type = enuGraphType.enuPitchFork OrElse oGraph.Type = enuGraphType.enuFibExt Then
+        If oGraph.Type = enuGraphType.enuGraphTypePitchfork OrElse oGraph.Type = enuGraphType.enuGraphTypeFibonacciExt Then
             oGraph.SetProperties(2, cboStyle.SelectedIndex)
             oGraph.SetProperties(0, CShort(UdLineWidth.Value))
             ' ToOle gives the colour as 0x00BBGGRR, and the Or sets the top byte. Pure red becomes
             ' &HFF0000FF. ReadSettings masks with &HFFFFFF to drop that byte before FromOle, so
             ' both sides must change together.
             oGraph.SetProperties(1, System.Drawing.ColorTranslator.ToOle(txtColor.BackColor) Or &HFF000000)
-        ElseIf (oGraph.Type = enuGraphType.enuOutsideRange) Then
+        ElseIf (oGraph.Type = enuGraphType.enuGraphTypeOutsideRange) Then
             oGraph.SetProperties(0, cboStyle.SelectedIndex)
             oGraph.SetProperties(1, CShort(UdLineWidth.Value))
             oGraph.SetProperties(2, System.Drawing.ColorTranslator.ToOle(txtColor.BackColor) Or &HFF000000)
@@ -459,13 +459,13 @@ Friend Class frmTrendLineSet
         End If
 
         Select Case oGraph.Type
-            Case DrasaDex.enuGraphType.enu8th, DrasaDex.enuGraphType.enuReward, DrasaDex.enuGraphType.enuSquareRoot
-                If oGraph.Type = enuGraphType.enu8th Then
+            Case DrasaDex.enuGraphType.enuGraphTypeEights, DrasaDex.enuGraphType.enuGraphTypeRewardRisk, DrasaDex.enuGraphType.enuGraphTypeSquareRoot
+                If oGraph.Type = enuGraphType.enuGraphTypeEights Then
                     ' CheckInput has already limited this text to 1 to 16 for eighths.
                     oGraph.SetProperties(50, CShort(txtDivideBy.Text))
                     oGraph.SetProperties(108, CBool(chkAlert.CheckState))
                 Else
-                    If oGraph.Type = enuGraphType.enuReward Then
+                    If oGraph.Type = enuGraphType.enuGraphTypeRewardRisk Then
                         ' The reward/risk ratio is stored as a Single in property 1. This is the
                         ' same index that pitchforks use for colour.
                         oGraph.SetProperties(1, CSng(txtDivideBy.Text))
@@ -485,7 +485,7 @@ Friend Class frmTrendLineSet
                 ' CheckInput limits this to 1 to 32000, which fits in a Short.
                 oGraph.SetProperties(53, CShort(txtNumExtendBars.Text))
 
-            Case DrasaDex.enuGraphType.enuTrendLine, DrasaDex.enuGraphType.enuReturnLine, DrasaDex.enuGraphType.enuAbzweigung
+            Case DrasaDex.enuGraphType.enuGraphTypeSegment, DrasaDex.enuGraphType.enuGraphTypeReturnLine, DrasaDex.enuGraphType.enuGraphTypeBranchLine
                 oGraph.SetProperties(108, CBool(chkAlert.CheckState))
         End Select
 
@@ -501,12 +501,12 @@ Friend Class frmTrendLineSet
 
         ' Only eighths, square root and reward lines have numeric fields to check. For reward
         ' lines only the bar count is checked here.
-        If moGraph.Type = enuGraphType.enu8th Or moGraph.Type = enuGraphType.enuSquareRoot Or moGraph.Type = enuGraphType.enuReward Then
+        If moGraph.Type = enuGraphType.enuGraphTypeEights Or moGraph.Type = enuGraphType.enuGraphTypeSquareRoot Or moGraph.Type = enuGraphType.enuGraphTypeRewardRisk Then
             If Not CheckInteger(CType(txtNumExtendBars, Control), 1, 32000) Then
                 Exit Function
             End If
 
-            If moGraph.Type = enuGraphType.enu8th Then
+            If moGraph.Type = enuGraphType.enuGraphTypeEights Then
                 If Not CheckInteger(CType(txtDivideBy, Control), 1, 16) Then
                     Exit Function
                 End If

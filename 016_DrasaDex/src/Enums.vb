@@ -252,6 +252,16 @@ Public Enum enuGraphType
     enuGraphTypeInsideRange
     enuGraphTypeOutsideRange
     enuGraphTypeSineWave
+    ' Line kinds of the drawing tools and their settings dialog (014).
+    enuGraphTypeDashedHLine
+    enuGraphTypeHLine
+    enuGraphTypeSquareRoot
+    enuGraphTypeReturnLine
+    enuGraphTypeBranchLine
+    enuGraphTypeELine
+    enuGraphTypeOutsideBar
+    enuGraphTypeFibonacciFan
+    enuGraphTypeEnvelope
 End Enum
 
 <Guid("22A39AAD-907D-4AF0-909E-E927136337C4")>
@@ -268,6 +278,12 @@ Public Enum enuGraphProp
     enuGraphPoints = -9994
     enuGraphTPExchange = -9993
     enuGraphPropShowAcrossAllTimeframes = -9992
+    ' Tool state the drawing tools (014) hand through Get/SetProperties.
+    enuGraphPropRealLine = -9991
+    enuGraphPropSelected = -9990
+    enuGraphPropPaintable = -9989
+    enuGraphPropTextUseBaseFont = -9988
+    enuGraphPropTextFontSize = -9987
 End Enum
 
 ''' <summary>
@@ -1312,6 +1328,8 @@ Public Enum enuLineStyle
     enuLineStyleDashDot = 3
     enuLineStyleDashDotDot = 4
     enuLineStyleLast = 4
+    ' Draws nothing (014's Fibonacci selection marks).
+    enuLineStyleTransparent = 5
 End Enum
 
 
