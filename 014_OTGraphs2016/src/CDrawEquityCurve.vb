@@ -469,7 +469,7 @@ Public Class CDrawEquityCurve
         Dim fUserY As Single
         Dim fLenght As Single
         Dim sCaption As String
-        Dim fnt As stdole.IFontDisp
+        Dim fnt As System.Drawing.Font
 
         moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
 

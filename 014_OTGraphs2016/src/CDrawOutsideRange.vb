@@ -856,4 +856,9 @@ Public Class CDrawOutsideRange
         End With
     End Sub
 
+    ' The anchor points in user units (bar offset, price), for the chart's enuGraphPoints query.
+    Private Function GraphPoints() As TypePoint()
+        Return New TypePoint() {New TypePoint With {.dX = mfX1, .dY = mfY1}, New TypePoint With {.dX = mfX2, .dY = mfY2}}
+    End Function
+
 End Class

@@ -804,4 +804,9 @@ Inherits CGraphBase
     End Set
   End Property
 
+  ' The anchor points in user units (bar offset, price), for the chart's enuGraphPoints query.
+  Private Function GraphPoints() As TypePoint()
+    Return New TypePoint() {New TypePoint With {.dX = mfX1, .dY = mfY1}, New TypePoint With {.dX = mfX2, .dY = mfY2}}
+  End Function
+
 End Class

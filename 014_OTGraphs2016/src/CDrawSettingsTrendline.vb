@@ -13,7 +13,7 @@ Friend Class CDrawSettingsTrendline
     Friend bEnabled As Boolean
     Friend bAlert As Boolean
     Friend sTemplate As String = ""
-    Friend nChartZone As enuPCDChartZone
+    Friend nChartZone As Byte
     Friend sTPExchange As String = ""
 
     Public Sub New()
@@ -30,7 +30,7 @@ Friend Class CDrawSettingsTrendline
         bEnabled = CBool(oReader.ReadInt16)
         bAlert = CBool(oReader.ReadInt16)
         sTemplate = oReader.ReadString()
-        nChartZone = CType(oReader.ReadInt32, enuPCDChartZone)
+        nChartZone = oReader.ReadByte
         nCompression = oReader.ReadInt16
         sTPExchange = oReader.ReadString()
         bShowAcrossTimeframes = CBool(oReader.ReadInt16)
@@ -44,7 +44,7 @@ Friend Class CDrawSettingsTrendline
         oWriter.Write(CShort(bEnabled))
         oWriter.Write(CShort(bAlert))
         oWriter.Write(sTemplate)
-        oWriter.Write(CInt(nChartZone))
+        oWriter.Write(nChartZone)
         oWriter.Write(nCompression)
         oWriter.Write(sTPExchange)
         oWriter.Write(CShort(bShowAcrossTimeframes))

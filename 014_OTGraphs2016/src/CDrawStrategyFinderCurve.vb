@@ -402,7 +402,7 @@ Public Class CDrawStrategyFinderCurve
         Dim fEndTBO As Single
         Dim fCenterTBO As Single
         Dim fWidth As Single
-        Dim fFont As stdole.IFontDisp
+        Dim fFont As System.Drawing.Font
 
         If mtRunResults.atResults Is Nothing Then Exit Sub
 
@@ -452,7 +452,7 @@ Public Class CDrawStrategyFinderCurve
         Dim fTextUserX As Single
         Dim fTextUserY As Single
         Dim fTextWidth As Single
-        Dim fFont As stdole.IFontDisp
+        Dim fFont As System.Drawing.Font
 
         moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.PCD_MAIN)
 

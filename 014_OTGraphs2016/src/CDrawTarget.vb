@@ -886,4 +886,9 @@ Public Class CDrawTarget
       End If
 
    End Function
+   ' The anchor points in user units (bar offset, price), for the chart's enuGraphPoints query.
+   Private Function GraphPoints() As TypePoint()
+      Return New TypePoint() {New TypePoint With {.dX = mfX1, .dY = mfY1}}
+   End Function
+
 End Class

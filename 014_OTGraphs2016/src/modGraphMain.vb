@@ -86,4 +86,19 @@ Module modGraphMain
 
   End Function
 
+  ' True when (fX, fY) lies inside or on the triangle (fX1, fY1)-(fX2, fY2)-(fX3, fY3): the three edge
+  ' cross products do not change sign.
+  Public Function PointInsideTriangle(ByVal fX As Single, ByVal fY As Single, ByVal fX1 As Single, ByVal fY1 As Single, ByVal fX2 As Single, ByVal fY2 As Single, ByVal fX3 As Single, ByVal fY3 As Single) As Boolean
+    Dim d1 As Double = (fX - fX2) * (fY1 - fY2) - (fX1 - fX2) * (fY - fY2)
+    Dim d2 As Double = (fX - fX3) * (fY2 - fY3) - (fX2 - fX3) * (fY - fY3)
+    Dim d3 As Double = (fX - fX1) * (fY3 - fY1) - (fX3 - fX1) * (fY - fY1)
+    Return Not ((d1 < 0 Or d2 < 0 Or d3 < 0) And (d1 > 0 Or d2 > 0 Or d3 > 0))
+  End Function
+
+  ' Puts both ends of a line on whole bars, so ends dropped between bars land on a bar; prices stay.
+  Public Sub RoundLineX(ByRef fX1 As Single, ByRef fY1 As Single, ByRef fX2 As Single, ByRef fY2 As Single)
+    fX1 = CSng(Math.Round(fX1))
+    fX2 = CSng(Math.Round(fX2))
+  End Sub
+
 End Module

@@ -8,8 +8,8 @@ Public Interface IOTPicture
     Property BackColor() As Integer
     Property DrawMode() As enuPCDDrawMode
     Property DrawScale() As Integer
-    Property LineStyle() As Integer
-    Property LineWidth() As Integer
+    Property LineStyle() As enuLineStyle
+    Property LineWidth() As Short
     Property UseClip() As Boolean
     Property BufferDrawing() As Boolean
     ReadOnly Property PriceMagnet() As Boolean
