@@ -1,0 +1,61 @@
+Imports DrasaDex
+Imports OTGraphs2016
+Imports Xunit
+
+Public Class DrawToolTests
+
+    Private Const L As enuMouseButtons = enuMouseButtons.enuLeftButton
+
+    ' 40 daily bars from 5 Jan 2015; the canvas is 400 x 200 pixels, 10 pixels a bar, 2 pixels a point.
+    Private Shared Function MakeDP() As COTDPBase
+        Dim ad(39) As Date, af(39) As Single
+        For i As Integer = 0 To 39 : ad(i) = #1/5/2015#.AddDays(i) : af(i) = 50 + i : Next
+        Dim oDP As New COTDPBase
+        oDP.SetPriceArr(40, af, af, af, af, af, ad, Nothing)
+        Return oDP
+    End Function
+
+    Private Shared Function Place(oGraph As IOTGraph, oCanvas As CCanvas, oDP As COTDPBase, fX1 As Single, fY1 As Single, fX2 As Single, fY2 As Single) As IOTGraph
+        oGraph.GraphScale = 1
+        oGraph.Initialize(oCanvas, Nothing, oDP)
+        oGraph.MouseDown(L, 0, fX1, fY1, 0, 0, 400, 200)
+        oGraph.MouseMove(L, 0, fX2, fY2, 0, 0, 400, 200)
+        oGraph.MouseUp(L, 0, fX2, fY2, 0, 0, 400, 200)
+        Return oGraph
+    End Function
+
+    Private Shared Sub AssertLine(l As CCanvas.TLine, fX1 As Single, fY1 As Single, fX2 As Single, fY2 As Single)
+        Assert.Equal({fX1, fY1, fX2, fY2}, {l.fX1, l.fY1, l.fX2, l.fY2})
+    End Sub
+
+    <Fact>
+    Public Sub TrendLine_PlacedHitAndMovedByMouse()
+        Dim oCanvas As New CCanvas
+        ' pressed at bar 5 / price 50, released at bar 25 / price 70
+        Dim oGraph As IOTGraph = Place(New CDrawTrendline, oCanvas, MakeDP(), 50, 100, 250, 60)
+        AssertLine(oCanvas.Solid().Last(), 5, 50, 25, 70)
+        Assert.True(oGraph.Delete(150, 80, 0, 0, 400, 200))
+        Assert.False(oGraph.Delete(150, 150, 0, 0, 400, 200))
+        ' dragging the middle moves both ends 5 bars right and 10 points up
+        Assert.True(oGraph.MouseDown(L, 0, 150, 80, 0, 0, 400, 200))
+        oGraph.MouseMove(L, 0, 200, 60, 0, 0, 400, 200)
+        oGraph.MouseUp(L, 0, 200, 60, 0, 0, 400, 200)
+        AssertLine(oCanvas.Solid().Last(), 10, 60, 30, 80)
+        Assert.True(oCanvas.Changes >= 2)
+    End Sub
+
+    <Fact>
+    Public Sub TrendLine_SettingsSavedAndLoaded()
+        Dim oDP As COTDPBase = MakeDP()
+        Dim oSaved As IOTGraph = Place(New CDrawTrendline, New CCanvas, oDP, 50, 100, 250, 60)
+        oSaved.SetProperties(enuTrendlineProp.enuLinePropColor, &HFF00)
+        Dim oCanvas As New CCanvas, oLoaded As IOTGraph = New CDrawTrendline
+        oLoaded.GraphScale = 1
+        oLoaded.Initialize(oCanvas, Nothing, oDP)
+        oLoaded.SetSettings(oSaved.GetSettings())
+        oLoaded.Draw(0, 0, 400, 200, 0, 39)
+        AssertLine(oCanvas.Solid().Last(), 5, 50, 25, 70)
+        Assert.Equal(&HFF00, CInt(oLoaded.GetProperties(enuTrendlineProp.enuLinePropColor)))
+    End Sub
+
+End Class
