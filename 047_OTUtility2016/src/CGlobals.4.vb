@@ -78,7 +78,7 @@ Partial Public Class CGlobals
             Dim sEH As String = String.Empty
 
             Try
-                RELEASE_TYPE = enuReleaseType.OTWStandard
+                RELEASE_TYPE = RELEASETYPE
             Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sEH)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sEH, False)
             End Try

@@ -111,11 +111,11 @@ Partial Public Class CGlobals
         Else
 
             Select Case goGlobals.Mode
-                Case enuMode.enuGameMode
+                Case enuMode.GAME_MODE
                     GetTestingEnvironment = enuTestingEnvironment.enuTestingEnvironmentGame
-                Case enuMode.enuProfileMode, enuMode.enuStudentMode
+                Case enuMode.REAL_MODE, enuMode.REMOTE_MODE
                     If goProfile Is Nothing = False Then
-                        If goProfile.ProfileMode = enuProfileMode.enuProfileModeTest Then
+                        If goProfile.ProfileMode = enuProfileMode.enuTest Then
                             GetTestingEnvironment = enuTestingEnvironment.enuTestingEnvironmentTestProfile
                         Else
                             GetTestingEnvironment = enuTestingEnvironment.enuTestingEnvironmentDefault

@@ -8,7 +8,6 @@ Imports System.Runtime.InteropServices
 
 Imports DrasaDex
 
-<ComClass("E55BFD47-730D-4FF6-B6B5-03CF723C7F53", "51D04219-ABD4-4E0F-A96C-E847BA0F4161")> _
 Partial Public Class CProfile : Implements IWorld, IDisposable
     '---------------------------------------------------------------------------------------
     ' Module    : CProfile

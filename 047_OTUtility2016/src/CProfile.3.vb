@@ -2,7 +2,6 @@ Imports System.Xml
 Imports System.Runtime.InteropServices
 Imports DrasaDex
 
-<ComClass("E55BFD47-730D-4FF6-B6B5-03CF723C7F53", "51D04219-ABD4-4E0F-A96C-E847BA0F4161")>
 Partial Public Class CProfile
     Implements IWorld
     ''=====================================================================================
@@ -22,7 +21,7 @@ Partial Public Class CProfile
                 For i = 0 To .NumParameters - 1
                     ' String parameters take their value from asParameterString. Every other type
                     ' takes it from afParameterSingle.
-                    If anParameterType(i) = enuParamType.PTString Then
+                    If anParameterType(i) = enuParamType.enuParamTypeString Then
                         .ParameterValueString(i) = asParameterString(i)
                     Else
                         .ParameterValue(i) = afParameterSingle(i)
@@ -52,7 +51,7 @@ Partial Public Class CProfile
                 .WriteAttributeString("name", asParameterName(i))
                 ' The type is written as the enum's integer value.
                 .WriteAttributeString("type", CInt(anParameterType(i)).ToString)
-                If anParameterType(i) = enuParamType.PTString Then
+                If anParameterType(i) = enuParamType.enuParamTypeString Then
                     .WriteAttributeString("value", asParameterString(i))
                 Else
                     ' Single.ToString formats with the current culture, so the decimal separator
@@ -133,7 +132,7 @@ Partial Public Class CProfile
             ' These defaults are what callers get when goVote is Nothing or no period matches: day
             ' data, compression 1, no parameters.
             sParameters = String.Empty
-            nBasePeriodicity = enuPeriodicity.DayData
+            nBasePeriodicity = enuPeriodicity.enuPeriodDaily
             nBaseCompression = 1
 
             If goVote Is Nothing Then Exit Sub
@@ -151,7 +150,7 @@ Partial Public Class CProfile
                 ' A base periodicity of 0 means the period has no base, so tick data with
                 ' compression 1 is used.
                 If oPeriod.BasePeriodicity = 0 Then
-                    nBasePeriodicity = enuPeriodicity.TickData
+                    nBasePeriodicity = enuPeriodicity.enuPeriodTicks
                     nBaseCompression = 1
                 Else
                     nBasePeriodicity = oPeriod.BasePeriodicity
@@ -184,7 +183,7 @@ Partial Public Class CProfile
             If goVote Is Nothing Then
                 ' Without a period table, a new period with a day-data base is built on every call
                 ' and is not cached.
-                Return New CPeriod(nPeriodicity, nCompression, enuPeriodicity.DayData, 1, String.Empty)
+                Return New CPeriod(nPeriodicity, nCompression, enuPeriodicity.enuPeriodDaily, 1, String.Empty)
             Else
                 Return goVote(nPeriodicity, nCompression)
             End If
@@ -229,7 +228,7 @@ Partial Public Class CProfile
         Try
             ' Time-based periods other than StockData serve as their own base. All others are
             ' resolved through the period table.
-            If CPeriod.IsTimeBased(nPeriodicity) AndAlso nPeriodicity <> enuPeriodicity.StockData Then
+            If CPeriod.IsTimeBased(nPeriodicity) AndAlso nPeriodicity <> enuPeriodicity.enuPeriodDaily Then
                 nBasePeriodicity = nPeriodicity
                 nBaseCompression = nCompression
             Else

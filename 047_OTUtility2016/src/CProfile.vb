@@ -57,7 +57,7 @@ Implements DrasaDex.IWorld
         End Try
     End Sub
 
-    ReadOnly Property DSSSettings() As CProfileDSSSettings Implements DrasaDex.IWorld.DSSSettings
+    ReadOnly Property DSSSettings() As CProfileDSSSettings
         Get
             Dim sNativeInfo As String = String.Empty
 
@@ -506,7 +506,7 @@ Implements DrasaDex.IWorld
         End Set
     End Property
 
-    ReadOnly Property ProfileMode() As DrasaDex.enuProfileMode
+    ReadOnly Property ProfileMode() As DrasaDex.enuProfileMode Implements DrasaDex.IWorld.ProfileMode
         Get
             Dim sNativeInfo As String = String.Empty
 
@@ -525,7 +525,7 @@ Implements DrasaDex.IWorld
 
             Try
                 Call Initialize()
-                IsEODProfile = mnProfileMode = DrasaDex.enuProfileMode.profileEOD
+                IsEODProfile = mnProfileMode = DrasaDex.enuProfileMode.enuEOD
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try

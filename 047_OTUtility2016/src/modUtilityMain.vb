@@ -26,6 +26,10 @@ Public Module modUtilityMain
     Public goCheckEntitlementsFinished As New System.Threading.ManualResetEvent(False)
 
     Public goProfileIni As CIni
+    Public goProfile As CProfile
+    Public goIDataServer As DrasaDex.IDataServer
+    Public gbAutoTesting As Boolean
+    Public gnInternetTimeOut As Integer
     Public goWorld As DrasaDex.IWorld
     Public goBrokerManager As DrasaDex.IBrokerManager
     Public goAlertManager As DrasaDex.IAlertManager

@@ -1,0 +1,26 @@
+Option Explicit On
+
+' Database helpers of the utility library: the one DAO engine of the process and small helpers
+' for building SQL and reading table definitions.
+Public Module modDBUtils
+
+    Private moDBEngine As dao.DBEngine
+
+    Public Function goDBEngine() As dao.DBEngine
+        If moDBEngine Is Nothing Then moDBEngine = New dao.DBEngineClass
+        Return moDBEngine
+    End Function
+
+    Public Function DAOFieldExists(ByVal oTable As dao.TableDef, ByVal sField As String) As Boolean
+        For i As Integer = 0 To oTable.Fields.Count - 1
+            If String.Compare(oTable.Fields(i).Name, sField, True) = 0 Then Return True
+        Next
+        Return False
+    End Function
+
+    ' Makes a string safe inside a quoted SQL literal: O'Neil becomes O' & Chr(39) & 'Neil.
+    Public Function SQLFixup(ByVal sStr As String) As String
+        Return Replace(Replace(sStr, "'", "' & Chr(39)  & '"), "|", "' & Chr(124)  & '")
+    End Function
+
+End Module
