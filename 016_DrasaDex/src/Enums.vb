@@ -98,6 +98,7 @@ Public Enum enuMode
     REMOTE_MODE
     SIMULATION_MODE
     HOT_STRATEGY_FINDER_MODE
+    ImRdWrOnly ' OTUtility2016.CMsgBox.MessageBox: centre the box on the window given
 End Enum
 
 ''' <summary>

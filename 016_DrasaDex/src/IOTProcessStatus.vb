@@ -57,4 +57,5 @@ Public Interface IOTProcessStatus
     Property mnuStrategyFinderVisible() As Boolean
     ReadOnly Property SBHeight() As Single
     ReadOnly Property SBTop() As Single
+    Property GameSymbol() As String
 End Interface

@@ -217,7 +217,11 @@ Public Class CIni
         For i As Integer = nStart + 1 To asLines.Count - 1
             If asLines(i).TrimStart.StartsWith("[") Then Exit For
             Dim nPos As Integer = asLines(i).IndexOf("="c)
-            If nPos > 0 Then colItems(asLines(i).Substring(0, nPos).Trim) = asLines(i).Substring(nPos + 1).Trim
+            If nPos > 0 Then
+                colItems(asLines(i).Substring(0, nPos).Trim) = asLines(i).Substring(nPos + 1).Trim
+            ElseIf nPos < 0 AndAlso asLines(i).Trim <> "" AndAlso Not asLines(i).TrimStart.StartsWith(";") Then
+                colItems(asLines(i).Trim) = sDefault
+            End If
         Next
         Return colItems
     End Function

@@ -15,6 +15,7 @@ Public Class frmMain
 
     <STAThread()> _
     Public Shared Sub Main()
+        InitError(AppPath(), ERROR_LOG)
         Application.EnableVisualStyles()
         Application.Run(New frmMain)
     End Sub

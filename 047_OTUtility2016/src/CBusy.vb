@@ -1,14 +1,14 @@
 Option Strict On
 Option Explicit On
 
-Imports VersionCheck.modMain
+Imports DrasaDex
 
 ''' <summary>
 ''' The class and interface GUIDs identify this type to COM clients. Changing them breaks callers
 ''' registered against the current values.
 ''' </summary>
 <ComClass("A9BF1C61-F841-4640-B877-59D463A3A7E2", "17A58F67-F70F-4014-AB44-9C62156F692C")> _
-Public Class CBusy
+Partial Public Class CBusy
     Implements INSMouse
     Implements IOTProcessStatus
 
