@@ -1550,12 +1550,12 @@ lblReturn:
         ' Trading, audit and review use the newest record. Lab and game use the record at their
         ' market date. Other modes leave every output untouched.
         Select Case goGlobals.Mode
-            Case enuMode.enuModeTrading, enuMode.enuModeAudit, enuMode.enuModeReview
+            Case enuMode.REAL_MODE, enuMode.AUDIT_MODE, enuMode.REVIEW_MODE
                 nEndRec = oDP.NumRec - 1
                 dEndDate = oDP.Date(nEndRec)
                 dLastClose = oDP.Close(nEndRec)
 
-            Case enuMode.enuModeLab
+            Case enuMode.LAB_MODE
                 dLabMarketDate = goGlobals.LabMarketDate
                 nEndRec = oDP.FindRecordByDate(dLabMarketDate)
                 ' If the market date has no record, nEndRec is left negative and the date and
@@ -1565,7 +1565,7 @@ lblReturn:
                     dLastClose = oDP.Close(nEndRec)
                 End If
 
-            Case enuMode.enuModeGame
+            Case enuMode.GAME_MODE
                 dLabMarketDate = goGlobals.GameMarketDate
                 nEndRec = oDP.FindRecordByDate(dLabMarketDate)
                 If nEndRec >= 0 Then

@@ -305,10 +305,10 @@ Public Class CDrawTrendline
             If moDP IsNot Nothing Then
 
                 'the chart could have changed the period by setting scope and the moSettings wouldn't be updated
-                If moDP.Periodicity <> moSettings.nPeriod Or moDP.Compression <> moSettings.nCompression Then
-                    ' Dates are rebuilt from the bar positions only when the chart's timeframe
-                    ' differs from the stored one. Otherwise the stored dates are written as they
-                    ' stand.
+                If moDP.Periodicity = moSettings.nPeriod And moDP.Compression = moSettings.nCompression Then
+                    ' Dates are rebuilt from the bar positions when the chart shows the line's own
+                    ' timeframe (as the other tools do). Otherwise the stored dates are written as
+                    ' they stand.
                     moSettings.dX1 = ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     moSettings.dX2 = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                 End If

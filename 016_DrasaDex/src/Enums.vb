@@ -99,6 +99,8 @@ Public Enum enuMode
     SIMULATION_MODE
     HOT_STRATEGY_FINDER_MODE
     ImRdWrOnly ' OTUtility2016.CMsgBox.MessageBox: centre the box on the window given
+    AUDIT_MODE ' 014 CDrawFulcrum: audit and review read the newest bar like real trading
+    REVIEW_MODE
 End Enum
 
 ''' <summary>

@@ -6,6 +6,11 @@ Public Class DrawToolTests
 
     Private Const L As enuMouseButtons = enuMouseButtons.enuLeftButton
 
+    ' The tools' Catch filters need the error log set up, as the program's start does.
+    Shared Sub New()
+        modOTError.InitError(IO.Path.GetTempPath(), "otgraphs_tests.log")
+    End Sub
+
     ' 40 daily bars from 5 Jan 2015; the canvas is 400 x 200 pixels, 10 pixels a bar, 2 pixels a point.
     Private Shared Function MakeDP() As COTDPBase
         Dim ad(39) As Date, af(39) As Single
