@@ -22,7 +22,9 @@ namespace ADODB
             if (ConnectionString != null) this.ConnectionString = ConnectionString;
             var m = Regex.Match(this.ConnectionString, @"Data Source\s*=\s*""?([^;""]+)", RegexOptions.IgnoreCase);
             if (!m.Success) throw new ArgumentException("No Data Source in the connection string.");
-            Sqlite = new SqliteConnection("Data Source=" + m.Groups[1].Value.Trim() + ";Version=3");
+            string path = m.Groups[1].Value.Trim();
+            if (System.IO.Path.DirectorySeparatorChar == '/') path = path.Replace('\\', '/');
+            Sqlite = new SqliteConnection("Data Source=" + path + ";Version=3");
             Sqlite.Open();
         }
 

@@ -17,6 +17,8 @@ namespace DAO
         internal static SqliteConnection Open(string path, bool readOnly)
         {
             if (!registered) { SqliteFunction.RegisterFunction(typeof(FixFunction)); registered = true; }
+            // The program names its files with Windows paths; SQLite opens them itself, past Mono's path mapping.
+            if (System.IO.Path.DirectorySeparatorChar == '/') path = path.Replace('\\', '/');
             var cn = new SqliteConnection("Data Source=" + path + ";Version=3" + (readOnly ? ";Read Only=True" : ""));
             cn.Open();
             return cn;

@@ -82,6 +82,7 @@ Public Class UtilityTests
     <Fact>
     Public Sub ProfileSettingsAreSavedAndLoadedBack()
         Dim sName As String = "T" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        IO.Directory.CreateDirectory(IO.Path.Combine(AppPath(), "PROFILES"))
         Dim oProfile As New CProfile
         oProfile.Name = sName
         oProfile.Create(enuProfileType.enuFutures, enuProfileMode.enuRT)
