@@ -37,7 +37,7 @@ Public Class CStoreEngine
         Dim sFilterStack As String = ""
 
         Try
-
+            InitializeRemoteChannel()
         Catch ex As Exception When FilterNativeException(GetExceptionPointers(), sFilterStack) = True
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sFilterStack, False)
         End Try
@@ -46,23 +46,25 @@ Public Class CStoreEngine
     Private Sub InitializeRemoteChannel()
         Const lProcId As Long = 1806
 
-        ' Port 0 lets the system pick a free port, and rejectRemoteRequests accepts calls from
-        ' this machine only. The empty name keeps it from clashing with other registered channels
-        ' over a default name.
+        ' The port comes from the EnginePort setting (0 or none lets the system pick a free port); the
+        ' channel listens on loopback and rejectRemoteRequests accepts calls from this machine only.
+        ' The empty name keeps it from clashing with other registered channels over a default name.
         Dim oProp As Hashtable = New Hashtable
         Try
 
             oProp("name") = ""
-            oProp("port") = 0
+            oProp("port") = CInt(Val(System.Configuration.ConfigurationManager.AppSettings("EnginePort")))
+            oProp("bindTo") = Net.IPAddress.Loopback.ToString()
             oProp("rejectRemoteRequests") = True
 
             moChannel = New TcpChannel(oProp, Nothing, Nothing)
             ChannelServices.RegisterChannel(moChannel)
+            RemotingServices.Marshal(Me, "CStoreEngine")
 
         Catch ex As Exception
 
             ' A failure is logged but not rethrown, so moChannel may be left as Nothing.
-            LogError(ex, Err.Number, Err.Description & vbNewLine & "WARNING! OmniPilot application will not function properly.", True)
+            LogError(ex, Err.Number, Err.Description & vbNewLine & "WARNING! OmniPilot application will not function properly.", ex.StackTrace, True)
 
         End Try
 
@@ -82,6 +84,7 @@ Public Class CStoreEngine
             If (moChannel IsNot Nothing) Then
                 moChannel.StopListening(Nothing)
                 ChannelServices.UnregisterChannel(moChannel)
+                RemotingServices.Disconnect(Me)
             End If
 
             moChannel = Nothing

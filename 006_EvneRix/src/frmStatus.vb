@@ -23,6 +23,7 @@ Partial Public Class frmStatus
     ''' hides it.
     ''' </summary>
     Private mbClosing As Boolean
+    Private moEngine As CStoreEngine
 
     Public Sub New()
         MyBase.New()
@@ -54,6 +55,8 @@ Partial Public Class frmStatus
             NotifyIcon.ContextMenu = ContextMenuPopup
             ' Once the form has loaded, TimerStatus ticks every 10000 ms, which is 10 seconds.
             TimerStatus.Enabled = True
+            moEngine = New CStoreEngine
+            moEngine.Initialize()
 
         Catch ex As Exception When FilterNativeException(GetExceptionPointers(), sFilterStack) = True
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sFilterStack, True)
@@ -78,6 +81,7 @@ Partial Public Class frmStatus
                 ' The icon is hidden and disposed so that it does not stay in the tray after the
                 ' process ends.
                 NotifyIcon.Dispose()
+                If moEngine IsNot Nothing Then moEngine.Dispose1()
             Else
                 ' Cancelling keeps the process alive in the tray, and only mbClosing lets a close
                 ' go through.
