@@ -103,4 +103,28 @@ Public Class UtilityTests
         IO.File.Delete(oLoaded.ProfileDatabase)
     End Sub
 
+    <Fact>
+    Public Sub AnalyzeSettingsFollowTheProfilesTestSettings()
+        Dim oProfile As New CProfile With {.Name = "T" & Guid.NewGuid.ToString("N").Substring(0, 8)}
+        oProfile.Create(enuProfileType.enuStocks, enuProfileMode.enuEOD)
+        oProfile.FixedMarketDate = True
+        oProfile.MarketDate = #3/15/2024#
+        Dim oIni As New CIni(oProfile.ProfileDatabase, "INI"), tSettings As TypeAnalyzeSettings
+        oIni.SaveData("Test Settings", "nLenFT", 5)
+        oProfile.LoadTestSettings()
+        oProfile.GetAnalyzeSettings(Nothing, enuPeriodicity.enuPeriodDaily, 1, tSettings)
+        Assert.True(tSettings.bFloatingBacktest)
+        Assert.Equal(#3/10/2024#, tSettings.dBTEndDate)
+        Assert.Equal(#3/15/2024#, tSettings.dFTEndDate)
+
+        oIni.SaveData("Test Settings", "bFloatingBacktest", False)
+        oIni.SaveData("Test Settings", "dBTFixedEndDate", #1/31/2024#)
+        oProfile.LoadTestSettings()
+        oProfile.GetAnalyzeSettings(Nothing, enuPeriodicity.enuPeriodDaily, 1, tSettings)
+        Assert.Equal(#1/31/2024#, tSettings.dBTEndDate)
+        oIni.Dispose()
+        oProfile.Dispose()
+        IO.File.Delete(oProfile.ProfileDatabase)
+    End Sub
+
 End Class
