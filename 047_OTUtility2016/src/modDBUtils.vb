@@ -23,4 +23,19 @@ Public Module modDBUtils
         Return Replace(Replace(sStr, "'", "' & Chr(39)  & '"), "|", "' & Chr(124)  & '")
     End Function
 
+    ' vValue, or vDefault when it is Null or Nothing.
+    Public Function ScreenForNull(ByVal vValue As Object, ByVal vDefault As Object) As Object
+        Return If(vValue Is Nothing OrElse IsDBNull(vValue), vDefault, vValue)
+    End Function
+
+    ' A number as a Jet SQL literal: invariant culture, so the decimal point is always ".".
+    Public Function NumericToUS(ByVal vValue As Object) As String
+        Return Convert.ToString(vValue, Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    ' A date as a Jet #...# literal body: MM/dd/yyyy HH:mm:ss.
+    Public Function DateFormatToUS(ByVal dDate As Date) As String
+        Return dDate.ToString("MM\/dd\/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+    End Function
+
 End Module

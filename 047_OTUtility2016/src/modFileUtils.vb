@@ -1,0 +1,33 @@
+Option Explicit On
+
+' Folder copies (backups of settings folders).
+Public Module modFileUtils
+
+    Public Enum enuOverwriteMode
+        Never = 0
+        Always = 1
+        IfNewer = 2
+        ' the spellings callers use
+        eOverwriteAlways = Always
+        enuOverwriteAlways = Always
+    End Enum
+
+    ' Copies the files of sSource (with its subfolders when bRecursive) into sDest, making the
+    ' folders; bFlatten puts all files into sDest itself, bMove deletes each source file once copied.
+    ' An existing target file is replaced as nOverwrite says.
+    Public Sub CopyDirectory(ByVal sSource As String, ByVal bRecursive As Boolean, ByVal sDest As String, ByVal bFlatten As Boolean, ByVal bMove As Boolean, ByVal nOverwrite As enuOverwriteMode)
+        IO.Directory.CreateDirectory(sDest)
+        For Each sFile As String In IO.Directory.GetFiles(sSource)
+            Dim sTarget As String = IO.Path.Combine(sDest, IO.Path.GetFileName(sFile))
+            If IO.File.Exists(sTarget) AndAlso (nOverwrite = enuOverwriteMode.Never OrElse (nOverwrite = enuOverwriteMode.IfNewer AndAlso IO.File.GetLastWriteTime(sTarget) >= IO.File.GetLastWriteTime(sFile))) Then Continue For
+            IO.File.Copy(sFile, sTarget, True)
+            If bMove Then IO.File.Delete(sFile)
+        Next
+        If bRecursive Then
+            For Each sFolder As String In IO.Directory.GetDirectories(sSource)
+                CopyDirectory(sFolder, True, If(bFlatten, sDest, IO.Path.Combine(sDest, IO.Path.GetFileName(sFolder))), bFlatten, bMove, nOverwrite)
+            Next
+        End If
+    End Sub
+
+End Module
