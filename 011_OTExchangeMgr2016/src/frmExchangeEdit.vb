@@ -115,7 +115,7 @@ Friend Class frmExchangeEdit
                 sExchange = CStr(mdvExchanges(tdbExchanges.Bookmark).Item("Exchange"))
 
                 'validate
-                oTP = moTPMgr.GetReference(Nothing, sCountry, sExchange, enuPeriodicity.Period_1_Day, 1, enuNSTimeZone.tzDefault, Nothing)
+                oTP = moTPMgr.GetReference(Nothing, sCountry, sExchange, enuPeriodicity.enuPeriodDaily, 1, enuNSTimeZone.enuTZInvalid, Nothing)
 
                 If Not oTP Is Nothing Then
                     lblCountry.Text = sCountry
@@ -252,7 +252,7 @@ Friend Class frmExchangeEdit
         Try
             Dim frmEE As New frmEditExchange
 
-            If tdbExchanges.SelectedRows.Count >= 0 Then
+            If tdbExchanges.SelectedRows.Count > 0 Then
                 frmEE = New frmEditExchange
 
                 'get a reference to the selected exchange
@@ -378,7 +378,7 @@ Friend Class frmExchangeEdit
     ' *************************************************************************
     Private Sub LoadData()
         Dim sSQL As String
-        Dim dDR As OleDb.OleDbDataReader
+        Dim dDR As Common.DbDataReader
         Dim drNew As DataRow
 
         'build the sql to obtain the exchanges

@@ -198,7 +198,7 @@ Friend Class frmExchangeHolidayEdit
 	Private Sub LoadList(ByVal oList As System.Windows.Forms.ListBox, ByVal sQuery As String, ByVal sField As String)
 		
 		Dim iFieldOrdinal As Integer
-		Dim rs As OleDb.OleDbDataReader
+		Dim rs As Common.DbDataReader
 		
 		rs = gdbExchanges.GetDataReaderEx(sQuery)
 		
@@ -235,7 +235,7 @@ Friend Class frmExchangeHolidayEdit
 		
 		' This local constant has the same 1439 value as the class constant and hides it here.
 		Const TRADE_DAY_MINUTES As Short = (23 * 60) + 59
-		Dim rs As OleDb.OleDbDataReader
+		Dim rs As Common.DbDataReader
 		Dim dHolidayStartTime As Date
 		Dim dHolidayEndTime As Date
 		Dim sDisplay As String
@@ -256,9 +256,9 @@ Friend Class frmExchangeHolidayEdit
 		Do While rs.Read
 			' A null start or end reads as 1/1/2970.
 			dHolidayStartTime = DateScreenForNull(rs, "Start Time", #1/1/2970#)
-			dHolidayStartTime = goTZManager.ConvertDate(dHolidayStartTime, enuNSTimeZone.ciGMT, eTimeZoneID, False)
+			dHolidayStartTime = goTZManager.ConvertDate(dHolidayStartTime, enuNSTimeZone.enuTZGMT, eTimeZoneID, False)
 			dHolidayEndTime = DateScreenForNull(rs, "End Time", #1/1/2970#)
-			dHolidayEndTime = goTZManager.ConvertDate(dHolidayEndTime, enuNSTimeZone.ciGMT, eTimeZoneID, False)
+			dHolidayEndTime = goTZManager.ConvertDate(dHolidayEndTime, enuNSTimeZone.enuTZGMT, eTimeZoneID, False)
 			' A span of exactly 1439 minutes in exchange time is a full-day holiday, shown as the
 			' date alone.
 			If DateDiff(DateInterval.Minute, dHolidayStartTime, dHolidayEndTime) = TRADE_DAY_MINUTES Then
@@ -310,8 +310,8 @@ Friend Class frmExchangeHolidayEdit
 			' 0.0006944444444444445 of a day is 1/1440, one minute, so the first closed part ends
 			' one minute before the open time. For example, 09:30 becomes 09:29.
 			dStartDate = System.DateTime.FromOADate(dStartDate.ToOADate - 0.0006944444444444445)
-			dFullDayStartDate = goTZManager.ConvertDate(dFullDayStartDate, eTimeZoneID, enuNSTimeZone.ciGMT, False)
-			dStartDate = goTZManager.ConvertDate(dStartDate, eTimeZoneID, enuNSTimeZone.ciGMT, False)
+			dFullDayStartDate = goTZManager.ConvertDate(dFullDayStartDate, eTimeZoneID, enuNSTimeZone.enuTZGMT, False)
+			dStartDate = goTZManager.ConvertDate(dStartDate, eTimeZoneID, enuNSTimeZone.enuTZGMT, False)
 			' The morning part is written only when it is not empty, which is checked after both
 			' ends are in GMT.
 			If dStartDate > dFullDayStartDate Then
@@ -322,8 +322,8 @@ Friend Class frmExchangeHolidayEdit
 					bNotNew = True
 				End If
 			End If
-			dFullDayEndDate = goTZManager.ConvertDate(dFullDayEndDate, eTimeZoneID, enuNSTimeZone.ciGMT, False)
-			dEndDate = goTZManager.ConvertDate(dEndDate, eTimeZoneID, enuNSTimeZone.ciGMT, False)
+			dFullDayEndDate = goTZManager.ConvertDate(dFullDayEndDate, eTimeZoneID, enuNSTimeZone.enuTZGMT, False)
+			dEndDate = goTZManager.ConvertDate(dEndDate, eTimeZoneID, enuNSTimeZone.enuTZGMT, False)
 			' The afternoon part is written only when the close time is before 23:59.
 			If dFullDayEndDate > dEndDate Then
 				If NewHoliday(sCountry, sExchange, dEndDate, dFullDayEndDate) Then
@@ -346,8 +346,8 @@ Friend Class frmExchangeHolidayEdit
 				Call DisplayHolidays(sCountry, sExchange)
 			End If
 		Else
-			dStartDate = goTZManager.ConvertDate(dStartDate, eTimeZoneID, enuNSTimeZone.ciGMT, False)
-			dEndDate = goTZManager.ConvertDate(dEndDate, eTimeZoneID, enuNSTimeZone.ciGMT, False)
+			dStartDate = goTZManager.ConvertDate(dStartDate, eTimeZoneID, enuNSTimeZone.enuTZGMT, False)
+			dEndDate = goTZManager.ConvertDate(dEndDate, eTimeZoneID, enuNSTimeZone.enuTZGMT, False)
 			If NewHoliday(sCountry, sExchange, dStartDate, dEndDate) Then
 				Call SaveHolidayToDB(sCountry, sExchange, dStartDate, dEndDate)
 				Call DisplayHolidays(sCountry, sExchange)
@@ -362,7 +362,7 @@ Friend Class frmExchangeHolidayEdit
 		
 		Dim sHolidayStartTime As String
 		Dim dHolidayEndTime As Date
-		Dim rs As OleDb.OleDbDataReader
+		Dim rs As Common.DbDataReader
 		Dim dHolidayStartTime As Date
 		Dim dHolidayDBEndTime As Date
 		Dim dHolidayDBStartTime As Date
@@ -384,9 +384,9 @@ Friend Class frmExchangeHolidayEdit
 		Try
 			Do While rs.Read
 				dHolidayDBStartTime = DateScreenForNull(rs, "Start Time", #1/1/2970#)
-				dHolidayStartTime = goTZManager.ConvertDate(dHolidayDBStartTime, enuNSTimeZone.ciGMT, eTimeZoneID, False)
+				dHolidayStartTime = goTZManager.ConvertDate(dHolidayDBStartTime, enuNSTimeZone.enuTZGMT, eTimeZoneID, False)
 				dHolidayDBEndTime = DateScreenForNull(rs, "End Time", #1/1/2970#)
-				dHolidayEndTime = goTZManager.ConvertDate(dHolidayDBEndTime, enuNSTimeZone.ciGMT, eTimeZoneID, False)
+				dHolidayEndTime = goTZManager.ConvertDate(dHolidayDBEndTime, enuNSTimeZone.enuTZGMT, eTimeZoneID, False)
 				' The display string is built the same way as in DisplayHolidays, since the list
 				' holds only text.
 				If DateDiff(DateInterval.Minute, dHolidayStartTime, dHolidayEndTime) = TRADE_DAY_MINUTES Then
@@ -443,21 +443,21 @@ Friend Class frmExchangeHolidayEdit
 	
 	Private Function GetExchangeTimeZone(ByVal sCountry As String, ByVal sExchange As String) As enuNSTimeZone
 		
-		Dim rsData As OleDb.OleDbDataReader
+		Dim rsData As Common.DbDataReader
 		Dim sSQL As String
 		
 		If sExchange = ALL_EXCHANGES Then
 			sExchange = "*"
 		End If
 		
-		' Only the first row is used. With no row, or a null ID, the zone falls back to ciEST.
-		sSQL = "SELECT [TimeZoneID] FROM [ExchangeInfo] WHERE [Country] = '" & SQLFixup(msCountry) & "' AND [Name]='" & SQLFixup(sExchange) & "' ORDER BY [Time Zone] DESC"
+		' Only the first row is used. With no row, or a null ID, the zone falls back to Eastern time.
+		sSQL = "SELECT [TimeZoneID] FROM [ExchangeInfo] WHERE [Country] = '" & SQLFixup(sCountry) & "' AND [Name]='" & SQLFixup(sExchange) & "' ORDER BY [Time Zone] DESC"
 		rsData = gdbExchanges.GetDataReader(sSQL)
 		Try
 			If rsData.Read Then
-				GetExchangeTimeZone = Int16ScreenForNull(rsData, "TimeZoneID", enuNSTimeZone.ciEST)
+				GetExchangeTimeZone = Int16ScreenForNull(rsData, "TimeZoneID", enuNSTimeZone.enuTZEastern)
 			Else
-				GetExchangeTimeZone = enuNSTimeZone.ciEST
+				GetExchangeTimeZone = enuNSTimeZone.enuTZEastern
 			End If
 		Finally
 			rsData.Close()
@@ -469,7 +469,7 @@ Friend Class frmExchangeHolidayEdit
 		
 		Dim sQuery As String
         Dim eTimeZoneID As enuNSTimeZone
-        Dim rs As OleDb.OleDbDataReader
+        Dim rs As Common.DbDataReader
 
 		If sExchange = ALL_EXCHANGES Then
 			' For all exchanges, session times come from the manager's default country and
@@ -486,8 +486,8 @@ Friend Class frmExchangeHolidayEdit
 			dStartTime = DateScreenForNull(rs, "Start Time", #1/1/1970#)
 			dEndTime = DateScreenForNull(rs, "End Time", #1/1/1970#)
             eTimeZoneID = GetExchangeTimeZone(sCountry, sExchange)
-            dStartTime = goTZManager.ConvertDate(dStartTime, enuNSTimeZone.ciGMT, eTimeZoneID, False)
-            dEndTime = goTZManager.ConvertDate(dEndTime, enuNSTimeZone.ciGMT, eTimeZoneID, False)
+            dStartTime = goTZManager.ConvertDate(dStartTime, enuNSTimeZone.enuTZGMT, eTimeZoneID, False)
+            dEndTime = goTZManager.ConvertDate(dEndTime, enuNSTimeZone.enuTZGMT, eTimeZoneID, False)
             ' The round trip through a short-time string keeps only the hour and minute for the
             ' add dialog.
             dStartTime = CDate(FormatDateTime(dStartTime, DateFormat.ShortTime))

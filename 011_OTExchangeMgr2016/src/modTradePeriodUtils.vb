@@ -416,7 +416,7 @@ Module modTradePeriodUtils
     Public Sub FixZStr(ByRef sz As String)
         Dim nPos As Integer
 
-        nPos = InStr(sz, Chr$(0))
+        nPos = InStr(sz, Chr(0))
         ' Cuts at the first NUL and then trims spaces. Example: "ABC  " & Chr(0) & "xyz" becomes
         ' "ABC".
         If (nPos > 0) Then sz = Left$(sz, nPos - 1)
@@ -466,7 +466,7 @@ Module modTradePeriodUtils
                                         ByVal dDate2 As Date) As Integer
 
         Select Case nPeriodicity
-            Case enuPeriodicity.PERIODICITY_MINUTE
+            Case enuPeriodicity.enuPeriodMinutes
                 If nCompression > 0 Then
                     ' "/" divides as floating point, and CInt then rounds halves to even. Example:
                     ' 12 minutes at compression 5 gives 2.4, which becomes 2; 25 minutes at 10
@@ -477,23 +477,23 @@ Module modTradePeriodUtils
                     CalcDateDiffPC = 0
                 End If
 
-            Case enuPeriodicity.PERIODICITY_DAY
+            Case enuPeriodicity.enuPeriodDaily
                 CalcDateDiffPC = CInt(DateDiff(DateInterval.Day, dDate1, dDate2))
 
-            Case enuPeriodicity.PERIODICITY_WEEK
+            Case enuPeriodicity.enuPeriodWeekly
                 ' WeekOfYear counts week boundaries crossed rather than seven-day spans, so
                 ' Saturday to the next Sunday counts as 1.
                 CalcDateDiffPC = CInt(DateDiff(DateInterval.WeekOfYear, dDate1, dDate2))
 
-            Case enuPeriodicity.PERIODICITY_MONTH
+            Case enuPeriodicity.enuPeriodMonthly
                 ' The month, quarter and year cases count calendar boundaries crossed. Each result
                 ' is negative when dDate2 is earlier than dDate1.
                 CalcDateDiffPC = CInt(DateDiff(DateInterval.Month, dDate1, dDate2))
 
-            Case enuPeriodicity.PERIODICITY_QUARTER
+            Case enuPeriodicity.enuPeriodQuarterly
                 CalcDateDiffPC = CInt(DateDiff(DateInterval.Quarter, dDate1, dDate2))
 
-            Case enuPeriodicity.PERIODICITY_YEAR
+            Case enuPeriodicity.enuPeriodYearly
                 CalcDateDiffPC = CInt(DateDiff(DateInterval.Year, dDate1, dDate2))
 
             Case Else
@@ -525,19 +525,19 @@ Module modTradePeriodUtils
             Exit Function
         End If
         Select Case nPeriodicity
-            Case enuPeriodicity.PERIODICITY_MINUTE
+            Case enuPeriodicity.enuPeriodMinutes
                 MaxTBOSize = BASE_TBO_OFFSET
-            Case enuPeriodicity.PERIODICITY_DAY
+            Case enuPeriodicity.enuPeriodDaily
                 ' These caps cover about the same span of years: 14000 days is about 38 years,
                 ' 2250 weeks about 43, and 480 months, 160 quarters and 40 years are each 40.
                 MaxTBOSize = 14000
-            Case enuPeriodicity.PERIODICITY_WEEK
+            Case enuPeriodicity.enuPeriodWeekly
                 MaxTBOSize = 2250
-            Case enuPeriodicity.PERIODICITY_MONTH
+            Case enuPeriodicity.enuPeriodMonthly
                 MaxTBOSize = 480
-            Case enuPeriodicity.PERIODICITY_QUARTER
+            Case enuPeriodicity.enuPeriodQuarterly
                 MaxTBOSize = 160
-            Case enuPeriodicity.PERIODICITY_YEAR
+            Case enuPeriodicity.enuPeriodYearly
                 MaxTBOSize = 40
             Case Else
                 MaxTBOSize = 10000

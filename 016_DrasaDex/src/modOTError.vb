@@ -92,6 +92,10 @@ Public Module modOTError
         If bShowMessage AndAlso Not gbExitingApplication AndAlso Not gbKillingApplication AndAlso Application.MessageLoop Then ShowErrorForm(sDescription, sb.ToString())
     End Sub
 
+    Public Sub LogError(ByVal ex As Exception, ByVal nErrorNumber As Integer, ByVal sDescription As String, ByVal bShowMessage As Boolean)
+        LogError(ex, nErrorNumber, sDescription, If(ex Is Nothing, "", ex.StackTrace), bShowMessage)
+    End Sub
+
     Public Sub Log(ByVal sFormat As String, ByVal ParamArray aoArgs() As Object)
         WriteLog(String.Format("{0:yyyy-MM-dd HH:mm:ss.fff} {1}", Date.Now, If(aoArgs Is Nothing OrElse aoArgs.Length = 0, sFormat, String.Format(sFormat, aoArgs))) & vbNewLine)
     End Sub
