@@ -3,7 +3,6 @@ Imports OTUtility2016
 Imports System.Text
 Imports System.Runtime.InteropServices
 
-<ComClass("48BCD475-3BCC-4040-934A-CB93EED153C3", "89F0A668-9127-4E49-95E5-8C2BB95D8D34")> _
 Partial Public Class CAnalyze
     Implements IOTDataNotify
     Implements IAnalyze
@@ -252,7 +251,7 @@ Partial Public Class CAnalyze
             moData = goDataServer.GetReference(msSymbol, msCountry, msExchange, mnSymbolType, Me)
             ' MarketDate is derived from the intraday compression-1 time period, independent of
             ' mnMinPeriodicity.
-            mdMarketDate = CProcessUtils.GetMarketDateTP(moData.TP(enuPeriodicity.Intraday, 1))
+            mdMarketDate = CProcessUtils.GetMarketDateTP(moData.TP(enuPeriodicity.enuPeriodMinutes, 1))
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
         End Try

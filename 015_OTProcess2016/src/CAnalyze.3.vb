@@ -5,7 +5,6 @@ Imports OTUtility2016
 Imports OTVotingEngine2016
 #End Region
 
-<ComClass("48BCD475-3BCC-4040-934A-CB93EED153C3", "89F0A668-9127-4E49-95E5-8C2BB95D8D34")>
 Partial Public Class CAnalyze
     Implements IOTDataNotify, IAnalyze, IDisposable
 
@@ -517,17 +516,17 @@ Partial Public Class CAnalyze
                 ' Timeframes 4 to 9 name fixed periods and do not depend on the period list.
                 Select Case nTimeframe
                     Case 4
-                        oPeriod = New CPeriod(enuPeriodicity.Intraday, 5)
+                        oPeriod = New CPeriod(enuPeriodicity.enuPeriodMinutes, 5)
                     Case 5
-                        oPeriod = New CPeriod(enuPeriodicity.Intraday, 15)
+                        oPeriod = New CPeriod(enuPeriodicity.enuPeriodMinutes, 15)
                     Case 6
-                        oPeriod = New CPeriod(enuPeriodicity.Intraday, 30)
+                        oPeriod = New CPeriod(enuPeriodicity.enuPeriodMinutes, 30)
                     Case 7
-                        oPeriod = New CPeriod(enuPeriodicity.Intraday, 60)
+                        oPeriod = New CPeriod(enuPeriodicity.enuPeriodMinutes, 60)
                     Case 8
-                        oPeriod = New CPeriod(enuPeriodicity.Daily, 1)
+                        oPeriod = New CPeriod(enuPeriodicity.enuPeriodDaily, 1)
                     Case 9
-                        oPeriod = New CPeriod(enuPeriodicity.Weekly, 1)
+                        oPeriod = New CPeriod(enuPeriodicity.enuPeriodWeekly, 1)
 
                 End Select
 

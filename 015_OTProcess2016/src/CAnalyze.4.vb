@@ -15,7 +15,7 @@ Imports OTUtility2016.modSignals
 Imports OTUtility2016.modUtility
 Imports OTUtility2016.modUtilityMain
 
-<Microsoft.VisualBasic.ComClass("48BCD475-3BCC-4040-934A-CB93EED153C3", "89F0A668-9127-4E49-95E5-8C2BB95D8D34")> Partial Public Class CAnalyze
+Partial Public Class CAnalyze
     Implements DrasaDex.IOTDataNotify
     Implements DrasaDex.IAnalyze
     Implements System.IDisposable

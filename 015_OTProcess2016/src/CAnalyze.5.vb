@@ -25,8 +25,6 @@ Imports OTToolbars2016
 Imports dao
 
 
-<ClassInterface(ClassInterfaceType.None), Guid("48BCD475-3BCC-4040-934A-CB93EED153C3"), _
-ComClass(CAnalyze.ClassId, CAnalyze.InterfaceId)> _
 Partial Public Class CAnalyze
         Implements IOTDataNotify, IAnalyze, IDisposable
 
@@ -75,7 +73,7 @@ Partial Public Class CAnalyze
 
             If bAllStrategies Then
                 If goProfile.ProfileMode = enuProfileMode.eTrading And _
-                        nPeriodicity = enuPeriodicity.eDaily Then
+                        nPeriodicity = enuPeriodicity.enuPeriodDaily Then
                     moData.UpdateSymbolPriceData(moSymbol)
                 End If
             Else
@@ -502,8 +500,8 @@ Partial Public Class CAnalyze
             ' Empty collection entries are skipped.
             If Not oAnalyzeNotify Is Nothing Then
                 ' Each listener gets both the normal and the DSS free-storage notification.
-                oAnalyzeNotify.NotifyChange(Me, IOTAnalyzeNotify.enuAnalysisChangedType.eFreeStorage, enuPeriodicity.eNone, 0)
-                oAnalyzeNotify.NotifyChangeDSS(Me, IOTAnalyzeNotify.enuAnalysisChangedType.eFreeStorage, enuPeriodicity.eNone, 0)
+                oAnalyzeNotify.NotifyChange(Me, IOTAnalyzeNotify.enuAnalysisChangedType.eFreeStorage, enuPeriodicity.enuPeriodInvalid, 0)
+                oAnalyzeNotify.NotifyChangeDSS(Me, IOTAnalyzeNotify.enuAnalysisChangedType.eFreeStorage, enuPeriodicity.enuPeriodInvalid, 0)
             End If
         Next
 

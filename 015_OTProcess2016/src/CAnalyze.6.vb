@@ -8,7 +8,6 @@ Imports OTExchangeMgr2016
 Imports OTPatternEngine2016
 Imports OTVotingEngine2016
 
-<ComClass("48BCD475-3BCC-4040-934A-CB93EED153C3", "89F0A668-9127-4E49-95E5-8C2BB95D8D34")> _
 Partial Public Class CAnalyze
     Implements DrasaDex.IOTDataNotify, DrasaDex.IAnalyze, IDisposable
 
@@ -51,7 +50,7 @@ Partial Public Class CAnalyze
             End If
 
 
-            mnMinPeriodicity = enuPeriodicity.OTMinute - 1
+            mnMinPeriodicity = enuPeriodicity.enuPeriodMinutes - 1
             mnMinCompression = 999
 
             ' Every configured period gets a record, including those not analyzed. This leaves
@@ -72,14 +71,14 @@ Partial Public Class CAnalyze
                     Else
                         nPeriodicity = oPeriod.BasePeriodicity
                         nCompression = oPeriod.BaseCompression
-                        If nPeriodicity = enuPeriodicity.OTNone Then
-                            nPeriodicity = enuPeriodicity.OTDay
+                        If nPeriodicity = enuPeriodicity.enuPeriodInvalid Then
+                            nPeriodicity = enuPeriodicity.enuPeriodDaily
                             nCompression = 1
                         End If
                     End If
                     ' Also covers a time-based period whose own periodicity is OTNone.
-                    If nPeriodicity = enuPeriodicity.OTNone Then
-                        nPeriodicity = enuPeriodicity.OTDay
+                    If nPeriodicity = enuPeriodicity.enuPeriodInvalid Then
+                        nPeriodicity = enuPeriodicity.enuPeriodDaily
                         nCompression = 1
                     End If
 
@@ -534,7 +533,7 @@ Partial Public Class CAnalyze
 
         ' Prices come from the daily series when the analyzed period is not daily. If that
         ' series is missing, all price columns are written as 0.
-        If nPeriodicity <> enuPeriodicity.OTDay Then oDPModel = moData.DPObject(enuPeriodicity.OTDay, 1) Else oDPModel = oDP
+        If nPeriodicity <> enuPeriodicity.enuPeriodDaily Then oDPModel = moData.DPObject(enuPeriodicity.enuPeriodDaily, 1) Else oDPModel = oDP
 
         bTimeBased = CPeriod.IsTimeBased(oDP.Periodicity)
 

@@ -12,7 +12,6 @@ Imports OTRTManager2016.CDPManagerClass
 Imports OTUtility2016
 
 
-<ComClass(CAnalyze.ClassId, CAnalyze.InterfaceId)> _
 Partial Public Class CAnalyze
     Implements DrasaDex.IOTDataNotify
     Implements DrasaDex.IAnalyze

@@ -335,7 +335,7 @@ Imports OTUtility2016
     Private Sub IOTDataNotify_NotifyChange([oData] As IOTRTData, [nMessage] As enuDataChangedType, [nPeriodicity] As enuPeriodicity, [nCompression] As Short) Implements IOTDataNotify.NotifyChange
         ' Messages with periodicity None and compression 0 are forwarded even when no record
         ' exists. Or evaluates both sides, so PCRecord is still called in that case.
-        If PCRecord(nPeriodicity, nCompression, False) >= 0 Or (nPeriodicity = enuPeriodicity.None And nCompression = 0) Then
+        If PCRecord(nPeriodicity, nCompression, False) >= 0 Or (nPeriodicity = enuPeriodicity.enuPeriodInvalid And nCompression = 0) Then
             OnNotifyChange(oData, nMessage, nPeriodicity, nCompression)
         End If
     End Sub

@@ -128,7 +128,7 @@ Imports OTUtility2016
     End Function
 
     Private Function IOTDPMgr_GetTradePeriod(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nPeriodicity As DrasaDex.enuPeriodicity, ByVal nCompression As Short) As DrasaDex.INSTradePeriodPC Implements DrasaDex.IOTDPMgr.GetTradePeriod
-        IOTDPMgr_GetTradePeriod = goTradePeriodMgr.GetReference(sSymbol, sCountry, sExchange, nPeriodicity, nCompression, enuNSTimeZone.NST_DEFAULT, Nothing)
+        IOTDPMgr_GetTradePeriod = goTradePeriodMgr.GetReference(sSymbol, sCountry, sExchange, nPeriodicity, nCompression, enuNSTimeZone.enuTZInvalid, Nothing)
     End Function
 
     ''' <summary>
@@ -172,7 +172,7 @@ Imports OTUtility2016
 
         ' The trade period uses the base periodicity and compression of oPeriod, not its display
         ' settings.
-        oTradePeriod = goTradePeriodMgr.GetReference(sSymbol, sCountry, sExchange, oPeriod.BasePeriodicity, oPeriod.BaseCompression, enuNSTimeZone.NST_DEFAULT, Nothing)
+        oTradePeriod = goTradePeriodMgr.GetReference(sSymbol, sCountry, sExchange, oPeriod.BasePeriodicity, oPeriod.BaseCompression, enuNSTimeZone.enuTZInvalid, Nothing)
         oDP.Initialize(sSymbol, sCountry, sExchange, nSymbolType, dTickSize, oPeriod, oTradePeriod, Me, oCOT, oSeasonality)
         IOTDPMgr_CreateDP = oDP
     End Function

@@ -159,8 +159,8 @@ Imports OTVotingEngine2016
 
 			' With no base periodicity, intraday with compression 1 is used for the trade period
 			' and date arithmetic.
-			If (.oPeriod.BasePeriodicity = DrasaDex.enuPeriodicity.enuPeriodNone) Then
-				eBasePeriodicity = DrasaDex.enuPeriodicity.enuPeriodIntraday
+			If (.oPeriod.BasePeriodicity = DrasaDex.enuPeriodicity.enuPeriodInvalid) Then
+				eBasePeriodicity = DrasaDex.enuPeriodicity.enuPeriodMinutes
 				nBaseCompression = 1
 			Else
 				eBasePeriodicity = .oPeriod.BasePeriodicity
@@ -169,7 +169,7 @@ Imports OTVotingEngine2016
 
 			' A calculated period needs its base period in the array. If the base is missing, the
 			' sub exits without a DP, without setting InitialDataLoaded, and without notifying.
-			If (.oPeriod.Calculated And (.oPeriod.BasePeriodicity <> DrasaDex.enuPeriodicity.enuPeriodNone)) Then
+			If (.oPeriod.Calculated And (.oPeriod.BasePeriodicity <> DrasaDex.enuPeriodicity.enuPeriodInvalid)) Then
 				'This is a calculated period/compression (such as Weekly or Monthly. Get it from
 				'the PC arrays.
 				nPCRec = PCRecordIndex(eBasePeriodicity, nBaseCompression)
@@ -201,7 +201,7 @@ Imports OTVotingEngine2016
 			' Saved data has already been pre-processed, so load it and see if it's
 			' up to date.  If it is, then just load live data from the start of the current
 			' bar/tick.  If it's not, then load historical data as well:
-			If (.oPeriod.BasePeriodicity <> DrasaDex.enuPeriodicity.enuPeriodNone) Then
+			If (.oPeriod.BasePeriodicity <> DrasaDex.enuPeriodicity.enuPeriodInvalid) Then
 				' Only a period that has a base periodicity loads stored data. Otherwise
 				' bDataIsOld stays False, and the data is taken as up to date.
 				Call LoadRTData(eBasePeriodicity, nBaseCompression, _
@@ -265,7 +265,7 @@ Imports OTVotingEngine2016
 				dEndDateRequestedAdjusted = dEndDateRequested
 
 				' Intraday: 15 minutes past now. Other periodicities: the trade date of now.
-				Dim dNextBar As Date = OTUtility2016.modUtility.TIIf(eBasePeriodicity = DrasaDex.enuPeriodicity.enuPeriodIntraday, dNow.AddMinutes(15), oTradePeriodPCBase.MakeTradeDate(dNow))
+				Dim dNextBar As Date = OTUtility2016.modUtility.TIIf(eBasePeriodicity = DrasaDex.enuPeriodicity.enuPeriodMinutes, dNow.AddMinutes(15), oTradePeriodPCBase.MakeTradeDate(dNow))
 				' #1/1/1900# means the data has never been saved, and then no adjustment is made.
 				If (.dLastSaved <> #1/1/1900#) Then
 					' Adjust the start date to account for RT data adjustments:
@@ -393,7 +393,7 @@ Imports OTVotingEngine2016
 					' The option data of the DP being replaced is unloaded before the new DP takes
 					' its place.
 					If (Not .oDP Is Nothing) Then If (Not .oDP.OptionData Is Nothing) Then goOptionsDataManager.UnloadOptionable(.oDP.OptionData)
-					If .oPeriod.Periodicity = DrasaDex.enuPeriodicity.enuPeriodDay Then
+					If .oPeriod.Periodicity = DrasaDex.enuPeriodicity.enuPeriodDaily Then
 						.oDP = oDPLoaded
 					Else
 						' For non-daily periods, the loaded daily bars are added into the existing
@@ -571,7 +571,7 @@ Imports OTVotingEngine2016
 		Dim oDPD As CDP
 
 		'Set the prices.
-		nNDX = PCRecord(DrasaDex.enuPeriodicity.enuPeriodDay, 1)
+		nNDX = PCRecord(DrasaDex.enuPeriodicity.enuPeriodDaily, 1)
 		' The weekly DP is filled from the daily, compression 1 DP.
 		oDPD = maryPCS(nNDX).oDP
 		If oDPD.SymbolType = DrasaDex.enuSymbolType.enuSymSpread Or oDPD.SymbolType = DrasaDex.enuSymbolType.enuSymOptionSpread Then
@@ -585,7 +585,7 @@ Imports OTVotingEngine2016
 		Dim oDPW As CDP
 
 		'Set the prices.
-		nNDX = PCRecord(DrasaDex.enuPeriodicity.enuPeriodWeek, 1)
+		nNDX = PCRecord(DrasaDex.enuPeriodicity.enuPeriodWeekly, 1)
 		' Appends the given daily bars to the weekly, compression 1 DP.
 		oDPW = maryPCS(nNDX).oDP
 		SetWeeklyDPFromLoadOTData(oDPD, oDPW)
@@ -688,7 +688,7 @@ Imports OTVotingEngine2016
 
 				' A calculated (not time-based) period also waits on its base period's pending
 				' flag. If the base period is not in the array, only its own flag is used.
-				If Not .oPeriod.TimeBased And .oPeriod.BasePeriodicity <> DrasaDex.enuPeriodicity.enuPeriodNone Then
+				If Not .oPeriod.TimeBased And .oPeriod.BasePeriodicity <> DrasaDex.enuPeriodicity.enuPeriodInvalid Then
 					If PCRecordIndex(.oPeriod.BasePeriodicity, .oPeriod.BaseCompression) < 0 Then
 						bDataLoadIsPending = .DataLoadIsPending
 					Else
@@ -734,8 +734,8 @@ Imports OTVotingEngine2016
 
 					'Update the Daily bar if the DP is daily or weekly
 					'and the update is coming from UpdateLowerTimeFrames (UpdateDaily)
-					If ((bUpdateDaily) And ((maryPCS(nIndex).oPeriod.Periodicity = DrasaDex.enuPeriodicity.enuPeriodDay) Or _
-						  (maryPCS(nIndex).oPeriod.Periodicity = DrasaDex.enuPeriodicity.enuPeriodWeek))) Then
+					If ((bUpdateDaily) And ((maryPCS(nIndex).oPeriod.Periodicity = DrasaDex.enuPeriodicity.enuPeriodDaily) Or _
+						  (maryPCS(nIndex).oPeriod.Periodicity = DrasaDex.enuPeriodicity.enuPeriodWeekly))) Then
 						' A successful daily bar update turns a negative tick result into 0, so
 						' the bar still counts as changed.
 						If (UpdateDailyBar(nIndex, nDailyFields) And nResult < 0) Then
@@ -826,7 +826,7 @@ Imports OTVotingEngine2016
 		For nNDX = 0 To mnPCCount - 1
 			With maryPCS(nNDX)
 				If (Not .oDP Is Nothing) Then
-					If (.oPeriod.Periodicity = DrasaDex.enuPeriodicity.enuPeriodDay) Then
+					If (.oPeriod.Periodicity = DrasaDex.enuPeriodicity.enuPeriodDaily) Then
 						oFullDP = .oDP
 						Exit For
 					End If

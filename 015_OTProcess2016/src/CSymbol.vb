@@ -224,7 +224,7 @@ Partial Public Class CSymbol
         Try
             ' Country and Exchange fall back to the defaults, so a symbol without them still gets
             ' a trade period.
-            TPObject = goTradePeriodMgr.GetReference(Symbol, Country, Exchange, nPeriodicity, nCompression, enuNSTimeZone.ntzNone, Nothing)
+            TPObject = goTradePeriodMgr.GetReference(Symbol, Country, Exchange, nPeriodicity, nCompression, enuNSTimeZone.enuTZInvalid, Nothing)
 
         Catch ex As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strTraceInfoForNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strTraceInfoForNativeException, False)

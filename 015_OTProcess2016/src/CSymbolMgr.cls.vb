@@ -3,7 +3,6 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 Imports DrasaDex
 <Microsoft.VisualBasic.ComClass("699A9D6D-D71B-494D-BC3F-95F976C47539", "DF2F5A11-E8A5-4339-BF53-09843A4AD8CE")> _
-    <System.Runtime.InteropServices.Guid("699A9D6D-D71B-494D-BC3F-95F976C47539")> _
 Partial Public Class CSymbolMgr
 
     ' Symbols Manager
