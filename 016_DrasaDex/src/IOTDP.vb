@@ -19,4 +19,5 @@ Public Interface IOTDP
     Sub Initialize(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal dTickSize As Double, ByVal oPeriod As IPeriod, ByVal oTradePeriod As INSTradePeriodPC, ByVal oDPMgr As IOTDPMgr, ByVal oCOT As Object, ByVal oSeasonality As Object, Optional ByVal bRealTime As Boolean = False)
     Function ReduceDataByStartDate(ByVal dStartDate As Date) As Boolean
     Sub ProcessDP(ByVal bRecalc As Boolean, ByVal bNotify As Boolean, ByVal nStartRec As Integer, ByVal bRealTime As Boolean)
+    Function GetSymbolObject() As INSSymbol
 End Interface

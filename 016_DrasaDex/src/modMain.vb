@@ -8,6 +8,9 @@ Public Module modMain
     Public goMouse As INSMouse
     Public goProcess As IOTProcessStatus
     Public gdelCreatePlottable As DelegateCreatePlottable
+    ' Hands a strategy-block plottable its stored block (026 PluginData of strategy blocks).
+    Public Delegate Function DelegateLoadPlottableStrategyBlock(ByVal oPlottable As INSPlottable) As INSPlottable
+    Public gdelLoadPlottableStrategyBlock As DelegateLoadPlottableStrategyBlock
     Public gbDebug As Boolean
 
 End Module

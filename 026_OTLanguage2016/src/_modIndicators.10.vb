@@ -18,8 +18,8 @@ Partial Public Module _modIndicators
     ' Return: Array of values containing Vertical Horizontal Filter data.
     '         array contains EMPTY values for the warmup periods.
     '=========================================================================
-    <OTLanguage2016.Editor.CProperty("VHF", "OTIndi2016.CVerticalHorizontalFilter", "Indicator", "", "", "C", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VHF", "OTIndi2016.CVerticalHorizontalFilter", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
     Public Function VerticalHorizontalFilter(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
         ' Passed to FilterNativeException in the Catch filter. It starts empty so the log text
         ' built below always has a string to append.
@@ -73,8 +73,8 @@ Partial Public Module _modIndicators
     '         Current periods to use in calculation.
     ' Return: Array of Volatility Breakout values for the latest quote.
     '=========================================================================
-    <OTLanguage2016.Editor.CProperty("VTY_BREAK", "OTIndi2016.CVolatilityBreakout", "Indicator", "", "", "O,H,L,C", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VTY_BREAK", "OTIndi2016.CVolatilityBreakout", "Indicator", "", "", "O,H,L,C", Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
     Public Function VolatilityBreakout(ByVal nPeriods1 As Integer, _
                                        ByVal nPeriods2 As Integer) As Single()
         Dim sNativeExceptionInfo As String = String.Empty
@@ -101,8 +101,8 @@ Partial Public Module _modIndicators
     '         Current periods to use in calculation.
     ' Return: Array of Volatility Breakout values for the array.
     '=========================================================================
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
-    <OTLanguage2016.Editor.CProperty("VTY_BREAK", "OTIndi2016.CVolatilityBreakout", "Indicator", "", "", "O,H,L,C", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VTY_BREAK", "OTIndi2016.CVolatilityBreakout", "Indicator", "", "", "O,H,L,C", Editor.CProperty.enuLongsShorts.LONGS)> _
     Public Function VolatilityBreakout(ByVal afOpen() As Single, _
                                        ByVal afHigh() As Single, _
                                        ByVal afLow() As Single, _
@@ -150,8 +150,8 @@ Partial Public Module _modIndicators
     '         Value to increase and decrease average range.
     ' Return: Array of lower band values for the latest quote.
     '=========================================================================
-    <OTLanguage2016.Editor.CProperty("VTYB_LOWER", "OTIndi2016.CVolatilityBreakoutBands", "Indicator", "", "", "H,L,C", OTLanguage2016.Editor.CProperty.enuLongsShorts.SHORTS)> _
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VTYB_LOWER", "OTIndi2016.CVolatilityBreakoutBands", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.SHORTS)> _
+    <Editor.COTLanguageFunctions()> _
     Public Function VolatilityBreakoutLower(ByVal nPeriods As Integer, _
                                             ByVal fPercent As Single) As Single()
         Dim sNativeExceptionInfo As String = String.Empty
@@ -172,8 +172,8 @@ Partial Public Module _modIndicators
     '         Value to increase and decrease average range.
     ' Return: Array of lower band values for the arrays.
     '=========================================================================
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
-    <OTLanguage2016.Editor.CProperty("VTYB_LOWER", "OTIndi2016.CVolatilityBreakoutBands", "Indicator", "", "", "H,L,C", OTLanguage2016.Editor.CProperty.enuLongsShorts.SHORTS)> _
+    <Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VTYB_LOWER", "OTIndi2016.CVolatilityBreakoutBands", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.SHORTS)> _
     Public Function VolatilityBreakoutLower(ByVal afHigh() As Single, _
                                             ByVal afLow() As Single, _
                                             ByVal afClose() As Single, _
@@ -227,8 +227,8 @@ Partial Public Module _modIndicators
     '         Value to increase and decrease average range.
     ' Return: Array of upper band values for the latest quote.
     '=========================================================================
-    <OTLanguage2016.Editor.CProperty("VTYB_UPPER", "OTIndi2016.CVolatilityBreakoutBands", "Indicator", "", "", "H,L,C", OTLanguage2016.Editor.CProperty.enuLongsShorts.BOTH)> _
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VTYB_UPPER", "OTIndi2016.CVolatilityBreakoutBands", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.BOTH)> _
+    <Editor.COTLanguageFunctions()> _
     Public Function VolatilityBreakoutUpper(ByVal nPeriods As Integer, _
                                                   ByVal fRange As Single) As Single()
         Dim sNativeExceptionInfo As String = String.Empty
@@ -248,8 +248,8 @@ Partial Public Module _modIndicators
     '         Value to increase and decrease average range.
     ' Return: Array of upper band values for the arrays.
     '=========================================================================
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
-    <OTLanguage2016.Editor.CProperty("VTYB_UPPER", "OTIndi2016.CVolatilityBreakoutBands", "Indicator", "", "", "H,L,C", OTLanguage2016.Editor.CProperty.enuLongsShorts.BOTH)> _
+    <Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VTYB_UPPER", "OTIndi2016.CVolatilityBreakoutBands", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.BOTH)> _
     Public Function VolatilityBreakoutUpper(ByVal afHigh() As Single, _
                                             ByVal afLow() As Single, _
                                             ByVal afClose() As Single, _
@@ -299,8 +299,8 @@ Partial Public Module _modIndicators
     '         Periods to use to calculate highest high and lowest low.
     ' Return: Single indicator values for the latest quote.
     '=========================================================================
-    <OTLanguage2016.Editor.CProperty("VTY_PRICE", "OTIndi2016.CVolatilityPriceRatio", "Indicator", "", "", "H,L,C", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VTY_PRICE", "OTIndi2016.CVolatilityPriceRatio", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
     Public Function VolatilityPriceRatio(ByVal nPeriods1 As Integer, _
                                              ByVal nPeriods2 As Integer) As Single()
         Dim sNativeExceptionInfo As String = String.Empty
@@ -324,8 +324,8 @@ Partial Public Module _modIndicators
     '         Periods to use to calculate highest high and lowest low.
     ' Return: Array of single indicator values for the arrays.
     '=========================================================================
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
-    <OTLanguage2016.Editor.CProperty("VTY_PRICE", "OTIndi2016.CVolatilityPriceRatio", "Indicator", "", "", "H,L,C", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VTY_PRICE", "OTIndi2016.CVolatilityPriceRatio", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.LONGS)> _
     Public Function VolatilityPriceRatio(ByVal afHigh() As Single, _
                                          ByVal afLow() As Single, _
                                          ByVal afClose() As Single, _
@@ -370,8 +370,8 @@ Partial Public Module _modIndicators
     ' Input:  Periods to average True Range over.
     ' Return: Array of indicator values for the latest quote.
     '=========================================================================
-    <OTLanguage2016.Editor.CProperty("VTY_RATIO", "OTIndi2016.CVolatilityRatio", "Indicator", "", "", "H,L,C", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VTY_RATIO", "OTIndi2016.CVolatilityRatio", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
     Public Function VolatilityRatio(ByVal nPeriods As Integer) As Single()
         Dim sNativeExceptionInfo As String = String.Empty
         Try
@@ -392,8 +392,8 @@ Partial Public Module _modIndicators
     '         Periods to average True Range over.
     ' Return: Array of indicator values for the arrays.
     '=========================================================================
-    <OTLanguage2016.Editor.CProperty("VTY_RATIO", "OTIndi2016.CVolatilityRatio", "Indicator", "", "", "H,L,C", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VTY_RATIO", "OTIndi2016.CVolatilityRatio", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
     Public Function VolatilityRatio(ByVal afHigh() As Single, _
                                     ByVal afLow() As Single, _
                                     ByVal afClose() As Single, _
@@ -438,8 +438,8 @@ Partial Public Module _modIndicators
     ' Input:  Periods to use in calculation.
     ' Return: Array of Volume Accumulation values for the latest quote.
     '=========================================================================
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
-    <OTLanguage2016.Editor.CProperty("VACC", "OTIndi2016.CVolAccumulation", "Indicator", "", "", "O,H,L,C,V", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VACC", "OTIndi2016.CVolAccumulation", "Indicator", "", "", "O,H,L,C,V", Editor.CProperty.enuLongsShorts.LONGS)> _
     Public Function VolumeAccumulation(ByVal nPeriods As Integer) As Single()
         Dim sNativeExceptionInfo As String = String.Empty
         Try
@@ -464,8 +464,8 @@ Partial Public Module _modIndicators
     '         Periods to use in calculation.
     ' Return: Array of Volume Accumulation values for the array.
     '=========================================================================
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
-    <OTLanguage2016.Editor.CProperty("VACC", "OTIndi2016.CVolAccumulation", "Indicator", "", "", "O,H,L,C,V", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VACC", "OTIndi2016.CVolAccumulation", "Indicator", "", "", "O,H,L,C,V", Editor.CProperty.enuLongsShorts.LONGS)> _
     Public Function VolumeAccumulation(ByVal afOpen() As Single, _
                                        ByVal afHigh() As Single, _
                                        ByVal afLow() As Single, _
@@ -521,8 +521,8 @@ Partial Public Module _modIndicators
     '         that is used in the oscillator.
     ' Return: Single ARRAY that has the oscillator readings.
     '=========================================================================
-    <OTLanguage2016.Editor.CProperty("VOSC", "OTIndi2016.CVolOsc", "Indicator", "", "", "V", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VOSC", "OTIndi2016.CVolOsc", "Indicator", "", "", "V", Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
     Public Function VolumeOscillator(ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
         Dim sNativeExceptionInfo As String = String.Empty
         Try
@@ -544,8 +544,8 @@ Partial Public Module _modIndicators
     '         that is used in the oscillator.
     ' Return: Single ARRAY that has the oscillator readings.
     '=========================================================================
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
-    <OTLanguage2016.Editor.CProperty("VOSC", "OTIndi2016.CVolOsc", "Indicator", "", "", "V", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VOSC", "OTIndi2016.CVolOsc", "Indicator", "", "", "V", Editor.CProperty.enuLongsShorts.LONGS)> _
     Public Function VolumeOscillator(ByVal afData() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
         Dim sNativeExceptionInfo As String = String.Empty
         Try
@@ -586,8 +586,8 @@ Partial Public Module _modIndicators
     ' Input:  Periods to use in calculation.
     ' Return: Array of Volume Price Trend values for the latest quote.
     '=========================================================================
-    <OTLanguage2016.Editor.CProperty("VPTR", "OTIndi2016.CVolPriceTrend", "Indicator", "", "", "C,V", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VPTR", "OTIndi2016.CVolPriceTrend", "Indicator", "", "", "C,V", Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
     Public Function VolumePriceTrend(ByVal nPeriods As Integer) As Single()
         Dim sNativeExceptionInfo As String = String.Empty
         Try
@@ -606,8 +606,8 @@ Partial Public Module _modIndicators
     '         Periods to use in calculation.
     ' Return: Array of Volume Price Trend values for the arrays.
     '=========================================================================
-    <OTLanguage2016.Editor.CProperty("VPTR", "OTIndi2016.CVolPriceTrend", "Indicator", "", "", "C,V", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("VPTR", "OTIndi2016.CVolPriceTrend", "Indicator", "", "", "C,V", Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
     Public Function VolumePriceTrend(ByVal afClose() As Single, _
                                      ByVal afVolume() As Single, _
                                      ByVal nPeriods As Integer) As Single()
@@ -650,8 +650,8 @@ Partial Public Module _modIndicators
     ' Input:  None.
     ' Return: Array of Weighted Close Average values for the latest quote.
     '=========================================================================
-    <OTLanguage2016.Editor.CProperty("WCLOSE", "OTIndi2016.CWeightedClose", "Indicator", "", "", "H,L,C", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("WCLOSE", "OTIndi2016.CWeightedClose", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
     Public Function WeightedClose() As Single()
         Dim sNativeExceptionInfo As String = String.Empty
         Try
@@ -670,8 +670,8 @@ Partial Public Module _modIndicators
     '         Array with close data to perform calculation on.
     ' Return: Array of Weighted Close Average values for the arrays.
     '=========================================================================
-    <OTLanguage2016.Editor.CProperty("WCLOSE", "OTIndi2016.CWeightedClose", "Indicator", "", "", "H,L,C", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("WCLOSE", "OTIndi2016.CWeightedClose", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
     Public Function WeightedClose(ByVal afHigh() As Single, _
                                   ByVal afLow() As Single, _
                                   ByVal afClose() As Single) As Single()
@@ -713,8 +713,8 @@ Partial Public Module _modIndicators
     ' Input:  Periods to use in calculation.
     ' Return: Array of Wilder's Volatility values for the latest quote.
     '=========================================================================
-    <OTLanguage2016.Editor.CProperty("ATR", "OTIndi2016.CWildersVolatility", "Indicator", "", "", "H,L,C", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("ATR", "OTIndi2016.CWildersVolatility", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
     Public Function WildersVolatility(ByVal nPeriods As Integer) As Single()
         Dim sNativeExceptionInfo As String = String.Empty
         Try
@@ -735,8 +735,8 @@ Partial Public Module _modIndicators
     '         Periods to use in calculation.
     ' Return: Array of Wilder's Volatility values for the arrays.
     '=========================================================================
-    <OTLanguage2016.Editor.COTLanguageFunctions()> _
-    <OTLanguage2016.Editor.CProperty("ATR", "OTIndi2016.CWildersVolatility", "Indicator", "", "", "H,L,C", OTLanguage2016.Editor.CProperty.enuLongsShorts.LONGS)> _
+    <Editor.COTLanguageFunctions()> _
+    <Editor.CProperty("ATR", "OTIndi2016.CWildersVolatility", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.LONGS)> _
     Public Function WildersVolatility(ByVal afHigh() As Single, _
                                       ByVal afLow() As Single, _
                                       ByVal afClose() As Single, _

@@ -211,7 +211,7 @@ Partial Public Module _modIndicators
             Dim afOut() As Single, afHigh() As Single
             Dim afLow() As Single, abIsSeasonal As Boolean
 
-            If SymbolData.SymbolType = enuSymbolType.enuContinuousFutures Then
+            If SymbolData.SymbolType = enuSymbolType.enuSymbolTypeFuture Then
                 '   Have Futures array, propagate
                 If moSeasonality.GetEntryFilterData(SymbolData, moIndicators, afHigh, afLow, abIsSeasonal) Then
                     ' A False from CleanData does not set the failure flag here, as it does in
@@ -260,7 +260,7 @@ Partial Public Module _modIndicators
             ' The COT index accepts only a specific contract. SeasonalityFutures and COTNetLongs
             ' accept only continuous futures. Any other symbol type returns zeros sized to
             ' ArrHigh, with the failure flag set.
-            If SymbolData.SymbolType = enuSymbolType.enuSpecificContract Then
+            If SymbolData.SymbolType = enuSymbolType.enuSymbolTypeCommodity Then
                 '   Have Futures array, propagate
                 If moCOTIndex.GetEntryFilterData(SymbolData, moIndicators, afHigh, afLow, abIsSeasonal) Then
                     If Not CIndicatorLib.CleanData(afHigh) Then _SetVBAFailure(True)
@@ -293,7 +293,7 @@ Partial Public Module _modIndicators
             Dim afOut() As Single, afHigh() As Single
             Dim afLow() As Single, abIsSeasonal As Boolean
 
-            If SymbolData.SymbolType = enuSymbolType.enuContinuousFutures Then
+            If SymbolData.SymbolType = enuSymbolType.enuSymbolTypeFuture Then
                 '   Have Futures array, propagate
                 If moNetLongs.GetEntryFilterData(SymbolData, moIndicators, afHigh, afLow, abIsSeasonal) Then
                     ' As in SeasonalityFutures, the CleanData result is not checked here, so only

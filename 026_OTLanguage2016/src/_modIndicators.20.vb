@@ -373,7 +373,7 @@ Partial Public Module _modIndicators
 	''' Looks up the display name in mcolIndicators to get the ProgID. Every call creates a fresh
 	''' plugin, so nothing is cached between calls.
 	''' </summary>
-	Private Function PluginData(ByVal sIndicatorName As String, ByVal bLong As Boolean, ByVal afParam() As Single) As Single()
+	Private Function PluginData(ByVal sIndicatorName As String, ByVal bLong As Boolean, ByVal ParamArray afParam() As Single) As Single()
 		If CLanguageLib.mcolIndicators.Contains(sIndicatorName) = True Then
 			Dim sProgIDString As String = CType(CLanguageLib.mcolIndicators(sIndicatorName), String)
 			Return IndicatorData(sProgIDString, bLong, afParam)
@@ -389,7 +389,7 @@ Partial Public Module _modIndicators
 	''' The plugin is created before the parameter checks, so a Nothing afParam still runs the
 	''' indicator with its initial parameters.
 	''' </summary>
-	Private Function IndicatorData(ByVal sProgID As String, ByVal bLong As Boolean, ByVal afParam() As Single) As Single()
+	Private Function IndicatorData(ByVal sProgID As String, ByVal bLong As Boolean, ByVal ParamArray afParam() As Single) As Single()
 		Dim fData() As Single
 		Dim fDataInverse() As Single
 		Dim nParam As Integer

@@ -47,9 +47,9 @@ Partial Public Module _modIndicators
                     ' atParam is read by the same index as the indicator's parameters, so it must
                     ' hold at least NumParameters entries or the indexing throws. String and
                     ' Enumeration parameters both take sValue, and every other type takes nValue.
-                    If oSDKIndi.ParameterType(iIndicator) = DrasaDex.enuParamType.Parameter_String Then
+                    If oSDKIndi.ParameterType(iIndicator) = DrasaDex.enuParamType.enuParamTypeString Then
                         oSDKIndi.ParameterValueString(iIndicator) = atParam(iIndicator).sValue
-                    ElseIf oSDKIndi.ParameterType(iIndicator) = DrasaDex.enuParamType.Parameter_Enumeration Then
+                    ElseIf oSDKIndi.ParameterType(iIndicator) = DrasaDex.enuParamType.enuParamTypeEnum Then
                         oSDKIndi.ParameterValueEnum(iIndicator) = atParam(iIndicator).sValue
                     Else
                         oSDKIndi.ParameterValue(iIndicator) = atParam(iIndicator).nValue
@@ -194,7 +194,7 @@ Partial Public Module _modIndicators
 
             ' Session bounds always come from the daily trade period, whatever the chart's own
             ' periodicity is.
-            tpPeriod = SymbolData.TradePeriod(DrasaDex.enuPeriodicity.Daily, 1)
+            tpPeriod = SymbolData.TradePeriod(DrasaDex.enuPeriodicity.enuPeriodDaily, 1)
             tafterSpan = New TimeSpan(nHourAfter, nMinutesAfter, 0)
             ReDim atReturn(SymbolData.NumRec - 1)
             atDate = SymbolData.ArrDate
@@ -246,7 +246,7 @@ Partial Public Module _modIndicators
             Dim tSessionClose As Date
             Dim tafterPrior As TimeSpan
 
-            tpPeriod = SymbolData.TradePeriod(DrasaDex.enuPeriodicity.Daily, 1)
+            tpPeriod = SymbolData.TradePeriod(DrasaDex.enuPeriodicity.enuPeriodDaily, 1)
             tafterPrior = New TimeSpan(nHourPrior, nMinutePrior, 0)
             ReDim atReturn(SymbolData.NumRec - 1)
             atDate = SymbolData.ArrDate
@@ -456,7 +456,7 @@ Partial Public Module _modIndicators
             ' tp uses the chart's own periodicity and compression. It is needed only for the
             ' fallback count, in that unit.
             tp = SymbolData.TradePeriod(SymbolData.Periodicity, SymbolData.Compression)
-            tpDaily = SymbolData.TradePeriod(DrasaDex.enuPeriodicity.Daily, 1)
+            tpDaily = SymbolData.TradePeriod(DrasaDex.enuPeriodicity.enuPeriodDaily, 1)
             atDate = SymbolData.ArrDate
             ReDim atReturn(SymbolData.NumRec - 1)
             For i = 0 To SymbolData.NumRec - 1

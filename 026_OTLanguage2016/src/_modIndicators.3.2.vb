@@ -10,24 +10,7 @@ Partial Public Module _modIndicators
     ''' the flag. Upper2 and Lower2 differ only in the True/False flag and in the Long/Short
     ''' attribute value.
     ''' </summary>
-    <CProperty("MZ_Upper2", "OTMoneyZoneTwo2016.CMoneyZone", "Plugins", "", "Money Zone 2", "", Editor.CProperty.enuLongsShorts.Long), _
-    Editor.COTLanguageFunctions()> _
-    Public Function MoneyZone_Upper2(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer, ByVal nBoundary As enuMoneyZoneBoundaries) As Single()
-
-        Dim strNativeStack As String = String.Empty
-        Try
-
-            ' The trailing 1 is fixed, so callers cannot change it through this function.
-            Return PluginData("Money Zone", True, fSize, nUnit, nLookbackEOD, nLookbackRT, nBoundary, 1)
-        Catch ex As Exception When _
-             modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strNativeStack)
-            ' As in every function here, execution leaves the handler without a Return, so the
-            ' caller receives Nothing after the error is logged.
-            modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strNativeStack, False)
-        End Try
-
-    End Function
-
+    ' MoneyZone_Upper2 stands in _modIndicators.15.vb (its repeat here was left out).
     <CProperty("MZ_Lower2", "OTMoneyZoneTwo2016.CMoneyZone", "Plugins", "", "Money Zone 2", "", Editor.CProperty.enuLongsShorts.Short), _
     Editor.COTLanguageFunctions()> _
     Public Function MoneyZone_Lower2(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer, ByVal nBoundary As enuMoneyZoneBoundaries) As Single()

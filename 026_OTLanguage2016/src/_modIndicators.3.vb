@@ -23,7 +23,7 @@ Partial Public Module _modIndicators
             ' Because of AndAlso, the library is never called for a symbol that is not a futures
             ' contract. Such symbols get the failure flag and a zero-filled array. Margin and
             ' PriceFactor are read from the symbol object here, before it is disposed.
-            If SymbolData.SymbolType = enuSymbolType.Futures AndAlso moIndicators.indCommoditySelectionIndex(nBegIdx, nLen, afHigh, afLow, _
+            If SymbolData.SymbolType = enuSymbolType.enuSymbolTypeFuture AndAlso moIndicators.indCommoditySelectionIndex(nBegIdx, nLen, afHigh, afLow, _
                         afClose, symbol.Margin, symbol.PriceFactor, nPeriods, fCommission, afCSI) Then
 
                 ' A False from CleanData only raises the failure flag; the array is still returned

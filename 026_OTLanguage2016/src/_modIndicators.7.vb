@@ -536,7 +536,7 @@ Partial Public Module _modIndicators
 
       ' GetClose fetches the reference symbol's closes on every call. They are passed with nBars
       ' taken from afData, so the reference series is expected to line up bar for bar with afData.
-      If moIndicators.indRelativeStrength(nStartBar, nBars, nPeriods, enuUnitType.cutEquity, afData, GetClose(sRefSymbol), afResult) = True Then
+      If moIndicators.indRelativeStrength(nStartBar, nBars, nPeriods, enuUnitType.enuUnitPrice, afData, GetClose(sRefSymbol), afResult) = True Then
         If CIndicatorLib.CleanData(afResult) = False Then _SetVBAFailure(True)
       Else
         _SetVBAFailure(True)

@@ -7,11 +7,6 @@ Imports DrasaDex
 
 Partial Public Module _modIndicators
 
-    ''' <summary>
-    ''' Every indicator function in this module dereferences this field, so it must hold an instance
-    ''' before a strategy calls any of them.
-    ''' </summary>
-    Private moIndicators As DrasaDex.CIndicatorLibBase
 
 #Region "Indicator Functions"
 

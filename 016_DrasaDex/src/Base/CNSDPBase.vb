@@ -358,6 +358,10 @@ Public Class CNSDPBase
         End Get
     End Property
 
+    ' The symbol's details (margin, price factor ...) from the data manager; Nothing without one.
+    Public Function GetSymbolObject() As INSSymbol Implements IOTDP.GetSymbolObject
+        Return If(moDPMgr Is Nothing, Nothing, moDPMgr.GetSymbolObject(Me))
+    End Function
     ' Other series come from the data manager; this series' symbol is the reference for relative symbols.
     Public Function GetDPExEx(sSymbol As String, sCountry As String, sExchange As String, nSymbolType As enuSymbolType, nPeriodicity As enuPeriodicity, nCompression As Short, bKeepReference As Boolean) As INSDP Implements INSDP.GetDPExEx
         If moDPMgr Is Nothing Then Return Nothing
