@@ -7,7 +7,7 @@ Imports System.Runtime.InteropServices
 Imports DrasaDex.modOTError
 
 <ComClass("073092D8-2CA2-4859-B14C-0434EC22A23A", "2537282C-7CFE-46EA-9434-AB81B5BA6D77")>
-<ClassInterface(ClassInterfaceType.None), Guid("073092D8-2CA2-4859-B14C-0434EC22A23A")> Public Class CToolPadMDI
+Public Class CToolPadMDI
 	Implements INSToolPad
 
 	Private mpicToolpad As PictureBox

@@ -8,11 +8,7 @@ Imports OTUtility2016
 Imports OTProcess2016
 Imports OTToolbars2016
 
-<ComClass("E8CFC054-7B9D-4FC6-BC26-5E8019A6AF61", "34DEF356-1F74-4803-BD42-7AFD6A25D7F2")>
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class mdiMain
-	Inherits System.Windows.Forms.Form
-	Implements IOTProcessStatus
 
 #Region "Variables"
 

@@ -6,10 +6,7 @@ Imports DrasaDex
 Imports OTUtility2016
 Imports OTProcess2016
 
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated(), _
- ComClass("E8CFC054-7B9D-4FC6-BC26-5E8019A6AF61", "34DEF356-1F74-4803-BD42-7AFD6A25D7F2")> Partial Public Class mdiMain
-    Inherits System.Windows.Forms.Form
-    Implements DrasaDex.IOTProcessStatus
+Partial Public Class mdiMain
 
     Private Sub UpdateStatusBarMenus(ByVal oPanel As ToolStripItem)
         Dim bIsActivePanel As Boolean

@@ -4,10 +4,7 @@ Imports DrasaDex
 ''' <summary>
 ''' Application's main form (MDI Parent Form)
 ''' </summary>
-<ComClass(mdiMain.ClassId, mdiMain.InterfaceId)>
 Partial Public Class mdiMain
-    Inherits System.Windows.Forms.Form
-    Implements IOTProcessStatus
 
     ' The current members of the object interface.  
     ' The ComClass attribute requires you to assign 

@@ -1,5 +1,4 @@
 Partial Class mdiMain
-    Inherits System.Windows.Forms.Form
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer

@@ -1,5 +1,4 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class mdiMain
-	Inherits System.Windows.Forms.Form
 
 End Class

@@ -19,9 +19,7 @@ Imports OTExchangeMgr2016
 ''' <summary>
 ''' This class is to control the app UI
 ''' </summary>
-<ComClass(mdiMain.ClassId, mdiMain.InterfaceId)>
-Public Class mdiMain
-    Implements IOTProcessStatus
+Partial Public Class mdiMain
 
     ''' <summary>
     ''' ComClass registers these GUIDs as the COM class and interface IDs; changing either breaks

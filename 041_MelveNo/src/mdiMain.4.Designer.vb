@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> Partial Class mdiMain
+Partial Class mdiMain
 #Region "Windows Form Designer generated code "	
 	Public WithEvents ImageListAnimation As System.Windows.Forms.ImageList
 #End Region 

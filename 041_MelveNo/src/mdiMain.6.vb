@@ -18,10 +18,7 @@ Imports OTToolbars2016
 Imports OTExchangeMgr2016
 
 
-<Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-<ComClass("E8CFC054-7B9D-4FC6-BC26-5E8019A6AF61", "34DEF356-1F74-4803-BD42-7AFD6A25D7F2")> _
 Partial Public Class mdiMain
-    Inherits System.Windows.Forms.Form
 
 #Region "IOTProcessStatus"
     '*****************************************************************************
@@ -131,7 +128,7 @@ Partial Public Class mdiMain
         End Set
     End Property
 
-    Public Property GameSymbol() As String
+    Public Property GameSymbol() As String Implements DrasaDex.IOTProcessStatus.GameSymbol
         Get
             Dim sNativeStack As String = String.Empty
             Try

@@ -7,10 +7,7 @@ Imports OTIndicators2016
 Imports OTPatternEngine2016
 Imports OTVBA2016
 
-<ComClass("E8CFC054-7B9D-4FC6-BC26-5E8019A6AF61", "34DEF356-1F74-4803-BD42-7AFD6A25D7F2")> _
 Partial Public Class mdiMain
-    Inherits System.Windows.Forms.Form
-    Implements DrasaDex.IOTProcessStatus
 
     ''' <summary>
     ''' Imports a price file and saves it as a symbol. Only test profiles go further; for any other

@@ -5,11 +5,7 @@ Imports DrasaDex
 
 #End Region
 
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
-<ComClass("E8CFC054-7B9D-4FC6-BC26-5E8019A6AF61", "34DEF356-1F74-4803-BD42-7AFD6A25D7F2")>
 Partial Public Class mdiMain
-    Inherits System.Windows.Forms.Form
-    Implements DrasaDex.IOTProcessStatus
 
     ''' <summary>
     ''' aoToolPads is written at indexes 1 to 4 only, so it needs an upper bound of at least 4, and

@@ -1,5 +1,4 @@
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> Partial Public Class mdiMain
-	Inherits System.Windows.Forms.Form
+Partial Public Class mdiMain
 
 	'Form overrides dispose to clean up the component list.
 	<System.Diagnostics.DebuggerNonUserCode()> _

@@ -19,7 +19,6 @@ Imports OTExchangeMgr2016
 
 
 Partial Public Class mdiMain
-	Implements DrasaDex.IOTProcessStatus
 
 	Dim mnLastWindowState As FormWindowState
 

@@ -1,11 +1,7 @@
 Imports System.Runtime.InteropServices
 Imports DrasaDex
 
-<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-<ComClass("E8CFC054-7B9D-4FC6-BC26-5E8019A6AF61", "34DEF356-1F74-4803-BD42-7AFD6A25D7F2")> _
 Partial Class mdiMain
-    Inherits System.Windows.Forms.Form
-    Implements IOTProcessStatus
 
 #Region "IOTProcessStatus Interface"
     ''' <summary>

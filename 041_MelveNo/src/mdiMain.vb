@@ -11,8 +11,7 @@ Imports OTToolbars2016
 Imports MelveNo.modExport
 
 
-<ComClass("E8CFC054-7B9D-4FC6-BC26-5E8019A6AF61", "34DEF356-1F74-4803-BD42-7AFD6A25D7F2")> Partial Public Class mdiMain
-	Implements IOTProcessStatus
+Partial Public Class mdiMain
 
 	''' <summary>
 	''' Upper bound is 4, so this holds five picture boxes, indices 0 to 4, each Nothing until
