@@ -1,0 +1,65 @@
+Option Strict Off
+Option Explicit On
+
+Imports OTUtility2016
+
+Namespace My
+
+    ' The program's start: error log, globals, splash, mdiMain set going through its own methods, timers, Application.Run.
+    Partial Friend Class MyApplication
+
+        Protected Overrides Sub OnCreateMainForm()
+            Dim oSplash As frmSplash
+            Dim oMain As mdiMain
+            Dim aoToolPads() As OTToolbars2016.INSToolPad = Nothing
+
+            ' First of all: the log, and with it the Catch filters under Mono
+            DrasaDex.modOTError.InitError(AppPath(), "\Logs\" & PROJECT_NAMESPACE & ".log")
+            goBaseLib = New CBaseLib
+            goBaseLib.InitError(AppPath(), "\Logs\" & PROJECT_NAMESPACE & ".log", New CBusy, Nothing)
+
+            goGlobals = New CGlobals
+            goGlobals.goIni = New CIni(AppPath() & INI_DB, INI_TABLE)
+            goSecurity = New CSecurity
+            goSecurity.Initialize()
+            goVotingEngineLib = New OTVotingEngine2016.CVotingEngineLib
+            goPatternEngineLib = New OTPatternEngine2016.CPatternEngineLib
+
+            oSplash = New frmSplash
+            oSplash.Initialize("", Application.Info.Version.ToString)
+            oSplash.Show()
+            oSplash.Refresh()
+
+            oMain = New mdiMain
+            oMain.Initialize()
+            oMain.StatusDisplayInit()
+            oMain.LoadStatusBarConfig()
+            oMain.InitMenus()
+            oMain.SetProfileMenuSelections()
+            goProcess = oMain
+            goMainWindow = Nothing
+
+            oMain.InitToolPads(aoToolPads)
+            goToolbarExecute = New CToolbarExecute(oMain)
+            Call New OTToolbars2016.CToolBars().Initialize(AppPath() & INI_DB, goToolbarExecute, goToolbarExecute, Nothing, aoToolPads, oMain.Handle.ToInt32)
+
+            goOTProcessCallback = New CCoreLib(oMain)
+
+            oMain.FormSizeAndPositionRestore()
+            oMain.ChartControlsRestore()
+            ' The designer sets no timer going; the IOTProcessStatus properties do
+            goProcess.tmrProcessCmdsInterval = 100 : goProcess.tmrProcessCmdsEnabled = True
+            goProcess.tmrProcessSymbolInterval = 100 : goProcess.tmrProcessSymbolEnabled = True
+            goProcess.tmrPeriodicTasksInterval = 1000 : goProcess.tmrPeriodicTasksEnabled = True
+            goProcess.tmrAnimationInterval = 100 : goProcess.tmrAnimationEnabled = True
+            oMain.MenusEnabled = True
+            oMain.Display()
+            oMain.Redraw()
+
+            oSplash.Close()
+            Me.MainForm = oMain
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1,0 +1,226 @@
+Option Strict Off
+Option Explicit On
+
+Imports OTUtility2016
+
+' The program's command processor (CCoreLib in modGUIDs) behind goOTProcessCallback: mdiMain and the
+' libraries queue commands with CmdRequest, mdiMain's timers run them through ProcessCommands.
+' Members whose part is not in the build yet do nothing until it lands.
+Public Class CCoreLib
+    Implements IOTProcessCallback
+
+    Private ReadOnly moMain As mdiMain
+    Private ReadOnly moQueue As New Queue(Of Object())
+    Private mbFLVisible As Boolean
+
+    Public Sub New(ByVal oMain As mdiMain)
+        moMain = oMain
+    End Sub
+
+    Private Sub RunCommand(ByVal nCommand As enuCommandId, ByVal vParam As Object)
+        Select Case nCommand
+            Case enuCommandId.enuExit
+                ' The shutdown path: status bar, chart controls, window place and chart book saved, then exit
+                moMain.SaveStatusBarConfig()
+                moMain.ChartControlsSave()
+                moMain.SaveFormPosition()
+                goChartBook.SaveBook()
+                moMain.CloseVB6()
+                Application.Exit()
+            Case enuCommandId.enuReloadAllData, enuCommandId.enuMenuReloadData
+                goChartBook.ReLoad(True, "")
+            Case enuCommandId.enuCloseProfile
+                goChartBook.CloseCharts()
+        End Select
+    End Sub
+
+    Public Sub CmdRequest(ByVal nCommand As enuCommandId, ByVal vParam As Object, ByVal nRequire As enuProcessRequire) Implements IOTProcessCallback.CmdRequest
+        SyncLock moQueue
+            moQueue.Enqueue(New Object() {nCommand, vParam, nRequire})
+        End SyncLock
+    End Sub
+
+    Public Sub ProcessCommands(ByVal bProcessAll As Boolean, ByVal bDoEvents As Boolean) Implements IOTProcessCallback.ProcessCommands
+        Dim aCmd() As Object
+        Do
+            SyncLock moQueue
+                If moQueue.Count = 0 Then Exit Do
+                aCmd = moQueue.Dequeue()
+            End SyncLock
+            RunCommand(CType(aCmd(0), enuCommandId), aCmd(1))
+        Loop While bProcessAll
+    End Sub
+
+    Public Function ProcessSymbolCmdCount() As Integer Implements IOTProcessCallback.ProcessSymbolCmdCount
+        SyncLock moQueue
+            Return moQueue.Count
+        End SyncLock
+    End Function
+
+    Public Sub QueueAnalysis(ByVal oAnalyze As IAnalyze, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) Implements IOTProcessCallback.QueueAnalysis
+    End Sub
+
+    Public Function ResolveSymbolEx(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByRef tDPSymbol As tSymbol, ByRef tResolved As tSymbol) As Boolean Implements IOTProcessCallback.ResolveSymbolEx
+        Return Nothing
+    End Function
+
+    Public Function LoadOTDataNET(ByVal oSymbol As INSSymbol, ByVal dDate As Date, ByVal nSymbolType As enuSymbolType, ByVal oPeriod As IPeriod, ByRef bAdjustNumRec As Boolean, ByRef dStartDate As Date) As Object Implements IOTProcessCallback.LoadOTDataNET
+        Return Nothing
+    End Function
+
+    Public Sub CalculateGroupStatisticsPC(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal nSymbolClass As enuSymbolClass, ByVal sRelativeSymbol As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal sStrategy As String, ByVal bAllSymbols As Boolean, ByRef tSettings As TypeGroupTraderSettings, ByRef tStats As TSTATS) Implements IOTProcessCallback.CalculateGroupStatisticsPC
+    End Sub
+
+    Public Sub RunTestsAndSignals(ByVal bTests As Boolean, ByVal bSignals As Boolean, ByVal dStartDate As Date, ByVal dEndDate As Date, ByVal nRunType As Short, ByVal bDSSOnly As Boolean, ByVal nNNPass As enuNeuralNetworkPass, ByVal bFocusListOnly As Boolean, ByVal bQuiet As Boolean, ByVal bHistorical As Boolean) Implements IOTProcessCallback.RunTestsAndSignals
+    End Sub
+
+    Public Sub UpdateAllStrategyTables() Implements IOTProcessCallback.UpdateAllStrategyTables
+    End Sub
+
+    Public Sub StartupRealtime(ByVal nStartup As enuRTStartup) Implements IOTProcessCallback.StartupRealtime
+    End Sub
+
+    Public Sub InitializeTradeScopes(ByVal sTradeScope As String, ByVal bReset As Boolean, ByVal bSymbol As Boolean) Implements IOTProcessCallback.InitializeTradeScopes
+    End Sub
+
+    Public ReadOnly Property ChartDays() As Integer Implements IOTProcessCallback.ChartDays
+        Get
+            Return goGlobals.goIni.LoadData("Charts", "ChartDays", 365)
+        End Get
+    End Property
+
+    Public Sub SetupChartControls() Implements IOTProcessCallback.SetupChartControls
+    End Sub
+
+    Public Sub UpdateChartDate() Implements IOTProcessCallback.UpdateChartDate
+    End Sub
+
+    Public Sub SetDataValuesWindow(ByVal oChart As INSChart, ByVal dDate As Date) Implements IOTProcessCallback.SetDataValuesWindow
+    End Sub
+
+    Public Sub SetCrosshairVisible(ByVal oChart As INSChart, ByVal bVisible As Boolean) Implements IOTProcessCallback.SetCrosshairVisible
+    End Sub
+
+    Public Sub ChartBookReload(ByVal bReload As Boolean, ByVal sBook As String) Implements IOTProcessCallback.ChartBookReload
+        goChartBook.ReLoad(bReload, sBook)
+    End Sub
+
+    Public Sub LoadChartBooks() Implements IOTProcessCallback.LoadChartBooks
+        goChartBook.LoadBook(True, "")
+    End Sub
+
+    Public Sub CloseAllCharts() Implements IOTProcessCallback.CloseAllCharts
+        goChartBook.CloseCharts()
+    End Sub
+
+    Public Sub CloseFloatingCharts() Implements IOTProcessCallback.CloseFloatingCharts
+    End Sub
+
+    Public Sub EditPrintSetup() Implements IOTProcessCallback.EditPrintSetup
+    End Sub
+
+    Public Sub EditTradeplans() Implements IOTProcessCallback.EditTradeplans
+    End Sub
+
+    Public Sub ManageTemplates() Implements IOTProcessCallback.ManageTemplates
+    End Sub
+
+    Public Sub ViewDataPeriod() Implements IOTProcessCallback.ViewDataPeriod
+    End Sub
+
+    Public Property FLVisible() As Boolean Implements IOTProcessCallback.FLVisible
+        Get
+            Return mbFLVisible
+        End Get
+        Set(ByVal bVisible As Boolean)
+            mbFLVisible = bVisible
+        End Set
+    End Property
+
+    Public Sub FLSetFocus() Implements IOTProcessCallback.FLSetFocus
+    End Sub
+
+    Public Sub FLRefresh() Implements IOTProcessCallback.FLRefresh
+    End Sub
+
+    Public Function FLActiveListId() As String Implements IOTProcessCallback.FLActiveListId
+        Return Nothing
+    End Function
+
+    Public Function frmFocusListSymbolExists(ByVal sSymbol As String, ByVal bAdd As Boolean, ByVal sList As String) As Boolean Implements IOTProcessCallback.frmFocusListSymbolExists
+        Return Nothing
+    End Function
+
+    Public Sub frmFocusListRefreshRow(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType) Implements IOTProcessCallback.frmFocusListRefreshRow
+    End Sub
+
+    Public Sub frmFocusListDataChanged() Implements IOTProcessCallback.frmFocusListDataChanged
+    End Sub
+
+    Public Sub frmFocusListDataChangedSetup() Implements IOTProcessCallback.frmFocusListDataChangedSetup
+    End Sub
+
+    Public Sub frmFocusListApplyChartOptions() Implements IOTProcessCallback.frmFocusListApplyChartOptions
+    End Sub
+
+    Public Sub frmFocusListApplyPlotOptions() Implements IOTProcessCallback.frmFocusListApplyPlotOptions
+    End Sub
+
+    Public Sub frmFocusListCheckKeyDown(ByVal nKeyCode As Integer, ByVal nShift As Integer) Implements IOTProcessCallback.frmFocusListCheckKeyDown
+    End Sub
+
+    Public Sub frmFocusListDateOfSignals(ByVal dDate As Date) Implements IOTProcessCallback.frmFocusListDateOfSignals
+    End Sub
+
+    Public Sub frmFocusListUpdateSymbolFilter(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType) Implements IOTProcessCallback.frmFocusListUpdateSymbolFilter
+    End Sub
+
+    Public Sub frmFocusListUpdateTimeframeSignals() Implements IOTProcessCallback.frmFocusListUpdateTimeframeSignals
+    End Sub
+
+    Public Property mdiWindowState() As System.Windows.Forms.FormWindowState Implements IOTProcessCallback.mdiWindowState
+        Get
+            Return moMain.WindowState
+        End Get
+        Set(ByVal nState As FormWindowState)
+            moMain.WindowState = nState
+        End Set
+    End Property
+
+    Public Sub AutoModeTimerTick() Implements IOTProcessCallback.AutoModeTimerTick
+    End Sub
+
+    Public Sub AutoModeTimerFormClosed() Implements IOTProcessCallback.AutoModeTimerFormClosed
+    End Sub
+
+    Public Function Edition(ByVal bLong As Boolean) As String Implements IOTProcessCallback.Edition
+        Return If(goSecurity.OTXpress, "Xpress", "")
+    End Function
+
+    Public Function FormatSubscriptionsInfo() As String Implements IOTProcessCallback.FormatSubscriptionsInfo
+        Return ""
+    End Function
+
+    Public Sub ShowRegistration() Implements IOTProcessCallback.ShowRegistration
+    End Sub
+
+    Public Sub ShowRepairForm() Implements IOTProcessCallback.ShowRepairForm
+    End Sub
+
+    Public Sub ShowDeleteProfile() Implements IOTProcessCallback.ShowDeleteProfile
+    End Sub
+
+    Public Sub SubmitLogs() Implements IOTProcessCallback.SubmitLogs
+    End Sub
+
+    Public Sub ImportPriorSettings(ByVal bQuiet As Boolean) Implements IOTProcessCallback.ImportPriorSettings
+    End Sub
+
+    Public Function ValidProfileToImport(ByVal sPath As String, ByVal bShowError As Boolean) As Boolean Implements IOTProcessCallback.ValidProfileToImport
+        Return Nothing
+    End Function
+
+    Public Sub ImportSymbols(ByVal sPath As String, ByVal nList As enuScanList, ByVal sListName As String) Implements IOTProcessCallback.ImportSymbols
+    End Sub
+
+End Class
