@@ -50,5 +50,6 @@ Public Interface IOTSignalWatch
     Sub MainChartDetails(ByRef oWindowInfo As IWindowInfo)
     Sub MainWindowDetails(ByRef oWindowInfo As IWindowInfo)
     Sub CancelProcess()
+    Sub SubscribeAnalyzeNotification(ByVal oNotify As INSAnalyzeNotify, ByVal sName As String)
     Sub CloseOT()
 End Interface

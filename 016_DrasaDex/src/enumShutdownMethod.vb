@@ -11,4 +11,6 @@ Public Enum enumShutdownMethod
     enuEnd
     enuExitProcess
     enuWMCLOSE
+    enuHang
+    OTClosedByOmniPilot
 End Enum

@@ -49,12 +49,21 @@ Public Class CProperty
     Public ReadOnly Description As String
     Public ReadOnly Series As String
     Public ReadOnly LongsShorts As enuLongsShorts
-    Public ReadOnly [Namespace] As String
+    Public [Namespace] As String
 
     Public Sub New(ByVal sName As String, Optional ByVal sProgId As String = "", Optional ByVal sCategory As String = "", Optional ByVal sArguments As String = "", Optional ByVal sDescription As String = "", Optional ByVal sSeries As String = "", Optional ByVal nLongsShorts As enuLongsShorts = enuLongsShorts.Both, Optional ByVal sNamespace As String = "")
         Name = sName : ProgId = sProgId : Category = sCategory : Arguments = sArguments
         Description = sDescription : Series = sSeries : LongsShorts = nLongsShorts : [Namespace] = sNamespace
     End Sub
+
+    Public Property sNamespace As String
+        Get
+            Return [Namespace]
+        End Get
+        Set(value As String)
+            [Namespace] = value
+        End Set
+    End Property
 End Class
 
 ' Marks a member as a function of the formula language (listed by the editor and the builder).

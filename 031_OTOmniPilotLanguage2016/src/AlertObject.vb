@@ -298,4 +298,14 @@ Public Class AlertObject
 
     End Property
 
+    Public Sub New(ByVal oAlert As IAlert)
+        moAlert = oAlert
+    End Sub
+
 End Class
+
+' The alert fields of a new-signal alert (AlertObject.IsNewSignalAlert): the signal of the symbol or of any symbol.
+Public Enum enuSignalChangeAlertField
+    enuSignal = IAlertManager.enuAlertType.ALERT_NewSignal
+    enuAdvice = IAlertManager.enuAlertType.ALERT_NewSignalAnySymbol
+End Enum

@@ -6,7 +6,7 @@ Imports DrasaDex.ITradePlan.TypeTradePlanState
 Imports DrasaDex.enuSymbolType
 Imports DrasaDex.enuPeriodicity
 Imports System.Windows.Forms
-Imports DrasaDex.IOrder
+Imports enuOrderAction = DrasaDex.IOrder.enuOrderAction
 Imports DrasaDex._CMisc
 Imports OTUtility2016
 Imports OTUtility2016.modAppUtils
@@ -343,7 +343,7 @@ Public Class Broker
 
             Try
 
-                If Not OTStarted() Or goUserControl Is Nothing Or mdelBrokerName Is Nothing Then
+                If Not OTStarted() Or goUserControl Is Nothing Or mdelAccountName Is Nothing Then
                     _LogActionOP(TL("Cannot get default account name, without starting OT!. Call StartOT() first!"), enuLogImportance.enuCritical)
                     Return ""
                 End If
@@ -392,7 +392,7 @@ Public Class Broker
 
         Try
 
-            If Not OTStarted() Or goUserControl Is Nothing Or mdelResetAccount Is Nothing Then
+            If Not OTStarted() Or goUserControl Is Nothing Or mdelAddAccount Is Nothing Then
                 _LogActionOP(TL("Cannot call AddAccount, without starting OT!. Call StartOT() first!"), enuLogImportance.enuCritical)
                 Return False
             End If
@@ -421,9 +421,9 @@ Public Class Broker
             With newCommissions
                 'Setup defaults alike Elite broker (as of 10/20/2014)
                 If bCommissionMethodNet Then
-                    .CommissionTypeStocks = enuCalculationMethod.Net
+                    .CommissionTypeStocks = enuCalculationMethod.enuCalculationMethodNet
                 Else
-                    .CommissionTypeStocks = enuCalculationMethod.Gross
+                    .CommissionTypeStocks = enuCalculationMethod.enuCalculationMethodPercent
                 End If
                 ' Every calculation type copies the stock method, so funds, futures,
                 ' incremental and max commissions all follow bCommissionMethodNet.
@@ -440,8 +440,8 @@ Public Class Broker
                 .CommissionFutures = dCommission
 
                 .CommissionOptionsPerTrade = dCommission
-                .CommissionReferenceStocks = enuCommissionReference.SharesTraded
-                .CommissionReferenceFutures = enuCommissionReference.SharesTraded
+                .CommissionReferenceStocks = enuCommissionReference.enuShareContract
+                .CommissionReferenceFutures = enuCommissionReference.enuShareContract
 
                 ' Incremental, maximum and minimum commissions are all turned off and zeroed,
                 ' so only the flat commission above applies.
@@ -485,7 +485,7 @@ Public Class Broker
 
         Try
 
-            If Not OTStarted() Or goUserControl Is Nothing Or mdelResetAccount Is Nothing Then
+            If Not OTStarted() Or goUserControl Is Nothing Or mdelDeleteAccount Is Nothing Then
                 _LogActionOP(TL("Cannot call DeleteAccount, without starting OT!. Call StartOT() first!"), enuLogImportance.enuCritical)
                 Return False
             End If
@@ -759,7 +759,7 @@ Public Class Broker
                         'Only active tradeplans
                         If Not tAry(nIndex).Completed Then
                             'OT-17891 Change pm from tradeplan to position
-                            If tPC.Item(tAry(nIndex).Symbol, tAry(nIndex).Country) Then
+                            If tPC.Contains(tAry(nIndex).Symbol, tAry(nIndex).Country) Then
                                 pm = tPC.GetPositionObject(tAry(nIndex).Symbol, tAry(nIndex).Country)
                             Else
                                 ' With no open position for the plan's symbol and country, an
@@ -952,7 +952,7 @@ Public Class Broker
                         ' Only the first order seen for each symbol and country pair is kept.
                         ' Later orders for the same pair are skipped, so the collection holds
                         ' at most one order per pair.
-                        If Not tOrders.Item(tAry(nIndex).Symbol, tAry(nIndex).Country) Then
+                        If Not tOrders.Contains(tAry(nIndex).Symbol, tAry(nIndex).Country) Then
                             oOrder = New OrderObject(tAry(nIndex))
                             tOrders.Add(oOrder)
                         End If
@@ -1126,9 +1126,9 @@ Public Class Broker
                 Return False
             End If
 
-            ' Sell forwards enuShort as the order action. Apart from that, it matches the Buy
+            ' Sell forwards enuSellShort as the order action. Apart from that, it matches the Buy
             ' overload with shares.
-            If Not CBool(goUserControl.Invoke(mdelExecuteTradePlan, sTradePlan, enuOrderAction.enuShort, sSymbol.ToUpper, sCountry.ToUpper, False, nShares)) Then
+            If Not CBool(goUserControl.Invoke(mdelExecuteTradePlan, sTradePlan, enuOrderAction.enuSellShort, sSymbol.ToUpper, sCountry.ToUpper, False, nShares)) Then
                 _LogActionOP(TL("Executing tradeplan %1 to sell %2 shares of %3 FAILED!", sTradePlan, nShares, sSymbol.ToUpper), enuLogImportance.enuCritical)
                 Return False
             End If
@@ -1162,7 +1162,7 @@ Public Class Broker
                 Return False
             End If
 
-            If Not CBool(goUserControl.Invoke(mdelExecuteTradePlan, sTradePlan, enuOrderAction.enuShort, oSymbol.Symbol.ToUpper, oSymbol.Country.ToUpper, False, nShares)) Then
+            If Not CBool(goUserControl.Invoke(mdelExecuteTradePlan, sTradePlan, enuOrderAction.enuSellShort, oSymbol.Symbol.ToUpper, oSymbol.Country.ToUpper, False, nShares)) Then
                 _LogActionOP(TL("Executing tradeplan %1 to sell %2 shares of %3 FAILED!", sTradePlan, nShares, oSymbol.Symbol.ToUpper), enuLogImportance.enuCritical)
                 Return False
             End If
@@ -1192,7 +1192,7 @@ Public Class Broker
             End If
 
             ' True with a quantity of 0 takes the quantity from the tradeplan, as in Buy.
-            If Not CBool(goUserControl.Invoke(mdelExecuteTradePlan, sTradePlan, enuOrderAction.enuShort, sSymbol.ToUpper, sCountry.ToUpper, True, 0)) Then
+            If Not CBool(goUserControl.Invoke(mdelExecuteTradePlan, sTradePlan, enuOrderAction.enuSellShort, sSymbol.ToUpper, sCountry.ToUpper, True, 0)) Then
                 _LogActionOP(TL("Executing tradeplan %1 to sell %2 FAILED!", sTradePlan, sSymbol.ToUpper), enuLogImportance.enuCritical)
                 Return False
             End If
@@ -1226,7 +1226,7 @@ Public Class Broker
                 Return False
             End If
 
-            If Not CBool(goUserControl.Invoke(mdelExecuteTradePlan, sTradePlan, enuOrderAction.enuShort, oSymbol.Symbol.ToUpper, oSymbol.Country.ToUpper, True, 0)) Then
+            If Not CBool(goUserControl.Invoke(mdelExecuteTradePlan, sTradePlan, enuOrderAction.enuSellShort, oSymbol.Symbol.ToUpper, oSymbol.Country.ToUpper, True, 0)) Then
                 _LogActionOP(TL("Executing tradeplan %1 to sell %2 FAILED!", sTradePlan, oSymbol.Symbol.ToUpper), enuLogImportance.enuCritical)
                 Return False
             End If

@@ -149,7 +149,7 @@ Public Class OrderObject
                 ' Each side flag compares OrderAction with a single enum value. At most one of
                 ' IsBuyOrder, IsSellOrder, IsSellShortOrder and IsCoverOrder can be True, and
                 ' all four are False for any other action.
-                Return (moOrder.OrderAction = IOrder.enuOrderAction.Buy)
+                Return (moOrder.OrderAction = IOrder.enuOrderAction.enuBuy)
             Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
             End Try
@@ -164,7 +164,7 @@ Public Class OrderObject
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
-                Return (moOrder.OrderAction = IOrder.enuOrderAction.Sell)
+                Return (moOrder.OrderAction = IOrder.enuOrderAction.enuSell)
             Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
             End Try
@@ -179,7 +179,7 @@ Public Class OrderObject
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
-                Return (moOrder.OrderAction = IOrder.enuOrderAction.SellShort)
+                Return (moOrder.OrderAction = IOrder.enuOrderAction.enuSellShort)
             Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
             End Try
@@ -194,7 +194,7 @@ Public Class OrderObject
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
-                Return (moOrder.OrderAction = IOrder.enuOrderAction.Cover)
+                Return (moOrder.OrderAction = IOrder.enuOrderAction.enuCover)
             Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
             End Try
@@ -212,7 +212,7 @@ Public Class OrderObject
                 ' Each order-type flag compares OrderType with a single enum value. At most
                 ' one of the seven type flags is True, and all are False for a type not listed
                 ' here.
-                Return (moOrder.OrderType = IOrder.enuOrderType.Limit)
+                Return (moOrder.OrderType = IOrder.enuOrderType.enuLimit)
             Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
             End Try
@@ -227,7 +227,7 @@ Public Class OrderObject
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
-                Return (moOrder.OrderType = IOrder.enuOrderType.LimitOnOpen)
+                Return (moOrder.OrderType = IOrder.enuOrderType.enuLimitOpen)
             Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
             End Try
@@ -242,7 +242,7 @@ Public Class OrderObject
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
-                Return (moOrder.OrderType = IOrder.enuOrderType.StopMarket)
+                Return (moOrder.OrderType = IOrder.enuOrderType.enuStopMarket)
             Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
             End Try
@@ -257,7 +257,7 @@ Public Class OrderObject
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
-                Return (moOrder.OrderType = IOrder.enuOrderType.StopLimit)
+                Return (moOrder.OrderType = IOrder.enuOrderType.enuStopLimit)
             Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
             End Try
@@ -272,7 +272,7 @@ Public Class OrderObject
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
-                Return (moOrder.OrderType = IOrder.enuOrderType.Market)
+                Return (moOrder.OrderType = IOrder.enuOrderType.enuMarket)
             Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
             End Try
@@ -287,7 +287,7 @@ Public Class OrderObject
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
-                Return (moOrder.OrderType = IOrder.enuOrderType.MarketOnOpen)
+                Return (moOrder.OrderType = IOrder.enuOrderType.enuMarketOpen)
             Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
             End Try
@@ -302,7 +302,7 @@ Public Class OrderObject
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
-                Return (moOrder.OrderType = IOrder.enuOrderType.MarketOnClose)
+                Return (moOrder.OrderType = IOrder.enuOrderType.enuMarketClose)
             Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
             End Try
@@ -319,7 +319,7 @@ Public Class OrderObject
                 End If
                 ' Each time-in-force flag compares TimeInForce with a single enum value. At
                 ' most one of IsGTCTIF, IsDayTIF, IsDayPlusTIF and IsIOCTIF is True.
-                Return (moOrder.TimeInForce = IOrder.enuTimeInForce.GoodTillCancel)
+                Return (moOrder.TimeInForce = IOrder.enuTimeInForce.enuGTC)
             Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
             End Try
@@ -334,7 +334,7 @@ Public Class OrderObject
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
-                Return (moOrder.TimeInForce = IOrder.enuTimeInForce.Day)
+                Return (moOrder.TimeInForce = IOrder.enuTimeInForce.enuDay)
             Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
             End Try
@@ -349,7 +349,7 @@ Public Class OrderObject
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
-                Return (moOrder.TimeInForce = IOrder.enuTimeInForce.DayPlus)
+                Return (moOrder.TimeInForce = IOrder.enuTimeInForce.enuDayPlus)
             Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
             End Try
@@ -364,7 +364,7 @@ Public Class OrderObject
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
-                Return (moOrder.TimeInForce = IOrder.enuTimeInForce.IOC)
+                Return (moOrder.TimeInForce = IOrder.enuTimeInForce.enuIOC)
             Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
             End Try
@@ -541,5 +541,9 @@ Public Class OrderObject
     End Function
 
 #End Region
+
+    Public Sub New(ByVal oOrder As IOrder)
+        moOrder = oOrder
+    End Sub
 
 End Class

@@ -557,4 +557,8 @@ Public Class PositionObject
 
 #End Region
 
+    Public Sub New(ByVal oPosition As IPosition)
+        moPosition = oPosition
+    End Sub
+
 End Class

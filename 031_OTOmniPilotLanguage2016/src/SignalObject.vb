@@ -306,4 +306,9 @@ Public Class SignalObject
 
 #End Region
 
+    Public Sub New(ByVal sStrategy As String, ByVal sProfile As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Integer, ByVal nCurrentSignal As Integer, ByVal nCurrentAdv As Integer, ByVal nPreviousSignal As Integer, ByVal nPreviousAdv As Integer)
+        msStrategy = sStrategy : msProfile = sProfile : mnPeriodicity = nPeriodicity : mnCompression = nCompression
+        mnCurrentSignal = nCurrentSignal : mnCurrentAdv = nCurrentAdv : mnPreviousSignal = nPreviousSignal : mnPreviousAdv = nPreviousAdv
+    End Sub
+
 End Class

@@ -101,7 +101,7 @@ Public Class _CTest
 
             goWalkForward.CloseOpenProfileWindow()
             goWalkForward.OTStatus(bOk, bOk)
-            goSignalWatch.ProcessIsCancellable()
+            bOk = goSignalWatch.ProcessIsCancellable()
             goSignalWatch.CancelProcess()
             ' Each call registers a new _CTest instance under the name "_CTest".
             goSignalWatch.SubscribeAnalyzeNotification(New _CTest, "_CTest")

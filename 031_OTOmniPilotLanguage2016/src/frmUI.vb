@@ -404,4 +404,8 @@ Public Class frmUI
         Return Nothing
     End Function
 
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
 End Class
