@@ -67,14 +67,14 @@ Partial Public Class frmMain
 
             Call Initialize()
 
-            asScriptFiles = CIDE.GetScriptFiles(enumVBAScriptType.OmniPilot)
+            asScriptFiles = CIDE.GetScriptFiles(enumVBAScriptType.enuOmniPilot)
             ' An empty script folder gets an empty OmniPilot.txt. The list is read again and that
             ' file becomes active, so the tree is never empty.
             If asScriptFiles.Length = 0 Then
                 Dim f As System.IO.FileStream = IO.File.Create(AppPath() & "\VBA\OmniPilot\OmniPilot.txt")
                 f.Close()
 
-                asScriptFiles = CIDE.GetScriptFiles(enumVBAScriptType.OmniPilot)
+                asScriptFiles = CIDE.GetScriptFiles(enumVBAScriptType.enuOmniPilot)
 
                 msActiveFile = AppPath() & "\VBA\OmniPilot\OmniPilot.txt"
             End If
@@ -152,7 +152,7 @@ Partial Public Class frmMain
                         ' MyScript" gives AppPath\VBA<script dir>\MyScript.txt. The script
                         ' directory is appended straight after "\VBA", so it has to begin with a
                         ' backslash.
-                        sStart = AppPath() & "\VBA" & CIDE.GetScriptDirectory(enumVBAScriptType.OmniPilot, "") & "\" & sStart.Trim
+                        sStart = AppPath() & "\VBA" & CIDE.GetScriptDirectory(enumVBAScriptType.enuOmniPilot, "") & "\" & sStart.Trim
                         ' The comparison ignores case, so "A.TXT" is kept as it is, while "A.bas"
                         ' becomes "A.bas.txt".
                         If StrComp(Path.GetExtension(sStart), ".txt", CompareMethod.Text) <> 0 Then

@@ -404,7 +404,7 @@ Partial Public Class frmMain
                     sStripped = Split(oArray2(0), ":")(1).Trim()
                     ' The named file is always looked up in the indicator script folder under
                     ' AppPath, whatever folder the tree shows it in.
-                    sFileName = AppPath() & "\VBA" & OTVBA2016.CIDE.GetScriptDirectory(DrasaDex.enumVBAScriptType.Indicator, "") & "\" & sStripped
+                    sFileName = AppPath() & "\VBA" & OTVBA2016.CIDE.GetScriptDirectory(DrasaDex.enumVBAScriptType.enuOmniPilot, "") & "\" & sStripped
 
                     moTextEditorControl.IsReadOnly = False
 

@@ -231,4 +231,20 @@ Public Class CIni
         Return If(colItems.ContainsKey(sItem), CStr(colItems(sItem)), sDefault)
     End Function
 
+    ' A form's position and size in section "FormPosition", item = form name.
+    Public Sub RestoreFormPosition(ByVal oForm As Form, ByVal ptDefault As Point, ByVal szDefault As Size)
+        Dim asValues() As String = CStr(LoadData("FormPosition", oForm.Name, "")).Split(","c)
+        Dim an(3) As Integer
+        If asValues.Length = 4 AndAlso Integer.TryParse(asValues(0), an(0)) AndAlso Integer.TryParse(asValues(1), an(1)) AndAlso Integer.TryParse(asValues(2), an(2)) AndAlso Integer.TryParse(asValues(3), an(3)) Then
+            oForm.SetBounds(an(0), an(1), an(2), an(3))
+        Else
+            oForm.Location = ptDefault : oForm.Size = szDefault
+        End If
+    End Sub
+
+    Public Sub SaveFormPosition(ByVal oForm As Form)
+        Dim r As Rectangle = If(oForm.WindowState = FormWindowState.Normal, oForm.Bounds, oForm.RestoreBounds)
+        SaveData("FormPosition", oForm.Name, String.Join(",", r.X, r.Y, r.Width, r.Height))
+    End Sub
+
 End Class

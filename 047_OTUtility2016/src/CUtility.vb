@@ -22,4 +22,27 @@ Public Class CUtility
         Return If(ap.Length = 0, 0, ap(0).Id)
     End Function
 
+    ' The database engine goDBEngine hands out.
+    Public Sub SetDBEngine(ByVal oEngine As dao.DBEngine)
+        modDBUtils.SetDBEngine(oEngine)
+    End Sub
+
+    ' Installs updated files shipped in sDir\sReplaceFolder (extension sExt) over those in sDir, once per program
+    ' version (kept as sVersionItem in the INI table sTable of sDB); lists them to the user unless bSilent.
+    Public Sub ReplaceFiles(ByVal sDir As String, ByVal sReplaceFolder As String, ByVal sExt As String, ByVal sDB As String, ByVal sTable As String, ByVal sVersionItem As String, ByVal sMessage As String, ByVal sTitle As String, ByVal bSilent As Boolean)
+        Dim sSource As String = IO.Path.Combine(sDir, sReplaceFolder)
+        If Not IO.Directory.Exists(sSource) Then Exit Sub
+        Dim sVersion As String = Application.ProductVersion
+        Using oIni As New CIni(sDB, sTable)
+            If CStr(oIni.LoadData("Version", sVersionItem, "")) = sVersion Then Exit Sub
+            Dim colReplaced As New List(Of String)
+            For Each sFile As String In IO.Directory.GetFiles(sSource, "*" & sExt)
+                IO.File.Copy(sFile, IO.Path.Combine(sDir, IO.Path.GetFileName(sFile)), True)
+                colReplaced.Add(IO.Path.GetFileName(sFile))
+            Next
+            oIni.SaveData("Version", sVersionItem, sVersion)
+            If colReplaced.Count > 0 AndAlso Not bSilent Then MsgBox(sMessage & vbCrLf & vbCrLf & String.Join(vbCrLf, colReplaced), MsgBoxStyle.Information, sTitle)
+        End Using
+    End Sub
+
 End Class

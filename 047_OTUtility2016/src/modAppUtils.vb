@@ -52,4 +52,9 @@ Public Module modAppUtils
         Return True
     End Function
 
+    ' The name without the characters a file name cannot hold (\ / : ? * " < > |).
+    Public Function FileNameFixup(ByVal sName As String) As String
+        Return String.Concat(sName.Where(Function(c) "\/:?*""<>|".IndexOf(c) < 0))
+    End Function
+
 End Module

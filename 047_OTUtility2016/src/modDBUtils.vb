@@ -38,4 +38,13 @@ Public Module modDBUtils
         Return dDate.ToString("MM\/dd\/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
     End Function
 
+    Public Sub SetDBEngine(ByVal oEngine As dao.DBEngine)
+        moDBEngine = oEngine
+    End Sub
+
+    ' Releases the settings store's database engine at exit (the next use opens a new one).
+    Public Sub DisposeIni()
+        moDBEngine = Nothing
+    End Sub
+
 End Module

@@ -12,4 +12,17 @@ Public Module modUtility
         Return If(bCondition, vTrue, vFalse)
     End Function
 
+    ' The library's error log is DrasaDex.modOTError's (one per process).
+    Public Sub InitError(ByVal sPath As String, ByVal sLogFileName As String)
+        DrasaDex.modOTError.InitError(sPath, sLogFileName)
+    End Sub
+
+    Public Sub AddFilterException(ByVal sExceptionTypeName As String, Optional ByVal nErrorNr As Integer = -1)
+        If nErrorNr = -1 Then DrasaDex.modOTError.AddFilterException(sExceptionTypeName) Else DrasaDex.modOTError.AddFilterException(sExceptionTypeName, nErrorNr)
+    End Sub
+
+    Public Function ErrorOccurred() As Boolean
+        Return DrasaDex.modOTError.ErrorOccurred()
+    End Function
+
 End Module

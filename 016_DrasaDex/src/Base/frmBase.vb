@@ -1,6 +1,7 @@
 ' Base of the program's forms: on loading, a form sets up its own components and then translates its texts.
 Public Class frmBase
     Inherits System.Windows.Forms.Form
+    Implements INSMouseCB
 
     ' Mouse pointer codes and the cursors they stand for (index = code, Nothing = no own cursor).
     Private Shared ReadOnly maCursors() As Cursor = {Cursors.Default, Cursors.Arrow, Cursors.Cross, Cursors.IBeam, Cursors.Arrow, Cursors.SizeAll, Cursors.SizeNESW, Cursors.SizeNS, Cursors.SizeNWSE, Cursors.SizeWE, Cursors.UpArrow, Cursors.WaitCursor, Cursors.No, Cursors.AppStarting, Cursors.Help, Cursors.SizeAll}
@@ -35,5 +36,10 @@ Public Class frmBase
         Dim n As Integer = Array.IndexOf(maCursors, oCursor)
         Return If(n < 0, enuMousePointers.enuCustom, CType(n, enuMousePointers))
     End Function
+
+    ' The busy-cursor object (goMouse.AddNotify) sets the form's pointer.
+    Public Overridable Sub UpdatePointer(ByVal nPointer As enuMousePointers) Implements INSMouseCB.UpdatePointer
+        Cursor = ConvertMousePointerToCursor(nPointer)
+    End Sub
 
 End Class

@@ -1,0 +1,91 @@
+Imports System.IO
+Imports System.Reflection
+Imports Microsoft.CodeAnalysis
+Imports Microsoft.CodeAnalysis.VisualBasic
+Imports DrasaDex
+Imports OTUtility2016.modAppUtils
+
+' The script side of the VBA environment: where each kind of script lives (AppPath\VBA\<folder>), its directive
+' line, valid script names, and compiling script files into one assembly with the VB compiler (errors by file and line).
+Public Class CIDE
+
+    ' One compiler message of a script: file name, line in that file (1-based) and text.
+    Public Structure VBAErrorMsg
+        Dim sFileName As String
+        Dim nLine As Integer
+        Dim sError As String
+        Public Overrides Function ToString() As String
+            Return "FileName: " & sFileName & "; Line: " & nLine & "; " & sError
+        End Function
+    End Structure
+
+    ' "\OmniPilot" for enuOmniPilot, "\Indicator" for enuIndicator ...; sName (a sub folder) is appended when given.
+    Public Shared Function GetScriptDirectory(ByVal nType As enumVBAScriptType, ByVal sName As String) As String
+        Dim sDir As String = "\" & [Enum].GetName(GetType(enumVBAScriptType), nType).Substring(3)
+        If Not String.IsNullOrEmpty(sName) Then sDir &= "\" & sName
+        Return sDir
+    End Function
+
+    Public Shared Function GetScriptFiles(ByVal nType As enumVBAScriptType) As String()
+        Dim sDir As String = AppPath() & "\VBA" & GetScriptDirectory(nType, "")
+        If Not Directory.Exists(sDir) Then Return New String() {}
+        Dim asFiles() As String = Directory.GetFiles(sDir, "*.txt")
+        Array.Sort(asFiles, StringComparer.OrdinalIgnoreCase)
+        Return asFiles
+    End Function
+
+    ' The first line of a new script of that kind; directive lines (#...) are not compiled.
+    Public Shared Function GetScriptDirective(ByVal nType As enumVBAScriptType) As String
+        Return "#" & [Enum].GetName(GetType(enumVBAScriptType), nType).Substring(3)
+    End Function
+
+    ' A valid VB name from a script name: other characters become "_"; with bPrefix a name starting with a digit gets "_".
+    Public Shared Function ScriptNameFix(ByVal sName As String, Optional ByVal bPrefix As Boolean = True) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each c As Char In sName
+            sb.Append(If(Char.IsLetterOrDigit(c) OrElse c = "_"c, c, "_"c))
+        Next
+        If bPrefix AndAlso sb.Length > 0 AndAlso Char.IsDigit(sb(0)) Then sb.Insert(0, "_")
+        Return sb.ToString()
+    End Function
+
+    ' Compiles each script file as a Module named by ScriptNameFix(file name) into one assembly. asReferences are
+    ' assembly file names (found among the loaded assemblies, the framework folder, AppPath\DLLs or AppPath).
+    Public Shared Function CompileScripts(ByVal asFiles() As String, ByVal asReferences() As String, ByVal asImports() As String, ByRef aErrors() As VBAErrorMsg) As Assembly
+        Dim colTrees As New List(Of SyntaxTree)
+        Dim sHeader As String = "Option Strict Off" & vbLf & String.Join(vbLf, asImports.Select(Function(s) "Imports " & s.Trim())) & vbLf
+        Dim nHeaderLines As Integer = asImports.Length + 2
+        For Each sFile As String In asFiles
+            Dim asLines() As String = File.ReadAllLines(sFile)
+            For i As Integer = 0 To asLines.Length - 1
+                If asLines(i).TrimStart().StartsWith("#") Then asLines(i) = "'" & asLines(i)
+            Next
+            Dim sModule As String = ScriptNameFix(Path.GetFileNameWithoutExtension(sFile))
+            colTrees.Add(VisualBasicSyntaxTree.ParseText(sHeader & "Public Module " & sModule & vbLf & String.Join(vbLf, asLines) & vbLf & "End Module", path:=Path.GetFileName(sFile)))
+        Next
+        Dim oCompilation = VisualBasicCompilation.Create("Script" & Guid.NewGuid().ToString("N"), colTrees, ResolveReferences(asReferences),
+            New VisualBasicCompilationOptions(OutputKind.DynamicallyLinkedLibrary, optionStrict:=OptionStrict.Off))
+        Using oStream As New MemoryStream
+            Dim oResult = oCompilation.Emit(oStream)
+            aErrors = oResult.Diagnostics.Where(Function(d) d.Severity = DiagnosticSeverity.Error).Select(Function(d) New VBAErrorMsg With {
+                .sFileName = d.Location.GetLineSpan().Path, .nLine = d.Location.GetLineSpan().StartLinePosition.Line + 1 - nHeaderLines, .sError = d.Id & ": " & d.GetMessage()}).ToArray()
+            If Not oResult.Success Then Return Nothing
+            Return Assembly.Load(oStream.ToArray())
+        End Using
+    End Function
+
+    Private Shared Function ResolveReferences(ByVal asReferences() As String) As List(Of MetadataReference)
+        Dim colRefs As New List(Of MetadataReference) From {MetadataReference.CreateFromFile(GetType(Object).Assembly.Location)}
+        For Each sRef As String In asReferences
+            Dim sName As String = Path.GetFileNameWithoutExtension(sRef.Trim())
+            Dim oLoaded As Assembly = AppDomain.CurrentDomain.GetAssemblies().FirstOrDefault(Function(a) Not a.IsDynamic AndAlso String.Compare(a.GetName().Name, sName, True) = 0 AndAlso a.Location <> "")
+            Dim sPath As String = If(oLoaded IsNot Nothing, oLoaded.Location, Nothing)
+            If sPath Is Nothing Then
+                sPath = {Runtime.InteropServices.RuntimeEnvironment.GetRuntimeDirectory(), AppPath() & "\DLLs", AppPath()}.Select(Function(d) Path.Combine(d, sName & ".dll")).FirstOrDefault(Function(f) File.Exists(f))
+            End If
+            If sPath IsNot Nothing AndAlso sPath <> GetType(Object).Assembly.Location Then colRefs.Add(MetadataReference.CreateFromFile(sPath))
+        Next
+        Return colRefs
+    End Function
+
+End Class
