@@ -46,6 +46,7 @@ Public Interface IAccount
         enuCash = 1
         enuMargin = 2
         enuGame = 3
+        enuMoneyMarket = 4 ' 039 CTesting's test account
     End Enum
 
     <System.Runtime.InteropServices.Guid("1916D7DE-5884-4630-AC17-AD66BD033706")> _

@@ -236,6 +236,7 @@ End Enum
 <Guid("7A0ABC7C-4E32-47D4-A8D1-25DF06DED577")> Public Enum enuCalculationMethod
 	enuCalculationMethodNet = 0
 	enuCalculationMethodPercent
+	enuCalculationMethodSharesBased ' per share or contract (039 CTesting's commissions)
 End Enum
 
 <Guid("6C82A969-30FD-4477-A193-8A08569C93DA")> Public Enum enuCommissionReference

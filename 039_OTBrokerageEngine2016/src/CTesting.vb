@@ -38,7 +38,7 @@ Public Class CTesting
 	Private Const INERACTIVE_BROKERS As String = "Interactive Brokers"
 
 
-	Private mcolBrokers As IBrokerClientCollection
+	Private mcolBrokers As IBrokerClientCollection = New CBrokerClientCollection
 
 	Private moDefaultClient As IBrokerClient
 
@@ -90,9 +90,9 @@ Public Class CTesting
 
 			' The personal paper client gets an empty string where the lab and game clients get
 			' their own broker names.
-			mcolBrokers.AddClient(PAPER_BROKER, New OTNirvanaBroker2016.CPaperClient(moDataManager, moAnalyzeManager, moOTUtility, Nothing, moNotifyManager, moBrokerageDB, frmThreadSynch, "", enuMode.Personal, False))
-			mcolBrokers.AddClient(LAB_PAPER_BROKER, New OTNirvanaBroker2016.CPaperClient(moDataManager, moAnalyzeManager, moOTUtility, Nothing, moNotifyManager, moBrokerageDB, frmThreadSynch, LAB_PAPER_BROKER, enuMode.Lab, False))
-			mcolBrokers.AddClient(GAME_PAPER_BROKER, New OTNirvanaBroker2016.CPaperClient(moDataManager, moAnalyzeManager, moOTUtility, Nothing, moNotifyManager, moBrokerageDB, frmThreadSynch, GAME_PAPER_BROKER, enuMode.Game, False))
+			mcolBrokers.AddClient(PAPER_BROKER, New OTNirvanaBroker2016.CPaperClient(moDataManager, moAnalyzeManager, moOTUtility, Nothing, moNotifyManager, moBrokerageDB, frmThreadSynch, "", enuMode.REAL_MODE, False))
+			mcolBrokers.AddClient(LAB_PAPER_BROKER, New OTNirvanaBroker2016.CPaperClient(moDataManager, moAnalyzeManager, moOTUtility, Nothing, moNotifyManager, moBrokerageDB, frmThreadSynch, LAB_PAPER_BROKER, enuMode.LAB_MODE, False))
+			mcolBrokers.AddClient(GAME_PAPER_BROKER, New OTNirvanaBroker2016.CPaperClient(moDataManager, moAnalyzeManager, moOTUtility, Nothing, moNotifyManager, moBrokerageDB, frmThreadSynch, GAME_PAPER_BROKER, enuMode.GAME_MODE, False))
 
 			' The lab and game controls take the paper clients registered under these names, so
 			' those clients must be added above first.
@@ -179,11 +179,11 @@ Public Class CTesting
 				'Place a Market order for DELL . . .
 				loPlaceOrderDetails.sAccountName = loClient.AccountCollection.Accounts(0).AccountName
 				loPlaceOrderDetails.sSymbol = "DELL"
-				loPlaceOrderDetails.nPeriodicity = enuPeriodicity.Daily
+				loPlaceOrderDetails.nPeriodicity = enuPeriodicity.enuPeriodDaily
 				loPlaceOrderDetails.nCompression = 1
-				loPlaceOrderDetails.nOrderAction = DrasaDex.IOrder.enuOrderAction.Buy
-				loPlaceOrderDetails.nOrderType = IOrder.enuOrderType.MarketOnClose
-				loPlaceOrderDetails.nOrderTIF = IOrder.enuTimeInForce.GoodTillCancel
+				loPlaceOrderDetails.nOrderAction = DrasaDex.IOrder.enuOrderAction.enuBuy
+				loPlaceOrderDetails.nOrderType = IOrder.enuOrderType.enuMarketClose
+				loPlaceOrderDetails.nOrderTIF = IOrder.enuTimeInForce.enuGTC
 				loPlaceOrderDetails.sOrderRoute = "Default"
 				loPlaceOrderDetails.fQuantity = 1
 
@@ -222,8 +222,8 @@ Public Class CTesting
 
 		' Gives the account non-default commission settings, so the serialized data carries them.
 		loCommissions.CommissionStocks = 0.03
-		loCommissions.MaxCommissionType = enuCalculationMethod.SharesBased
-		loCommissions.CommissionTypeStocks = enuCalculationMethod.SharesBased
+		loCommissions.MaxCommissionType = enuCalculationMethod.enuCalculationMethodSharesBased
+		loCommissions.CommissionTypeStocks = enuCalculationMethod.enuCalculationMethodSharesBased
 		loCommissions.MinCommission = 0.01
 		loCommissions.MaxCommission = 1
 		loCommissions.MaxCommissionEnabled = True
@@ -231,7 +231,7 @@ Public Class CTesting
 		loIAccount2 = New CAccount
 		loIAccount2.AccountName = "Test"
 		loIAccount2.AccountNumber = "TestNumber"
-		loIAccount2.AccountType = IAccount.enuAccountType.MoneyMarket
+		loIAccount2.AccountType = IAccount.enuAccountType.enuMoneyMarket
 		loIAccount2.Bank = "Chase"
 		loIAccount2.Branch = "Oak Street"
 		loIAccount2.Credit = 50000.0#
@@ -242,10 +242,10 @@ Public Class CTesting
 		loIAccount2.DefaultAccount = True
 		loIAccount2.Margin = 0.5
 		loIAccount2.OpeningBalance = 50000.0#
-		loIAccount2.TaxType = IAccount.enuTaxType.Deferred
+		loIAccount2.TaxType = IAccount.enuTaxType.enuTaxDeferred
 
 		'Add a Deposit...
-		loIAccount2.AddTransaction(Now, DrasaDex.IAccount.enuTransactionType.Deposit, 50000.0#, "Test Deposit")
+		loIAccount2.AddTransaction(Now, DrasaDex.IAccount.enuTransactionType.enuDeposit, 50000.0#, "Test Deposit")
 
 		loIAccount2.Commissions.SetCommissions(loCommissions)
 

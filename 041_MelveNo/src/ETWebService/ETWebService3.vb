@@ -9,7 +9,7 @@ Namespace ETWebService
     <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced), _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"), _
      System.Diagnostics.DebuggerStepThroughAttribute(), _
-     System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tradehub.example/")> _
+     System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://fenvelio.com/")> _
     Public Class EliteTraderSaveOrder3RequestBody
 
         ''' <summary>
@@ -162,7 +162,7 @@ Namespace ETWebService
         ''' With IsWrapped False, this Name becomes the top element of the SOAP body, so it must
         ''' match the element the service replies with.
         ''' </summary>
-        <System.ServiceModel.MessageBodyMemberAttribute(Name:="EliteTraderSaveOrder3Response", [Namespace]:="http://tradehub.example/", Order:=0)> _
+        <System.ServiceModel.MessageBodyMemberAttribute(Name:="EliteTraderSaveOrder3Response", [Namespace]:="http://fenvelio.com/", Order:=0)> _
         Public Body As EliteTraderSaveOrder3ResponseBody
 
         Public Sub New()
@@ -179,7 +179,7 @@ Namespace ETWebService
     <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced), _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"), _
      System.Diagnostics.DebuggerStepThroughAttribute(), _
-     System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tradehub.example/")> _
+     System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://fenvelio.com/")> _
     Public Class EliteTraderSaveOrder3ResponseBody
 
         ''' <summary>

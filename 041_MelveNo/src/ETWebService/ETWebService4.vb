@@ -13,7 +13,7 @@ Namespace ETWebService
         ''' With IsWrapped False, this Name and Namespace become the outer element of the SOAP body,
         ''' so they must match the operation element the service expects.
         ''' </summary>
-        <System.ServiceModel.MessageBodyMemberAttribute(Name:="SaveOrder", [Namespace]:="http://tradehub.example/", Order:=0)> _
+        <System.ServiceModel.MessageBodyMemberAttribute(Name:="SaveOrder", [Namespace]:="http://fenvelio.com/", Order:=0)> _
         Public Body As SaveOrderRequestBody
 
         Public Sub New()
@@ -31,7 +31,7 @@ Namespace ETWebService
     ''' Same members, types and Order numbers as EliteTraderSaveOrder3RequestBody, but a separate
     ''' type bound to a different operation. A change made to one is not carried over to the other.
     ''' </summary>
-    <System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tradehub.example/"), _
+    <System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://fenvelio.com/"), _
      System.Diagnostics.DebuggerStepThroughAttribute(), _
      System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced), _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")> _
@@ -184,7 +184,7 @@ Namespace ETWebService
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")> _
     Public Class SaveOrderResponse
 
-        <System.ServiceModel.MessageBodyMemberAttribute(Name:="SaveOrderResponse", [Namespace]:="http://tradehub.example/", Order:=0)> _
+        <System.ServiceModel.MessageBodyMemberAttribute(Name:="SaveOrderResponse", [Namespace]:="http://fenvelio.com/", Order:=0)> _
         Public Body As SaveOrderResponseBody
 
         Public Sub New()
@@ -198,7 +198,7 @@ Namespace ETWebService
 
     End Class
 
-    <System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tradehub.example/"), _
+    <System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://fenvelio.com/"), _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"), _
      System.Diagnostics.DebuggerStepThroughAttribute(), _
      System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)> _
@@ -236,7 +236,7 @@ Namespace ETWebService
      System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)> _
     Public Class UploadStatusRequest
 
-        <System.ServiceModel.MessageBodyMemberAttribute(Name:="UploadStatus", [Namespace]:="http://tradehub.example/", Order:=0)> _
+        <System.ServiceModel.MessageBodyMemberAttribute(Name:="UploadStatus", [Namespace]:="http://fenvelio.com/", Order:=0)> _
         Public Body As UploadStatusRequestBody
 
         Public Sub New()
@@ -253,7 +253,7 @@ Namespace ETWebService
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"), _
      System.Diagnostics.DebuggerStepThroughAttribute(), _
      System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced), _
-     System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tradehub.example/")> _
+     System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://fenvelio.com/")> _
     Public Class UploadStatusRequestBody
 
         <System.Runtime.Serialization.DataMemberAttribute(EmitDefaultValue:=False, Order:=0)> _
@@ -297,7 +297,7 @@ Namespace ETWebService
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")> _
     Public Class UploadStatusResponse
 
-        <System.ServiceModel.MessageBodyMemberAttribute(Name:="UploadStatusResponse", [Namespace]:="http://tradehub.example/", Order:=0)> _
+        <System.ServiceModel.MessageBodyMemberAttribute(Name:="UploadStatusResponse", [Namespace]:="http://fenvelio.com/", Order:=0)> _
         Public Body As UploadStatusResponseBody
 
         Public Sub New()
@@ -314,7 +314,7 @@ Namespace ETWebService
     <System.Diagnostics.DebuggerStepThroughAttribute(), _
      System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced), _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"), _
-     System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tradehub.example/")> _
+     System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://fenvelio.com/")> _
     Public Class UploadStatusResponseBody
 
         ''' <summary>

@@ -9,7 +9,7 @@ Namespace ETWebService
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")> _
     Public Class EliteTraderVerifyOpenPositionsRequest
 
-        <System.ServiceModel.MessageBodyMemberAttribute(Name:="EliteTraderVerifyOpenPositions", [Namespace]:="http://tradehub.example/", Order:=0)> _
+        <System.ServiceModel.MessageBodyMemberAttribute(Name:="EliteTraderVerifyOpenPositions", [Namespace]:="http://fenvelio.com/", Order:=0)> _
         Public Body As EliteTraderVerifyOpenPositionsRequestBody
 
         Public Sub New()
@@ -27,7 +27,7 @@ Namespace ETWebService
     ''' Members are written in ascending Order. A new member given an Order already in use is placed
     ''' alphabetically among the members that share it, which shifts the wire layout.
     ''' </summary>
-    <System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tradehub.example/"), _
+    <System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://fenvelio.com/"), _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"), _
      System.Diagnostics.DebuggerStepThroughAttribute(), _
      System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)> _
@@ -93,7 +93,7 @@ Namespace ETWebService
      System.ServiceModel.MessageContractAttribute(IsWrapped:=False)> _
     Public Class EliteTraderVerifyOpenPositionsResponse
 
-        <System.ServiceModel.MessageBodyMemberAttribute(Name:="EliteTraderVerifyOpenPositionsResponse", [Namespace]:="http://tradehub.example/", Order:=0)> _
+        <System.ServiceModel.MessageBodyMemberAttribute(Name:="EliteTraderVerifyOpenPositionsResponse", [Namespace]:="http://fenvelio.com/", Order:=0)> _
         Public Body As EliteTraderVerifyOpenPositionsResponseBody
 
         Public Sub New()
@@ -107,7 +107,7 @@ Namespace ETWebService
 
     End Class
 
-    <System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tradehub.example/"), _
+    <System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://fenvelio.com/"), _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"), _
      System.Diagnostics.DebuggerStepThroughAttribute(), _
      System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)> _
@@ -154,7 +154,7 @@ Namespace ETWebService
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")> _
     Public Class VerifyOpenPositionsRequest
 
-        <System.ServiceModel.MessageBodyMemberAttribute(Name:="VerifyOpenPositions", [Namespace]:="http://tradehub.example/", Order:=0)> _
+        <System.ServiceModel.MessageBodyMemberAttribute(Name:="VerifyOpenPositions", [Namespace]:="http://fenvelio.com/", Order:=0)> _
         Public Body As VerifyOpenPositionsRequestBody
 
         Public Sub New()
@@ -170,7 +170,7 @@ Namespace ETWebService
 
     <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced), _
      System.Diagnostics.DebuggerStepThroughAttribute(), _
-     System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tradehub.example/"), _
+     System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://fenvelio.com/"), _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")> _
     Public Class VerifyOpenPositionsRequestBody
 
@@ -226,7 +226,7 @@ Namespace ETWebService
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")> _
     Public Class VerifyOpenPositionsResponse
 
-        <System.ServiceModel.MessageBodyMemberAttribute(Name:="VerifyOpenPositionsResponse", [Namespace]:="http://tradehub.example/", Order:=0)> _
+        <System.ServiceModel.MessageBodyMemberAttribute(Name:="VerifyOpenPositionsResponse", [Namespace]:="http://fenvelio.com/", Order:=0)> _
         Public Body As VerifyOpenPositionsResponseBody
 
         Public Sub New()
@@ -240,7 +240,7 @@ Namespace ETWebService
 
     End Class
 
-    <System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tradehub.example/"), _
+    <System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://fenvelio.com/"), _
      System.Diagnostics.DebuggerStepThroughAttribute(), _
      System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced), _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")> _
@@ -282,7 +282,7 @@ Namespace ETWebService
      System.Diagnostics.DebuggerStepThroughAttribute()> _
     Public Class LostOpenPositionsRequest
 
-        <System.ServiceModel.MessageBodyMemberAttribute(Name:="LostOpenPositions", [Namespace]:="http://tradehub.example/", Order:=0)> _
+        <System.ServiceModel.MessageBodyMemberAttribute(Name:="LostOpenPositions", [Namespace]:="http://fenvelio.com/", Order:=0)> _
         Public Body As LostOpenPositionsRequestBody
 
         Public Sub New()
@@ -297,7 +297,7 @@ Namespace ETWebService
     End Class
 
     <System.Diagnostics.DebuggerStepThroughAttribute(), _
-     System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://tradehub.example/"), _
+     System.Runtime.Serialization.DataContractAttribute([Namespace]:="http://fenvelio.com/"), _
      System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced), _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")> _
     Public Class LostOpenPositionsRequestBody
@@ -359,7 +359,7 @@ Namespace ETWebService
         ''' This Name and Namespace must match the element the service replies with for
         ''' LostOpenPositions.
         ''' </summary>
-        <System.ServiceModel.MessageBodyMemberAttribute(Name:="LostOpenPositionsResponse", [Namespace]:="http://tradehub.example/", Order:=0)> _
+        <System.ServiceModel.MessageBodyMemberAttribute(Name:="LostOpenPositionsResponse", [Namespace]:="http://fenvelio.com/", Order:=0)> _
         Public Body As LostOpenPositionsResponseBody
 
         Public Sub New()

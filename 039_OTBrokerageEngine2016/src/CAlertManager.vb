@@ -1,0 +1,52 @@
+Imports DrasaDex
+
+' The engine's alert manager (CTesting.Initialize). Members no job calls yet throw.
+Public Class CAlertManager
+	Implements IAlertManager
+
+	Private ReadOnly moDataManager As IDataManager
+	Private ReadOnly moAnalyzeManager As IAnalyzeManager
+	Private ReadOnly moOTUtility As IOTUtility
+	Private ReadOnly msDBPath As String
+
+	Public Sub New(oDataManager As IDataManager, oAnalyzeManager As IAnalyzeManager, oOTUtility As IOTUtility, sDBPath As String)
+		moDataManager = oDataManager : moAnalyzeManager = oAnalyzeManager : moOTUtility = oOTUtility : msDBPath = sDBPath
+	End Sub
+
+	Public Sub Dispose() Implements IDisposable.Dispose
+	End Sub
+
+	Public Function AddRegularAlert(oSymbol As INSSymbol, fPrice As Single, bChart As Boolean, ByRef nAlertID As Integer) As Boolean Implements IAlertManager.AddRegularAlert
+		Throw New NotSupportedException()
+	End Function
+	Public Function AddGroupAlert(sGroup As String, ByRef asSymbol() As String, ByRef asCountry() As String, ByRef asExchange() As String, ByRef anSymbolType() As enuSymbolType, ByRef nAlertID As Integer) As Boolean Implements IAlertManager.AddGroupAlert
+		Throw New NotSupportedException()
+	End Function
+	Public Sub AddTrendlineAlert(oSymbol As INSSymbol, nPeriodicity As enuPeriodicity, nCompression As Short, dCreateDate As DateTime, dX1 As DateTime, fY1 As Single, dX2 As DateTime, fY2 As Single, ByRef nAlertID As Integer, ByRef nRTField As IAlertManager.enuAlertType) Implements IAlertManager.AddTrendlineAlert
+		Throw New NotSupportedException()
+	End Sub
+	Public Function AddTrendlineAlertEx(sSymbol As String, sCountry As String, sExchange As String, nSymbolType As enuSymbolType, nPeriodicity As enuPeriodicity, nCompression As Short, dCreationDate As DateTime, dX1 As DateTime, fY1 As Single, dX2 As DateTime, fY2 As Single, nNumBands As Short, ByRef nAlertBand As Short, ByRef bPriceAbove As Boolean) As Integer Implements IAlertManager.AddTrendlineAlertEx
+		Throw New NotSupportedException()
+	End Function
+	Public Sub EditAlert(nAlertID As Integer, ByRef nRTField As IAlertManager.enuAlertType, oSymbol As INSSymbol) Implements IAlertManager.EditAlert
+		Throw New NotSupportedException()
+	End Sub
+	Public Sub EditTrendlineAlert(nAlertID As Integer, dX1 As DateTime, fY1 As Single, dX2 As DateTime, fY2 As Single, nNumBands As Short, ByRef nAlertBand As Short, bAutoPriceCalc As Boolean, ByRef bPriceAbove As Boolean) Implements IAlertManager.EditTrendlineAlert
+		Throw New NotSupportedException()
+	End Sub
+	Public Sub UpdateAlert(nAlertID As Integer, dX1 As DateTime, fY1 As Single, dX2 As DateTime, fY2 As Single) Implements IAlertManager.UpdateAlert
+		Throw New NotSupportedException()
+	End Sub
+	Public Sub RemoveAlert(nAlertID As Integer, bRemoveChart As Boolean) Implements IAlertManager.RemoveAlert
+		Throw New NotSupportedException()
+	End Sub
+	Public Sub ViewAlerts() Implements IAlertManager.ViewAlerts
+		Throw New NotSupportedException()
+	End Sub
+	Public Sub HideAlerts() Implements IAlertManager.HideAlerts
+		Throw New NotSupportedException()
+	End Sub
+	Public Sub ImportAlerts(sPortfolioDBPath As String, sOTDBPath As String) Implements IAlertManager.ImportAlerts
+		Throw New NotSupportedException()
+	End Sub
+End Class
