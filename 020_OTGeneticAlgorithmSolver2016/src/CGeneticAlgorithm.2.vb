@@ -174,31 +174,31 @@ Partial Public Class CGeneticAlgorithm
                         ' constraints are disabled. Shortfalls averaging above 2/3 make the
                         ' factor negative.
                         Select Case CType(mnFitnessType, enuFitnessType)
-                            Case enuFitnessType.Profit
+                            Case enuFitnessType.enuProfit
                                 .Fitness = .Profit * (1 - 1.5 * (nMinAPRWeight + nMinHitsWeight + nMinHitRateWeight + nMinUniquenessWeight) / 4.0)
                                 nAlternateFitness = .Profit
                                 afAlternateFitnessTrades = afProfitTrades
-                            Case enuFitnessType.APR
+                            Case enuFitnessType.enuAPR
                                 .Fitness = .APR * (1 - 1.5 * (nMinHitRateWeight + nMinHitsWeight + nMinProfitWeight + nMinUniquenessWeight) / 4.0)
                                 nAlternateFitness = .APR
                                 afAlternateFitnessTrades = afAPRTrades
-                            Case enuFitnessType.HitRate
+                            Case enuFitnessType.enuHitRate
                                 .Fitness = .HitRate * (1 - 1.5 * (nMinAPRWeight + nMinHitsWeight + nMinProfitWeight + nMinUniquenessWeight) / 4.0)
                                 nAlternateFitness = .HitRate
                                 afAlternateFitnessTrades = afHitRateTrades
-                            Case enuFitnessType.SignalToNoiseRatio
+                            Case enuFitnessType.enuSignalToNoise
                                 .Fitness = .SignalToNoiseRatio * (1 - 1.5 * (nMinHitRateWeight + nMinAPRWeight + nMinHitsWeight + nMinProfitWeight + nMinUniquenessWeight) / 5.0)
                                 nAlternateFitness = .SignalToNoiseRatio
                                 afAlternateFitnessTrades = afSNRTrades
-                            Case enuFitnessType.Excursion
+                            Case enuFitnessType.enuExcursion
                                 .Fitness = .Excursion * (1 - 1.5 * (nMinHitRateWeight + nMinAPRWeight + nMinHitsWeight + nMinProfitWeight + nMinUniquenessWeight) / 5.0)
                                 nAlternateFitness = .Excursion
                                 afAlternateFitnessTrades = afExcursionTrades
-                            Case enuFitnessType.WildersRisk
+                            Case enuFitnessType.enuWildersRisk
                                 .Fitness = .WildersRisk * (1 - 1.5 * (nMinHitRateWeight + nMinAPRWeight + nMinHitsWeight + nMinProfitWeight + nMinUniquenessWeight) / 5.0)
                                 nAlternateFitness = .WildersRisk
                                 afAlternateFitnessTrades = afWildersRiskTrades
-                            Case enuFitnessType.VBATarget
+                            Case enuFitnessType.enuOmniLanguageFormula
                                 .Fitness = nVBATarget * (1 - 1.5 * (nMinHitRateWeight + nMinAPRWeight + nMinHitsWeight + nMinProfitWeight + nMinUniquenessWeight) / 5.0)
                                 nAlternateFitness = nVBATarget
                                 afAlternateFitnessTrades = afVBATargetTrades
@@ -391,7 +391,7 @@ Partial Public Class CGeneticAlgorithm
                 ' Short_Only, Long_Only, All fills columns 0 to 2 from genes 1, 3 and 4. The
                 ' grid and type rows are indexed by that packed column.
                 For nGene = 1 To mnNumGenes
-                    If anSigTypes(nGene) = enuSignalTypes.All Or (bLong And anSigTypes(nGene) = enuSignalTypes.Long_Only) Or (Not bLong And anSigTypes(nGene) = enuSignalTypes.Short_Only) Then
+                    If anSigTypes(nGene) = enuSignalTypes.enuBoth Or (bLong And anSigTypes(nGene) = enuSignalTypes.enuLongs) Or (Not bLong And anSigTypes(nGene) = enuSignalTypes.enuShorts) Then
                         anDiscreteData(nRecNum, nDiscrete) = DiscretizeSample(anTypes(nDiscrete), afDataSet(nGene, nRecNum), afGrid, nDiscrete)
                         nDiscrete += 1
                     End If

@@ -348,7 +348,7 @@ Partial Public Class CGeneticAlgorithm
                     manTypeShort(CType(data.Rows(nGene)("ID"), Integer) - 1) = nType
                 End If
                 ' Only grid genes store meaningful bounds. Other types keep zeros.
-                If (nType = enuGeneType.enuGrid) Then
+                If (nType = enuGeneType.enuContinuous) Then
                     For nLevel = 0 To mnDiscretization - 2
                         fValue = CType(data.Rows(nGene)("Bound" & CStr(nLevel)), Single)
                         If (bLong = True) Then

@@ -19,39 +19,6 @@ Imports OTReportingEngine2016
 Partial Public Class CGeneticAlgorithm
     Implements ISerializable
 
-    ''' <summary>
-    ''' Each table name is the run's Name followed by one of these suffixes, so Name "Run1" gives
-    ''' "Run1_Rules-L". Because of the hyphen, these names need brackets in Jet SQL.
-    ''' </summary>
-    Public Const DATA_TABLE As String = "_Data"
-    Public Const LONG_RULES_TABLE As String = "_Rules-L"
-    Public Const SHORT_RULES_TABLE As String = "_Rules-S"
-    Public Const LONG_GRID_TABLE As String = "_Grid-L"
-    Public Const SHORT_GRID_TABLE As String = "_Grid-S"
-    Public Const LONG_INFO_TABLE As String = "_Info-L"
-    Public Const SHORT_INFO_TABLE As String = "_Info-S"
-
-    ''' <summary>
-    ''' These fields back the public properties below. ValidateGATables reads only msPath, msName,
-    ''' mnDiscretization and mbDynamic.
-    ''' </summary>
-    Private mbManual As Boolean
-    Private mnNumGenes As Short
-    Private mnNoOfRules As Short
-    Private mnDiscretization As Short
-    Private mnPopulationSize As Short
-    Private mnIterations As Integer
-    Private mnReinitialize As Integer
-
-    Private msPath As String
-    Private msName As String
-
-    Private mnRunFor As enuRunFor
-
-    Private mbDynamic As Boolean
-    Private mnDynamicStep As enuDynamicStepType
-    Private mbAutomatic As Boolean
-    Private mbDontCare As Boolean
 
     Public Sub ValidateGATables(ByVal nGenes As Integer, ByVal nLongGenes As Integer, ByVal nShortGenes As Integer)
         Const sPROC_NAME As String = C_MODULE & ".ValidateGATables"

@@ -107,8 +107,8 @@ Partial Public Class CGeneticAlgorithm
     <System.Security.Permissions.SecurityPermission(System.Security.Permissions.SecurityAction.Demand, SerializationFormatter:=True)>
     Protected Sub GetObjectData(oData As System.Runtime.Serialization.SerializationInfo, oContext As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
         oData.AddValue("mnNumGenes", CType(mnNumGenes, Short), GetType(Short))
-        oData.AddValue("mafGridLong", mafGridLong, GetType(Short(,)))
-        oData.AddValue("mafGridShort", mafGridShort, GetType(Short(,)))
+        oData.AddValue("mafGridLong", mafGridLong, GetType(Single(,)))
+        oData.AddValue("mafGridShort", mafGridShort, GetType(Single(,)))
         oData.AddValue("manTypeLong", CType(manTypeLong, enuGeneType()), GetType(CGeneticAlgorithm.enuGeneType()))
         oData.AddValue("manTypeShort", CType(manTypeShort, enuGeneType()), GetType(CGeneticAlgorithm.enuGeneType()))
         oData.AddValue("mnDiscretization", CType(mnDiscretization, Short), GetType(Short))
@@ -352,7 +352,7 @@ Partial Public Class CGeneticAlgorithm
         ' If a gene's type matches none of these cases, its previous value is kept. For a new
         ' chromosome that value is 0.
         Select Case anGeneType(nGene)
-            Case enuGeneType.enuLogic
+            Case enuGeneType.enuBinary
                 If bCanBeDontCare Then
                     ' Rnd() is in [0,1), so Rnd()*k - 0.5 rounds to 0..k-1. With k = 3 and the -1
                     ' shift, this gives -1, 0 or 1, where -1 is don't-care.
@@ -361,14 +361,14 @@ Partial Public Class CGeneticAlgorithm
                     ' With k = 2 the result is 0 or 1.
                     matPopulation(nChromosome).Genes(nGene) = CShort((Rnd() * 2) - 0.5)
                 End If
-            Case enuGeneType.enuComp
+            Case enuGeneType.enuTrinary
                 If bCanBeDontCare Then
                     ' The don't-care form gives -1..2. The plain form below gives 0..2.
                     matPopulation(nChromosome).Genes(nGene) = CShort((Rnd() * 4) - 0.5) - 1
                 Else
                     matPopulation(nChromosome).Genes(nGene) = CShort((Rnd() * 3) - 0.5)
                 End If
-            Case enuGeneType.enuValue
+            Case enuGeneType.enuContinuous
                 If bCanBeDontCare Then
                     ' Value genes range over 0..mnDiscretization-1, with -1 added when don't-care
                     ' is allowed. With a discretization of 8 that is 0..7 or -1..7.

@@ -4,7 +4,7 @@ Imports OTUtility2016
 Public Class frmGARun
     Inherits frmBase
 
-    Private ctlCurvePlot1 As ctlCurvePlot
+    Private ctlCurvePlot1 As New ctlCurvePlot
 
     ''' <summary>
     ''' mbQuit is set together with mbStop by Reset and closing. RunGA then deletes the tables, and
@@ -204,7 +204,7 @@ Public Class frmGARun
         End Try
     End Sub
 
-    Private Sub frmGARun_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs)
+    Private Sub frmGARun_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Dim sStack As String = [String].Empty
 
         Try
@@ -328,25 +328,25 @@ Public Class frmGARun
         End If
 
         Select Case oGeneticAlg.FitnessType
-            Case CGeneticAlgorithm.enuFitnessType.enuProfitPerTrade
+            Case CGeneticAlgorithm.enuFitnessType.enuProfit
                 sMode = TL("Profit per Trade")
 
-            Case CGeneticAlgorithm.enuFitnessType.enuAvgAPR
+            Case CGeneticAlgorithm.enuFitnessType.enuAPR
                 sMode = TL("APR")
 
             Case CGeneticAlgorithm.enuFitnessType.enuHitRate
                 sMode = TL("Hit Rate")
 
-            Case CGeneticAlgorithm.enuFitnessType.enuSNR
+            Case CGeneticAlgorithm.enuFitnessType.enuSignalToNoise
                 sMode = TL("Signal To Noise Ratio")
 
-            Case CGeneticAlgorithm.enuFitnessType.enuProfitExcursion
+            Case CGeneticAlgorithm.enuFitnessType.enuExcursion
                 sMode = TL("Profit vs. Excursion")
 
-            Case CGeneticAlgorithm.enuFitnessType.enuSignalRisk
+            Case CGeneticAlgorithm.enuFitnessType.enuWildersRisk
                 sMode = TL("Signal vs. Wilders Risk")
 
-            Case CGeneticAlgorithm.enuFitnessType.enuUserDefined
+            Case CGeneticAlgorithm.enuFitnessType.enuOmniLanguageFormula
                 sMode = TL("OmniLanguage Formula")
 
             Case Else
@@ -843,25 +843,25 @@ Public Class frmGARun
         Dim anNumRulesLongDisplay() As Single = Nothing
 
         Select Case oGeneticAlg.FitnessType
-            Case CGeneticAlgorithm.enuFitnessType.enuProfitPerTrade
+            Case CGeneticAlgorithm.enuFitnessType.enuProfit
                 sMode = TL("Profit per Trade")
 
-            Case CGeneticAlgorithm.enuFitnessType.enuAvgAPR
+            Case CGeneticAlgorithm.enuFitnessType.enuAPR
                 sMode = TL("APR")
 
             Case CGeneticAlgorithm.enuFitnessType.enuHitRate
                 sMode = TL("Hit Rate")
 
-            Case CGeneticAlgorithm.enuFitnessType.enuSNR
+            Case CGeneticAlgorithm.enuFitnessType.enuSignalToNoise
                 sMode = TL("Signal To Noise Ratio")
 
-            Case CGeneticAlgorithm.enuFitnessType.enuProfitExcursion
+            Case CGeneticAlgorithm.enuFitnessType.enuExcursion
                 sMode = TL("Profit vs. Excursion")
 
-            Case CGeneticAlgorithm.enuFitnessType.enuSignalRisk
+            Case CGeneticAlgorithm.enuFitnessType.enuWildersRisk
                 sMode = TL("Signal vs. Wilders Risk")
 
-            Case CGeneticAlgorithm.enuFitnessType.enuUserDefined
+            Case CGeneticAlgorithm.enuFitnessType.enuOmniLanguageFormula
                 sMode = TL("OmniLanguage Formula")
 
             ' Unknown fitness types are labelled "?".
