@@ -5,6 +5,13 @@ Partial Public Class CGeneticAlgorithm
 
     Private Const C_MODULE As String = "CGeneticAlgorithm"
 
+    ' A GA named sName (its tables' prefix) over nNumGenes genes, keeping its tables in the database
+    ' sPath, with the default settings.
+    Public Sub New(ByVal sName As String, ByVal nNumGenes As Short, ByVal sPath As String)
+        msName = sName : msPath = sPath : mnNumGenes = nNumGenes
+        InitializeSettings(True)
+    End Sub
+
     ' The side a gene's signal serves (the numbers frmGARun passes in anSigTypes).
     Public Enum enuSignalTypes As Integer
         enuBoth = 0
