@@ -23,7 +23,7 @@ Public Class CDrawStrategyFinderCurve
 
     Private mtRunResults As TypeHotStrategyFinderRunResults
 
-    Private moSettings As CDrawSettingsStrategyFinderCurve
+    Private moSettings As New CDrawSettingsStrategyFinderCurve
 
     Public Overrides ReadOnly Property Name() As String
 
@@ -402,7 +402,7 @@ Public Class CDrawStrategyFinderCurve
         Dim fEndTBO As Single
         Dim fCenterTBO As Single
         Dim fWidth As Single
-        Dim fFont As stdole.IFontDisp
+        Dim fFont As System.Drawing.Font
 
         If mtRunResults.atResults Is Nothing Then Exit Sub
 
@@ -452,7 +452,7 @@ Public Class CDrawStrategyFinderCurve
         Dim fTextUserX As Single
         Dim fTextUserY As Single
         Dim fTextWidth As Single
-        Dim fFont As stdole.IFontDisp
+        Dim fFont As System.Drawing.Font
 
         moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.PCD_MAIN)
 
@@ -517,7 +517,7 @@ Public Class CDrawStrategyFinderCurve
 
         ' A box 3 device units each side of the point, in a highlight colour derived from the
         ' background.
-        moPicture.Line(enuLineTypes.PCD_BF, Fix(fX - 3), fY - 3, Fix(fX + 3), fY + 3, _
+        moPicture.Line(enuLineFlags.BF, Fix(fX - 3), fY - 3, Fix(fX + 3), fY + 3, _
             OTUtility2016.modGraphUtils.HighLightColor(moPicture.BackColor))
 
         moPicture.LineStyle = nOldLineStyle
