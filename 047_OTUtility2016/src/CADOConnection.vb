@@ -96,6 +96,70 @@ Public Class CADOConnection
         Return False
     End Function
 
+    Public Function GetDataSet(ByVal sSQL As String, ByVal sTableName As String) As DataSet
+        Dim ds As New DataSet()
+        ds.Tables.Add(GetDataTable(sSQL, sTableName))
+        Return ds
+    End Function
+
+    ' Adds the table's added rows to the base table of the SELECT, by column name.
+    Public Sub Update(ByVal dt As DataTable, ByVal sSQL As String)
+        Dim m As Match = Regex.Match(sSQL, "FROM\s+(\[[^\]]+\]|\w+)", RegexOptions.IgnoreCase)
+        Open()
+        Dim rs As dao.Recordset = moDB.OpenRecordset(m.Groups(1).Value, dao.RecordsetTypeEnum.dbOpenTable)
+        For Each oRow As DataRow In dt.Rows
+            If oRow.RowState = DataRowState.Added Then
+                rs.AddNew()
+                For Each oCol As DataColumn In dt.Columns
+                    rs.Fields(oCol.ColumnName).Value = oRow(oCol)
+                Next
+                rs.Update()
+            End If
+        Next
+        rs.Close()
+        dt.AcceptChanges()
+    End Sub
+
+    ' Column checks of a table's design: PRAGMA table_info gives name, type and primary-key position.
+    Private Function Columns(ByVal sTable As String) As DataTable
+        Return GetDataTable("PRAGMA table_info([" & sTable & "])", "Columns")
+    End Function
+
+    Public Function FieldTypeCheck(ByVal sTable As String, ByVal sField As String, ByVal nType As System.Data.OleDb.OleDbType, Optional ByVal nSize As Integer = 0) As Boolean
+        For Each oRow As DataRow In Columns(sTable).Rows
+            If String.Compare(CStr(oRow("name")), sField, True) = 0 Then
+                Dim sType As String = CStr(oRow("type")).ToUpperInvariant()
+                Select Case nType
+                    Case System.Data.OleDb.OleDbType.Integer : Return sType.StartsWith("INT") OrElse sType = "LONG" OrElse sType = "COUNTER"
+                    Case System.Data.OleDb.OleDbType.SmallInt : Return sType = "SHORT" OrElse sType = "SMALLINT"
+                    Case System.Data.OleDb.OleDbType.Double : Return sType = "DOUBLE" OrElse sType = "FLOAT" OrElse sType = "FLOAT8"
+                    Case System.Data.OleDb.OleDbType.Single : Return sType = "SINGLE" OrElse sType = "REAL"
+                    Case System.Data.OleDb.OleDbType.Date : Return sType = "DATE" OrElse sType = "DATETIME"
+                    Case System.Data.OleDb.OleDbType.WChar, System.Data.OleDb.OleDbType.VarWChar
+                        Return (sType.StartsWith("TEXT") OrElse sType.StartsWith("VARCHAR") OrElse sType.StartsWith("CHAR")) AndAlso (nSize = 0 OrElse Not sType.Contains("(") OrElse sType.Contains("(" & nSize & ")"))
+                    Case Else : Return True
+                End Select
+            End If
+        Next
+        Return False
+    End Function
+
+    Public Function PrimaryKeyCheck(ByVal sTable As String, ByVal asFields() As String) As Boolean
+        Dim colKey As New List(Of String)
+        For Each oRow As DataRow In Columns(sTable).Rows
+            If CInt(oRow("pk")) > 0 Then colKey.Add(CStr(oRow("name")).ToUpperInvariant())
+        Next
+        If colKey.Count <> asFields.Length Then Return False
+        For Each sField As String In asFields
+            If Not colKey.Contains(sField.ToUpperInvariant()) Then Return False
+        Next
+        Return True
+    End Function
+
+    Public Function NumFieldCheck(ByVal sTable As String, ByVal nFields As Integer) As Boolean
+        Return Columns(sTable).Rows.Count = nFields
+    End Function
+
     Private Shared Function FieldType(ByVal nType As dao.DataTypeEnum) As Type
         Select Case nType
             Case dao.DataTypeEnum.dbBoolean : Return GetType(Boolean)

@@ -12,4 +12,12 @@ Public Interface IStrategyManager
     ReadOnly Property Strategy(ByVal nIndex As Integer) As String
     Function IsServerStrategy(ByVal sStrategy As String) As Boolean
     Function IsTimeFrameEnabledForStrategy(ByVal sStrategy As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Boolean
+    Property BestStrategy() As String
+    ReadOnly Property SettingsDate() As Date
+    Function GetStrategyNames(ByRef asNames() As String) As Integer
+    Function GetStrategyByUniqueId(ByVal sUniqueID As String) As CStrategyBlockBase
+    Function LoadStrategies(Optional ByVal sProfilePath As String = "", Optional ByVal nProfileMode As enuProfileMode = 0, Optional ByVal oParent As Object = Nothing, Optional ByVal bShowErrors As Boolean = False) As Integer
+    Sub Reset()
+    Sub ClearPeriods()
+    Sub AddPeriod(ByVal oPeriod As CPeriod)
 End Interface

@@ -8,12 +8,45 @@ Imports DrasaDex
 ' voted signal is long from the bar the vote reaches +Threshold, short from the bar it reaches
 ' -Threshold, and exits when the vote falls back inside.
 Public Class CStrategyMain
+    Inherits CStrategyBlockBase
 
-    Public Property Name As String = ""
     Public Property Path As String = ""
     Public Property Threshold As Single = 1
     Public Property Enabled As Boolean = True
-    Public Property Setup As String = ""
+    ' Run by the strategy server (its signals come from there), and the time frames it is analysed in
+    ' ("periodicity:compression;..."; empty for all).
+    Public Property Server As Boolean
+    Public Property TimeFrames As String = ""
+
+    Public Overrides Property Name As String
+        Get
+            Return MyBase.Name
+        End Get
+        Set(ByVal value As String)
+            MyBase.Name = value
+            UniqueID = value
+        End Set
+    End Property
+
+    Public ReadOnly Property SettingsDate() As Date
+        Get
+            Return If(File.Exists(Path), File.GetLastWriteTime(Path), Date.MinValue)
+        End Get
+    End Property
+
+    Public Function IsTimeFrameEnabled(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Boolean
+        Return TimeFrames = "" OrElse Array.IndexOf(TimeFrames.Split(";"c), CInt(nPeriodicity) & ":" & nCompression) >= 0
+    End Function
+
+    ' Edits the settings of the strategy's blocks and saves the strategy to sPath when one changed.
+    Public Overrides Function EditSettings(ByVal sProfileName As String, ByVal sPath As String, ByVal oParent As Object) As Boolean
+        Dim bChanged As Boolean
+        For Each oNode As CVotingTree In moTree.GetTreeCollection().Values
+            If oNode.moBlock IsNot Nothing AndAlso oNode.moBlock.EditSettings(sProfileName, sPath, oParent) Then bChanged = True
+        Next
+        If bChanged Then SaveSettings(If(sPath <> "", sPath, Path), True)
+        Return bChanged
+    End Function
     Private moTree As New CVotingTree
 
     Public Function GetVotingTree() As CVotingTree
@@ -29,6 +62,8 @@ Public Class CStrategyMain
         If oRoot.HasAttribute("Threshold") Then Threshold = Single.Parse(oRoot.GetAttribute("Threshold"), Globalization.CultureInfo.InvariantCulture)
         Enabled = Not String.Equals(oRoot.GetAttribute("Enabled"), "False", StringComparison.OrdinalIgnoreCase)
         Setup = oRoot.GetAttribute("Setup")
+        Server = String.Equals(oRoot.GetAttribute("Server"), "True", StringComparison.OrdinalIgnoreCase)
+        TimeFrames = oRoot.GetAttribute("TimeFrames")
         Dim oTreeNode As XmlElement = CType(oRoot.SelectSingleNode("Block"), XmlElement)
         moTree = If(oTreeNode Is Nothing, New CVotingTree, CVotingTree.ReadXml(oTreeNode))
         Return True
@@ -43,6 +78,8 @@ Public Class CStrategyMain
             oWriter.WriteAttributeString("Threshold", Threshold.ToString(Globalization.CultureInfo.InvariantCulture))
             oWriter.WriteAttributeString("Enabled", Enabled.ToString())
             oWriter.WriteAttributeString("Setup", Setup)
+            If Server Then oWriter.WriteAttributeString("Server", "True")
+            If TimeFrames <> "" Then oWriter.WriteAttributeString("TimeFrames", TimeFrames)
             moTree.WriteXml(oWriter)
             oWriter.WriteEndElement()
         End Using

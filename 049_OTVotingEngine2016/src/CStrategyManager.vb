@@ -39,17 +39,26 @@ Public Class CStrategyManager
         Return False
     End Function
 
-    ' Loads every strategy file of the strategy folder; returns their number.
-    Public Function LoadStrategies() As Integer
+    ' Loads the strategy files of the strategy folder; with a profile, those its Strategies section
+    ' ticks. Returns their number.
+    Public Function LoadStrategies(Optional ByVal sProfilePath As String = "", Optional ByVal nProfileMode As enuProfileMode = 0, Optional ByVal oParent As Object = Nothing, Optional ByVal bShowErrors As Boolean = False) As Integer Implements IStrategyManager.LoadStrategies
+        Dim oIni As CIni = If(sProfilePath <> "" AndAlso File.Exists(sProfilePath), New CIni(sProfilePath, "INI"), Nothing)
         mcolStrategies.Clear()
         If Directory.Exists(StrategyFolder) Then
             For Each sFile As String In Directory.GetFiles(StrategyFolder, "*" & STRATEGY_EXT)
-                AddStrategy(sFile)
+                Dim sName As String = AddStrategy(sFile)
+                If oIni IsNot Nothing AndAlso Not CBool(oIni.LoadData("Strategies", sName, False)) Then mcolStrategies.Remove(sName)
             Next
         End If
+        If oIni IsNot Nothing Then oIni.Dispose()
         If Not mcolStrategies.ContainsKey(msBestStrategy) Then msBestStrategy = If(mcolStrategies.Count > 0, mcolStrategies.Keys(0), "")
         Return mcolStrategies.Count
     End Function
+
+    Public Sub Reset() Implements IStrategyManager.Reset
+        mcolStrategies.Clear()
+        msBestStrategy = ""
+    End Sub
 
     ' Loads the strategy file sPath (replacing a loaded one of its name); returns its name.
     Public Function AddStrategy(ByVal sPath As String) As String
@@ -89,7 +98,45 @@ Public Class CStrategyManager
         End Get
     End Property
 
-    Public ReadOnly Property NumStrategies() As Integer
+    Public ReadOnly Property Strategy(ByVal nIndex As Integer) As String Implements IStrategyManager.Strategy
+        Get
+            Return mcolStrategies.Keys(nIndex)
+        End Get
+    End Property
+
+    ' The strategy named sUniqueID, else the block of that UniqueID in a strategy's voting tree.
+    Public Function GetStrategyByUniqueId(ByVal sUniqueID As String) As CStrategyBlockBase Implements IStrategyManager.GetStrategyByUniqueId
+        Dim oStrategy As CStrategyMain = GetStrategy(sUniqueID)
+        If oStrategy IsNot Nothing Then Return oStrategy
+        For Each oStrategy In mcolStrategies.Values
+            Dim col As SortedList = oStrategy.GetVotingTree().GetTreeCollection()
+            If col.ContainsKey(sUniqueID) Then Return CType(col(sUniqueID), CVotingTree).moBlock
+        Next
+        Return Nothing
+    End Function
+
+    Public Function IsServerStrategy(ByVal sStrategy As String) As Boolean Implements IStrategyManager.IsServerStrategy
+        Dim oStrategy As CStrategyMain = GetStrategy(sStrategy)
+        Return oStrategy IsNot Nothing AndAlso oStrategy.Server
+    End Function
+
+    Public Function IsTimeFrameEnabledForStrategy(ByVal sStrategy As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Boolean Implements IStrategyManager.IsTimeFrameEnabledForStrategy
+        Dim oStrategy As CStrategyMain = GetStrategy(sStrategy)
+        Return oStrategy IsNot Nothing AndAlso oStrategy.Enabled AndAlso oStrategy.IsTimeFrameEnabled(nPeriodicity, nCompression)
+    End Function
+
+    ' The newest change of the loaded strategies' settings.
+    Public ReadOnly Property SettingsDate() As Date Implements IStrategyManager.SettingsDate
+        Get
+            Dim d As Date = Date.MinValue
+            For Each oStrategy As CStrategyMain In mcolStrategies.Values
+                If oStrategy.SettingsDate > d Then d = oStrategy.SettingsDate
+            Next
+            Return d
+        End Get
+    End Property
+
+    Public ReadOnly Property NumStrategies() As Integer Implements IStrategyManager.NumStrategies
         Get
             Return mcolStrategies.Count
         End Get
@@ -99,7 +146,7 @@ Public Class CStrategyManager
         Return GetStrategy(sStrategy) IsNot Nothing
     End Function
 
-    Public Function GetStrategyNames(ByRef asNames() As String) As Integer
+    Public Function GetStrategyNames(ByRef asNames() As String) As Integer Implements IStrategyManager.GetStrategyNames
         asNames = mcolStrategies.Keys.ToArray()
         Return asNames.Length
     End Function
@@ -111,7 +158,7 @@ Public Class CStrategyManager
         If oStrategy.Path <> "" Then oStrategy.SaveSettings(oStrategy.Path, False)
     End Sub
 
-    Public Property BestStrategy() As String
+    Public Property BestStrategy() As String Implements IStrategyManager.BestStrategy
         Get
             Return msBestStrategy
         End Get
@@ -127,11 +174,11 @@ Public Class CStrategyManager
         Return oStrategy.GetSignals(oDP, oIndicators)
     End Function
 
-    Public Sub AddPeriod(ByVal oPeriod As CPeriod)
+    Public Sub AddPeriod(ByVal oPeriod As CPeriod) Implements IStrategyManager.AddPeriod
         mcolPeriods.Add(oPeriod)
     End Sub
 
-    Public Sub ClearPeriods()
+    Public Sub ClearPeriods() Implements IStrategyManager.ClearPeriods
         mcolPeriods.Clear()
     End Sub
 
