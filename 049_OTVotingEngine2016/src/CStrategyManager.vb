@@ -1,0 +1,203 @@
+Option Explicit On
+
+Imports System.IO
+Imports DrasaDex
+Imports OTUtility2016
+
+' The strategies of the profile (the .ots files of the Strategies folder) and the periods they
+' are analysed in; runs a strategy's vote on a bar series.
+<System.Runtime.InteropServices.Guid(CStrategyManagerClassId)>
+Public Class CStrategyManager
+    Implements IStrategyManager
+
+    Public Const STRATEGY_EXT As String = ".ots"
+    Private Shared msStrategyFolder As String = ""
+
+    Private mcolStrategies As New SortedList(Of String, CStrategyMain)(StringComparer.OrdinalIgnoreCase)
+    Private mcolPeriods As New List(Of CPeriod)
+    Private msBestStrategy As String = ""
+
+    ' The folder of the strategy files: AppPath\Strategies unless set.
+    Public Shared Property StrategyFolder As String
+        Get
+            Return If(msStrategyFolder <> "", msStrategyFolder, Path.Combine(modAppUtils.AppPath(), "Strategies"))
+        End Get
+        Set(ByVal value As String)
+            msStrategyFolder = value
+        End Set
+    End Property
+
+    ' A free path in the strategy folder for a new strategy named after sStrategy ("Name 2", "Name 3" ...).
+    Public Shared Function GetNewPath(ByVal sStrategy As String, ByVal sGroup As String, ByRef sPath As String, ByRef sNewStrategy As String) As Boolean
+        If String.IsNullOrEmpty(sStrategy) Then Return False
+        Directory.CreateDirectory(StrategyFolder)
+        For n As Integer = 2 To 10000
+            sNewStrategy = sStrategy & " " & n
+            sPath = Path.Combine(StrategyFolder, sNewStrategy & STRATEGY_EXT)
+            If Not File.Exists(sPath) Then Return True
+        Next
+        Return False
+    End Function
+
+    ' Loads the strategy files of the strategy folder; with a profile, those its Strategies section
+    ' ticks. Returns their number.
+    Public Function LoadStrategies(Optional ByVal sProfilePath As String = "", Optional ByVal nProfileMode As enuProfileMode = 0, Optional ByVal oParent As Object = Nothing, Optional ByVal bShowErrors As Boolean = False) As Integer Implements IStrategyManager.LoadStrategies
+        Dim oIni As CIni = If(sProfilePath <> "" AndAlso File.Exists(sProfilePath), New CIni(sProfilePath, "INI"), Nothing)
+        mcolStrategies.Clear()
+        If Directory.Exists(StrategyFolder) Then
+            For Each sFile As String In Directory.GetFiles(StrategyFolder, "*" & STRATEGY_EXT)
+                Dim sName As String = AddStrategy(sFile)
+                If oIni IsNot Nothing AndAlso Not CBool(oIni.LoadData("Strategies", sName, False)) Then mcolStrategies.Remove(sName)
+            Next
+        End If
+        If oIni IsNot Nothing Then oIni.Dispose()
+        If Not mcolStrategies.ContainsKey(msBestStrategy) Then msBestStrategy = If(mcolStrategies.Count > 0, mcolStrategies.Keys(0), "")
+        Return mcolStrategies.Count
+    End Function
+
+    Public Sub Reset() Implements IStrategyManager.Reset
+        mcolStrategies.Clear()
+        msBestStrategy = ""
+    End Sub
+
+    ' Loads the strategy file sPath (replacing a loaded one of its name); returns its name.
+    Public Function AddStrategy(ByVal sPath As String) As String
+        Dim oStrategy As New CStrategyMain
+        oStrategy.LoadSettings(sPath)
+        mcolStrategies(oStrategy.Name) = oStrategy
+        Return oStrategy.Name
+    End Function
+
+    ' Adds a strategy made in code and writes it to the strategy folder.
+    Public Sub AddStrategy(ByVal oStrategy As CStrategyMain)
+        Directory.CreateDirectory(StrategyFolder)
+        oStrategy.SaveSettings(Path.Combine(StrategyFolder, oStrategy.Name & STRATEGY_EXT), False)
+        mcolStrategies(oStrategy.Name) = oStrategy
+    End Sub
+
+    ' Unloads the strategy named sStrategy or loaded from the path sStrategy (its file stays).
+    Public Sub RemoveStrategy(ByVal sStrategy As String)
+        Dim oStrategy As CStrategyMain = GetStrategy(sStrategy)
+        If oStrategy IsNot Nothing Then mcolStrategies.Remove(oStrategy.Name)
+    End Sub
+
+    ' The strategy named sStrategy, or loaded from the path sStrategy; Nothing when not loaded.
+    Public Function GetStrategy(ByVal sStrategy As String) As CStrategyMain
+        Dim oStrategy As CStrategyMain = Nothing
+        If sStrategy Is Nothing Then Return Nothing
+        If mcolStrategies.TryGetValue(sStrategy, oStrategy) Then Return oStrategy
+        For Each oStrategy In mcolStrategies.Values
+            If String.Equals(oStrategy.Path, sStrategy, StringComparison.OrdinalIgnoreCase) Then Return oStrategy
+        Next
+        Return Nothing
+    End Function
+
+    Public ReadOnly Property Strategy(ByVal sStrategy As String) As CStrategyMain
+        Get
+            Return GetStrategy(sStrategy)
+        End Get
+    End Property
+
+    Public ReadOnly Property Strategy(ByVal nIndex As Integer) As String Implements IStrategyManager.Strategy
+        Get
+            Return mcolStrategies.Keys(nIndex)
+        End Get
+    End Property
+
+    ' The strategy named sUniqueID, else the block of that UniqueID in a strategy's voting tree.
+    Public Function GetStrategyByUniqueId(ByVal sUniqueID As String) As CStrategyBlockBase Implements IStrategyManager.GetStrategyByUniqueId
+        Dim oStrategy As CStrategyMain = GetStrategy(sUniqueID)
+        If oStrategy IsNot Nothing Then Return oStrategy
+        For Each oStrategy In mcolStrategies.Values
+            Dim col As SortedList = oStrategy.GetVotingTree().GetTreeCollection()
+            If col.ContainsKey(sUniqueID) Then Return CType(col(sUniqueID), CVotingTree).moBlock
+        Next
+        Return Nothing
+    End Function
+
+    Public Function IsServerStrategy(ByVal sStrategy As String) As Boolean Implements IStrategyManager.IsServerStrategy
+        Dim oStrategy As CStrategyMain = GetStrategy(sStrategy)
+        Return oStrategy IsNot Nothing AndAlso oStrategy.Server
+    End Function
+
+    Public Function IsTimeFrameEnabledForStrategy(ByVal sStrategy As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Boolean Implements IStrategyManager.IsTimeFrameEnabledForStrategy
+        Dim oStrategy As CStrategyMain = GetStrategy(sStrategy)
+        Return oStrategy IsNot Nothing AndAlso oStrategy.Enabled AndAlso oStrategy.IsTimeFrameEnabled(nPeriodicity, nCompression)
+    End Function
+
+    ' The newest change of the loaded strategies' settings.
+    Public ReadOnly Property SettingsDate() As Date Implements IStrategyManager.SettingsDate
+        Get
+            Dim d As Date = Date.MinValue
+            For Each oStrategy As CStrategyMain In mcolStrategies.Values
+                If oStrategy.SettingsDate > d Then d = oStrategy.SettingsDate
+            Next
+            Return d
+        End Get
+    End Property
+
+    Public ReadOnly Property NumStrategies() As Integer Implements IStrategyManager.NumStrategies
+        Get
+            Return mcolStrategies.Count
+        End Get
+    End Property
+
+    Public Function StrategyLoaded(ByVal sStrategy As String) As Boolean
+        Return GetStrategy(sStrategy) IsNot Nothing
+    End Function
+
+    Public Function GetStrategyNames(ByRef asNames() As String) As Integer Implements IStrategyManager.GetStrategyNames
+        asNames = mcolStrategies.Keys.ToArray()
+        Return asNames.Length
+    End Function
+
+    Public Sub EnableStrategy(ByVal sStrategy As String, ByVal bEnable As Boolean)
+        Dim oStrategy As CStrategyMain = GetStrategy(sStrategy)
+        If oStrategy Is Nothing Then Exit Sub
+        oStrategy.Enabled = bEnable
+        If oStrategy.Path <> "" Then oStrategy.SaveSettings(oStrategy.Path, False)
+    End Sub
+
+    Public Property BestStrategy() As String Implements IStrategyManager.BestStrategy
+        Get
+            Return msBestStrategy
+        End Get
+        Set(ByVal value As String)
+            msBestStrategy = value
+        End Set
+    End Property
+
+    ' The voted signals of sStrategy on oDP; Nothing when it is not loaded or switched off.
+    Public Function GetSignals(ByVal sStrategy As String, ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase) As CSignalsBase
+        Dim oStrategy As CStrategyMain = GetStrategy(sStrategy)
+        If oStrategy Is Nothing OrElse Not oStrategy.Enabled Then Return Nothing
+        Return oStrategy.GetSignals(oDP, oIndicators)
+    End Function
+
+    Public Sub AddPeriod(ByVal oPeriod As CPeriod) Implements IStrategyManager.AddPeriod
+        mcolPeriods.Add(oPeriod)
+    End Sub
+
+    Public Sub ClearPeriods() Implements IStrategyManager.ClearPeriods
+        mcolPeriods.Clear()
+    End Sub
+
+    Public ReadOnly Property NumPeriods() As Integer Implements IStrategyManager.NumPeriods
+        Get
+            Return mcolPeriods.Count
+        End Get
+    End Property
+
+    Default Public ReadOnly Property Period(ByVal nIndex As Integer) As CPeriod Implements IStrategyManager.Period
+        Get
+            Return mcolPeriods(nIndex)
+        End Get
+    End Property
+
+    Default Public ReadOnly Property Period(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As CPeriod Implements IStrategyManager.Period
+        Get
+            Return mcolPeriods.Find(Function(p) p.Periodicity = nPeriodicity AndAlso p.Compression = nCompression)
+        End Get
+    End Property
+
+End Class
