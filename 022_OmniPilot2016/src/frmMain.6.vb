@@ -1,3 +1,5 @@
+<Assembly: Runtime.CompilerServices.InternalsVisibleTo("OmniPilot2016.Tests")>
+
 Partial Public Class frmMain
 
     ' The error log first (its filters serve every Catch below), then the designer's controls and the script
