@@ -52,7 +52,7 @@ Friend Class frmMsgBox
                     nNumLines = nNumLines + 1
                     nLastReturn = lnCtr
                 Else
-                    If g.MeasureString(Mid(sCaption, lnCtr, lnCtr - nLastReturn), Font).Height > lblMessage.Width Then
+                    If g.MeasureString(Mid(sCaption, nLastReturn + 1, lnCtr - nLastReturn), Font).Width > lblMessage.Width Then
                         nNumLines = nNumLines + 1
                         nLastReturn = lnCtr
                     End If
@@ -94,7 +94,7 @@ Friend Class frmMsgBox
             tmrElapsed.Enabled = True
 
             If Not goMouse Is Nothing Then
-                goMouse.Pointer = DrasaDex.enuMousePointers.vbHourglass
+                goMouse.Pointer = DrasaDex.enuMousePointers.enuHourGlass
             End If
             TopMost = True
             ShowDialog()
