@@ -4,6 +4,7 @@ Imports DrasaDex
 ''' ComClass generates the COM interface from the public members, so changing these GUIDs, or the
 ''' order or signatures of public members, breaks clients already registered against this class.
 ''' </summary>
+<System.Runtime.InteropServices.ProgId("OT2016.CCtrlSignalWatch")>
 <ComClass("20A54545-6A32-4038-AE17-6782C88CE33C", "20A54545-6A32-4038-AE17-6782C88CE33C")>
 Public Class CCTRLSignalWatch
     Implements IDisposable

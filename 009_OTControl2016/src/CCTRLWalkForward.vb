@@ -8,6 +8,7 @@ Imports DrasaDex
 ''' this class implements the WalkForward class found in the OpenTrader's basic
 ''' trading system called m22.
 ''' </summary>
+<ProgId("OT2016.CCtrlWalkforward")>
 <ComClass(modGUIDs.CCTRLWalkForwardClassID, modGUIDs.CCTRLWalkForwardInterfaceID)> _
 Public Class CCTRLWalkForward
     Implements IDisposable
@@ -117,7 +118,7 @@ Public Class CCTRLWalkForward
 
             ' The shutdown method is fixed to PostMessageQuit, and callers cannot choose
             ' another.
-            moWalkForward.CloseOT(enumShutdownMethod.PostMessageQuit)
+            moWalkForward.CloseOT(enumShutdownMethod.enuPostMessageQuit)
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, a_strKeyStackInfo)
             lResp = modOTError.LogError(ex, Err.Number, Err.Description,
                                     ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & a_strKeyStackInfo)

@@ -11,4 +11,5 @@ Public Enum enumShutdownMethod
     enuEnd
     enuExitProcess
     enuWMCLOSE
+    enuPostMessageQuit ' 009 CCTRLWalkForward.CloseOT: post WM_QUIT to the program
 End Enum

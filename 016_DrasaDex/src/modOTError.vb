@@ -76,7 +76,7 @@ Public Module modOTError
         Return True
     End Function
 
-    Public Sub LogError(ByVal ex As Exception, ByVal nErrorNumber As Integer, ByVal sDescription As String, ByVal sStack As String, Optional ByVal bShowMessage As Boolean = False)
+    Public Function LogError(ByVal ex As Exception, ByVal nErrorNumber As Integer, ByVal sDescription As String, ByVal sStack As String, Optional ByVal bShowMessage As Boolean = False) As MsgBoxResult
         Dim sb As New StringBuilder
         sb.AppendLine(New String("-"c, 80))
         sb.AppendFormat("{0:yyyy-MM-dd HH:mm:ss.fff} ERROR {1}: {2}", Date.Now, nErrorNumber, sDescription).AppendLine()
@@ -90,7 +90,8 @@ Public Module modOTError
         End SyncLock
         WriteLog(sb.ToString())
         If bShowMessage AndAlso Not gbExitingApplication AndAlso Not gbKillingApplication AndAlso Application.MessageLoop Then ShowErrorForm(sDescription, sb.ToString())
-    End Sub
+        Return MsgBoxResult.Ok
+    End Function
 
     Public Sub LogError(ByVal ex As Exception, ByVal nErrorNumber As Integer, ByVal sDescription As String, ByVal bShowMessage As Boolean)
         LogError(ex, nErrorNumber, sDescription, If(ex Is Nothing, "", ex.StackTrace), bShowMessage)
