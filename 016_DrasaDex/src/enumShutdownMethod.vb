@@ -13,4 +13,5 @@ Public Enum enumShutdownMethod
     enuWMCLOSE
     enuHang
     OTClosedByOmniPilot
+    enuPostMessageQuit ' 009 CCTRLWalkForward.CloseOT: post WM_QUIT to the program
 End Enum
