@@ -58,6 +58,8 @@ Public Class VotingEngineTests
         Assert.Equal(213, oPlottable.LibraryID)
         Assert.Equal(213, CVotingEngineLib.CreateIndicatorObject("CLongTurtleInd").LibraryID)
         Assert.Null(CVotingEngineLib.CreatePlottableObject("OTTurtle2016.CNoSuchClass"))
+        ' The language's plug-in functions create plottables through DrasaDex's delegate.
+        Assert.IsAssignableFrom(Of CIndicatorBase)(DrasaDex.modMain.gdelCreatePlottable("OTTurtle2016.CLongTurtleInd"))
     End Sub
 
     <Fact>

@@ -1,5 +1,6 @@
 ' Common part of indicators, systems, stops and simulation methods: identity, parameters and plot lines.
 Public MustInherit Class CPlottableBase
+    Implements INSPlottable
 
     Public Structure TypeFulcrumPlotInfo
         Dim sName As String
@@ -18,7 +19,7 @@ Public MustInherit Class CPlottableBase
     Protected manLineWidth(-1) As Short
     Protected msSymbol As String = ""
 
-    Public Overridable Property Name As String = ""
+    Public Overridable Property Name As String = "" Implements INSPlottable.Name
     Public Overridable Property ShortName As String = ""
     Public Overridable Property MenuCategory As String = ""
     Public Overridable Property LibraryID As Integer
@@ -56,7 +57,7 @@ Public MustInherit Class CPlottableBase
             Return manParamType(nParam)
         End Get
     End Property
-    Public Property ParameterValue(nParam As Integer) As Single
+    Public Property ParameterValue(nParam As Integer) As Single Implements INSPlottable.ParameterValue
         Get
             Return mafParamValue(nParam)
         End Get
@@ -161,7 +162,7 @@ Public MustInherit Class CPlottableBase
         Return oDP IsNot Nothing AndAlso oDP.NumRec > 0
     End Function
 
-    Public Overridable Sub Dispose()
+    Public Overridable Sub Dispose() Implements INSPlottable.Dispose
     End Sub
 
 End Class

@@ -1,0 +1,63 @@
+Imports System.IO
+Imports DrasaDex
+Imports OTGeneticAlgorithmSolver2016
+Imports Xunit
+
+' The GA strategy block's solver run as its training window runs it: a population evolved against
+' the profits of samples made here, and the rules it keeps read back from its knowledge base.
+Public Class GeneticAlgorithmTests
+
+    Public Sub New()
+        modOTError.InitError(Path.GetTempPath(), "OTVotingEngine2016.Tests.log")
+    End Sub
+
+    <Fact>
+    Public Sub GeneticAlgorithm_EvolvesToTheMostProfitableRule_AndSavesIt()
+        Const nGenes As Integer = 5
+        Dim anTarget() As Integer = {2, 0, 1, 2, 1}
+        Dim sPath As String = Path.Combine(Path.GetTempPath(), "ga-" & Guid.NewGuid().ToString("N") & ".kb")
+        ' As the block's settings dialog makes it: name, gene count and knowledge-base file.
+        Dim oGA As New CGeneticAlgorithm("GA1", nGenes, sPath)
+        oGA.PopulationSize = 20 : oGA.NoOfRules = 10 : oGA.Discretization = 3
+        oGA.ConstraintMinHits = 1 : oGA.ConstraintMinProfit = 9
+        Dim abRequired(nGenes - 1) As Boolean
+        For g As Integer = 0 To nGenes - 1 : oGA.SetGeneType(g, 2, nGenes, True) : Next
+
+        ' One sample per gene combination (trinary genes: 243); its profit is the number of genes
+        ' it shares with the target, 10 on the target itself.
+        Dim nRecs As Integer = 243
+        Dim afData(nGenes - 1, nRecs - 1) As Single, afProfit(nRecs - 1) As Single, afZero(nRecs - 1) As Single
+        Dim anBars(nRecs - 1) As Integer, adDates(nRecs - 1) As Date
+        For r As Integer = 0 To nRecs - 1
+            Dim nSame As Integer = 0, n As Integer = r
+            For g As Integer = 0 To nGenes - 1
+                afData(g, r) = n Mod 3 : n \= 3
+                If afData(g, r) = anTarget(g) Then nSame += 1
+            Next
+            afProfit(r) = If(nSame = nGenes, 10, nSame)
+            adDates(r) = #1/1/2015#.AddDays(r)
+        Next
+        Assert.True(oGA.RescaleDataSet(nGenes, nRecs, afData, True))
+        oGA.CreateRulesTable(True, nGenes)
+
+        oGA.InitializePopulation(True, nGenes, True, abRequired)
+        Dim fBest As Single, nRules As Integer
+        For nIteration As Integer = 1 To 300
+            oGA.Evolve(True, nGenes, abRequired)
+            oGA.CalculateFitness(afData, afProfit, afZero, anBars, afZero, afZero, afZero, afZero, adDates, nRecs, nGenes)
+            oGA.OrderByFitness(nRules, True, Date.MinValue, Date.MinValue, nGenes, fBest, abRequired)
+            If nRules > 0 Then Exit For
+        Next
+        Assert.Equal(10.0F, fBest)
+
+        ' Only the target passes the profit constraint; it is the one rule saved.
+        Dim atRules(0) As CChromosome
+        atRules(0) = New CChromosome
+        ReDim atRules(0).Genes(nGenes - 1)
+        Assert.True(oGA.LoadRules(True, sPath, nGenes, abRequired, Date.MinValue, atRules))
+        Assert.Single(atRules)
+        Assert.Equal(anTarget, atRules(0).Genes)
+        Assert.Equal(10.0F, atRules(0).Profit)
+    End Sub
+
+End Class
