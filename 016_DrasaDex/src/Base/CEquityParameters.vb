@@ -5,6 +5,7 @@ Public Class CEquityParameters
     Public sAccount As String
     Public sList As String
     Public nTradeSource As enuSymbolSource
+    Public nTestPeriod As enuSimulationPeriod
     Public nPeriodicity As enuPeriodicity
     Public nCompression As Short
     Public nBasePeriodicity As enuPeriodicity
