@@ -94,7 +94,7 @@ Friend Class frmParamValues
     Public Sub Initialize(ByVal oParam As CParam, ByVal bEdit As Boolean, ByVal bValuesLocked As Boolean)
 
         Dim bBoolean As Boolean
-        bBoolean = (oParam.nType = enuFieldType.ftCheckBox)
+        bBoolean = (oParam.nType = enuFieldType.enuFieldTypeBoolean)
 
         Me.Text = oParam.asParam(oParam.asParam.Length - 1)
         pnlOptimizeBool.Visible = bBoolean

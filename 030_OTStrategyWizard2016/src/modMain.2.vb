@@ -19,10 +19,10 @@ Module modMain
     Friend Const WIZARD As String = "Strategy Wizard"
     Friend Const MAKER As String = "Strategy Maker"
 
-    ''' <summary>
-    ''' Shared across the project and Nothing until some code assigns it.
-    ''' </summary>
-    Friend goSecurity As CSecurity
+    Friend goSecurity As New CSecurity
+
+    Public Const AUTHOR_ADDRESS As String = "Jane Sample, PO Box 100, Exampletown, CA 00000"
+    Public Const AUTHOR_ADDRESS_FULL As String = AUTHOR_ADDRESS & " , Phone #555-0100, author@mail.example"
 End Module
 
 ''' <summary>
