@@ -137,10 +137,8 @@ Public Class COptimizerExhaustive
         fValue = aoParam(nIndex).fMin + aoParam(nIndex).fIncrement * aoParam(nIndex).nMultiplier
 
         If aoParam(nIndex).nMethod = enuOptimizationMethod.enuCustom Then
-            If CInt(fValue) >= aoParam(nIndex).sCustomValues.Split(",".ToCharArray()).Length Then
-                IncrementParam = False
-                Exit Function
-            Else
+            ' Past the list's end the carry below moves on to the next parameter.
+            If CInt(fValue) < aoParam(nIndex).sCustomValues.Split(",".ToCharArray()).Length Then
                 aoParam(nIndex).fValue = CSng(aoParam(nIndex).sCustomValues.Split(",".ToCharArray())(CInt(fValue)))
             End If
         Else

@@ -200,4 +200,32 @@ Public Class CStrategyManager
         End Get
     End Property
 
+    ' Sets block parameters from the wizard's nested list: strategy name, block name, then the
+    ' parameter's name (a system's parameter, "#n" for the n-th, or "Weight") with its value; each
+    ' changed strategy is written back to its file so the next run reads the values.
+    Public Sub SetParameters(ByVal colList As SortedList)
+        For Each oStrategyEntry As DictionaryEntry In colList
+            Dim oStrategy As CStrategyMain = GetStrategy(CStr(oStrategyEntry.Key))
+            If oStrategy Is Nothing OrElse Not TypeOf oStrategyEntry.Value Is SortedList Then Continue For
+            For Each oNode As CVotingTree In oStrategy.GetVotingTree.GetTreeCollection.Values
+                Dim oBlock As CSystemBlock = TryCast(oNode.moBlock, CSystemBlock)
+                If oBlock Is Nothing OrElse Not CType(oStrategyEntry.Value, SortedList).ContainsKey(oBlock.Name) Then Continue For
+                Dim colParams As SortedList = TryCast(CType(oStrategyEntry.Value, SortedList)(oBlock.Name), SortedList)
+                If colParams Is Nothing Then Continue For
+                Dim oSystem As CSystemBase = oBlock.CreateSystem()
+                For Each oParam As DictionaryEntry In colParams
+                    Dim sName As String = CStr(oParam.Key)
+                    If String.Equals(sName, "Weight", StringComparison.OrdinalIgnoreCase) Then oBlock.Weight = CSng(oParam.Value) : Continue For
+                    For i As Integer = 0 To Math.Max(oBlock.Parameters.Count, If(oSystem Is Nothing, 0, oSystem.NumParameters)) - 1
+                        If String.Equals(sName, "#" & (i + 1), StringComparison.OrdinalIgnoreCase) OrElse (oSystem IsNot Nothing AndAlso i < oSystem.NumParameters AndAlso String.Equals(sName, oSystem.ParameterName(i), StringComparison.OrdinalIgnoreCase)) Then
+                            Do While oBlock.Parameters.Count <= i : oBlock.Parameters.Add(If(oSystem IsNot Nothing AndAlso oBlock.Parameters.Count < oSystem.NumParameters, oSystem.ParameterValue(oBlock.Parameters.Count), 0)) : Loop
+                            oBlock.Parameters(i) = CSng(oParam.Value)
+                        End If
+                    Next
+                Next
+            Next
+            If oStrategy.Path <> "" Then oStrategy.SaveSettings(oStrategy.Path, False)
+        Next
+    End Sub
+
 End Class
