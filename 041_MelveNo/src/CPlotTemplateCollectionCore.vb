@@ -50,11 +50,11 @@ Public Class CPlotTemplateCollectionCore
 		
 		Try
 			Select Case nPlotType
-				Case enuPlotType.efsDrawStops
+				Case enuPlotType.enuPlotTypeStops
 					Return "_DrawStops"
-				Case enuPlotType.efsDrawPatterns
+				Case enuPlotType.enuPlotTypePatterns
 					Return "_DrawPatterns"
-				Case enuPlotType.efsDrawTradePlan
+				Case enuPlotType.enuPlotTypeTradePlans
 					Return "_DrawTradePlan"
 				Case Else
 					Return Nothing
