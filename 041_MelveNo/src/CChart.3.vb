@@ -11,7 +11,6 @@ Imports C1.Win.C1Chart
 Imports OTIndi2016
 
 
-<ComClass("CD110F17-5D34-43A6-AFEE-B97B18095E7F", "C7B8F976-7D56-49C1-AAE0-CE26361F0644", "82311204-8822-4FB0-A69B-B8C5C569F902")> _
 Partial Public Class CChart
     Implements INSChart, IOTGraph, IOTDataNotify, IOTAnalyzeNotify, IOTPicture, IOTGraphManager, IOTGraphNotify, IDisposable
 

@@ -19,7 +19,6 @@ Imports System.Object
 
 Imports System.ServiceModel
 
-<ComClass("CD110F17-5D34-43A6-AFEE-B97B18095E7F", "C7B8F976-7D56-49C1-AAE0-CE26361F0644", "82311204-8822-4FB0-A69B-B8C5C569F902")>
 Partial Public Class CChart
     Implements DrasaDex.INSChart
     Implements DrasaDex.IOTGraph

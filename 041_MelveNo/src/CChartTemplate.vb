@@ -8,7 +8,7 @@ Imports OTGraphs2016
 
 <ComClass("357D9574-B5B2-40F0-A7D4-3CAD61C65668", "8AC8CE87-1358-447F-A624-776E941A0864", "F9B2A39B-99E5-42F4-A367-83F909AB744B")>
 Partial Public Class CChartTemplate
-  Inherits DrasaDex.IChartTemplate
+  Implements DrasaDex.IChartTemplate
   Implements DrasaDex.IOTVBAScriptNotify, System.IDisposable
 
   Private Shared Sub SaveColorPanes(ByVal oIni As OTUtility2016.CIni, ByVal oColorChart As CColorChart)
