@@ -43,6 +43,7 @@ End Class
 
 ' The time zones by their enuNSTimeZone number (goTZManager) and conversions between them.
 Public Class CTimeZonesManager
+    Implements INSTimeZoneMgr
 
     ' The system zone of each enuNSTimeZone from enuTZDateline on, in the enum's order.
     Private Shared ReadOnly masZones() As String = {"Etc/GMT+12", "Pacific/Pago_Pago", "Pacific/Honolulu", "America/Anchorage",
@@ -81,7 +82,7 @@ Public Class CTimeZonesManager
         End Try
     End Function
 
-    Public Function ConvertDate(ByVal dDate As Date, ByVal nFrom As enuNSTimeZone, ByVal nTo As enuNSTimeZone, ByVal bIgnoreDST As Boolean) As Date
+    Public Function ConvertDate(ByVal dDate As Date, ByVal nFrom As enuNSTimeZone, ByVal nTo As enuNSTimeZone, ByVal bIgnoreDST As Boolean) As Date Implements INSTimeZoneMgr.ConvertDate
         If nFrom = nTo Then Return dDate
         Return Item(nTo).FromGMT(Item(nFrom).ToGMT(dDate, bIgnoreDST), bIgnoreDST)
     End Function

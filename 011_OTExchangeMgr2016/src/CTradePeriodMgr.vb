@@ -79,7 +79,7 @@ Public Class CTradePeriodMgr
         End Get
     End Property
 
-    Public Property SymbolsDBCountry() As String
+    Public Property SymbolsDBCountry() As String Implements ITradePeriodMgr.SymbolsDBCountry
         Get
             Return msSymbolsDBCountry
         End Get
@@ -134,20 +134,20 @@ Public Class CTradePeriodMgr
         Return oTradePeriod
     End Function
 
-    Public Function MakeTradeDate(ByVal sCountry As String, ByVal sExchange As String, ByVal dDate As Date, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Date
+    Public Function MakeTradeDate(ByVal sCountry As String, ByVal sExchange As String, ByVal dDate As Date, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Date Implements ITradePeriodMgr.MakeTradeDate
         Dim oTP As INSTradePeriodPC = GetReference(Nothing, sCountry, sExchange, nPeriodicity, nCompression, enuNSTimeZone.enuTZInvalid, Nothing)
         If oTP Is Nothing Then Return dDate
         Return oTP.MakeTradeDate(dDate)
     End Function
 
-    Public Sub DoExchangeSettings(ByVal bEditCountryDB As Boolean)
+    Public Sub DoExchangeSettings(ByVal bEditCountryDB As Boolean) Implements ITradePeriodMgr.DoExchangeSettings
         Using frm As New frmExchangeEdit
             frm.Initialize(Me, bEditCountryDB)
             frm.ShowDialog()
         End Using
     End Sub
 
-    Public Sub DoHolidaySettings()
+    Public Sub DoHolidaySettings() Implements ITradePeriodMgr.DoHolidaySettings
         Using frm As New frmExchangeHolidayEdit
             frm.Initialize(Me)
             frm.ShowDialog()

@@ -61,15 +61,27 @@ Public Class CTradePeriodPC
         End Get
     End Property
 
-    Public Function IsHoliday(ByVal dDate As Date) As Boolean
+    Public Function IsHoliday(ByVal dDate As Date) As Boolean Implements INSTradePeriodPC.IsHoliday
         Return moTP.IsHoliday(ToExchange(dDate))
     End Function
 
-    Public ReadOnly Property HasOvernightSessions() As Boolean
+    Public ReadOnly Property HasOvernightSessions() As Boolean Implements INSTradePeriodPC.HasOvernightSessions
         Get
             Return moTP.HasOvernightSessions
         End Get
     End Property
+
+    Public ReadOnly Property NumSessions() As Integer Implements INSTradePeriodPC.NumSessions
+        Get
+            Return moTP.Exchange.SessionCount
+        End Get
+    End Property
+
+    ' The trade date a daily bar stamped dDate belongs to (bNext: the next one when dDate is no trade day).
+    Public Sub AdjustDailyDate(ByVal dDate As Date, ByVal bNext As Boolean, ByRef dTradeDate As Date) Implements INSTradePeriodPC.AdjustDailyDate
+        dTradeDate = MakeTradeDate(dDate)
+        If bNext AndAlso dTradeDate < dDate.Date Then dTradeDate = NextTradeDate(dTradeDate)
+    End Sub
 
     Private ReadOnly Property Intraday() As Boolean
         Get

@@ -48,6 +48,10 @@ Option Strict On
     Sub Pause(ByVal bPaused As Boolean)
 
     'UICOMPLETED
+    ' The load/save object the real-time data is saved through (015 CRTData.SaveDP, 041 File > Import Data File).
+    ReadOnly Property goRTLoadSave() As INSLoadSave
+
+    'UICOMPLETED
     Function GetIBSymbol(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType) As String
 
 End Interface

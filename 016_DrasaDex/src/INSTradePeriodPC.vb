@@ -14,4 +14,8 @@ Public Interface INSTradePeriodPC
     Function NumTradeBarsBetween(ByVal dStartDate As Date, ByVal dEndDate As Date) As Integer
     Function IsValidDate(ByVal dDate As Date) As Boolean
     Sub GetDateBounds(ByRef dMinDate As Date, ByRef dMaxDate As Date)
+    Function IsHoliday(ByVal dDate As Date) As Boolean
+    ReadOnly Property NumSessions() As Integer
+    ReadOnly Property HasOvernightSessions() As Boolean
+    Sub AdjustDailyDate(ByVal dDate As Date, ByVal bNext As Boolean, ByRef dTradeDate As Date)
 End Interface

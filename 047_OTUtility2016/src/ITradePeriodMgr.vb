@@ -9,6 +9,10 @@ Public Interface ITradePeriodMgr
     ReadOnly Property DefaultCountry() As String
     ReadOnly Property DefaultExchange() As String
     Function GetReference(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal nTimeZone As enuNSTimeZone, ByVal oNotify As ITradePeriodNotify) As INSTradePeriodPC
+    Function MakeTradeDate(ByVal sCountry As String, ByVal sExchange As String, ByVal dDate As Date, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Date
+    Sub DoExchangeSettings(ByVal bEditCountryDB As Boolean)
+    Sub DoHolidaySettings()
+    Property SymbolsDBCountry() As String
 End Interface
 
 ' What a trade period tells those holding a reference to it.
