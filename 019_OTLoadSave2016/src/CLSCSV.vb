@@ -136,7 +136,7 @@ Public Class CLSCSV
 	End Sub
 
 	' The stored file's first and last dates and last bar; False when sSymbol has no file or no bars.
-	Public Function GetSymbolInfo(ByVal sDataPath As String, ByVal sSymbol As String, ByRef tInfo As DrasaDex.TypeSymbolInfo) As Boolean
+	Public Function GetSymbolInfo(ByVal sDataPath As String, ByVal sSymbol As String, ByRef tInfo As DrasaDex.TypeSymbolInfo) As Boolean Implements DrasaDex.INSLoadSave.GetSymbolInfo
 		Dim colBars As New SortedList(Of Date, Single())
 		Dim sFile As String = DataFile(sDataPath, sSymbol)
 
