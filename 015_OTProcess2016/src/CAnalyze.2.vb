@@ -8,7 +8,7 @@ Partial Public Class CAnalyze
     Implements IAnalyze
     Implements IDisposable
 
-    Public Property DirtySetup(sStrategy As String, nPeriodicity As enuPeriodicity, nCompression As Short) As Boolean
+    Public Property DirtySetup(sStrategy As String, nPeriodicity As enuPeriodicity, nCompression As Short) As Boolean Implements IAnalyze.DirtySetup
         Get
             Dim sNativeStack As String = String.Empty
             Try
@@ -43,7 +43,7 @@ Partial Public Class CAnalyze
         End Set
     End Property
 
-    Public ReadOnly Property SetupData(sStrategy As String, nPeriodicity As enuPeriodicity, nCompression As Short) As String
+    Public ReadOnly Property SetupData(sStrategy As String, nPeriodicity As enuPeriodicity, nCompression As Short) As String Implements IAnalyze.SetupData
         Get
             Dim sNativeStack As String = String.Empty
             Try

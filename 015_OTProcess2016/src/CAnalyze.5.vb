@@ -388,7 +388,7 @@ Partial Public Class CAnalyze
     Public Function CurrentSignal( _
                                 ByVal nPeriodicity As enuPeriodicity, _
                                 ByVal nCompression As Short _
-                                ) As Integer Implements IAnalyze.CurrentSignal
+                                ) As Integer
 
         ' Returns 0 when there is no record for the timeframe or when a caught exception occurs.
         Dim nNum As Integer = Nothing
@@ -421,8 +421,7 @@ Partial Public Class CAnalyze
                             ByVal nMessage As enuDataChangedType, _
                             ByVal nPeriodicity As enuPeriodicity, _
                             ByVal nCompression As Short _
-                            ) _
-                            Implements IOTDataNotify.NotifyChange
+                            )
 
         Dim oAnalysis As CAnalyze
 

@@ -321,7 +321,7 @@ Partial Public Class CAnalyze
     'bFromServer Indicates Whether The Voting Signals Are Being Loaded By The Analysis Server.
     '
     Public Function LoadSignals( _
-                                ByVal oData As CRTData, _
+                                ByVal oData As IOTRTData, _
                                 ByVal bCheckOutdated As Boolean, _
                                 ByVal bFromServer As Boolean, _
                                 ByVal bDSS As Boolean _

@@ -107,7 +107,7 @@ Imports OTUtility2016
     '
     ' Purpose : Returns the backtest out of date flag
     '
-    ReadOnly Property IAnalyze_BacktestOutOfDate() As Boolean Implements IAnalyze.BacktestOutOfDate
+    ReadOnly Property IAnalyze_BacktestOutOfDate() As Boolean
         Get
             Dim sNativeInfo As String = String.Empty
 
@@ -119,7 +119,7 @@ Imports OTUtility2016
         End Get
     End Property
 
-    Public Sub GetSignalInfo(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal bDSS As Boolean, ByVal bHistorical As Boolean, ByVal dHistoricalDate As Date, ByRef lSignalCurrent As Integer, ByRef nCurrentAdv As Short, ByRef lBarsInTrade As Integer, ByRef lSignalPreviousBar As Integer, ByRef nPreviousAdv As Short, ByRef nSignalCurrentOP As Integer, ByRef nSignalPreviousOP As Integer, ByRef sStrategy As String, ByRef nSignalEnumCurrent As enuSignals, ByRef nSignalEnumPrevBar As enuSignals)
+    Public Sub GetSignalInfo(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal bDSS As Boolean, ByVal bHistorical As Boolean, ByVal dHistoricalDate As Date, ByRef lSignalCurrent As Integer, ByRef nCurrentAdv As Short, ByRef lBarsInTrade As Integer, ByRef lSignalPreviousBar As Integer, ByRef nPreviousAdv As Short, ByRef nSignalCurrentOP As Integer, ByRef nSignalPreviousOP As Integer, ByRef sStrategy As String, ByRef nSignalEnumCurrent As enuSignals, ByRef nSignalEnumPrevBar As enuSignals) Implements IAnalyze.GetSignalInfo
         Dim sNativeInfo As String = String.Empty
         Dim alIndex() As Integer
         Dim alSignal() As Integer
@@ -582,7 +582,7 @@ Imports OTUtility2016
     ' Purpose: Internal flag used to determine whether the dynamic trend lines need to be recalculated
     '           for the symbol
     '
-    Property DirtyDynamicTrend(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Boolean
+    Property DirtyDynamicTrend(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Boolean Implements IAnalyze.DirtyDynamicTrend
         '********************************************************************************************
         'Description:   Set/Get the m/n chart dynamic trend lines dirty flag
         'Parameters:    nPeriodicity (I) Used to set the dirty trend flag
@@ -646,7 +646,7 @@ Imports OTUtility2016
     '
     ' Purpose:  Retains the dynamic trend data for m / n 
     '
-    ReadOnly Property DynamicTrendData(nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As String
+    ReadOnly Property DynamicTrendData(nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As String Implements IAnalyze.DynamicTrendData
         ' ********************************************************************************************
         'Description:   Get the m/n chart dynamic trend line
         'Parameters:    nPeriodicity (I) Used to find the trend data
