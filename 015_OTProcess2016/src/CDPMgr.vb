@@ -32,7 +32,7 @@ Imports OTUtility2016
             sExchange = sDPExchange
             nSymbolType = nDPSymbolType
 
-        Case DrasaDex.enuDPConfirmation.DPC_INDEX
+        Case DrasaDex.enuDPConfirmation.enuDPConfirmationIndex
             oSymbol.SetSymbol(sDPSymbol, "CDPMgr.IOTDPMgr_GetConfirmingSymbolOT - DP")
             Dim sIndexSymbol As String = oSymbol.GetFieldString("IndexSymbol")
             If Len(sIndexSymbol) > 0 Then
@@ -58,28 +58,28 @@ Imports OTUtility2016
 
                 sCountry = sDPCountry
                 sExchange = sDPExchange
-                nSymbolType = DrasaDex.enuSymbolType.SYMBOL_TYPE_INDEX
+                nSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeIndex
             End If
 
         ' Outputs are cleared first, so if this is not a batch download or the lookup fails, the
         ' result is an empty symbol with type -1.
-        Case DrasaDex.enuDPConfirmation.DPC_GROUP, DrasaDex.enuDPConfirmation.DPC_SECTOR, DrasaDex.enuDPConfirmation.DPC_SUBGROUP
+        Case DrasaDex.enuDPConfirmation.enuDPConfirmationGroup, DrasaDex.enuDPConfirmation.enuDPConfirmationSector, DrasaDex.enuDPConfirmation.enuDPConfirmationSubGroup
             sSymbol = ""
             sCountry = ""
             sExchange = ""
             nSymbolType = -1
             If goGlobals.BatchDownload Then
                 If goGlobals.goLSNSData.GetSymbolInfo("", sDPSymbol, tSymbol) Then
-                    If nType = DrasaDex.enuDPConfirmation.DPC_SECTOR Then
+                    If nType = DrasaDex.enuDPConfirmation.enuDPConfirmationSector Then
                         sSymbol = tSymbol.sSector
-                    ElseIf nType = DrasaDex.enuDPConfirmation.DPC_GROUP Then
+                    ElseIf nType = DrasaDex.enuDPConfirmation.enuDPConfirmationGroup Then
                         sSymbol = tSymbol.sGroup
                     Else
                         sSymbol = tSymbol.sSubGroup
                     End If
                     sCountry = tSymbol.sCountry
                     sExchange = tSymbol.sExchange
-                    nSymbolType = DrasaDex.enuSymbolType.SYMBOL_TYPE_GROUP
+                    nSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeGroup
                 End If
             End If
 
@@ -144,9 +144,9 @@ Imports OTUtility2016
         Dim oTradePeriod As INSTradePeriodPC
 
         Try
-            If nSymbolType = enuSymbolType.SYMBOL_TYPE_FUTURE Or _
+            If nSymbolType = enuSymbolType.enuSymbolTypeFuture Or _
                nSymbolType = enuSymbolType.SYMBOL_TYPE_CASH Or _
-               nSymbolType = enuSymbolType.SYMBOL_TYPE_COMMODITY Or _
+               nSymbolType = enuSymbolType.enuSymbolTypeCommodity Or _
                nSymbolType = enuSymbolType.SYMBOL_TYPE_BONDMATURITY Then
                 oSymbol = New CSymbol()
                 oSymbol.Initialize(sSymbol, sCountry, sExchange, nSymbolType, "IOTDPMgr_CreateDP")
@@ -155,7 +155,7 @@ Imports OTUtility2016
 
             ' COT and seasonality data exist only for futures and cash. Both types are among those
             ' that created oSymbol above, so oSymbol is set here.
-            If nSymbolType = enuSymbolType.SYMBOL_TYPE_FUTURE Or nSymbolType = enuSymbolType.SYMBOL_TYPE_CASH Then
+            If nSymbolType = enuSymbolType.enuSymbolTypeFuture Or nSymbolType = enuSymbolType.SYMBOL_TYPE_CASH Then
                 oCOT = goCOTData.Item(oSymbol.Commodity, True)
                 oSeasonality = goSeasonality.Item(oSymbol.Commodity, True)
             Else
@@ -309,7 +309,7 @@ GetNewDP_Skip:
 
             ' Realtime mode loads from the path of the resolved symbol. Other modes load with an
             ' empty path and index 0.
-            If goProfile.ProfileMode = enuProfileMode.PROFILEMODE_REALTIME Then
+            If goProfile.ProfileMode = enuProfileMode.enuRT Then
                 'rt mode -> load data even when not loaded
                 Dim oSym As CSymbol
                 oSym = New CSymbol
@@ -329,7 +329,7 @@ GetNewDP_Skip:
             If goGlobals.Mode = enuMode.MODE_UPDATE Then
                 If goProfile.IsRTProfile Or goProfile.HasIntradayPeriodicities Then
 
-                    If goDataServer.RTConnected(enuService.SERVICE_ALL) Then
+                    If goDataServer.RTConnected(enuService.enuServiceAll) Then
                         ' An EOD profile turns the data server on for the download. The outer
                         ' Finally always turns it back off and restores EOD, even if the download
                         ' throws.

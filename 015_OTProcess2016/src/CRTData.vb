@@ -129,7 +129,7 @@ Imports OTVotingEngine2016
 		If (((Not oLoadSave Is Nothing) And (oDP.NumRec > 0)) AndAlso (Not oLoadSave.ReadOnly)) Then
 			' Save off historical data for the past year/past number of bars (NumBars)
 			oLoadSave.SaveData(msSymbol, msCountry, oDP.TradePeriodPC.Exchange, mnSymbolType, msSymbol, _
-							   msDataPath, If(goProfile Is Nothing, DrasaDex.enuProfileMode.enuProfileModeNormal, goProfile.ProfileMode), nPeriodicity, nCompression, _
+							   msDataPath, If(goProfile Is Nothing, DrasaDex.enuProfileMode.enuEOD, goProfile.ProfileMode), nPeriodicity, nCompression, _
 							   False, oDP.NumRec, oDP.ArrDate, oDP.ArrOpen, oDP.ArrHigh, _
 							   oDP.ArrLow, oDP.ArrClose, oDP.ArrVolume, oDP.ArrOpenInt, nNumBarsSaveCheck, dStartDateRequested)
 		End If
@@ -187,7 +187,7 @@ Imports OTVotingEngine2016
 				Else
 					'Get trade period information from trade period object.
 					oTradePeriodPCBase = goTradePeriodMgr.GetReference(msSymbol, msCountry, msExchange, _
-								 eBasePeriodicity, nBaseCompression, DrasaDex.enuNSTimeZone.enuTZDefault, Nothing)
+								 eBasePeriodicity, nBaseCompression, DrasaDex.enuNSTimeZone.enuTZInvalid, Nothing)
 					nMinRecsBase = maryPCS(nIndex).MinRecs
 				End If
 			End If
@@ -350,7 +350,7 @@ Imports OTVotingEngine2016
 		goDataSymbolObject.SetSymbol(msSymbol, "CRTData.CreateDP_EOD")
 		' A CSymbol is built only for these symbol types. For other types oSymbol stays Nothing
 		' and nTickSize stays 0.
-		If ((mnSymbolType = DrasaDex.enuSymbolType.enuSymIndex) Or (mnSymbolType = DrasaDex.enuSymbolType.enuSymSpread) Or (mnSymbolType = 11) Or (mnSymbolType = DrasaDex.enuSymbolType.enuSymOptionSpreadIndex)) Then
+		If ((mnSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeIndex) Or (mnSymbolType = DrasaDex.enuSymbolType.enuSymSpread) Or (mnSymbolType = 11) Or (mnSymbolType = DrasaDex.enuSymbolType.enuSymOptionSpreadIndex)) Then
 			oSymbol = New CSymbol
 			oSymbol.Initialize(msSymbol, msCountry, msExchange, mnSymbolType, "CRTData.CreateDP_EOD")
 			nTickSize = oSymbol.TickSize

@@ -159,7 +159,7 @@ Partial Public Class CSymbol
             msSymbol = ""
             msDisplaySymbol = String.Empty
 
-            mnSymbolType = enuSymbolType.sytNone
+            mnSymbolType = enuSymbolType.enuSymbolTypeInvalid
             mbTypeSet = False
 
             mbEditing = False
@@ -258,7 +258,7 @@ Partial Public Class CSymbol
                 If InDatabase Or (Not bSymbolsDBOnly And InFocusList) Then
                     ' Futures and forex share the Futures table, so the stored FutureSubType gives
                     ' the actual type. All other types are reported as the table type tried.
-                    If manSymbolTypes(i) = enuSymbolType.sytFuturePCs Or manSymbolTypes(i) = enuSymbolType.sytForex Then
+                    If manSymbolTypes(i) = enuSymbolType.enuSymbolTypeFuture Or manSymbolTypes(i) = enuSymbolType.enuSymbolTypeForex Then
                         nSymbolType = GetDBFieldShort("FutureSubType")
                     Else
                         nSymbolType = SymType
@@ -334,7 +334,7 @@ Partial Public Class CSymbol
         ' mbTypeSet is used once. A type assigned through SymType is honoured for this one bind
         ' and then cleared. Without an assignment, the type starts at sytNone and is searched for.
         If Not mbTypeSet Then
-            mnSymbolType = enuSymbolType.sytNone
+            mnSymbolType = enuSymbolType.enuSymbolTypeInvalid
         Else
             mbTypeSet = False
         End If
@@ -356,7 +356,7 @@ Partial Public Class CSymbol
         ' reaches this branch and the recursion goes only one level deep. Recordsets opened by the
         ' successful inner call stay open. SetInDatabaseFlag below reuses them because mrsDatabase
         ' is no longer Nothing.
-        If mnSymbolType = enuSymbolType.sytNone Then
+        If mnSymbolType = enuSymbolType.enuSymbolTypeInvalid Then
             'Need to find out symbol type from some other source ...
             msSymbol = sSymbol
             FindSymbol(sSymbol)
@@ -365,7 +365,7 @@ Partial Public Class CSymbol
         End If
 
         'If still not defined, get out
-        If mnSymbolType = enuSymbolType.sytNone Then Exit Sub
+        If mnSymbolType = enuSymbolType.enuSymbolTypeInvalid Then Exit Sub
 
         If mbFocusListOpen Then
             msFocusListFields = goSymbolMgr.RecordsetFields(mrsFocusList, mnSymbolType)
@@ -384,13 +384,13 @@ Partial Public Class CSymbol
         'get worse. If a spread (and only a spread) is found to be in BOTH AllSpreads48 and Spreads48,
         'Set the type to sytFutureSpreads.
 
-        If mnSymbolType = enuSymbolType.sytStockSpreads AndAlso mbInDatabase Then
+        If mnSymbolType = enuSymbolType.enuSymbolTypeStockSpread AndAlso mbInDatabase Then
             ' Both spread types map to the AllSpreads table. If a stock spread row there stores a
             ' different SymbolType, the symbol is treated as a future spread from here on.
             Dim nAltSpreadType As enuSymbolType
             nAltSpreadType = GetFieldInteger("SymbolType")
             If nAltSpreadType <> mnSymbolType Then
-                mnSymbolType = enuSymbolType.sytFutureSpreads
+                mnSymbolType = enuSymbolType.enuSymbolTypeFutureSpread
             End If
         End If
 
@@ -496,7 +496,7 @@ Partial Public Class CSymbol
         If msSymbol = "" Or Not mbInDatabase Then Exit Sub
 
         Select Case mnSymbolType
-            Case enuSymbolType.sytFuturePCs, enuSymbolType.sytForex
+            Case enuSymbolType.enuSymbolTypeFuture, enuSymbolType.enuSymbolTypeForex
                 'This is a future or forex symbol: Check the Commodities table
                 sTable = "Commodity"
             Case Else
@@ -508,7 +508,7 @@ Partial Public Class CSymbol
         If mrsJoined Is Nothing Then
             'Open the join table
             Select Case mnSymbolType
-                Case enuSymbolType.sytFuturePCs, enuSymbolType.sytForex
+                Case enuSymbolType.enuSymbolTypeFuture, enuSymbolType.enuSymbolTypeForex
                     'This is a future or forex symbol: Check the Commodities table
                     mrsJoined = goGlobals.gdbSymbols.OpenRecordset("Commodities", dao.RecordsetTypeEnum.dbOpenTable)
                     msJoinedFields = goSymbolMgr.RecordsetFields(mrsJoined, mnSymbolType)
@@ -560,12 +560,12 @@ Partial Public Class CSymbol
                 If StrComp(msSymbol, sSymbol, vbTextCompare) = 0 Then msTable = GetSymTable(sSymbol, manSymbolTypes(i))
                 If mbInDatabase Or mbInFocusList Then
                     'For futures and forex, the sub type variable over-rides database value
-                    If manSymbolTypes(i) = enuSymbolType.sytFuturePCs Or manSymbolTypes(i) = enuSymbolType.sytForex Then mnSymbolType = GetDBFieldShort("FutureSubType")
+                    If manSymbolTypes(i) = enuSymbolType.enuSymbolTypeFuture Or manSymbolTypes(i) = enuSymbolType.enuSymbolTypeForex Then mnSymbolType = GetDBFieldShort("FutureSubType")
                     FindSymbol = True
                     Exit Function
                 End If
             Next
-            mnSymbolType = enuSymbolType.sytNone
+            mnSymbolType = enuSymbolType.enuSymbolTypeInvalid
             FindSymbol = False
 
         Catch ex As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), strTraceInfoForNativeException)
@@ -1044,12 +1044,12 @@ Partial Public Class CSymbol
             ' Only futures and forex set the ByRef arguments. For every other type, the caller's
             ' values come back unchanged.
             Select Case mnSymbolType
-                Case enuSymbolType.sytFuturePCs
+                Case enuSymbolType.enuSymbolTypeFuture
                     fPriceFactor = GetDBFieldDouble("PFactor")
                     fMargin = GetDBFieldDouble("Margin")
                     If fPriceFactor = 0 Then fPriceFactor = 1
                     fTypicalPrice = GetDBFieldDouble("Typical")
-                Case enuSymbolType.sytForex
+                Case enuSymbolType.enuSymbolTypeForex
                     fPriceFactor = GetDBFieldDouble("LotSize")
                     ' For forex the lot size serves as the price factor. A stored 0 becomes
                     ' 100000.
@@ -1302,18 +1302,18 @@ Partial Public Class CSymbol
 
         fldCheck = rs.Fields(sField)
         Select Case nType
-            Case enuFieldType.CString
+            Case enuFieldType.enuFieldTypeString
                 CheckFieldType = (fldCheck.Type = dao.DataTypeEnum.dbText Or fldCheck.Type = dao.DataTypeEnum.dbMemo)
-            Case enuFieldType.CDate
+            Case enuFieldType.enuFieldTypeDate
                 CheckFieldType = (fldCheck.Type = dao.DataTypeEnum.dbDate)
-            Case enuFieldType.CBool
+            Case enuFieldType.enuFieldTypeBoolean
                 CheckFieldType = (fldCheck.Type = dao.DataTypeEnum.dbBoolean)
-            Case enuFieldType.CLong
+            Case enuFieldType.enuFieldTypeLong
                 CheckFieldType = (fldCheck.Type = dao.DataTypeEnum.dbByte Or fldCheck.Type = dao.DataTypeEnum.dbBigInt Or fldCheck.Type = dao.DataTypeEnum.dbLong Or fldCheck.Type = dao.DataTypeEnum.dbInteger)
-            Case enuFieldType.CSngl
+            Case enuFieldType.enuFieldTypeSingle
                 CheckFieldType = (fldCheck.Type = dao.DataTypeEnum.dbSingle)
             ' CDbl accepts single, double and currency columns. CSngl accepts only single.
-            Case enuFieldType.CDbl
+            Case enuFieldType.enuFieldTypeDouble
                 CheckFieldType = (fldCheck.Type = dao.DataTypeEnum.dbSingle Or fldCheck.Type = dao.DataTypeEnum.dbDouble Or fldCheck.Type = dao.DataTypeEnum.dbCurrency)
             Case enuFieldType.CByt
                 CheckFieldType = (fldCheck.Type = dao.DataTypeEnum.dbBinary)
@@ -1396,7 +1396,7 @@ Partial Public Class CSymbol
         msCommodity = GetFieldString("Commodity")
         msName = GetFieldString("name")
 
-        If mnSymbolType = enuSymbolType.sytFuturePCs Then
+        If mnSymbolType = enuSymbolType.enuSymbolTypeFuture Then
             mdPriceFactor = GetFieldDouble("PFactor")
             If mdPriceFactor = 0 Then mdPriceFactor = 1
             mdMargin = GetFieldDouble("Margin")
@@ -1405,9 +1405,9 @@ Partial Public Class CSymbol
             ' fields is ignored.
             mdTickSize = GetDBFieldDouble("TickSize")
             mdFirstNoticeDate = GetDBFieldDate("Expires")
-        ElseIf mnSymbolType = enuSymbolType.sytForex Then
+        ElseIf mnSymbolType = enuSymbolType.enuSymbolTypeForex Then
             SetCommonFieldsForex(Me.mrsJoined, Me.mrsDatabase, msCommodity, "USD")
-        ElseIf mnSymbolType = enuSymbolType.sytOptionPCs Then
+        ElseIf mnSymbolType = enuSymbolType.enuSymbolTypeOption Then
             ' Options always use a price factor of 100. The value is not read from the tables.
             mdPriceFactor = 100
         End If
@@ -1419,7 +1419,7 @@ Partial Public Class CSymbol
 
         ' ExchangeAll is stored only for stocks and futures. Other types reuse the trading
         ' exchange.
-        If mnSymbolType = enuSymbolType.sytStocks OrElse mnSymbolType = enuSymbolType.sytFuturePCs Then
+        If mnSymbolType = enuSymbolType.enuSymbolTypeStock OrElse mnSymbolType = enuSymbolType.enuSymbolTypeFuture Then
             msExchangeAll = GetDBFieldString("ExchangeAll")
         Else
             msExchangeAll = msExchange
@@ -1427,7 +1427,7 @@ Partial Public Class CSymbol
 
         ' A broker route is stored only for futures and commodities. Other types route to the
         ' trading exchange.
-        If mnSymbolType = enuSymbolType.sytFuturePCs Or mnSymbolType = enuSymbolType.sytCommodities Then
+        If mnSymbolType = enuSymbolType.enuSymbolTypeFuture Or mnSymbolType = enuSymbolType.enuSymbolTypeCommodity Then
             msBrokerRoute = GetDBFieldString("BrokerRoute")
         Else
             msBrokerRoute = msExchange
@@ -1542,7 +1542,7 @@ Partial Public Class CSymbol
         mdPriceFactor = 1
 
         mdCurrencyRate = 1
-        mnCurrencyIndicator = enuGlobalCurrencyIndicator.gciGlobalCurrency
+        mnCurrencyIndicator = enuGlobalCurrencyIndicator.enuGlobalCurrencyBase
 
         Dim bCloseFutures As Boolean
         Dim sCCname As String = sCommodity
@@ -1554,7 +1554,7 @@ Partial Public Class CSymbol
         If StrComp(Mid(sCCname, 4, 3), sGlobalCurrency, vbTextCompare) = 0 Then
             Exit Sub
         ElseIf StrComp(Mid(sCCname, 1, 3), sGlobalCurrency, vbTextCompare) = 0 Then
-            mnCurrencyIndicator = enuGlobalCurrencyIndicator.gciVsGlobalCurrency
+            mnCurrencyIndicator = enuGlobalCurrencyIndicator.enuGlobalCurrencyCounter
             ' rsFutures is normally this symbol's own Futures row, so Close is read from the
             ' current record. A query is run only when none is open, and that query is closed
             ' again afterwards.
@@ -1573,7 +1573,7 @@ Partial Public Class CSymbol
         Else
             ' A cross pair such as EURJPY against USD needs a separate rate. It is set to 0 here
             ' so that SetExchangeRate runs below.
-            mnCurrencyIndicator = enuGlobalCurrencyIndicator.gciNotVsGlobalCurrency
+            mnCurrencyIndicator = enuGlobalCurrencyIndicator.enuGlobalCurrencyNotPresent
             mdCurrencyRate = 0
         End If
 
@@ -1595,27 +1595,27 @@ Partial Public Class CSymbol
             ' Stock and future spreads share AllSpreads, and futures and forex share Futures.
             ' Those types are told apart by fields in the row.
             Select Case nSymType
-                Case enuSymbolType.sytStocks ' 1
+                Case enuSymbolType.enuSymbolTypeStock ' 1
                     GetSymTable = "Stocks"
-                Case enuSymbolType.sytIndustries ' 2
+                Case enuSymbolType.enuSymbolTypeGroup ' 2
                     GetSymTable = "Industries" 'Groups
                 Case enuSymbolType.sytCustomGroups ' 9
                     GetSymTable = "CustomGroups"
-                Case enuSymbolType.sytIndexes ' 3
+                Case enuSymbolType.enuSymbolTypeIndex ' 3
                     GetSymTable = "Indexes"
-                Case enuSymbolType.sytStockSpreads ' 4
+                Case enuSymbolType.enuSymbolTypeStockSpread ' 4
                     GetSymTable = "AllSpreads" 'Was Spreads48
-                Case enuSymbolType.sytCommodities ' 5
+                Case enuSymbolType.enuSymbolTypeCommodity ' 5
                     GetSymTable = "Commodities"
-                Case enuSymbolType.sytFuturePCs ' 6
+                Case enuSymbolType.enuSymbolTypeFuture ' 6
                     GetSymTable = "Futures"
-                Case enuSymbolType.sytForex ' 11
+                Case enuSymbolType.enuSymbolTypeForex ' 11
                     GetSymTable = "Futures"
-                Case enuSymbolType.sytFutureSpreads ' 7
+                Case enuSymbolType.enuSymbolTypeFutureSpread ' 7
                     GetSymTable = "AllSpreads" 'Was Spreads48
-                Case enuSymbolType.sytFunds ' 8
+                Case enuSymbolType.enuSymbolTypeFund ' 8
                     GetSymTable = "Funds"
-                Case enuSymbolType.sytOptionPCs ' 10
+                Case enuSymbolType.enuSymbolTypeOption ' 10
                     GetSymTable = "Options"
                 Case Else
                     Err.Raise(vbObjectError, "GetSymTable", "Invalid symbol type.")
@@ -1632,25 +1632,25 @@ Partial Public Class CSymbol
         Dim strTraceInfoForNativeException As String = String.Empty
         Try
             Select Case nSymbolType
-                Case enuSymbolType.sytCommodities
+                Case enuSymbolType.enuSymbolTypeCommodity
                     ConvertSymbolTypeToString = TL("Commodity")
-                Case enuSymbolType.sytFunds
+                Case enuSymbolType.enuSymbolTypeFund
                     ConvertSymbolTypeToString = TL("Fund")
-                Case enuSymbolType.sytFuturePCs
+                Case enuSymbolType.enuSymbolTypeFuture
                     ConvertSymbolTypeToString = TL("Future")
-                Case enuSymbolType.sytFutureSpreads
+                Case enuSymbolType.enuSymbolTypeFutureSpread
                     ConvertSymbolTypeToString = TL("FutureSpread")
-                Case enuSymbolType.sytIndustries ' Was: Groups
+                Case enuSymbolType.enuSymbolTypeGroup ' Was: Groups
                     ConvertSymbolTypeToString = TL("Group")
-                Case enuSymbolType.sytIndexes
+                Case enuSymbolType.enuSymbolTypeIndex
                     ConvertSymbolTypeToString = TL("Index")
-                Case enuSymbolType.sytInvalid
+                Case enuSymbolType.enuSymbolTypeInvalid
                     ConvertSymbolTypeToString = TL("Invalid Symbol Type")
-                Case enuSymbolType.sytStocks
+                Case enuSymbolType.enuSymbolTypeStock
                     ConvertSymbolTypeToString = TL("Stock")
-                Case enuSymbolType.sytStockSpreads
+                Case enuSymbolType.enuSymbolTypeStockSpread
                     ConvertSymbolTypeToString = TL("StockSpread")
-                Case enuSymbolType.sytOptionPCs
+                Case enuSymbolType.enuSymbolTypeOption
                     ConvertSymbolTypeToString = TL("Option")
                 Case enuSymbolType.sytCustomGroups
                     ConvertSymbolTypeToString = TL("Composite")
@@ -1741,7 +1741,7 @@ Partial Public Class CSymbol
         'Resolve the given symbol.  Then do a lookup in the confirm list. If not there
         'optionally add it and return the symbol.
         If Not goOTProcessCallback.ResolveSymbolEx(sSymbol, sCountry, sExchange, nSymbolType, tDPSymbol, tCurrent) Then
-            If tCurrent.nSymbolType = enuSymbolType.sytInvalid Then Return Nothing
+            If tCurrent.nSymbolType = enuSymbolType.enuSymbolTypeInvalid Then Return Nothing
         End If
         If Trim(tCurrent.sSymbol) = "" Then Return Nothing
 
@@ -1952,7 +1952,7 @@ Partial Public Class CSymbol
 
         ' A missing or mistyped string field raises an error after logging. GetLong below only
         ' logs and then returns the default.
-        If Not FieldExists(sField, enuFieldType.CString, False) Then
+        If Not FieldExists(sField, enuFieldType.enuFieldTypeString, False) Then
             Log("INSSymbol_GetString: " & msSymbol & ", " & msCountry & ", " & msExchange & ", " & mnSymbolType & ", " & mbInFocusList & ", " & mbInDatabase & ", " & mbInJoined & ", " & mbInPaths & ").")
             Err.Raise(vbObjectError + 2000, "GetFieldString", "Field " & sField & " not found in the database.")
         End If
@@ -1962,7 +1962,7 @@ Partial Public Class CSymbol
 
     Private Sub INSSymbol_SetString(ByVal sField As String, ByVal sValue As String) Implements INSSymbol.SetString
 
-        If Not FieldExists(sField, enuFieldType.CString, False) Then
+        If Not FieldExists(sField, enuFieldType.enuFieldTypeString, False) Then
             Log("INSSymbol_SetString: " & msSymbol & ", " & msCountry & ", " & msExchange & ", " & mnSymbolType & ", " & mbInFocusList & ", " & mbInDatabase & ", " & mbInJoined & ", " & mbInPaths & ").")
             ' Writes to a field that fails the check still go ahead when the symbol is in both the
             ' database and the focus list. In any other case the write is dropped after logging.
@@ -1978,7 +1978,7 @@ Partial Public Class CSymbol
 
     Private Function INSSymbol_GetLong(ByVal sField As String) As Integer Implements INSSymbol.GetLong
 
-        If Not FieldExists(sField, enuFieldType.CLong, False) Then
+        If Not FieldExists(sField, enuFieldType.enuFieldTypeLong, False) Then
             Log("INSSymbol_GetInteger: " & msSymbol & ", " & msCountry & ", " & _
             msExchange & ", " & mnSymbolType & ", " & mbInFocusList & ", " & mbInDatabase & _
             ", " & mbInJoined & ", " & mbInPaths & ").")
@@ -1989,7 +1989,7 @@ Partial Public Class CSymbol
 
     Private Sub INSSymbol_SetLong(ByVal sField As String, ByVal lValue As Integer) Implements INSSymbol.SetLong
 
-        If Not FieldExists(sField, enuFieldType.CLong, False) Then
+        If Not FieldExists(sField, enuFieldType.enuFieldTypeLong, False) Then
             Log("INSSymbol_SetInteger: Field=" & sField & ", " & msSymbol & ", " & msCountry & ", " & msExchange & ", " & mnSymbolType & ", " & mbInFocusList & ", " & mbInDatabase & ", " & mbInJoined & ", " & mbInPaths & ").")
             If mbInDatabase And mbInFocusList Then
                 Log(msSymbol & " - SetFieldInteger: Field " & sField & " not found in the database/focus list.")
@@ -2004,7 +2004,7 @@ Partial Public Class CSymbol
 
     Private Function INSSymbol_GetDouble(ByVal sField As String) As Double Implements INSSymbol.GetDouble
 
-        If Not FieldExists(sField, enuFieldType.CDbl, False) Then
+        If Not FieldExists(sField, enuFieldType.enuFieldTypeDouble, False) Then
             Log("INSSymbol_GetDouble: " & msSymbol & ", " & msCountry & ", " & msExchange & ", " & mnSymbolType & ", " & mbInFocusList & ", " & mbInDatabase & ", " & mbInJoined & ", " & mbInPaths & ").")
             Err.Raise(vbObjectError + 2000, "GetFieldDouble", "Field " & sField & " not found in the database.")
         End If
@@ -2015,7 +2015,7 @@ Partial Public Class CSymbol
 
     Private Sub INSSymbol_SetDouble(ByVal sField As String, ByVal dValue As Double) Implements INSSymbol.SetDouble
 
-        If Not FieldExists(sField, enuFieldType.CDbl, False) Then
+        If Not FieldExists(sField, enuFieldType.enuFieldTypeDouble, False) Then
             Log("INSSymbol_SetDouble: " & msSymbol & ", " & msCountry & ", " & msExchange & ", " & mnSymbolType & ", " & mbInFocusList & ", " & mbInDatabase & ", " & mbInJoined & ", " & mbInPaths & ").")
             If mbInDatabase And mbInFocusList Then
                 Log(msSymbol & " - SetFieldDouble: Field " & sField & " not found in the database/focus list.")
@@ -2041,7 +2041,7 @@ Partial Public Class CSymbol
 
     Private Function INSSymbol_GetDate(ByVal sField As String, ByVal bConfirm As Boolean) As Date Implements INSSymbol.GetDate
 
-        If Not FieldExists(sField, enuFieldType.CDate, bConfirm) Then
+        If Not FieldExists(sField, enuFieldType.enuFieldTypeDate, bConfirm) Then
             Log("INSSymbol_GetDate: " & msSymbol & ", " & msCountry & ", " & msExchange & ", " & mnSymbolType & ", " & mbInFocusList & ", " & mbInDatabase & ", " & mbInJoined & ", " & mbInPaths & ").")
             Err.Raise(vbObjectError + 2000, "GetFieldDate", "Field " & sField & " not found in the database.")
         End If
@@ -2058,7 +2058,7 @@ Partial Public Class CSymbol
 
     Private Sub INSSymbol_SetDate(ByVal sField As String, ByVal bConfirm As Boolean, ByVal dValue As Date) Implements INSSymbol.SetDate
 
-        If Not FieldExists(sField, enuFieldType.CDate, bConfirm) Then
+        If Not FieldExists(sField, enuFieldType.enuFieldTypeDate, bConfirm) Then
             Log("INSSymbol_SetDate: " & msSymbol & ", " & msCountry & ", " & msExchange & ", " & mnSymbolType & ", " & mbInFocusList & ", " & mbInDatabase & ", " & mbInJoined & ", " & mbInPaths & ").")
             If mbInDatabase And mbInFocusList Then
                 Log(msSymbol & " - SetFieldDate: Field " & sField & " not found in the database/focus list.")
@@ -2081,7 +2081,7 @@ Partial Public Class CSymbol
 
     Private Function INSSymbol_GetBoolean(ByVal sField As String) As Boolean Implements INSSymbol.GetBoolean
 
-        If Not FieldExists(sField, enuFieldType.CBool, False) Then
+        If Not FieldExists(sField, enuFieldType.enuFieldTypeBoolean, False) Then
             Log("INSSymbol_GetBoolean: " & msSymbol & ", " & msCountry & ", " & msExchange & ", " & mnSymbolType & ", " & mbInFocusList & ", " & mbInDatabase & ", " & mbInJoined & ", " & mbInPaths & ").")
             Err.Raise(vbObjectError + 2000, "GetFieldBoolean", "Field " & sField & " not found in the database.")
         End If
@@ -2091,7 +2091,7 @@ Partial Public Class CSymbol
 
     Private Sub INSSymbol_SetBoolean(ByVal sField As String, ByVal bValue As Boolean) Implements INSSymbol.SetBoolean
 
-        If Not FieldExists(sField, enuFieldType.CBool, False) Then
+        If Not FieldExists(sField, enuFieldType.enuFieldTypeBoolean, False) Then
             Log("INSSymbol_SetBoolean: " & msSymbol & ", " & msCountry & ", " & msExchange & ", " & mnSymbolType & ", " & mbInFocusList & ", " & mbInDatabase & ", " & mbInJoined & ", " & mbInPaths & ").")
             If mbInDatabase And mbInFocusList Then
                 Log(msSymbol & " - SetFieldBoolean: Field " & sField & " not found in the database/focus list.")

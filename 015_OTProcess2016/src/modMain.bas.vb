@@ -26,6 +26,9 @@ Public Module modMain
     Friend Const SEASONALITYDATABASE As String = "\Database\season32.otd"
 
     Public goAnalyzeServer As CAnalyzeServer
+    Public goDataServer As CDataServer
+    ' The shared symbol object the data loads point at the symbol they load (CRTData.CreateDP_EOD).
+    Public goDataSymbolObject As CSymbol
     Public goOmniScans As ZalneVo.COmniScans
     ''' <summary>
     ''' A single instance is created when the module loads and is shared by the whole process.

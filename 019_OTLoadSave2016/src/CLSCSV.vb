@@ -44,7 +44,7 @@ Public Class CLSCSV
 	' Loads the bars of sSymbol's file under sDataPath; with no symbol, asks the user for a file
 	' (when Initialize allowed it). Returns the number of bars. The text files need no trade
 	' period or notify object (the last two).
-	Public Function LoadData(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As DrasaDex.enuSymbolType, ByVal sDataPath As String, ByVal nProfileMode As DrasaDex.enuProfileMode, ByVal nPeriodicity As DrasaDex.enuPeriodicity, ByVal dEndDate As Date, ByVal nCompression As Short, ByVal nNumBars As Integer, ByRef adDate() As Date, ByRef afOpen() As Single, ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, ByRef afVolume() As Single, ByRef afOpenInt() As Single, ByVal oTradePeriodPC As Object, ByVal oNotify As Object) As Integer
+	Public Function LoadData(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As DrasaDex.enuSymbolType, ByVal sDataPath As String, ByVal nProfileMode As DrasaDex.enuProfileMode, ByVal nPeriodicity As DrasaDex.enuPeriodicity, ByVal dEndDate As Date, ByVal nCompression As Short, ByVal nNumBars As Integer, ByRef adDate() As Date, ByRef afOpen() As Single, ByRef afHigh() As Single, ByRef afLow() As Single, ByRef afClose() As Single, ByRef afVolume() As Single, ByRef afOpenInt() As Single, ByVal oTradePeriodPC As Object, ByVal oNotify As Object) As Integer Implements DrasaDex.INSLoadSave.LoadData
 
 		Dim tSettings As FileImportSettings
 		Dim tAdvSettings As FileImportAdvancedSettings

@@ -23,12 +23,27 @@ Public Class CNSDPBase
     Public Property OptionData As IOptionable Implements INSDP.OptionData
     Public Property PairDP1 As CNSDPBase
     Public Property PairDP2 As CNSDPBase
+    Public ReadOnly Property COTCmdtyData As Object
+    Public ReadOnly Property SeasonalityData As Object
 
     Public Overridable Sub Initialize(sSymbol As String, sCountry As String, sExchange As String, nSymbolType As enuSymbolType, dTickSize As Double, oPeriod As IPeriod, oTradePeriod As INSTradePeriodPC, oDPMgr As IOTDPMgr, oCOT As Object, oSeasonality As Object, Optional bRealTime As Boolean = False) Implements IOTDP.Initialize
         msSymbol = sSymbol : msCountry = sCountry : msExchange = sExchange
         mnSymbolType = nSymbolType : mdTickSize = dTickSize
         moPeriod = oPeriod : moTradePeriod = oTradePeriod : moDPMgr = oDPMgr
+        _COTCmdtyData = oCOT : _SeasonalityData = oSeasonality
         If oPeriod IsNot Nothing Then mnPeriodicity = oPeriod.Periodicity : mnCompression = oPeriod.Compression
+    End Sub
+
+    Public Function GetDPMgr() As IOTDPMgr
+        Return moDPMgr
+    End Function
+
+    Public Sub SetCOTCmdtyData(oCOT As Object)
+        _COTCmdtyData = oCOT
+    End Sub
+
+    Public Sub SetSeasonalityData(oSeasonality As Object)
+        _SeasonalityData = oSeasonality
     End Sub
 
     Public Sub SetPeriod(nPeriodicity As enuPeriodicity, nCompression As Short)
