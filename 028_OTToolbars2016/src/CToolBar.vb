@@ -270,7 +270,7 @@ Implements IDisposable
 
         SetStyle(goToolBars.Style)
         ' SetWindowLong returns the previous owner handle, which is kept in mnParent.
-        mnParent = SetWindowLong(mfrmToolBar.Handle.ToInt32, GWL_HWNDPARENT, hWndMDI)
+        mnParent = SetWindowLong(mfrmToolBar.Handle.ToInt32, GWW_HWNDPARENT, hWndMDI)
         mfrmTBBase.lblTitle.Text = Name
 
     End Sub
@@ -301,7 +301,7 @@ Implements IDisposable
         Dim nMODE As enuMode
         nMODE = goToolBars.Mode
         ' With no active mode, every side is allowed.
-        If nMODE = enuMode.MODE_NONE Then
+        If nMODE = enuMode.STARTUP_MODE Then
             Allowed = True
             Exit Function
         End If
@@ -522,7 +522,7 @@ Implements IDisposable
         Dim bOK As Boolean
         nSize = goToolBars.SIZE
         nMODE = goToolBars.Mode
-        If nMODE = enuMode.MODE_NONE Then Exit Sub
+        If nMODE = enuMode.STARTUP_MODE Then Exit Sub
         ' This test only hides toolbars; it never shows one.
         If mfrmToolBar.Visible = False Then Exit Sub
 

@@ -325,10 +325,10 @@ Public Class CToolBars
         mcolToolBars.Add(goFLToolBar.Name, goFLToolBar)
         ' The Focus List is allowed only in these four modes. The "L" argument is passed as it
         ' stands.
-        goFLToolBar.Allow(enuMode.QuoteBoard, "L")
-        goFLToolBar.Allow(enuMode.RealTime, "L")
-        goFLToolBar.Allow(enuMode.Strategy, "L")
-        goFLToolBar.Allow(enuMode.ReportsPaper, "L")
+        goFLToolBar.Allow(enuMode.REAL_MODE, "L")
+        goFLToolBar.Allow(enuMode.REMOTE_MODE, "L")
+        goFLToolBar.Allow(enuMode.GAME_MODE, "L")
+        goFLToolBar.Allow(enuMode.LAB_MODE, "L")
 
         ' Oct02 - Make Focus List docking
         goFLToolBar.MinWidth = 6.0#
@@ -786,9 +786,9 @@ Public Class CToolBars
 
         If Not mbInitialized Then Exit Sub
 
-        ' Historical, Options and Forex always lock the toolbars. Every other mode takes the lock
+        ' Auto, simulation and hot strategy finder modes always lock the toolbars. Every other mode takes the lock
         ' setting from the INI file again. The INI file itself is not changed here.
-        If nMode = enuMode.Historical Or nMode = enuMode.Options Or nMode = enuMode.Forex Then
+        If nMode = enuMode.AUTO_MODE Or nMode = enuMode.SIMULATION_MODE Or nMode = enuMode.HOT_STRATEGY_FINDER_MODE Then
             mbLocked = True
         Else
             mbLocked = GetToolLock()
@@ -1900,7 +1900,7 @@ Public Class CToolBars
     ''' </summary>
     ''' <value>Current Tab in the Chart Book</value>
     ''' <returns>Current Tab in the Chart Book</returns>
-    Public Property ChartBookCurrentTab() As Integer
+    Public Property ChartBookCurrentTab() As Integer Implements INSToolbarUpdate.ChartBookCurrentTab
         Get
             Const sPROC As String = "ChartBookCurrentTab.Get"
 
@@ -1943,7 +1943,7 @@ Public Class CToolBars
     ''' </summary>
     ''' <value>Caption of the Current Tab</value>
     ''' <returns>Caption of the Current Tab</returns>
-    Public Property ChartBookTabCaption() As String
+    Public Property ChartBookTabCaption() As String Implements INSToolbarUpdate.ChartBookTabCaption
         Get
             Const sPROC As String = "ChartBookTabCaption.Get"
 
@@ -2397,7 +2397,7 @@ Public Class CToolBars
     ''' </summary>
     ''' <value>Options level to Show</value>
     ''' <returns>Options level to display</returns>
-    Public Property PatternPower() As enuPatternPower
+    Public Property PatternPower() As enuPatternPower Implements INSToolbarUpdate.PatternPower
         Get
             Const sPROC As String = "PatternPower.Get"
 
@@ -2509,7 +2509,7 @@ Public Class CToolBars
     ''' </summary>
     ''' <value>Symbol to Activate</value>
     ''' <returns>Symbol that is activated</returns>
-    Public Property QuickChartActiveSymbol() As String
+    Public Property QuickChartActiveSymbol() As String Implements INSToolbarUpdate.QuickChartActiveSymbol
         Get
             Const sPROC As String = "QuickChartActiveSymbol.Get"
 
@@ -2677,7 +2677,7 @@ Public Class CToolBars
     ''' </summary>
     ''' <value>Selected Strategy</value>
     ''' <returns>Selected Strategy</returns>
-    Public Property StrategiesStrategy() As String
+    Public Property StrategiesStrategy() As String Implements INSToolbarUpdate.StrategiesStrategy
         Get
             Const sPROC As String = "StrategiesStrategy.Get"
 
@@ -2751,7 +2751,7 @@ Public Class CToolBars
     ''' </summary>
     ''' <value>Tile Automatically</value>
     ''' <returns>Tile Automatically</returns>
-    Public Property WindowsTileAuto() As Boolean
+    Public Property WindowsTileAuto() As Boolean Implements INSToolbarUpdate.WindowsTileAuto
         Get
             Const sPROC As String = "WindowsTileAuto.Get"
 
@@ -2796,7 +2796,7 @@ Public Class CToolBars
     ''' </summary>
     ''' <value>0 = vertical, 1 = horizontal</value>
     ''' <returns>0 = vertical, 1 = horizontal</returns>
-    Public Property WindowsTileMode() As Integer
+    Public Property WindowsTileMode() As Integer Implements INSToolbarUpdate.WindowsTileMode
         Get
             Const sPROC As String = "WindowsTileMode.Get"
 

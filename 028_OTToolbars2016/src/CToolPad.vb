@@ -242,7 +242,7 @@ Friend Class CToolPad
         Dim nStart As Single
 
         ' No layout while the main window is minimized; the pad keeps its previous size.
-        If goOTCallBack.MDIWindowState = enuWindowState.WINDOW_STATE_MINIMIZED Then Exit Sub
+        If goOTCallBack.MDIWindowState = FormWindowState.Minimized Then Exit Sub
 
         nStart = 0
         bVisible = True

@@ -34,6 +34,7 @@ Public Module modMain
 
   Friend Const TOOLSIZEX As Single = 12
   Friend Const TOOLSIZEY As Single = 11.5F
+  Friend Const vbMagenta As Integer = &HFF00FF
 
 
   ''' <summary>
@@ -115,7 +116,7 @@ Public Module modMain
 
   Friend goPersist As CPersistToolBar
 
-  Friend goSecurity As CSecurity
+  Friend goSecurity As New CSecurity
 
 #End Region
 
@@ -310,6 +311,15 @@ Public Interface INSToolbarUpdate
     Sub TradeScopesInitialize(ByVal sDefaultScope As String, ByVal bSelectDefault As Boolean, ByVal bSymbol As Boolean)
 
     Sub ViewsSetToDoStatus(ByVal bRT As Boolean, ByVal bExclamation As Boolean)
+
+    ' Read and set through goToolBars.TB by 015 and 041.
+    Property ChartBookCurrentTab As Integer
+    Property ChartBookTabCaption As String
+    Property PatternPower As enuPatternPower
+    Property QuickChartActiveSymbol As String
+    Property StrategiesStrategy As String
+    Property WindowsTileAuto As Boolean
+    Property WindowsTileMode As Integer
 End Interface
 
 <Guid("9A1056CC-2A64-4875-81F2-4A8355ED8573")>

@@ -40,8 +40,8 @@ Partial Friend Class frmTBAdvanceDate
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_HORIZ, cmdAdvance, 12, 0, 2, 2)
 
         ' The toolbar is offered in both online and offline modes.
-        moToolBar.Allow(enuMode.MODE_ONLINE, "TB")
-        moToolBar.Allow(enuMode.MODE_OFFLINE, "TB")
+        moToolBar.Allow(enuMode.REAL_MODE, "TB")
+        moToolBar.Allow(enuMode.REMOTE_MODE, "TB")
     End Sub
 
     Public Overrides Sub SyncMenuEnabled(ByVal bEnabled As Boolean)

@@ -36,10 +36,10 @@ End Property
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, cmdSineWave, 0, 0, 2, 2)
 
         ' The toolbar is allowed in all four of these modes, each with the same "RTB" argument.
-        moToolBar.Allow(enuMode.modeRealtime, "RTB")
-        moToolBar.Allow(enuMode.modeHistorical, "RTB")
-        moToolBar.Allow(enuMode.modeOffline, "RTB")
-        moToolBar.Allow(enuMode.modeLive, "RTB")
+        moToolBar.Allow(enuMode.REAL_MODE, "RTB")
+        moToolBar.Allow(enuMode.REMOTE_MODE, "RTB")
+        moToolBar.Allow(enuMode.GAME_MODE, "RTB")
+        moToolBar.Allow(enuMode.LAB_MODE, "RTB")
 
     End Sub
        
@@ -98,7 +98,7 @@ End Property
         Try
 
             ' HideFocus runs only after DrawCommand returns without throwing.
-            goToolbarExecute.DrawCommand(enuDrawCommand.dcSineWave)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawSineWave)
 
             Call HideFocus()
 

@@ -50,7 +50,7 @@ Friend Class frmTBAllSessions
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_HORIZ, chkAllSessions, 0, 0, 2, 2)
 
         ' Realtime is the only mode this toolbar is allowed in.
-        moToolBar.Allow(enuMode.modeRealtime, "TB")
+        moToolBar.Allow(enuMode.REAL_MODE, "TB")
 
     End Sub
 

@@ -86,10 +86,10 @@ Friend Class frmTBBrokerage
 
 
         'Security 
-        moToolBar.Allow(enuMode.Live, "TB")
-        moToolBar.Allow(enuMode.Review, "TB")
-        moToolBar.Allow(enuMode.PostReview, "TB")
-        moToolBar.Allow(enuMode.Historical, "TB")
+        moToolBar.Allow(enuMode.REAL_MODE, "TB")
+        moToolBar.Allow(enuMode.REMOTE_MODE, "TB")
+        moToolBar.Allow(enuMode.GAME_MODE, "TB")
+        moToolBar.Allow(enuMode.LAB_MODE, "TB")
 
         'connect to Elite
         If goBrokerManager Is Nothing = False Then goBrokerManager.ConnectToElite()
@@ -103,10 +103,10 @@ Friend Class frmTBBrokerage
     Public Overrides Sub SyncMenuEnabled(ByVal bEnabled As Boolean)
         Dim nMode As enuMode = goOTCallBack.Mode
         'Set toolbar enabled flag
-        cmdAlerts.Enabled = (bEnabled And (nMode = enuMode.Live Or nMode = enuMode.Review))
-        cmdPortfolio.Enabled = (bEnabled And (nMode = enuMode.Historical Or nMode = enuMode.Live Or nMode = enuMode.Review))
-        cmdNotifications.Enabled = (bEnabled And (nMode = enuMode.Historical Or nMode = enuMode.Live Or nMode = enuMode.Review))
-        cmbBrokers.Enabled = (bEnabled And (nMode = enuMode.Live Or nMode = enuMode.Review))
+        cmdAlerts.Enabled = (bEnabled And (nMode = enuMode.REAL_MODE Or nMode = enuMode.REMOTE_MODE))
+        cmdPortfolio.Enabled = (bEnabled And (nMode = enuMode.LAB_MODE Or nMode = enuMode.REAL_MODE Or nMode = enuMode.REMOTE_MODE))
+        cmdNotifications.Enabled = (bEnabled And (nMode = enuMode.LAB_MODE Or nMode = enuMode.REAL_MODE Or nMode = enuMode.REMOTE_MODE))
+        cmbBrokers.Enabled = (bEnabled And (nMode = enuMode.REAL_MODE Or nMode = enuMode.REMOTE_MODE))
 
     End Sub
     Public Overrides Sub ResizeTB()

@@ -29,9 +29,9 @@ Friend Class frmTBChartBook
         moToolbar.SetPos(enuTB_Size.TB_ICON_ONLY, enuTB_Orientation.TB_VERT, tabVertical, 0, 0, 2, 20)
         moToolbar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, tabVertical, 0, 0, 2, 20)
 
-        moToolbar.Allow(enuMode.MODE_RUN, "RTB")
-        moToolbar.Allow(enuMode.MODE_BREAK, "RTB")
-        moToolbar.Allow(enuMode.MODE_DESIGN, "RTB")
+        moToolbar.Allow(enuMode.REAL_MODE, "RTB")
+        moToolbar.Allow(enuMode.REMOTE_MODE, "RTB")
+        moToolbar.Allow(enuMode.GAME_MODE, "RTB")
         moToolbar.MaxWidth = 100 'px
 
         moToolbar.MinWidth = 2 'px

@@ -34,12 +34,12 @@ Friend Class frmTBChartDate
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_HORIZ, Me.hscDate, 13, 0, 10, 2)
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, Me.vscDate, 0, 0, 2, 10)
 
-        moToolBar.Allow(enuMode.REGION_MODE_CHART, "RTB")
-        moToolBar.Allow(enuMode.REGION_MODE_DIRECT, "RTB")
-        moToolBar.Allow(enuMode.REGION_MODE_TASK, "TB")
-        moToolBar.Allow(enuMode.REGION_MODE_GROUPING, "RTB")
-        moToolBar.Allow(enuMode.REGION_MODE_VERTADD, "RTB")
-        moToolBar.Allow(enuMode.REGION_MODE_GA_SUMMARY_CHART, "RTB")
+        moToolBar.Allow(enuMode.REAL_MODE, "RTB")
+        moToolBar.Allow(enuMode.REMOTE_MODE, "RTB")
+        moToolBar.Allow(enuMode.GAME_MODE, "TB")
+        moToolBar.Allow(enuMode.LAB_MODE, "RTB")
+        moToolBar.Allow(enuMode.AUTO_MODE, "RTB")
+        moToolBar.Allow(enuMode.SIMULATION_MODE, "RTB")
 
     End Sub
     Public Overrides Sub SyncMenuEnabled(ByVal bEnabled As Boolean)

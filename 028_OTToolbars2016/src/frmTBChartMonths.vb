@@ -54,12 +54,12 @@ Friend Class frmTBChartMonths
             .SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, Me.opt12, 0, 6, 2, 2)
             .SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, Me.optAll, 0, 8, 2, 2)
 
-            .Allow(enuMode.ChartView, "RTB")
-            .Allow(enuMode.PortfolioView, "RTB")
-            .Allow(enuMode.PrimaryMenu, "TB")
-            .Allow(enuMode.ReportView, "RTB")
-            .Allow(enuMode.RunView, "RTB")
-            .Allow(enuMode.TradeView, "RTB")
+            .Allow(enuMode.REAL_MODE, "RTB")
+            .Allow(enuMode.REMOTE_MODE, "RTB")
+            .Allow(enuMode.GAME_MODE, "TB")
+            .Allow(enuMode.LAB_MODE, "RTB")
+            .Allow(enuMode.AUTO_MODE, "RTB")
+            .Allow(enuMode.SIMULATION_MODE, "RTB")
         End With
 
         SetDescriptionLabel(lblDescription)

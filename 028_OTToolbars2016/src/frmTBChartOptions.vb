@@ -44,11 +44,11 @@ Friend Class frmTBChartOptions
 
         ' Every listed mode gets the same "RTB" flags. PREVIEW_CHART is not listed here, unlike
         ' the Chart Periods toolbar.
-        moToolBar.Allow(DrasaDex.enuMode.NORMAL, "RTB")
-        moToolBar.Allow(DrasaDex.enuMode.RUN_CONTINUE, "RTB")
-        moToolBar.Allow(DrasaDex.enuMode.RUN_ONE, "RTB")
-        moToolBar.Allow(DrasaDex.enuMode.BREAK, "RTB")
-        moToolBar.Allow(DrasaDex.enuMode.REPLAY, "RTB")
+        moToolBar.Allow(DrasaDex.enuMode.REAL_MODE, "RTB")
+        moToolBar.Allow(DrasaDex.enuMode.REMOTE_MODE, "RTB")
+        moToolBar.Allow(DrasaDex.enuMode.GAME_MODE, "RTB")
+        moToolBar.Allow(DrasaDex.enuMode.LAB_MODE, "RTB")
+        moToolBar.Allow(DrasaDex.enuMode.SIMULATION_MODE, "RTB")
     End Sub
 
     Public Overrides Sub SyncMenuEnabled(ByVal bEnabled As Boolean)

@@ -43,14 +43,14 @@ Friend Class frmTBChartPeriods
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_HORIZ, Me.hscPeriods, 8, 0, 10, 2)
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, Me.vscPeriods, 0, 0, 2, 8)
 
-        moToolBar.Allow(DrasaDex.enuMode.NORMAL, "RTB")
-        moToolBar.Allow(DrasaDex.enuMode.RUN_CONTINUE, "RTB")
-        ' RUN_ONE gets "TB" rather than the "RTB" given to the other modes.
-        moToolBar.Allow(DrasaDex.enuMode.RUN_ONE, "TB")
-        moToolBar.Allow(DrasaDex.enuMode.BREAK, "RTB")
-        moToolBar.Allow(DrasaDex.enuMode.PREVIEW_CHART, "RTB")
+        moToolBar.Allow(DrasaDex.enuMode.REAL_MODE, "RTB")
+        moToolBar.Allow(DrasaDex.enuMode.REMOTE_MODE, "RTB")
+        ' GAME_MODE gets "TB" rather than the "RTB" given to the other modes.
+        moToolBar.Allow(DrasaDex.enuMode.GAME_MODE, "TB")
+        moToolBar.Allow(DrasaDex.enuMode.LAB_MODE, "RTB")
+        moToolBar.Allow(DrasaDex.enuMode.AUTO_MODE, "RTB")
 
-        moToolBar.Allow(DrasaDex.enuMode.REPLAY, "RTB")
+        moToolBar.Allow(DrasaDex.enuMode.SIMULATION_MODE, "RTB")
     End Sub
 
     Public Overrides Sub SyncMenuEnabled(ByVal bEnabled As Boolean)

@@ -111,10 +111,10 @@ Friend Class frmTBDrawings
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, cmdProperties, 0.0#, 20.0#, 2.0#, 2.0#)
 
         'Kill all but the smallest toolbar
-        moToolBar.Allow(enuMode.mode_Automated, "RTB")
-        moToolBar.Allow(enuMode.mode_Bridge, "RTB")
-        moToolBar.Allow(enuMode.mode_Simulation, "TB")
-        moToolBar.Allow(enuMode.mode_TradeLink, "RTB")
+        moToolBar.Allow(enuMode.REAL_MODE, "RTB")
+        moToolBar.Allow(enuMode.REMOTE_MODE, "RTB")
+        moToolBar.Allow(enuMode.GAME_MODE, "TB")
+        moToolBar.Allow(enuMode.LAB_MODE, "RTB")
 
         SetDescriptionLabel(lblDescription)
 
@@ -122,9 +122,9 @@ Friend Class frmTBDrawings
         ' Each starting variant must agree with the image set below. The trendline button starts
         ' as Ray, the eights button as Eights, and the signal button as Long. Otherwise the first
         ' quick click would draw something other than what the icon shows.
-        mnTrendline = enuDrawCommand.DRAW_TLINERAY
-        mnEights = enuDrawCommand.DRAW_EIGHT
-        mnDrawSignal = enuDrawCommand.DRAW_SIGNAL_LONG
+        mnTrendline = enuDrawCommand.enuDrawRay
+        mnEights = enuDrawCommand.enuDrawEights
+        mnDrawSignal = enuDrawCommand.enuDrawLongSignal
         ' These keys must match the names given by SetKeyName in the designer. Looking up an
         ' unknown key returns Nothing, which would leave the button with no image.
         optTrendLine.Image = imgTrendline.Images("RayGraphMenu.bmp")
@@ -202,7 +202,7 @@ Friend Class frmTBDrawings
     Private Sub optPointer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles optPointer.Click
         Dim strException As String = String.Empty
         Try
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_POINTER)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawPointer)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             ' Inside a Catch, Err.Number and Err.Description reflect oEx.
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
@@ -213,7 +213,7 @@ Friend Class frmTBDrawings
     Private Sub optSupport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles optSupport.Click
         Dim strException As String = String.Empty
         Try
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_HLINE)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawSupport)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
         End Try
@@ -244,7 +244,7 @@ Friend Class frmTBDrawings
     Private Sub optAlert_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles optAlert.Click
         Dim strException As String = String.Empty
         Try
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_ALERT)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawAlert)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
         End Try
@@ -269,7 +269,7 @@ Friend Class frmTBDrawings
     Private Sub optRewardRisk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles optRewardRisk.Click
         Dim strException As String = String.Empty
         Try
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_REWARDRISK)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawRewardRisk)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
         End Try
@@ -280,7 +280,7 @@ Friend Class frmTBDrawings
     Private Sub optText_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles optText.Click
         Dim strException As String = String.Empty
         Try
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_TEXT)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawText)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
         End Try
@@ -306,7 +306,7 @@ Friend Class frmTBDrawings
     Private Sub optDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles optDelete.Click
         Dim strException As String = String.Empty
         Try
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_DELETE)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawDelete)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
         End Try
@@ -314,14 +314,14 @@ Friend Class frmTBDrawings
     End Sub
 
     ''' <summary>
-    ''' Handles CheckedChanged rather than Click, so DRAW_MAGNET is sent on every change of
+    ''' Handles CheckedChanged rather than Click, so enuDrawPriceMagnet is sent on every change of
     ''' chkPriceMagnet.Checked, including changes made in code through PriceMagnet. The command
     ''' carries no on/off value, so whatever receives it sees only that the state changed.
     ''' </summary>
     Private Sub chkMagnet_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkPriceMagnet.CheckedChanged
         Dim strException As String = String.Empty
         Try
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_MAGNET)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawPriceMagnet)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
         End Try
@@ -331,7 +331,7 @@ Friend Class frmTBDrawings
     Private Sub cmdProperties_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdProperties.Click
         Dim strException As String = String.Empty
         Try
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_PROPERTIES)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawProp)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
         End Try
@@ -344,9 +344,9 @@ Friend Class frmTBDrawings
             ' The image and mnTrendline are updated before DrawCommand. If the command throws, the
             ' button still shows and remembers Segment.
             optTrendLine.Image = imgTrendline.Images("SegGraphMenu.bmp")
-            mnTrendline = enuDrawCommand.DRAW_TLINESEG
+            mnTrendline = enuDrawCommand.enuDrawSegment
 
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_TLINESEG)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawSegment)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
         End Try
@@ -357,9 +357,9 @@ Friend Class frmTBDrawings
         Dim strException As String = String.Empty
         Try
             optTrendLine.Image = imgTrendline.Images("RayGraphMenu.bmp")
-            mnTrendline = enuDrawCommand.DRAW_TLINERAY
+            mnTrendline = enuDrawCommand.enuDrawRay
 
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_TLINERAY)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawRay)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
         End Try
@@ -370,9 +370,9 @@ Friend Class frmTBDrawings
         Dim strException As String = String.Empty
         Try
             optTrendLine.Image = imgTrendline.Images("LineGraphMenu.bmp")
-            mnTrendline = enuDrawCommand.DRAW_TLINE
+            mnTrendline = enuDrawCommand.enuDrawLine
 
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_TLINE)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawLine)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
         End Try
@@ -383,9 +383,9 @@ Friend Class frmTBDrawings
         Dim strException As String = String.Empty
         Try
             optEights.Image = imgEights.Images("EightGraphMenu.bmp")
-            mnEights = enuDrawCommand.DRAW_EIGHT
+            mnEights = enuDrawCommand.enuDrawEights
 
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_EIGHT)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawEights)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
         End Try
@@ -398,9 +398,9 @@ Friend Class frmTBDrawings
             ' Switches the eights button to Fibonacci in both its image and its quick-click
             ' command.
             optEights.Image = imgEights.Images("FibonacciMenu.bmp")
-            mnEights = enuDrawCommand.DRAW_FIBO
+            mnEights = enuDrawCommand.enuDrawFibonacciRetracement
 
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_FIBO)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawFibonacciRetracement)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
         End Try
@@ -451,7 +451,7 @@ Friend Class frmTBDrawings
         Try
             ' The advanced items only remember the variant and send it. No button image is
             ' changed.
-            mnAdvanced = enuDrawCommand.DRAW_PITCHFORK
+            mnAdvanced = enuDrawCommand.enuPitchfork
             goToolbarExecute.DrawCommand(mnAdvanced)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
@@ -460,7 +460,7 @@ Friend Class frmTBDrawings
     Private Sub MenuRegression_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuRegression.Click
         Dim strException As String = String.Empty
         Try
-            mnAdvanced = enuDrawCommand.DRAW_REGRESSION
+            mnAdvanced = enuDrawCommand.enuRegressionChannel
             goToolbarExecute.DrawCommand(mnAdvanced)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
@@ -469,7 +469,7 @@ Friend Class frmTBDrawings
     Private Sub MenuTironeLevels_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuTironeLevels.Click
         Dim strException As String = String.Empty
         Try
-            mnAdvanced = enuDrawCommand.DRAW_TIRONELEVELS
+            mnAdvanced = enuDrawCommand.enuTironeLevels
             goToolbarExecute.DrawCommand(mnAdvanced)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
@@ -478,7 +478,7 @@ Friend Class frmTBDrawings
     Private Sub MenuCycleLines_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuCycleLines.Click
         Dim strException As String = String.Empty
         Try
-            mnAdvanced = enuDrawCommand.DRAW_CYCLELINES
+            mnAdvanced = enuDrawCommand.enuDrawCycleLines
             goToolbarExecute.DrawCommand(mnAdvanced)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
@@ -488,7 +488,7 @@ Friend Class frmTBDrawings
     Private Sub MenuFibExt_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuFibExt.Click
         Dim strException As String = String.Empty
         Try
-            mnAdvanced = enuDrawCommand.DRAW_FIBEXT
+            mnAdvanced = enuDrawCommand.enuDrawFibonacciExt
             goToolbarExecute.DrawCommand(mnAdvanced)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
@@ -498,7 +498,7 @@ Friend Class frmTBDrawings
     Private Sub MenuGannFan_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuGannFan.Click
         Dim strException As String = String.Empty
         Try
-            mnAdvanced = enuDrawCommand.DRAW_GANNFAN
+            mnAdvanced = enuDrawCommand.enuGannFan
             goToolbarExecute.DrawCommand(mnAdvanced)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
@@ -511,7 +511,7 @@ Friend Class frmTBDrawings
         Dim strException As String = String.Empty
         Try
             ' The drawing-tool items set mnDrawingTool and send it. No button image is changed.
-            mnDrawingTool = enuDrawCommand.DRAW_ELIPSE
+            mnDrawingTool = enuDrawCommand.enuDrawEllipse
             goToolbarExecute.DrawCommand(mnDrawingTool)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
@@ -521,7 +521,7 @@ Friend Class frmTBDrawings
     Private Sub MenuArc_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuArc.Click
         Dim strException As String = String.Empty
         Try
-            mnDrawingTool = enuDrawCommand.DRAW_ARC
+            mnDrawingTool = enuDrawCommand.enuDrawArc
             goToolbarExecute.DrawCommand(mnDrawingTool)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
@@ -530,7 +530,7 @@ Friend Class frmTBDrawings
     Private Sub MenuParallelLines_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuParallelLines.Click
         Dim strException As String = String.Empty
         Try
-            mnDrawingTool = enuDrawCommand.DRAW_PARALLELLINES
+            mnDrawingTool = enuDrawCommand.enuDrawParallelLines
             goToolbarExecute.DrawCommand(mnDrawingTool)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
@@ -539,7 +539,7 @@ Friend Class frmTBDrawings
     Private Sub MenuVLine_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuVLine.Click
         Dim strException As String = String.Empty
         Try
-            mnDrawingTool = enuDrawCommand.DRAW_VLINE
+            mnDrawingTool = enuDrawCommand.enuDrawVLine
             goToolbarExecute.DrawCommand(mnDrawingTool)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
@@ -548,7 +548,7 @@ Friend Class frmTBDrawings
     Private Sub MenuArrow_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuArrow.Click
         Dim strException As String = String.Empty
         Try
-            mnDrawingTool = enuDrawCommand.DRAW_ARROW
+            mnDrawingTool = enuDrawCommand.enuDrawArrow
             goToolbarExecute.DrawCommand(mnDrawingTool)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
@@ -557,7 +557,7 @@ Friend Class frmTBDrawings
     Private Sub MenuRectangle_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuRectangle.Click
         Dim strException As String = String.Empty
         Try
-            mnDrawingTool = enuDrawCommand.DRAW_RECTANGLE
+            mnDrawingTool = enuDrawCommand.enuDrawRectangle
             goToolbarExecute.DrawCommand(mnDrawingTool)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
@@ -567,7 +567,7 @@ Friend Class frmTBDrawings
     Private Sub MenuFibonacciArc_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuFibonacciArc.Click
         Dim strException As String = String.Empty
         Try
-            mnAdvanced = enuDrawCommand.DRAW_FIBOARC
+            mnAdvanced = enuDrawCommand.enuFibonacciArc
             goToolbarExecute.DrawCommand(mnAdvanced)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
@@ -580,9 +580,9 @@ Friend Class frmTBDrawings
             ' Keeps the signal icon and the remembered variant in step before sending. The same
             ' order is used in the other three signal handlers.
             optSignal.Image = imgSignals.Images("SignalLongGraphMenu.bmp")
-            mnDrawSignal = enuDrawCommand.DRAW_SIGNAL_LONG
+            mnDrawSignal = enuDrawCommand.enuDrawLongSignal
 
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_SIGNAL_LONG)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawLongSignal)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
         End Try
@@ -593,9 +593,9 @@ Friend Class frmTBDrawings
         Dim strException As String = String.Empty
         Try
             optSignal.Image = imgSignals.Images("SignalShortGraphMenu.bmp")
-            mnDrawSignal = enuDrawCommand.DRAW_SIGNAL_SHORT
+            mnDrawSignal = enuDrawCommand.enuDrawShortSignal
 
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_SIGNAL_SHORT)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawShortSignal)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
         End Try
@@ -606,9 +606,9 @@ Friend Class frmTBDrawings
         Dim strException As String = String.Empty
         Try
             optSignal.Image = imgSignals.Images("SignalReinforcingLongGraphMenu.bmp")
-            mnDrawSignal = enuDrawCommand.DRAW_SIGNAL_REINF_LONG
+            mnDrawSignal = enuDrawCommand.enuDrawReinforcingLongSignal
 
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_SIGNAL_REINF_LONG)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawReinforcingLongSignal)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
         End Try
@@ -619,9 +619,9 @@ Friend Class frmTBDrawings
         Dim strException As String = String.Empty
         Try
             optSignal.Image = imgSignals.Images("SignalReinforcingShortGraphMenu.bmp")
-            mnDrawSignal = enuDrawCommand.DRAW_SIGNAL_REINF_SHORT
+            mnDrawSignal = enuDrawCommand.enuDrawReinforcingShortSignal
 
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_SIGNAL_REINF_SHORT)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawReinforcingShortSignal)
         Catch oEx As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers, strException)
             DrasaDex.modOTError.LogError(oEx, Err.Number, Err.Description, oEx.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strException, True)
         End Try
@@ -634,7 +634,7 @@ Friend Class frmTBDrawings
         End Get
         Set(ByVal Value As Boolean)
             ' Assigning the value the box already has raises no CheckedChanged and sends nothing.
-            ' Assigning a different value sends DRAW_MAGNET through chkMagnet_Click.
+            ' Assigning a different value sends enuDrawPriceMagnet through chkMagnet_Click.
             chkPriceMagnet.Checked = Value
         End Set
     End Property
@@ -656,7 +656,7 @@ Friend Class frmTBDrawings
         ' command below has to be sent explicitly. Checking this button clears whichever tool
         ' button was checked.
         optPointer.Checked = True
-        goToolbarExecute.DrawCommand(enuDrawCommand.DRAW_POINTER)
+        goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawPointer)
     End Sub
 
 End Class

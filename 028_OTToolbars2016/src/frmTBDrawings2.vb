@@ -57,12 +57,12 @@ Friend Class frmTBDrawings2
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, optAdvanced, 0, 0, 2, 2)
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, optDrawingTools, 0, 2, 2, 2)
 
-        moToolBar.Allow(enuMode.ALL, "RTB")
-        moToolBar.Allow(enuMode.RT_SCANNER, "RTB")
-        ' SNAPSHOT is given a different allow string from the other modes.
-        moToolBar.Allow(enuMode.SNAPSHOT, "TB")
+        moToolBar.Allow(enuMode.REAL_MODE, "RTB")
+        moToolBar.Allow(enuMode.REMOTE_MODE, "RTB")
+        ' GAME_MODE is given a different allow string from the other modes.
+        moToolBar.Allow(enuMode.GAME_MODE, "TB")
 
-        moToolBar.Allow(enuMode.RT_SERVER, "RTB")
+        moToolBar.Allow(enuMode.LAB_MODE, "RTB")
 
         SetDescriptionLabel(lblDescription)
         ' FromWin32 reads a COLORREF in BGR order, so 255 is pure red. This matches the red
@@ -157,7 +157,7 @@ Friend Class frmTBDrawings2
         Try
             ' The tool is stored before DrawCommand runs, so it is still remembered for the next
             ' quick click even if the command throws.
-            mnAdvanced = enuDrawCommand.DRAW_PITCHFORK
+            mnAdvanced = enuDrawCommand.enuPitchfork
             ' ImageList key lookup ignores case, so this matches the designer key
             ' "pitchforkMenu.bmp".
             optAdvanced.ImageKey = "PitchforkMenu.bmp"
@@ -176,7 +176,7 @@ Friend Class frmTBDrawings2
 
         Try
 
-            mnAdvanced = enuDrawCommand.DRAW_REGRESSION
+            mnAdvanced = enuDrawCommand.enuRegressionChannel
             ' Designer keys 5 and 6 are both "regchanMenu.bmp", and this lookup ignores case.
             optAdvanced.ImageKey = "RegChanMenu.bmp"
             goToolbarExecute.DrawCommand(mnAdvanced)
@@ -193,7 +193,7 @@ Friend Class frmTBDrawings2
 
         Try
 
-            mnAdvanced = enuDrawCommand.DRAW_TIRONE
+            mnAdvanced = enuDrawCommand.enuTironeLevels
             optAdvanced.ImageKey = "TironeMenu.bmp"
             goToolbarExecute.DrawCommand(mnAdvanced)
 
@@ -210,7 +210,7 @@ Friend Class frmTBDrawings2
 
         Try
 
-            mnAdvanced = enuDrawCommand.DRAW_CYCLELINE
+            mnAdvanced = enuDrawCommand.enuDrawCycleLines
             optAdvanced.ImageKey = "CycleMenu.bmp"
             goToolbarExecute.DrawCommand(mnAdvanced)
 
@@ -226,7 +226,7 @@ Friend Class frmTBDrawings2
 
         Try
 
-            mnAdvanced = enuDrawCommand.DRAW_FIBEXT
+            mnAdvanced = enuDrawCommand.enuDrawFibonacciExt
             optAdvanced.ImageKey = "FibExtMenu.bmp"
             goToolbarExecute.DrawCommand(mnAdvanced)
 
@@ -243,7 +243,7 @@ Friend Class frmTBDrawings2
 
         Try
 
-            mnAdvanced = enuDrawCommand.DRAW_GANNFAN
+            mnAdvanced = enuDrawCommand.enuGannFan
             optAdvanced.ImageKey = "GannFanMenu.bmp"
             goToolbarExecute.DrawCommand(mnAdvanced)
 
@@ -265,7 +265,7 @@ Friend Class frmTBDrawings2
             optDrawingTools.ImageKey = "EllipseMenu.bmp"
             ' The image is changed before the tool is stored. If DrawCommand fails, the button
             ' still shows the newly chosen tool.
-            mnDrawingTool = enuDrawCommand.DRAW_ELLIPSE
+            mnDrawingTool = enuDrawCommand.enuDrawEllipse
             goToolbarExecute.DrawCommand(mnDrawingTool)
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
@@ -281,7 +281,7 @@ Friend Class frmTBDrawings2
         Try
 
             optDrawingTools.ImageKey = "ArcMenu.bmp"
-            mnDrawingTool = enuDrawCommand.DRAW_ARC
+            mnDrawingTool = enuDrawCommand.enuDrawArc
             goToolbarExecute.DrawCommand(mnDrawingTool)
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
@@ -297,7 +297,7 @@ Friend Class frmTBDrawings2
         Try
 
             optDrawingTools.ImageKey = "ArrowMenu.bmp"
-            mnDrawingTool = enuDrawCommand.DRAW_ARROW
+            mnDrawingTool = enuDrawCommand.enuDrawArrow
             goToolbarExecute.DrawCommand(mnDrawingTool)
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
@@ -313,7 +313,7 @@ Friend Class frmTBDrawings2
         Try
 
             optDrawingTools.ImageKey = "ParallelMenu.bmp"
-            mnDrawingTool = enuDrawCommand.DRAW_PARALLELLINES
+            mnDrawingTool = enuDrawCommand.enuDrawParallelLines
             goToolbarExecute.DrawCommand(mnDrawingTool)
 
 
@@ -331,7 +331,7 @@ Friend Class frmTBDrawings2
         Try
 
             optDrawingTools.ImageKey = "VLineMenu.bmp"
-            mnDrawingTool = enuDrawCommand.DRAW_VLINE
+            mnDrawingTool = enuDrawCommand.enuDrawVLine
             goToolbarExecute.DrawCommand(mnDrawingTool)
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
@@ -345,7 +345,7 @@ Friend Class frmTBDrawings2
         Dim sNativeInfo As String = String.Empty
 
         Try
-            mnDrawingTool = enuDrawCommand.DRAW_RECTANGLE
+            mnDrawingTool = enuDrawCommand.enuDrawRectangle
             optDrawingTools.ImageKey = "RectangleMenu.bmp"
             goToolbarExecute.DrawCommand(mnDrawingTool)
 
@@ -361,7 +361,7 @@ Friend Class frmTBDrawings2
         Dim sNativeInfo As String = String.Empty
 
         Try
-            mnAdvanced = enuDrawCommand.DRAW_FIBARC
+            mnAdvanced = enuDrawCommand.enuFibonacciArc
             ' Lower-case here, but it still matches "fibarcMenu.bmp" because key lookup ignores
             ' case.
             optAdvanced.ImageKey = "fibarcmenu.bmp"

@@ -3,7 +3,7 @@ Imports DrasaDex
 
 ''' <summary>
 ''' Toolbar of three button-style check boxes that act as one exclusive choice of target.
-''' mnTargetMode follows the checked box, or is OT_NONE when the user clears it.
+''' mnTargetMode follows the checked box, or is enuNone when the user clears it.
 ''' </summary>
 Friend Class frmTBDynamicTarget
     Inherits frmTBBase
@@ -54,10 +54,10 @@ Friend Class frmTBDynamicTarget
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, chkTargetAuto, 0, 4, 2, 2)
 
         'Allow/Disallow 4 calls 
-        moToolBar.Allow(enuMode.ANALYZE, "RTB")
-        moToolBar.Allow(enuMode.PLAY, "RTB")
-        moToolBar.Allow(enuMode.PAPERTRADE, "RTB")
-        moToolBar.Allow(enuMode.REALTIME, "RTB")
+        moToolBar.Allow(enuMode.REAL_MODE, "RTB")
+        moToolBar.Allow(enuMode.REMOTE_MODE, "RTB")
+        moToolBar.Allow(enuMode.GAME_MODE, "RTB")
+        moToolBar.Allow(enuMode.LAB_MODE, "RTB")
     End Sub
 
     Public Overrides Sub SyncMenuEnabled(ByVal bEnabled As Boolean)
@@ -92,16 +92,16 @@ Friend Class frmTBDynamicTarget
     ''' <summary>
     ''' This is the path for changes made by the program. It checks only the box for nTargetMode and
     ''' leaves the others as they are. Setting Checked raises no Click, so no handler runs and
-    ''' DrawDynamicTarget is not called. For OT_NONE or any unlisted value no box changes, but
+    ''' DrawDynamicTarget is not called. For enuNone or any unlisted value no box changes, but
     ''' mnTargetMode still takes the value.
     ''' </summary>
     Private Sub UpdateUI(ByVal nTargetMode As enuTargetMode)
         mnTargetMode = nTargetMode
         Try
             Select Case nTargetMode
-                Case enuTargetMode.OT_LONG : Me.chkTargetLong.Checked = True
-                Case enuTargetMode.OT_SHORT : Me.chkTargetShort.Checked = True
-                Case enuTargetMode.OT_AUTO : Me.chkTargetAuto.Checked = True
+                Case enuTargetMode.enuLong : Me.chkTargetLong.Checked = True
+                Case enuTargetMode.enuShort : Me.chkTargetShort.Checked = True
+                Case enuTargetMode.enuAuto : Me.chkTargetAuto.Checked = True
             End Select
         Finally
 
@@ -140,15 +140,15 @@ Friend Class frmTBDynamicTarget
             goMouse.Busy()
             If Me.chkTargetLong.Checked = True Then
                 'GET FROM USER 
-                mnTargetMode = enuTargetMode.OT_LONG
+                mnTargetMode = enuTargetMode.enuLong
                 chkTargetShort.Checked = False
                 chkTargetAuto.Checked = False
                 HideFocus()
             Else
-                mnTargetMode = enuTargetMode.OT_NONE
+                mnTargetMode = enuTargetMode.enuNone
                 chkTargetLong.Checked = False
             End If
-            ' This runs in both branches, so turning a button off passes OT_NONE.
+            ' This runs in both branches, so turning a button off passes enuNone.
             goToolbarExecute.DrawDynamicTarget(mnTargetMode)
 
             goMouse.Done()
@@ -166,12 +166,12 @@ Friend Class frmTBDynamicTarget
             goMouse.Busy()
             If Me.chkTargetShort.Checked = True Then
                 'GET FROM USER 
-                mnTargetMode = enuTargetMode.OT_SHORT
+                mnTargetMode = enuTargetMode.enuShort
                 chkTargetLong.Checked = False
                 chkTargetAuto.Checked = False
                 HideFocus()
             Else
-                mnTargetMode = enuTargetMode.OT_NONE
+                mnTargetMode = enuTargetMode.enuNone
                 chkTargetShort.Checked = False
             End If
             goToolbarExecute.DrawDynamicTarget(mnTargetMode)
@@ -191,12 +191,12 @@ Friend Class frmTBDynamicTarget
             goMouse.Busy()
             If Me.chkTargetAuto.Checked = True Then
                 'GET FROM USER 
-                mnTargetMode = enuTargetMode.OT_AUTO
+                mnTargetMode = enuTargetMode.enuAuto
                 chkTargetLong.Checked = False
                 chkTargetShort.Checked = False
                 HideFocus()
             Else
-                mnTargetMode = enuTargetMode.OT_NONE
+                mnTargetMode = enuTargetMode.enuNone
                 chkTargetAuto.Checked = False
             End If
             goToolbarExecute.DrawDynamicTarget(mnTargetMode)

@@ -45,20 +45,20 @@ Friend Class frmTBFulcrum
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, cmdFulcrumList, 0, 2, 2, 2)
 
         'Allow/Disallow 4 calls 
-        moToolBar.Allow(enuMode.ANALYZE, "RTB")
-        moToolBar.Allow(enuMode.PLAY, "RTB")
-        moToolBar.Allow(enuMode.PAPERTRADE, "RTB")
-        moToolBar.Allow(enuMode.REALTIME, "RTB")
+        moToolBar.Allow(enuMode.REAL_MODE, "RTB")
+        moToolBar.Allow(enuMode.REMOTE_MODE, "RTB")
+        moToolBar.Allow(enuMode.GAME_MODE, "RTB")
+        moToolBar.Allow(enuMode.LAB_MODE, "RTB")
     End Sub
 
     ''' <summary>
-    ''' Draw follows bEnabled alone. List also needs REALTIME, ANALYZE or PLAY, so it stays disabled
-    ''' in PAPERTRADE even though the toolbar is allowed in that mode.
+    ''' Draw follows bEnabled alone. List also needs LAB_MODE, REAL_MODE or REMOTE_MODE, so it stays disabled
+    ''' in GAME_MODE even though the toolbar is allowed in that mode.
     ''' </summary>
     Public Overrides Sub SyncMenuEnabled(ByVal bEnabled As Boolean)
         Dim ePrevMode As enuMode = goOTCallBack.Mode
         Me.cmdFulcrumDraw.Enabled = bEnabled
-        Me.cmdFulcrumList.Enabled = bEnabled And (ePrevMode = enuMode.REALTIME Or ePrevMode = enuMode.ANALYZE Or ePrevMode = enuMode.PLAY)
+        Me.cmdFulcrumList.Enabled = bEnabled And (ePrevMode = enuMode.LAB_MODE Or ePrevMode = enuMode.REAL_MODE Or ePrevMode = enuMode.REMOTE_MODE)
     End Sub
 
     Public Overrides Sub ResizeTB()
@@ -92,7 +92,7 @@ Friend Class frmTBFulcrum
         Try
 
             ' HideFocus runs only if DrawCommand returns without throwing.
-            goToolbarExecute.DrawCommand(enuDrawCommand.OT_FULCRUM)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawFulcrum)
             HideFocus()
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNatStack)
             ' This runs only when FilterNativeException accepts the exception; other exceptions

@@ -122,7 +122,7 @@ Friend Class frmTBModeBar
         Try
             ' AutoCheck is off, so clicking does not change Checked; the highlighted mode is
             ' set only through UpdateMode.
-            goToolbarExecute.SwitchMode(enuMode.REAL)
+            goToolbarExecute.SwitchMode(enuMode.REAL_MODE)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNative)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNative, True)
@@ -134,7 +134,7 @@ Friend Class frmTBModeBar
         Dim sNative As String = String.Empty
 
         Try
-            goToolbarExecute.SwitchMode(enuMode.GAME)
+            goToolbarExecute.SwitchMode(enuMode.GAME_MODE)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNative)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNative, True)
@@ -146,7 +146,7 @@ Friend Class frmTBModeBar
         Dim sNative As String = String.Empty
 
         Try
-            goToolbarExecute.SwitchMode(enuMode.LAB)
+            goToolbarExecute.SwitchMode(enuMode.LAB_MODE)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNative)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNative, True)
@@ -158,7 +158,7 @@ Friend Class frmTBModeBar
         Dim sNative As String = String.Empty
 
         Try
-            goToolbarExecute.SwitchMode(enuMode.AUTO)
+            goToolbarExecute.SwitchMode(enuMode.AUTO_MODE)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNative)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNative, True)
@@ -170,7 +170,7 @@ Friend Class frmTBModeBar
         Dim sNative As String = String.Empty
 
         Try
-            goToolbarExecute.SwitchMode(enuMode.REMOTE)
+            goToolbarExecute.SwitchMode(enuMode.REMOTE_MODE)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNative)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNative, True)
@@ -182,7 +182,7 @@ Friend Class frmTBModeBar
         Dim sNative As String = String.Empty
 
         Try
-            goToolbarExecute.SwitchMode(enuMode.PORTFOLIO_SIM)
+            goToolbarExecute.SwitchMode(enuMode.SIMULATION_MODE)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNative)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNative, True)
@@ -193,7 +193,7 @@ Friend Class frmTBModeBar
         Dim sNative As String = String.Empty
 
         Try
-            goToolbarExecute.SwitchMode(enuMode.SF)
+            goToolbarExecute.SwitchMode(enuMode.HOT_STRATEGY_FINDER_MODE)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNative)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNative, True)
@@ -294,13 +294,13 @@ Friend Class frmTBModeBar
     Friend Sub UpdateMode(ByVal nMode As enuMode)
         ' Exactly one button is checked for a known mode; a value matching none leaves all
         ' unchecked.
-        chkRealMode.Checked = (nMode = enuMode.REAL)
-        chkGameMode.Checked = (nMode = enuMode.GAME)
-        chkLabMode.Checked = (nMode = enuMode.LAB)
-        chkAutoMode.Checked = (nMode = enuMode.AUTO)
-        chkRemoteMode.Checked = (nMode = enuMode.REMOTE)
-        chkSimulationMode.Checked = (nMode = enuMode.PORTFOLIO_SIM)
-        chkHotStrategyFinderMode.Checked = (nMode = enuMode.SF)
+        chkRealMode.Checked = (nMode = enuMode.REAL_MODE)
+        chkGameMode.Checked = (nMode = enuMode.GAME_MODE)
+        chkLabMode.Checked = (nMode = enuMode.LAB_MODE)
+        chkAutoMode.Checked = (nMode = enuMode.AUTO_MODE)
+        chkRemoteMode.Checked = (nMode = enuMode.REMOTE_MODE)
+        chkSimulationMode.Checked = (nMode = enuMode.SIMULATION_MODE)
+        chkHotStrategyFinderMode.Checked = (nMode = enuMode.HOT_STRATEGY_FINDER_MODE)
     End Sub
 
     Private Sub MakeTransparent(ByVal oButton As System.Windows.Forms.Button, ByVal oTransparency As System.Drawing.Color)

@@ -33,7 +33,7 @@ Friend Class frmTBMoneyZone
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, Me.cmdMoneyZoneSmall, 0, 0, 2, 2)
 
         ' Only REALMODE gets an Allow entry from this toolbar.
-        moToolBar.Allow(enuMode.REALMODE, "RTB")
+        moToolBar.Allow(enuMode.REAL_MODE, "RTB")
 
     End Sub
 

@@ -33,16 +33,16 @@ Friend Class frmTBOnlineMode
 
         SetDescriptionLabel(lblMode)
 
-        ' STARTUPMODE and WELCOME, which ConvertModeToString still names, get no Allow call.
-        moToolBar.Allow(enuMode.REALMODE, "T")
-        moToolBar.Allow(enuMode.REMOTEMODE, "T")
+        ' STARTUP_MODE and WELCOME_MODE, which ConvertModeToString still names, get no Allow call.
+        moToolBar.Allow(enuMode.REAL_MODE, "T")
+        moToolBar.Allow(enuMode.REMOTE_MODE, "T")
 
-        moToolBar.Allow(enuMode.LABMODE, "T")
-        moToolBar.Allow(enuMode.GAMEMODE, "T")
-        moToolBar.Allow(enuMode.AUTOMODE, "T")
+        moToolBar.Allow(enuMode.LAB_MODE, "T")
+        moToolBar.Allow(enuMode.GAME_MODE, "T")
+        moToolBar.Allow(enuMode.AUTO_MODE, "T")
 
-        moToolBar.Allow(enuMode.PORTFOLIOSIMMODE, "T")
-        moToolBar.Allow(enuMode.STRATEGYFINDERMODE, "T")
+        moToolBar.Allow(enuMode.SIMULATION_MODE, "T")
+        moToolBar.Allow(enuMode.HOT_STRATEGY_FINDER_MODE, "T")
 
         ' BackColor is ambient, so without this the close button takes the ControlDark background
         ' set on the form.
@@ -81,23 +81,23 @@ Friend Class frmTBOnlineMode
     Function ConvertModeToString(nMode As enuMode) As String
 
         Select Case nMode
-            Case enuMode.STARTUPMODE
+            Case enuMode.STARTUP_MODE
                 Return "Startup Mode"
-            Case enuMode.REALMODE
+            Case enuMode.REAL_MODE
                 Return "Real Mode"
-            Case enuMode.LABMODE
+            Case enuMode.LAB_MODE
                 Return "Lab Mode"
-            Case enuMode.GAMEMODE
+            Case enuMode.GAME_MODE
                 Return "Game Mode"
-            Case enuMode.AUTOMODE
+            Case enuMode.AUTO_MODE
                 Return "Auto Mode"
-            Case enuMode.WELCOME
+            Case enuMode.WELCOME_MODE
                 Return "Welcome"
-            Case enuMode.REMOTEMODE
+            Case enuMode.REMOTE_MODE
                 Return "Remote Mode"
-            Case enuMode.PORTFOLIOSIMMODE
+            Case enuMode.SIMULATION_MODE
                 Return "Portfolio Sim."
-            Case enuMode.STRATEGYFINDERMODE
+            Case enuMode.HOT_STRATEGY_FINDER_MODE
                 Return "Strategy Finder"
             Case Else
                 ' CStr of an enum gives its number, so a value of 42 shows as "Unknown Mode (42)".

@@ -52,11 +52,11 @@ Friend Class frmTBOptionFinder
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, cmdOutRange, 0, 4, 2, 2)
 
 
-        moToolBar.Allow(enuMode.REALMODE, "RTB")
-        moToolBar.Allow(enuMode.REMOTEMODE, "RTB")
-        ' GAMEMODE gets a different flag string from the other three modes.
-        moToolBar.Allow(enuMode.GAMEMODE, "TB")
-        moToolBar.Allow(enuMode.LABMODE, "RTB")
+        moToolBar.Allow(enuMode.REAL_MODE, "RTB")
+        moToolBar.Allow(enuMode.REMOTE_MODE, "RTB")
+        ' GAME_MODE gets a different flag string from the other three modes.
+        moToolBar.Allow(enuMode.GAME_MODE, "TB")
+        moToolBar.Allow(enuMode.LAB_MODE, "RTB")
 
         ' Only the base close button needs this; the command buttons take transparency from
         ' ImageList1's TransparentColor.
@@ -97,7 +97,7 @@ Friend Class frmTBOptionFinder
 
         ' Unlike the Money Zone buttons, focus is not hidden after the command.
         Try
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAWPTCMD)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawTarget)
         Catch ex As Exception When FilterNativeException(GetExceptionPointers(), sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, True)
         End Try
@@ -109,7 +109,7 @@ Friend Class frmTBOptionFinder
         sNativeException = ""
 
         Try
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAWPTAVCMD)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawInRange)
         Catch ex As Exception When FilterNativeException(GetExceptionPointers(), sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, True)
         End Try
@@ -121,7 +121,7 @@ Friend Class frmTBOptionFinder
         sNativeException = ""
 
         Try
-            goToolbarExecute.DrawCommand(enuDrawCommand.DRAWPTAVMMCMD)
+            goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawOutRange)
         Catch ex As Exception When FilterNativeException(GetExceptionPointers(), sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, True)
         End Try

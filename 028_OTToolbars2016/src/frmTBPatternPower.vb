@@ -83,10 +83,10 @@ Friend Class frmTBPatternPower
                 Call moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, .chkPowerOff, 0, 12, 2, 2)
             End If
 
-            Call moToolBar.Allow(enuMode.UserMode, "RTB")
-            Call moToolBar.Allow(enuMode.RehearseMode, "RTB")
-            Call moToolBar.Allow(enuMode.VolunteerMode, "TB")
-            Call moToolBar.Allow(enuMode.AuthorMode, "RTB")
+            Call moToolBar.Allow(enuMode.REAL_MODE, "RTB")
+            Call moToolBar.Allow(enuMode.REMOTE_MODE, "RTB")
+            Call moToolBar.Allow(enuMode.GAME_MODE, "TB")
+            Call moToolBar.Allow(enuMode.LAB_MODE, "RTB")
 
             ' Text is cleared so the button does not draw its own caption; PaintIt draws it
             ' instead.
@@ -251,7 +251,7 @@ Friend Class frmTBPatternPower
 
         Try
 
-            ChangePower(enuPatternPower.Power1)
+            ChangePower(enuPatternPower.enuPatternPower1)
 
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
@@ -264,7 +264,7 @@ Friend Class frmTBPatternPower
 
         Try
 
-            ChangePower(enuPatternPower.Power2)
+            ChangePower(enuPatternPower.enuPatternPower2)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, True)
@@ -276,7 +276,7 @@ Friend Class frmTBPatternPower
 
         Try
 
-            ChangePower(enuPatternPower.Power3)
+            ChangePower(enuPatternPower.enuPatternPower3)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, True)
@@ -288,7 +288,7 @@ Friend Class frmTBPatternPower
 
         Try
 
-            ChangePower(enuPatternPower.Power4)
+            ChangePower(enuPatternPower.enuPatternPower4)
 
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
@@ -301,7 +301,7 @@ Friend Class frmTBPatternPower
 
         Try
 
-            ChangePower(enuPatternPower.Power5)
+            ChangePower(enuPatternPower.enuPatternPower5)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, True)
@@ -313,7 +313,7 @@ Friend Class frmTBPatternPower
 
         Try
 
-            ChangePower(enuPatternPower.Power0)
+            ChangePower(enuPatternPower.enuPatternPowerOff)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNativeException)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeException, True)
@@ -348,17 +348,17 @@ Friend Class frmTBPatternPower
         Try
             mbUser = True
 
-            ' Off is never included in the cascade, so Power0 leaves only Off checked.
-            chkPowerOff.Checked = CBool(nPatternPower = enuPatternPower.Power0)
-            chkPower1.Checked = CBool(nPatternPower = enuPatternPower.Power1)
+            ' Off is never included in the cascade, so enuPatternPowerOff leaves only Off checked.
+            chkPowerOff.Checked = CBool(nPatternPower = enuPatternPower.enuPatternPowerOff)
+            chkPower1.Checked = CBool(nPatternPower = enuPatternPower.enuPatternPower1)
 
             ' These four lines must stay in this order, since each reads the box set on the line
             ' before. For example, Power3 checks 3, 4 and 5 and clears 1, 2 and Off, while Power1
             ' checks 1 through 5.
-            chkPower2.Checked = CBool(nPatternPower = enuPatternPower.Power2) Or chkPower1.Checked
-            chkPower3.Checked = CBool(nPatternPower = enuPatternPower.Power3) Or chkPower2.Checked
-            chkPower4.Checked = CBool(nPatternPower = enuPatternPower.Power4) Or chkPower3.Checked
-            chkPower5.Checked = CBool(nPatternPower = enuPatternPower.Power5) Or chkPower4.Checked
+            chkPower2.Checked = CBool(nPatternPower = enuPatternPower.enuPatternPower2) Or chkPower1.Checked
+            chkPower3.Checked = CBool(nPatternPower = enuPatternPower.enuPatternPower3) Or chkPower2.Checked
+            chkPower4.Checked = CBool(nPatternPower = enuPatternPower.enuPatternPower4) Or chkPower3.Checked
+            chkPower5.Checked = CBool(nPatternPower = enuPatternPower.enuPatternPower5) Or chkPower4.Checked
 
         Finally
             ' In a Finally so an exception while setting a box cannot leave mbUser stuck True,

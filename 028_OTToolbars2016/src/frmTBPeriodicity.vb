@@ -38,12 +38,12 @@ Friend Class frmTBPeriodicity
 
 
         '-------------------------------
-        moToolBar.Allow(enuMode.LIVE, "RTB")
-        moToolBar.Allow(enuMode.OPINET, "RTB")
-        moToolBar.Allow(enuMode.FILE_TBO, "TB")
-        moToolBar.Allow(enuMode.FILE_VTK, "RTB")
+        moToolBar.Allow(enuMode.REAL_MODE, "RTB")
+        moToolBar.Allow(enuMode.REMOTE_MODE, "RTB")
+        moToolBar.Allow(enuMode.GAME_MODE, "TB")
+        moToolBar.Allow(enuMode.LAB_MODE, "RTB")
 
-        moToolBar.Allow(enuMode.IBACK, "RTB")
+        moToolBar.Allow(enuMode.SIMULATION_MODE, "RTB")
 
 	End Sub
 	

@@ -37,11 +37,11 @@ Friend Class frmTBQuickChart
 
 
         '-------------------------------
-        moToolBar.Allow(enuMode.LIVE, "TB")
-        moToolBar.Allow(enuMode.OPINET, "TB")
-        moToolBar.Allow(enuMode.FILE_VTK, "TB")
+        moToolBar.Allow(enuMode.REAL_MODE, "TB")
+        moToolBar.Allow(enuMode.REMOTE_MODE, "TB")
+        moToolBar.Allow(enuMode.LAB_MODE, "TB")
 
-        moToolBar.Allow(enuMode.IBACK, "TB")
+        moToolBar.Allow(enuMode.SIMULATION_MODE, "TB")
 
 	End Sub
 	

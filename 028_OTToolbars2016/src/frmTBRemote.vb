@@ -148,7 +148,7 @@ Friend Class frmTBRemote
         Try
             ' HideFocus runs only after the action returns; if the action throws, HideFocus is
             ' skipped and the error is logged.
-            goToolbarExecute.RemoteChangeMode(enuMode.RealMode)
+            goToolbarExecute.RemoteChangeMode(enuMode.REAL_MODE)
 
             HideFocus()
 

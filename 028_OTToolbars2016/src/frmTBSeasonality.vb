@@ -33,7 +33,7 @@ Friend Class frmTBSeasonality
         ' for horizontal text layout.
         Call moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, cmdSeasonalitySmall, 0, 0, 2, 2)
 
-        Call moToolBar.Allow(enuMode.SS_MODEFULL, "RTB")
+        Call moToolBar.Allow(enuMode.REAL_MODE, "RTB")
 
     End Sub
 

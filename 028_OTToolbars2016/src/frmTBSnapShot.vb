@@ -65,7 +65,7 @@ Partial Friend Class frmTBSnapShot
         Call moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_HORIZ, cmdCaptureRegionLarge, 6.25, 0, 6.25, 2)
 
 
-        Call moToolBar.Allow(enuMode.SS_MODEFULL, "RTB")
+        Call moToolBar.Allow(enuMode.REAL_MODE, "RTB")
 
     End Sub
 
@@ -222,5 +222,52 @@ Partial Friend Class frmTBSnapShot
         ReArrangeRect = pRect
     End Function
 
+
+    Private Sub moWindowsHook_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+        mPrevPt = e.Location
+        mCurPt = e.Location
+    End Sub
+
+    Private Sub moWindowsHook_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If mbRegion And e.Button = MouseButtons.Left Then mCurPt = e.Location
+    End Sub
+
+    ' The button is up: take the dragged region (or the window under the mouse), keep it as the
+    ' next _NsImg file and hand that file to the host.
+    Private Sub moWindowsHook_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+        Dim sCallStack As String = String.Empty
+        Try
+            Cursor.Current = Cursors.Default
+            mCurPt = e.Location
+            If mbRegion Then
+                mtRect = ReArrangeRect()
+            Else
+                mtRect = WindowRectAt(mCurPt)
+            End If
+            If mtRect.Width <= 0 Or mtRect.Height <= 0 Then Exit Sub
+            moImage = New Bitmap(mtRect.Width, mtRect.Height)
+            Using oGraphics As Graphics = Graphics.FromImage(moImage)
+                oGraphics.CopyFromScreen(mtRect.Location, Point.Empty, mtRect.Size)
+            End Using
+            mbImageCaptured = True
+            Dim sPath As String = SaveImage(moImage)
+            If sPath IsNot Nothing Then goToolbarExecute.ScreenCaptureFrom(sPath)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sCallStack)
+            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + sCallStack, True)
+        End Try
+    End Sub
+
+    ' Screen bounds of the program's window under the point: an MDI child before its frame.
+    Private Function WindowRectAt(ByVal oPt As Point) As Rectangle
+        For Each oForm As Form In Application.OpenForms
+            If oForm.Visible AndAlso oForm.Bounds.Contains(oPt) Then
+                For Each oChild As Form In oForm.MdiChildren
+                    If oChild.Visible AndAlso oChild.RectangleToScreen(oChild.ClientRectangle).Contains(oPt) Then Return oChild.RectangleToScreen(oChild.ClientRectangle)
+                Next
+                If Not oForm.IsMdiChild And Not TypeOf oForm Is frmTBBase Then Return oForm.Bounds
+            End If
+        Next
+        Return Rectangle.Empty
+    End Function
 
 End Class

@@ -48,10 +48,10 @@ Friend Class frmTBStrategy
 
     moToolBar.SetPos(modMain.enuTB_Size.TB_ICON_TEXT, modMain.enuTB_Orientation.TB_HORIZ, cmdEdit, 14.0, 0, 2.0, 2.0)
 
-    moToolBar.Allow(DrasaDex.enuMode.SIM_LIVE, "TB")
-    moToolBar.Allow(DrasaDex.enuMode.SIM_SIM, "TB")
-    moToolBar.Allow(DrasaDex.enuMode.MANAGER_LIVE, "TB")
-    moToolBar.Allow(DrasaDex.enuMode.MANAGER_SIM, "TB")
+    moToolBar.Allow(DrasaDex.enuMode.REAL_MODE, "TB")
+    moToolBar.Allow(DrasaDex.enuMode.LAB_MODE, "TB")
+    moToolBar.Allow(DrasaDex.enuMode.REMOTE_MODE, "TB")
+    moToolBar.Allow(DrasaDex.enuMode.GAME_MODE, "TB")
 
   End Sub
 
@@ -76,7 +76,7 @@ Friend Class frmTBStrategy
   Public Overrides Sub ModeChange(ByVal nMode As DrasaDex.enuMode)
 
     ' Editing is only offered in the two SIM modes.
-    cmdEdit.Enabled = (nMode = DrasaDex.enuMode.SIM_LIVE Or nMode = DrasaDex.enuMode.SIM_SIM)
+    cmdEdit.Enabled = (nMode = DrasaDex.enuMode.REAL_MODE Or nMode = DrasaDex.enuMode.LAB_MODE)
 
   End Sub
 

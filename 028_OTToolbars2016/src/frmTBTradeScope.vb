@@ -51,10 +51,10 @@ Friend Class frmTBTradeScope
     moToolBar.SetPos(modMain.enuTB_Size.TB_ICON_TEXT, modMain.enuTB_Orientation.TB_HORIZ, cmdEdit, 16.0, 0, 2.0, 2.0)
     moToolBar.SetPos(modMain.enuTB_Size.TB_ICON_TEXT, modMain.enuTB_Orientation.TB_HORIZ, cmdTemplates, 18.0, 0, 2.0, 2.0)
 
-    moToolBar.Allow(DrasaDex.enuMode.SIM_LIVE, "TB")
-    moToolBar.Allow(DrasaDex.enuMode.SIM_SIM, "TB")
-    moToolBar.Allow(DrasaDex.enuMode.MANAGER_LIVE, "TB")
-    moToolBar.Allow(DrasaDex.enuMode.MANAGER_SIM, "TB")
+    moToolBar.Allow(DrasaDex.enuMode.REAL_MODE, "TB")
+    moToolBar.Allow(DrasaDex.enuMode.LAB_MODE, "TB")
+    moToolBar.Allow(DrasaDex.enuMode.REMOTE_MODE, "TB")
+    moToolBar.Allow(DrasaDex.enuMode.GAME_MODE, "TB")
 
   End Sub
 
@@ -79,7 +79,7 @@ Friend Class frmTBTradeScope
   Public Overrides Sub ModeChange(ByVal nMode As DrasaDex.enuMode)
 
     ' Editing is only offered in the two SIM modes.
-    cmdEdit.Enabled = (nMode = DrasaDex.enuMode.SIM_LIVE Or nMode = DrasaDex.enuMode.SIM_SIM)
+    cmdEdit.Enabled = (nMode = DrasaDex.enuMode.REAL_MODE Or nMode = DrasaDex.enuMode.LAB_MODE)
 
   End Sub
 

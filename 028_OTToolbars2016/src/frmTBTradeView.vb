@@ -45,10 +45,10 @@ Friend Class frmTBTradeView
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, cmdStatus, 0, 4, 2, 2)
 
         'INIT PERMISSIONS
-        moToolBar.Allow(enuMode.FULL_MODE, "RTB")
-        moToolBar.Allow(enuMode.MINI_MODE, "RTB")
-        moToolBar.Allow(enuMode.REVIEW_MODE, "TB")
-        moToolBar.Allow(enuMode.QUOTE_MODE, "RTB")
+        moToolBar.Allow(enuMode.REAL_MODE, "RTB")
+        moToolBar.Allow(enuMode.REMOTE_MODE, "RTB")
+        moToolBar.Allow(enuMode.GAME_MODE, "TB")
+        moToolBar.Allow(enuMode.LAB_MODE, "RTB")
         Me.MakeTransparent(Me.cmdClose, System.Drawing.ColorTranslator.FromWin32(255))
 
         ' The designer shows "Disabled"; this makes the icon match the stored setting when the

@@ -39,10 +39,10 @@ Friend Class frmTBTutorials
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, cmdEducationSmall, 0, 0, 2, 2)
 
         'INIT PERMISSIONS
-        moToolBar.Allow(enuMode.FULL_MODE, "RTB")
-        moToolBar.Allow(enuMode.MINI_MODE, "RTB")
-        moToolBar.Allow(enuMode.REVIEW_MODE, "T")
-        moToolBar.Allow(enuMode.QUOTE_MODE, "RTB")
+        moToolBar.Allow(enuMode.REAL_MODE, "RTB")
+        moToolBar.Allow(enuMode.REMOTE_MODE, "RTB")
+        moToolBar.Allow(enuMode.GAME_MODE, "T")
+        moToolBar.Allow(enuMode.LAB_MODE, "RTB")
 
     End Sub
 

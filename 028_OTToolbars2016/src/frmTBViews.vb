@@ -47,10 +47,10 @@ Friend Class frmTBViews
         moToolbar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, cmdToDoSmall, 0, 2, 2, 2)
 
         'Component could be in any available window...
-        moToolbar.Allow((enuMode.TB_MODE_EXPLORER), "RTB")
-        moToolbar.Allow((enuMode.TB_MODE_ASSIGN), "RTB")
-        moToolbar.Allow((enuMode.TB_MODE_PROGRESS), "RTB")
-        moToolbar.Allow((enuMode.TB_MODE_RESOURCES), "RTB")
+        moToolbar.Allow((enuMode.REAL_MODE), "RTB")
+        moToolbar.Allow((enuMode.REMOTE_MODE), "RTB")
+        moToolbar.Allow((enuMode.GAME_MODE), "RTB")
+        moToolbar.Allow((enuMode.LAB_MODE), "RTB")
 
     End Sub
 

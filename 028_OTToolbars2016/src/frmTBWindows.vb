@@ -51,9 +51,9 @@ Friend Class frmTBWindows
 		moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, optCascade, 0, 4, 2, 2)
 		moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_VERT, chkLocked, 0, 6, 2, 2)
 		
-		moToolBar.Allow(enuMode.Blank, "RTB")
-		moToolBar.Allow(enuMode.Closed, "RTB")
-		moToolBar.Allow(enuMode.Learning, "RTB")
+		moToolBar.Allow(enuMode.REAL_MODE, "RTB")
+		moToolBar.Allow(enuMode.REMOTE_MODE, "RTB")
+		moToolBar.Allow(enuMode.GAME_MODE, "RTB")
 	End Sub
 	
 	Public Overrides Sub SyncMenuEnabled(ByVal bEnabled As Boolean)

@@ -15,9 +15,35 @@ Public Module modDLL
     '***************************************
     '
     ' Get,SetWindowLong
-    Declare Function SetWindowLong Lib "user32" Alias "SetWindowLongA" (ByVal hWnd As Integer, ByVal nIndex As Integer, ByVal wNewWord As Integer) As Integer
-    Declare Function GetWindowLong Lib "user32" Alias "GetWindowLongA" (ByVal hWnd As Integer, ByVal nIndex As Integer) As Integer
-    Declare Function GetSystemMetrics Lib "user32" (ByVal nIndex As Integer) As Integer
+    ' Managed forms of the three user32 calls (no Windows DLL is called): with GWW_HWNDPARENT,
+    ' SetWindowLong makes the window hWnd owned by the form wNewWord and returns the previous
+    ' owner; GetSystemMetrics answers from SystemInformation.
+    Public Function SetWindowLong(ByVal hWnd As Integer, ByVal nIndex As Integer, ByVal wNewWord As Integer) As Integer
+        Dim oForm As Form = TryCast(Control.FromHandle(New IntPtr(hWnd)), Form)
+        If oForm Is Nothing OrElse nIndex <> GWW_HWNDPARENT Then Return 0
+        SetWindowLong = GetWindowLong(hWnd, nIndex)
+        oForm.Owner = TryCast(Control.FromHandle(New IntPtr(wNewWord)), Form)
+    End Function
+    Public Function GetWindowLong(ByVal hWnd As Integer, ByVal nIndex As Integer) As Integer
+        Dim oForm As Form = TryCast(Control.FromHandle(New IntPtr(hWnd)), Form)
+        If oForm Is Nothing OrElse oForm.Owner Is Nothing OrElse nIndex <> GWW_HWNDPARENT Then Return 0
+        Return oForm.Owner.Handle.ToInt32
+    End Function
+    Public Function GetSystemMetrics(ByVal nIndex As Integer) As Integer
+        Select Case nIndex
+            Case SM_CXVSCROLL : Return SystemInformation.VerticalScrollBarWidth
+            Case SM_CYHSCROLL : Return SystemInformation.HorizontalScrollBarHeight
+            Case SM_CYCAPTION : Return SystemInformation.CaptionHeight
+            Case SM_CXBORDER : Return SystemInformation.BorderSize.Width
+            Case SM_CYBORDER : Return SystemInformation.BorderSize.Height
+            Case SM_CXDLGFRAME : Return SystemInformation.FixedFrameBorderSize.Width
+            Case SM_CYDLGFRAME : Return SystemInformation.FixedFrameBorderSize.Height
+            Case SM_CYMENU : Return SystemInformation.MenuHeight
+            Case SM_CXFRAME : Return SystemInformation.FrameBorderSize.Width
+            Case SM_CYFRAME : Return SystemInformation.FrameBorderSize.Height
+        End Select
+        Return 0
+    End Function
     ''' <summary>
     ''' With SetWindowLong this index sets a top-level window's owner, not a child parent. The
     ''' previous owner is returned.
