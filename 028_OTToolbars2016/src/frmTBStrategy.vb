@@ -75,7 +75,7 @@ Friend Class frmTBStrategy
 
   Public Overrides Sub ModeChange(ByVal nMode As DrasaDex.enuMode)
 
-    ' Editing is only offered in the two SIM modes.
+    ' Editing is only offered in real and lab modes.
     cmdEdit.Enabled = (nMode = DrasaDex.enuMode.REAL_MODE Or nMode = DrasaDex.enuMode.LAB_MODE)
 
   End Sub

@@ -1,0 +1,59 @@
+Imports DrasaDex
+Imports OTToolbars2016
+Imports Xunit
+
+' The toolbars as the main program starts them: CToolBars.Initialize over the host's window,
+' tool pads and callbacks, one set for the whole run (the library's globals allow one).
+Public Class ToolbarsTests
+
+    Private Shared moHost As Host
+    Private Shared moToolBars As CToolBars
+
+    Public Sub New()
+        modOTError.InitError(IO.Path.GetTempPath(), "ottb_tests.log")
+        If moHost IsNot Nothing Then Return
+        OTUtility2016.modUtilityMain.goGlobals = New OTUtility2016.CGlobals
+        DrasaDex.modMain.goProcess = New OTUtility2016.CBusy
+        moHost = New Host
+        moHost.Show()
+        moToolBars = New CToolBars
+        moToolBars.Initialize(IO.Path.Combine(IO.Path.GetTempPath(), "ottb_" & Guid.NewGuid.ToString("N") & ".otp"), moHost, moHost, New Host.FocusList, moHost.aoPads, moHost.Handle.ToInt32)
+    End Sub
+
+    Private Shared Function ToolbarForm(ByVal sFormName As String) As Form
+        Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = sFormName)
+    End Function
+
+    Private Shared Sub SetMode(ByVal nMode As enuMode)
+        moHost.nMode = nMode
+        moToolBars.Mode = nMode
+    End Sub
+
+    <Fact>
+    Public Sub ToolbarShownInAModeComesBackFromItsSettingsAndItsButtonReachesTheHost()
+        SetMode(enuMode.LAB_MODE)
+        moToolBars.Activate("Windows", 400)
+        Dim oForm As Form = ToolbarForm("frmTBWindows")
+        Dim oWhere As Point = oForm.Location
+        SetMode(enuMode.REAL_MODE)
+        Assert.False(oForm.Visible)
+        SetMode(enuMode.LAB_MODE)
+        Assert.True(oForm.Visible)
+        Assert.Equal(oWhere, oForm.Location)
+        moHost.colCalls.Clear()
+        CType(oForm.Controls.Find("optCascade", True)(0), RadioButton).Checked = True
+        Assert.Equal({"WindowsTile 0"}, moHost.colCalls)
+    End Sub
+
+    <Fact>
+    Public Sub StrategyEditIsOfferedOnlyInRealAndLabModes()
+        Dim oEdit As Control = Nothing
+        SetMode(enuMode.GAME_MODE)
+        moToolBars.Activate("Strategies", 400)
+        oEdit = ToolbarForm("frmTBStrategy").Controls.Find("cmdEdit", True)(0)
+        Assert.False(oEdit.Enabled)
+        SetMode(enuMode.REAL_MODE)
+        Assert.True(oEdit.Enabled)
+    End Sub
+
+End Class
