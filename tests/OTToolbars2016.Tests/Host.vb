@@ -271,6 +271,8 @@ Public Class Host
     End Sub
     Public Sub SwitchMode(nMode As enuMode) Implements INSToolbarExecute.SwitchMode
         Record("SwitchMode", nMode)
+        Me.nMode = nMode
+        OTToolbars2016.modMain.goToolBars.Mode = nMode
     End Sub
     Public Sub ViewChartOptions() Implements INSToolbarExecute.ViewChartOptions
         Record("ViewChartOptions")

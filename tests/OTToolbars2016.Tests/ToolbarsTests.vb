@@ -56,4 +56,26 @@ Public Class ToolbarsTests
         Assert.True(oEdit.Enabled)
     End Sub
 
+    <Fact>
+    Public Sub ModeBarButtonSwitchesTheModeThroughTheHost()
+        SetMode(enuMode.REAL_MODE)
+        moToolBars.ModeBarVis = True
+        Dim oGame As CheckBox = ToolbarForm("frmTBModeBar").Controls.Find("chkGameMode", True)(0)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oGame, {EventArgs.Empty})
+        Assert.Equal(enuMode.GAME_MODE, moToolBars.Mode)
+        Assert.True(oGame.Checked)
+    End Sub
+
+    <Fact>
+    Public Sub ToolbarsDialogHidesAToolbarForGood()
+        SetMode(enuMode.LAB_MODE)
+        moToolBars.Activate("Windows", 400)
+        moToolBars.TB.ShowToolbarsForm()
+        CType(ToolbarForm("frmToolBars").Controls.Find("Windows", True)(0), CheckBox).Checked = False
+        Assert.False(ToolbarForm("frmTBWindows").Visible)
+        SetMode(enuMode.REAL_MODE)
+        SetMode(enuMode.LAB_MODE)
+        Assert.False(ToolbarForm("frmTBWindows").Visible)
+    End Sub
+
 End Class
