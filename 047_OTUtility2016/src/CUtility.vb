@@ -9,4 +9,11 @@ Public Class CUtility
         Return (Not nColor) And &HFFFFFF
     End Function
 
+    ' Keeps the form that owns hWnd (the window itself or the form holding it) above all others.
+    Public Shared Sub MakeWindowStayOnTop(ByVal hWnd As IntPtr, ByVal bOnTop As Boolean)
+        Dim oControl As Control = Control.FromHandle(hWnd)
+        Dim oForm As Form = If(oControl Is Nothing, Nothing, oControl.FindForm())
+        If oForm IsNot Nothing Then oForm.TopMost = bOnTop
+    End Sub
+
 End Class
