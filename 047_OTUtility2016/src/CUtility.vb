@@ -45,4 +45,11 @@ Public Class CUtility
         End Using
     End Sub
 
+    ' Keeps the form that owns hWnd (the window itself or the form holding it) above all others.
+    Public Shared Sub MakeWindowStayOnTop(ByVal hWnd As IntPtr, ByVal bOnTop As Boolean)
+        Dim oControl As Control = Control.FromHandle(hWnd)
+        Dim oForm As Form = If(oControl Is Nothing, Nothing, oControl.FindForm())
+        If oForm IsNot Nothing Then oForm.TopMost = bOnTop
+    End Sub
+
 End Class

@@ -64,7 +64,7 @@ Public Class CIDE
             colTrees.Add(VisualBasicSyntaxTree.ParseText(sHeader & "Public Module " & sModule & vbLf & String.Join(vbLf, asLines) & vbLf & "End Module", path:=Path.GetFileName(sFile)))
         Next
         Dim oCompilation = VisualBasicCompilation.Create("Script" & Guid.NewGuid().ToString("N"), colTrees, ResolveReferences(asReferences),
-            New VisualBasicCompilationOptions(OutputKind.DynamicallyLinkedLibrary, optionStrict:=OptionStrict.Off))
+            New VisualBasicCompilationOptions(OutputKind.DynamicallyLinkedLibrary, optionStrict:=OptionStrict.Off, concurrentBuild:=False))
         Using oStream As New MemoryStream
             Dim oResult = oCompilation.Emit(oStream)
             aErrors = oResult.Diagnostics.Where(Function(d) d.Severity = DiagnosticSeverity.Error).Select(Function(d) New VBAErrorMsg With {

@@ -52,7 +52,7 @@ Public Class CVBAIndicator
             aoRefs.Add(MetadataReference.CreateFromFile(oAssembly.Location))
         Next
         Dim oCompilation = VisualBasicCompilation.Create("Formula" & Guid.NewGuid().ToString("N"), {VisualBasicSyntaxTree.ParseText(sSource)}, aoRefs,
-            New VisualBasicCompilationOptions(OutputKind.DynamicallyLinkedLibrary, optionStrict:=OptionStrict.Off))
+            New VisualBasicCompilationOptions(OutputKind.DynamicallyLinkedLibrary, optionStrict:=OptionStrict.Off, concurrentBuild:=False))
         Using oStream As New MemoryStream
             Dim oResult = oCompilation.Emit(oStream)
             If Not oResult.Success Then
