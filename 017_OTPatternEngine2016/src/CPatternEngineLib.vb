@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-
 ' The engine's entry (made at the program's start, 041 goPatternEngineLib): the licence object, the
 ' pattern manager over the pattern libraries, and the pattern tool.
 Public Class CPatternEngineLib

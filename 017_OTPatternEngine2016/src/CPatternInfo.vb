@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-
 ' The patterns found on one symbol's bars (015 keeps one per period); the Final* members give the
 ' latest pattern that passes a pattern power (power N keeps the patterns of strength N and above;
 ' Off keeps none).

@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-
 ' Debug > Pattern Manager Tool: takes the walk-forward and signal-watch objects made for it.
 Public Class CPatternTool
 
