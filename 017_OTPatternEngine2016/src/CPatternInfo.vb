@@ -47,6 +47,11 @@ Public Class CPatternInfo
         Return If(i < 0, enuPatternPower.enuPatternPowerOff, matPatterns(i).nStrength)
     End Function
 
+    Friend Function FinalBarsAgo(ByVal nPower As enuPatternPower) As Integer
+        Dim i As Integer = FinalIndex(nPower)
+        Return If(i < 0, 0, matPatterns(i).nBarsAgo)
+    End Function
+
     Public Function FinalDirection(ByVal nPower As enuPatternPower) As enuPatternDirection
         Dim i As Integer = FinalIndex(nPower)
         Return If(i < 0, enuPatternDirection.enuNone, matPatterns(i).nDirection)
