@@ -1,15 +1,12 @@
 Option Strict Off
 Option Explicit On
 
-' Debug > Pattern Manager Tool: takes the walk-forward and signal-watch objects made for it.
+' Debug > Pattern Manager Tool: the tool over the open profile reached through the walk-forward object.
 Public Class CPatternTool
 
-    Private moWalk As IOTWalkForward
-    Private moSignalWatch As IOTSignalWatch
-
     Public Sub LoadPatternManager(ByVal oWalk As IOTWalkForward, ByVal oSignalWatch As IOTSignalWatch)
-        moWalk = oWalk
-        moSignalWatch = oSignalWatch
+        Dim frm As New frmPatternTool(oWalk)
+        frm.Show()
     End Sub
 
 End Class
