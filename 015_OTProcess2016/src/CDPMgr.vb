@@ -26,7 +26,7 @@ Imports OTUtility2016
         Dim oSymbol2 As New CSymbol
 
         Select Case nType
-        Case DrasaDex.enuDPConfirmation.DPC_NONE
+        Case DrasaDex.enuDPConfirmation.enuDPConfirmationTimeFrame
             sSymbol = sDPSymbol
             sCountry = sDPCountry
             sExchange = sDPExchange
@@ -145,9 +145,9 @@ Imports OTUtility2016
 
         Try
             If nSymbolType = enuSymbolType.enuSymbolTypeFuture Or _
-               nSymbolType = enuSymbolType.SYMBOL_TYPE_CASH Or _
+               nSymbolType = enuSymbolType.enuSymbolTypeCash Or _
                nSymbolType = enuSymbolType.enuSymbolTypeCommodity Or _
-               nSymbolType = enuSymbolType.SYMBOL_TYPE_BONDMATURITY Then
+               nSymbolType = enuSymbolType.enuSymbolTypeBondMaturity Then
                 oSymbol = New CSymbol()
                 oSymbol.Initialize(sSymbol, sCountry, sExchange, nSymbolType, "IOTDPMgr_CreateDP")
                 dTickSize = oSymbol.TickSize
@@ -155,7 +155,7 @@ Imports OTUtility2016
 
             ' COT and seasonality data exist only for futures and cash. Both types are among those
             ' that created oSymbol above, so oSymbol is set here.
-            If nSymbolType = enuSymbolType.enuSymbolTypeFuture Or nSymbolType = enuSymbolType.SYMBOL_TYPE_CASH Then
+            If nSymbolType = enuSymbolType.enuSymbolTypeFuture Or nSymbolType = enuSymbolType.enuSymbolTypeCash Then
                 oCOT = goCOTData.Item(oSymbol.Commodity, True)
                 oSeasonality = goSeasonality.Item(oSymbol.Commodity, True)
             Else
@@ -326,7 +326,7 @@ GetNewDP_Skip:
 
             ' Downloading only happens in update mode, for realtime profiles or profiles with
             ' intraday periodicities, and only while the realtime service is connected.
-            If goGlobals.Mode = enuMode.MODE_UPDATE Then
+            If goGlobals.Mode = enuMode.UPDATE_MODE Then
                 If goProfile.IsRTProfile Or goProfile.HasIntradayPeriodicities Then
 
                     If goDataServer.RTConnected(enuService.enuServiceAll) Then

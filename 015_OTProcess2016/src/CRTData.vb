@@ -281,7 +281,7 @@ Imports OTVotingEngine2016
 					' periodicity has history, and the global mode is not EOD.
 					.DataLoadIsPending = Not ((dEndDateRequestedAdjusted > dNextBar) _
 																 OrElse Not HaveHistory(maryPCS(nIndex).oPeriod.Periodicity) _
-																 OrElse (goGlobals.Mode = DrasaDex.enuMode.enuModeEOD))
+																 OrElse (goGlobals.Mode = DrasaDex.enuMode.EOD_MODE))
 				End If
 
 
@@ -306,7 +306,7 @@ Imports OTVotingEngine2016
 				SyncLock Me.mcolNotify
 					For Each oNotify In mcolNotify
 						If Not (oNotify Is Nothing) Then
-							oNotify.NotifyChange(Me, enuDataChangedType.enuDataChangedTypeInitialize, .oPeriod.Periodicity, .oPeriod.Compression)
+							oNotify.NotifyChange(Me, enuDataChangedType.enuRTData_Initialize, .oPeriod.Periodicity, .oPeriod.Compression)
 						End If
 					Next oNotify
 				End SyncLock
@@ -350,7 +350,7 @@ Imports OTVotingEngine2016
 		goDataSymbolObject.SetSymbol(msSymbol, "CRTData.CreateDP_EOD")
 		' A CSymbol is built only for these symbol types. For other types oSymbol stays Nothing
 		' and nTickSize stays 0.
-		If ((mnSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeIndex) Or (mnSymbolType = DrasaDex.enuSymbolType.enuSymSpread) Or (mnSymbolType = 11) Or (mnSymbolType = DrasaDex.enuSymbolType.enuSymOptionSpreadIndex)) Then
+		If ((mnSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeIndex) Or (mnSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeStockSpread) Or (mnSymbolType = 11) Or (mnSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeOptionSpreadIndex)) Then
 			oSymbol = New CSymbol
 			oSymbol.Initialize(msSymbol, msCountry, msExchange, mnSymbolType, "CRTData.CreateDP_EOD")
 			nTickSize = oSymbol.TickSize
@@ -362,7 +362,7 @@ Imports OTVotingEngine2016
 
 				'If the indicator is not using a future contract, get the dp based
 				'on the contract ticker.
-				If (goGlobals.Mode <> DrasaDex.enuMode.enuModeCOT) _
+				If (goGlobals.Mode <> DrasaDex.enuMode.COT_MODE) _
 									AndAlso goGlobals.OnDemand _
 									AndAlso (Len(goDataSymbolObject.PathName) = 0) Then
 					' The global symbol is set only outside COT mode, in on-demand mode, and when
@@ -408,7 +408,7 @@ Imports OTVotingEngine2016
 				End If
 
 				'Set the price factor of the created DP.
-				If (.oDP.SymbolType = DrasaDex.enuSymbolType.enuSymSpread) Then
+				If (.oDP.SymbolType = DrasaDex.enuSymbolType.enuSymbolTypeStockSpread) Then
 					' Spread DPs always use a price factor of 1.
 					.oDP.ProfitData.PriceFactor = 1
 				End If
@@ -479,7 +479,7 @@ Imports OTVotingEngine2016
 							' Charts get the initialize notice only while the DP holds no more
 							' than MinRecs bars. Other listeners always get it.
 							If Not (oNotify.IsChart) OrElse (.oDP.NumRec <= .MinRecs) Then
-								oNotify.NotifyChange(Me, enuDataChangedType.enuDataChangedTypeInitialize, .oPeriod.Periodicity, .oPeriod.Compression)
+								oNotify.NotifyChange(Me, enuDataChangedType.enuRTData_Initialize, .oPeriod.Periodicity, .oPeriod.Compression)
 							End If
 						End If
 					Next oNotify
@@ -540,7 +540,7 @@ Imports OTVotingEngine2016
 	End Sub
 	Private Sub SetWeeklySpreadDp(ByVal oDpD As CDP, ByRef oDPW As CDP)
 		' Only spread and option spread DPs are handled here.
-		If oDpD.SymbolType <> DrasaDex.enuSymbolType.enuSymSpread And oDpD.SymbolType <> DrasaDex.enuSymbolType.enuSymOptionSpread Then Exit Sub
+		If oDpD.SymbolType <> DrasaDex.enuSymbolType.enuSymbolTypeStockSpread And oDpD.SymbolType <> DrasaDex.enuSymbolType.enuSymbolTypeOptionSpread Then Exit Sub
 
 		Dim oCRTdp1, oCRTdp2 As CRTData
 		Dim oD1, oDpW1, oD2, oDpW2 As CDP
@@ -574,7 +574,7 @@ Imports OTVotingEngine2016
 		nNDX = PCRecord(DrasaDex.enuPeriodicity.enuPeriodDaily, 1)
 		' The weekly DP is filled from the daily, compression 1 DP.
 		oDPD = maryPCS(nNDX).oDP
-		If oDPD.SymbolType = DrasaDex.enuSymbolType.enuSymSpread Or oDPD.SymbolType = DrasaDex.enuSymbolType.enuSymOptionSpread Then
+		If oDPD.SymbolType = DrasaDex.enuSymbolType.enuSymbolTypeStockSpread Or oDPD.SymbolType = DrasaDex.enuSymbolType.enuSymbolTypeOptionSpread Then
 			SetWeeklySpreadDp(oDPD, oDPW)
 		Else
 			SetWeeklyDPFromLoadOTData(oDPD, oDPW)

@@ -1315,7 +1315,7 @@ Partial Public Class CSymbol
             ' CDbl accepts single, double and currency columns. CSngl accepts only single.
             Case enuFieldType.enuFieldTypeDouble
                 CheckFieldType = (fldCheck.Type = dao.DataTypeEnum.dbSingle Or fldCheck.Type = dao.DataTypeEnum.dbDouble Or fldCheck.Type = dao.DataTypeEnum.dbCurrency)
-            Case enuFieldType.CByt
+            Case enuFieldType.enuFieldTypeBinary
                 CheckFieldType = (fldCheck.Type = dao.DataTypeEnum.dbBinary)
             Case Else
                 'Raise an error.
@@ -1599,7 +1599,7 @@ Partial Public Class CSymbol
                     GetSymTable = "Stocks"
                 Case enuSymbolType.enuSymbolTypeGroup ' 2
                     GetSymTable = "Industries" 'Groups
-                Case enuSymbolType.sytCustomGroups ' 9
+                Case enuSymbolType.enuSymbolTypeComposite ' 9
                     GetSymTable = "CustomGroups"
                 Case enuSymbolType.enuSymbolTypeIndex ' 3
                     GetSymTable = "Indexes"
@@ -1652,7 +1652,7 @@ Partial Public Class CSymbol
                     ConvertSymbolTypeToString = TL("StockSpread")
                 Case enuSymbolType.enuSymbolTypeOption
                     ConvertSymbolTypeToString = TL("Option")
-                Case enuSymbolType.sytCustomGroups
+                Case enuSymbolType.enuSymbolTypeComposite
                     ConvertSymbolTypeToString = TL("Composite")
                 Case Else
                     ' Unknown types are shown with their number and are not passed through TL.

@@ -25,6 +25,9 @@ Public Module modMain
     Friend Const COTDATABASE As String = "\Database\cot32.otd"
     Friend Const SEASONALITYDATABASE As String = "\Database\season32.otd"
 
+    ' CSymbol.CheckFieldType: a field type it does not know.
+    Friend Const ERROR_INVALID_FIELD_TYPE As Integer = vbObjectError + 1001
+
     Public goAnalyzeServer As CAnalyzeServer
     Public goDataServer As CDataServer
     ' The shared symbol object the data loads point at the symbol they load (CRTData.CreateDP_EOD).

@@ -101,6 +101,9 @@ Public Enum enuMode
     ImRdWrOnly ' OTUtility2016.CMsgBox.MessageBox: centre the box on the window given
     AUDIT_MODE ' 014 CDrawFulcrum: audit and review read the newest bar like real trading
     REVIEW_MODE
+    EOD_MODE ' 015 CRTData: end-of-day data only, no realtime feed
+    COT_MODE ' 015 CRTData: the COT update run, which loads no realtime data
+    UPDATE_MODE ' 015 CDPMgr: the data update run
 End Enum
 
 ''' <summary>

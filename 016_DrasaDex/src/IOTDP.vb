@@ -20,4 +20,5 @@ Public Interface IOTDP
     Function ReduceDataByStartDate(ByVal dStartDate As Date) As Boolean
     Sub ProcessDP(ByVal bRecalc As Boolean, ByVal bNotify As Boolean, ByVal nStartRec As Integer, ByVal bRealTime As Boolean)
     Function GetSymbolObject() As INSSymbol
+    Function Copy(Optional ByVal nNumRec As Integer = Integer.MaxValue) As CNSDPBase
 End Interface

@@ -426,6 +426,7 @@ End Enum
     enuRTData_ReduceBarsPC
     enuRTData_StatusChanged
     enuRTData_StatusChangedPC ' same as above but calls ReduceApplication Charts afterwards
+    enuRTData_Initialize ' 015 CRTData: a period's series was (re)loaded
 End Enum
 
 #End Region

@@ -20,4 +20,8 @@ Public Enum enuSymbolType
     enuSymbolTypeForexBase = 12
     enuSymbolTypeOptionableEquity = 13
     enuSymbolTypeOptionableEquityV2 = 14
+    enuSymbolTypeCash = 15 ' 015: a commodity's cash (spot) series, with COT and seasonality like futures
+    enuSymbolTypeBondMaturity = 16
+    enuSymbolTypeOptionSpread = 17 ' 015 CRTData: a spread of options, weekly bars built like a spread's
+    enuSymbolTypeOptionSpreadIndex = 18
 End Enum

@@ -30,6 +30,7 @@ Public Class CDP
         Next
         oDP.SetPriceArr(lstDate.Count, lstO.ToArray(), lstH.ToArray(), lstL.ToArray(), lstC.ToArray(), lstV.ToArray(), lstDate.ToArray(), Nothing)
         oDP.PairDP1 = oDP1 : oDP.PairDP2 = oDP2
+        oDP.SpreadOperation = nOperation : oDP.RightEdgePairWeight1 = fWeight1 : oDP.RightEdgePairWeight2 = fWeight2
         Return oDP
     End Function
 

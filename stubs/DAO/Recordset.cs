@@ -29,6 +29,8 @@ namespace DAO
         string index;
 
         public Fields Fields { get; }
+        // The table's name for a recordset opened on a table by name, else the SQL it was opened with.
+        public string Name { get; }
         public EditModeEnum EditMode { get; private set; }
         public bool NoMatch { get; private set; }
 
@@ -37,9 +39,10 @@ namespace DAO
         internal Recordset(Database db, string source, bool readOnly)
         {
             this.db = db; this.readOnly = readOnly;
+            Name = source.Trim();
             string sql;
             var m = wholeTable.Match(source);
-            if (Regex.IsMatch(source, @"^\s*(\[[^\]]+\]|\w+)\s*$")) { table = source.Trim().Trim('[', ']'); sql = "SELECT rowid AS [MSysRowId], * FROM [" + table + "]"; }
+            if (Regex.IsMatch(source, @"^\s*(\[[^\]]+\]|\w+)\s*$")) { table = source.Trim().Trim('[', ']'); Name = table; sql = "SELECT rowid AS [MSysRowId], * FROM [" + table + "]"; }
             else if (m.Success) { table = m.Groups[1].Value.Trim('[', ']'); sql = Regex.Replace(Jet.Translate(source, null), @"^\s*SELECT\s+\*", "SELECT rowid AS [MSysRowId], *", RegexOptions.IgnoreCase); }
             else sql = Jet.Translate(source, null);
             var declared = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);

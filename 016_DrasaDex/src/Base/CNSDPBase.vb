@@ -23,6 +23,10 @@ Public Class CNSDPBase
     Public Property OptionData As IOptionable Implements INSDP.OptionData
     Public Property PairDP1 As CNSDPBase
     Public Property PairDP2 As CNSDPBase
+    ' A spread's operation and the weights of its two legs (015 builds the weekly spread from them).
+    Public Property SpreadOperation As enuSpreadOperation
+    Public Property RightEdgePairWeight1 As Single = 1
+    Public Property RightEdgePairWeight2 As Single = 1
     Public ReadOnly Property COTCmdtyData As Object
     Public ReadOnly Property SeasonalityData As Object
 
@@ -118,13 +122,33 @@ Public Class CNSDPBase
         Return True
     End Function
 
+    ' Adds the first nTicks ticks (time, price, volume) to the bars: a tick in the last bar's trade date updates
+    ' it, a later one starts a bar, an older one is left out. Returns the first record changed, -1 for none.
+    Public Function ProcessTicks(adTimes() As Date, afPrices() As Single, afVolume() As Single, nTicks As Integer) As Integer
+        Dim nFirst As Integer = -1
+        For i As Integer = 0 To nTicks - 1
+            Dim dBar As Date = If(moTradePeriod IsNot Nothing, moTradePeriod.MakeTradeDate(adTimes(i)), adTimes(i))
+            Dim nRec As Integer = mnNumRec - 1
+            If nRec >= 0 AndAlso madDate(nRec) = dBar Then
+                mafHigh(nRec) = Math.Max(mafHigh(nRec), afPrices(i)) : mafLow(nRec) = Math.Min(mafLow(nRec), afPrices(i))
+                mafClose(nRec) = afPrices(i) : mafVolume(nRec) += afVolume(i)
+            ElseIf nRec < 0 OrElse dBar > madDate(nRec) Then
+                nRec = AddBarsToDP(1, {afPrices(i)}, {afPrices(i)}, {afPrices(i)}, {afPrices(i)}, {afVolume(i)}, {dBar}, Nothing, False)
+            Else
+                Continue For
+            End If
+            If nFirst < 0 OrElse nRec < nFirst Then nFirst = nRec
+        Next
+        Return nFirst
+    End Function
+
     ' Redoes what a series derives from its bars after they changed from nStartRec on. A plain series derives
     ' nothing (its time offsets are its records), so only series that keep derived data override it.
     Public Overridable Sub ProcessDP(bRecalc As Boolean, bNotify As Boolean, nStartRec As Integer, bRealTime As Boolean) Implements IOTDP.ProcessDP
     End Sub
 
-    ' A series of the same symbol and period holding the first nNumRec bars.
-    Public Function Copy(nNumRec As Integer) As CNSDPBase
+    ' A series of the same symbol and period holding the first nNumRec bars (all by default).
+    Public Function Copy(Optional nNumRec As Integer = Integer.MaxValue) As CNSDPBase Implements IOTDP.Copy
         Return CopyRange(0, Math.Min(nNumRec, mnNumRec) - 1)
     End Function
 
