@@ -376,6 +376,12 @@ Imports OTVotingEngine2016
 				oDPLoaded = CType(goOTProcessCallback.LoadOTDataNET(goDataSymbolObject, dDate, _
 														CType(-1, DrasaDex.enuSymbolType), .oPeriod, _
 														bLoadedAdjustNumRec, dLoadedStartDate), CDP)
+				If (oDPLoaded Is Nothing) Then
+					' The host served no bars: the daily bars are read from the data files through the load/save object.
+					Dim bDataIsOld As Boolean, dLastSaved, dRequested As Date
+					LoadRTData(DrasaDex.enuPeriodicity.enuPeriodDaily, 1, Date.MinValue, 0, oDPLoaded, msExchange, False, bDataIsOld, dLastSaved, dRequested)
+					If (oDPLoaded IsNot Nothing) AndAlso (oDPLoaded.NumRec = 0) Then oDPLoaded = Nothing
+				End If
 
 				' With no loaded data, an empty DP is kept so that later requests find one.
 				If (oDPLoaded Is Nothing) Then
