@@ -368,7 +368,7 @@ Partial Public Class CAnalyze
         'based on whether symbol is in focuslist, invoke read from db (TBD) or default names
 
         If Not moSymbol.InFocusList Then
-            tSettings.nAnalyzedStrategies = enuAnalyzedStrategies.All
+            tSettings.nAnalyzedStrategies = enuAnalyzedStrategies.enuAll
             Exit Sub
         End If
 
@@ -377,12 +377,12 @@ Partial Public Class CAnalyze
         Dim sStrategies As String = Trim(moSymbol.GetString("Strategies"))
         ' Both keywords match case-insensitively. An empty strategy string means all strategies.
         If StrComp(sStrategies, "(none)", CompareMethod.Text) = 0 Then
-            tSettings.nAnalyzedStrategies = enuAnalyzedStrategies.None
+            tSettings.nAnalyzedStrategies = enuAnalyzedStrategies.enuNone
         ElseIf StrComp(sStrategies, "(all)", CompareMethod.Text) = 0 Or Len(sStrategies) = 0 Then
-            tSettings.nAnalyzedStrategies = enuAnalyzedStrategies.All
+            tSettings.nAnalyzedStrategies = enuAnalyzedStrategies.enuAll
         Else
             Dim sStrategy() As String
-            tSettings.nAnalyzedStrategies = enuAnalyzedStrategies.ASL
+            tSettings.nAnalyzedStrategies = enuAnalyzedStrategies.enuSpecified
             ' remove trailing slash before split
             If Len(sStrategies) > 1 Then
                 ' Stripping one trailing backslash keeps Split from producing an empty last entry,
@@ -406,7 +406,7 @@ Partial Public Class CAnalyze
 
             ' In predictor training mode, symbols are processed even when absent from the focus
             ' list and dynamic scan list.
-            If goGlobals.Mode <> enuMode.PredictorTraining Then
+            If goGlobals.Mode <> enuMode.PREDICTOR_TRAINING_MODE Then
                 If Not moSymbol.SymbolExistsInFL(msSymbol, False) Then
                     If Not goProfile.ContainsDynamicScanSymbol(goOTProcessCallback.FLActiveListId(), msSymbol) Then
                         ' if symbol no longer on the focus list or dynamic list, don't work on it
@@ -424,7 +424,7 @@ Partial Public Class CAnalyze
             ' we wan't to know if we are suppose to force
             ' or if we haven't loaded any data yet then we
             ' no that bars have been updated
-            Dim bBarsUpdated As Boolean = (moData.DataLoadDone Or goProfile.IsEODProfile Or goProfile.IsTestProfile Or nTrainingPass = enuNeuralNetworkPass.NeuroGroup Or nTrainingPass = enuNeuralNetworkPass.NeuroIndividual Or nTrainingPass = enuNeuralNetworkPass.EvaluateModel)
+            Dim bBarsUpdated As Boolean = (moData.DataLoadDone Or goProfile.IsEODProfile Or goProfile.IsTestProfile Or nTrainingPass = enuNeuralNetworkPass.enuTrain Or nTrainingPass = enuNeuralNetworkPass.enuTrainPerSymbol Or nTrainingPass = enuNeuralNetworkPass.enuCollectData)
             If bBarsUpdated Or bForce Then
                 ' update the options data
                 UpdateOptionsData()
@@ -459,14 +459,14 @@ Partial Public Class CAnalyze
             UpdateOptionsData()
 
             ' always update with the backtest
-            If moData.DataLoadDone Or goProfile.ProfileMode = enuProfileMode.Real_Time_Test Then
+            If moData.DataLoadDone Or goProfile.ProfileMode = enuProfileMode.enuTest Then
                 ' A needed backtest replaces the periodic update. The early exit skips the setup
                 ' columns, client notification, focus list refresh and the ProcessMajor reset.
                 If NeedToTest() Then
                     'ensure offsets and begin/end same as indicators so that all arrays the same size
                     ResetOffset()
                     ' A forced full run is used here so the rerun backtest is not skipped.
-                    RunSignals(True, enuNeuralNetworkPass.FullRun, False)
+                    RunSignals(True, enuNeuralNetworkPass.enuAnalyze, False)
                     Exit Sub
                 End If
             End If

@@ -96,7 +96,7 @@ Partial Public Class CAnalyze
         sOriginalSymbol = oDP.Symbol
         oIndicator.SetSymbol(sLabel)
 
-        If goGlobals.Mode = enuMode.LAB Then
+        If goGlobals.Mode = enuMode.LAB_MODE Then
             'LabMode
             sSymbol = oDP.Symbol & CType(oDP.Periodicity, Integer).ToString.PadLeft(3, "0"c) & "_" & oDP.Compression.ToString.PadLeft(3, "0"c) & CStr(oIndicator.GetHashCode)
             If moIndicatorColObjects.ContainsKey(sSymbol) = False Then
@@ -137,7 +137,7 @@ Partial Public Class CAnalyze
 
 
         Dim nLen As Integer
-        If goGlobals.Mode = enuMode.LAB Then
+        If goGlobals.Mode = enuMode.LAB_MODE Then
             ' In lab mode the value is read at the lab market date rather than the last bar. A
             ' date not found ends the call with False.
             nLen = oDP.FindRecordByDate(mdMarketDate)
@@ -248,7 +248,7 @@ Partial Public Class CAnalyze
                 End If
             End If
             goOTProcessCallback.frmFocusListDataChangedSetup()
-            If goProfile.ProfileMode = enuProfileMode.SINGLE_SYMBOL Then
+            If goProfile.ProfileMode = enuProfileMode.enuSingleSymbol Then
                 ' In single-symbol mode, the row for this symbol is refreshed directly as well.
                 goOTProcessCallback.frmFocusListRefreshRow(msSymbol, msCountry, msExchange, mnSymbolType)
             End If
@@ -325,7 +325,7 @@ Partial Public Class CAnalyze
                 End If
             End If
             goOTProcessCallback.frmFocusListDataChangedSetup()
-            If goProfile.ProfileMode = enuProfileMode.SINGLE_SYMBOL Then
+            If goProfile.ProfileMode = enuProfileMode.enuSingleSymbol Then
                 goOTProcessCallback.frmFocusListRefreshRow(msSymbol, msCountry, msExchange, mnSymbolType)
             End If
         End If
@@ -368,7 +368,7 @@ Partial Public Class CAnalyze
                 UpdateProfileDSSStatsData("", nPeriodicity, nCompression, nDSSRank)
             End If
             goOTProcessCallback.frmFocusListDataChangedSetup()
-            If goProfile.ProfileMode = enuProfileMode.SINGLE_SYMBOL Then
+            If goProfile.ProfileMode = enuProfileMode.enuSingleSymbol Then
                 goOTProcessCallback.frmFocusListRefreshRow(msSymbol, msCountry, msExchange, mnSymbolType)
             End If
 

@@ -488,7 +488,7 @@ Partial Public Class CAnalyze
 
     End Sub
 
-    Private Sub UpdateSymbolPatternStats(ByVal oDP As DrasaDex.INSDP, ByVal nStrength As DrasaDex.enuPatternPower)
+    Private Sub UpdateSymbolPatternStats(ByVal oDP As DrasaDex.IOTDP, ByVal nStrength As DrasaDex.enuPatternPower)
 
         Dim dStartDate As Date
         Dim sFLTable As String
@@ -504,7 +504,7 @@ Partial Public Class CAnalyze
         ' and the strength lies strictly between sysPatternNull and sysPatternNFI.
         ' UpdateSymbolPatternStatsFL filters on the date under a similar test that checks
         ' LabModePatternStats instead of LabShowPatterns.
-        If goGlobals.LabModeBegin And goGlobals.LabShowPatterns And nStrength < DrasaDex.enuPatternPower.sysPatternNFI And nStrength > DrasaDex.enuPatternPower.sysPatternNull Then
+        If goGlobals.LabModeBegin And goGlobals.LabShowPatterns And nStrength <= DrasaDex.enuPatternPower.enuPatternPower5 And nStrength > DrasaDex.enuPatternPower.enuPatternPowerOff Then
             dStartDate = goTradePeriodMgr.MakeTradeDate(oDP.Country, oDP.Exchange, goGlobals.OT_Now, oDP.Period.BasePeriodicity, oDP.Period.BaseCompression)
         End If
 
@@ -540,7 +540,7 @@ Partial Public Class CAnalyze
     End Sub
 
 
-    Private Sub UpdateSymbolPatternStatsFL(ByVal oDP As DrasaDex.INSDP, ByVal sFLTable As String, ByVal sStatsTable As String, ByVal dDate As Date, ByVal nStr As DrasaDex.enuPatternPower)
+    Private Sub UpdateSymbolPatternStatsFL(ByVal oDP As DrasaDex.IOTDP, ByVal sFLTable As String, ByVal sStatsTable As String, ByVal dDate As Date, ByVal nStr As DrasaDex.enuPatternPower)
 
         Dim sSQL As String
 
@@ -559,7 +559,7 @@ Partial Public Class CAnalyze
 
         sSQL = sSQL & _
                "Where " & sStatsTable & ".[Symbol] = '" & SQLFixup(oDP.Symbol) & "' AND " & sStatsTable & ".[Country] = '" & SQLFixup(oDP.Country) & "' AND " & sStatsTable & ".[Exchange] = '" & SQLFixup(oDP.Exchange) & "' AND " & sStatsTable & ".[SymbolType] = " & CStr(oDP.SymbolType) & " AND " & sStatsTable & ".[Periodicity] = " & CStr(oDP.Periodicity) & " AND " & sStatsTable & ".[Compression] = " & CStr(oDP.Compression)
-        If goGlobals.LabModeBegin And goGlobals.LabModePatternStats And nStr < DrasaDex.enuPatternPower.sysPatternNFI And nStr > DrasaDex.enuPatternPower.sysPatternNull Then
+        If goGlobals.LabModeBegin And goGlobals.LabModePatternStats And nStr <= DrasaDex.enuPatternPower.enuPatternPower5 And nStr > DrasaDex.enuPatternPower.enuPatternPowerOff Then
             ' Jet date literals need the #...# form in US format, whatever the locale.
             sSQL = sSQL & " AND " & sStatsTable & ".[Date] = #" & DateFormatToUS(dDate) & "#"
         End If
@@ -583,7 +583,7 @@ Partial Public Class CAnalyze
         nStr = goToolBars.TB.PatternPower
 
         'have to add to the pattern database to keep pattern stable over time
-        nProcStr = DrasaDex.enuPatternPower.sysPatternOTNL
+        nProcStr = DrasaDex.enuPatternPower.enuPatternPower1
 
         ' Walks the strengths from sysPatternOTNL through sysPatternOT in steps of one, so every
         ' integer value in that range is visited. The loop body runs at least once, so the
@@ -608,11 +608,11 @@ Partial Public Class CAnalyze
 
             nProcStr = nProcStr + 1
 
-        Loop While nProcStr <= DrasaDex.enuPatternPower.sysPatternOT
+        Loop While nProcStr <= DrasaDex.enuPatternPower.enuPatternPower5
 
         ' A toolbar strength outside the walked range still gets its focus-list update here.
         ' sysPatternNull gets none.
-        If bProcessedPattern = False And nStr <> DrasaDex.enuPatternPower.sysPatternNull Then
+        If bProcessedPattern = False And nStr <> DrasaDex.enuPatternPower.enuPatternPowerOff Then
             If bFirstSymbol = False Then
                 Call CheckPatternStatsSymbol(oDP)
             End If
@@ -623,14 +623,14 @@ Partial Public Class CAnalyze
 
     End Function
 
-    Private Sub CheckPatternStatsSymbol(ByVal oDP As DrasaDex.INSDP)
+    Private Sub CheckPatternStatsSymbol(ByVal oDP As DrasaDex.IOTDP)
 
         Dim nStr As DrasaDex.enuPatternPower
         Dim rsPatternStats As dao.Recordset
         Dim sSQL As String
 
         'put in new symbol into tables if need be...
-        nStr = DrasaDex.enuPatternPower.sysPatternNull
+        nStr = DrasaDex.enuPatternPower.enuPatternPowerOff
         ' Covers every strength table from sysPatternNull through sysPatternOT. A missing row for
         ' this symbol and timeframe is added with a null strength, a null direction and 0 bars,
         ' which gives the inner join in UpdateSymbolPatternStatsFL a row to copy.
@@ -652,15 +652,15 @@ Partial Public Class CAnalyze
                 rsPatternStats.Fields("Periodicity").Value = oDP.Periodicity
                 rsPatternStats.Fields("Compression").Value = oDP.Compression
 
-                rsPatternStats.Fields("STR").Value = DrasaDex.enuPatternPower.sysPatternNull
-                rsPatternStats.Fields("PD").Value = DrasaDex.enuPatternDirection.sysPatternDirNull
+                rsPatternStats.Fields("STR").Value = DrasaDex.enuPatternPower.enuPatternPowerOff
+                rsPatternStats.Fields("PD").Value = DrasaDex.enuPatternDirection.enuNone
                 rsPatternStats.Fields("Pbars").Value = 0
 
                 rsPatternStats.Update(dao.UpdateCriteriaEnum.dbUpdateRegular, False)
             End If
             rsPatternStats.Close()
             nStr = nStr + 1
-        Loop While nStr <= DrasaDex.enuPatternPower.sysPatternOT
+        Loop While nStr <= DrasaDex.enuPatternPower.enuPatternPower5
 
 
     End Sub

@@ -72,7 +72,7 @@ Partial Public Class CAnalyze
             bAllStrategies = Len(sStrategy) = 0
 
             If bAllStrategies Then
-                If goProfile.ProfileMode = enuProfileMode.eTrading And _
+                If goProfile.ProfileMode = enuProfileMode.enuRT And _
                         nPeriodicity = enuPeriodicity.enuPeriodDaily Then
                     moData.UpdateSymbolPriceData(moSymbol)
                 End If
@@ -225,8 +225,8 @@ Partial Public Class CAnalyze
                 If oPatternInfo Is Nothing Then
                     qdStats.Parameters("parPAT").Value = ""
                     qdStats.Parameters("parPNAME").Value = ""
-                    qdStats.Parameters("parSTR").Value = enuPatternPower.eNone
-                    qdStats.Parameters("parPD").Value = enuPatternDirection.eNA
+                    qdStats.Parameters("parSTR").Value = enuPatternPower.enuPatternPowerOff
+                    qdStats.Parameters("parPD").Value = enuPatternDirection.enuNone
                 Else
                     qdStats.Parameters("parPAT").Value = oPatternInfo.FinalShortName(ePatternPower)
                     qdStats.Parameters("parPNAME").Value = oPatternInfo.FinalPattern(ePatternPower)
@@ -443,7 +443,7 @@ Partial Public Class CAnalyze
                 oAnalysis = Me
 
                 Try
-                    oAnalysis.RunAnalysis(False, False, enuNeuralNetworkPass.eNONE, True)
+                    oAnalysis.RunAnalysis(False, False, enuNeuralNetworkPass.enuAnalyze, True)
                 Finally
                     ' Cleared in Finally so an exception in the analysis cannot leave further
                     ' updates blocked forever.
@@ -460,13 +460,13 @@ Partial Public Class CAnalyze
                 ' Since an important field may have changed in the data, such that old data
                 ' no longer reflects the way the current data objects are behaving, we
                 ' should perform an analysis of the pattern, strategy, etc.
-                oAnalysis.RunAnalysis(False, False, enuNeuralNetworkPass.eNONE, True)
+                oAnalysis.RunAnalysis(False, False, enuNeuralNetworkPass.enuAnalyze, True)
             Case enuDataChangedType.eSymbolUpdate
 
                 ' Re-initialize.
                 Initialize()
 
-                If goProfile.ProfileMode = enuProfileMode.eTesting Then
+                If goProfile.ProfileMode = enuProfileMode.enuTest Then
 
                     mdUpdatedBackTest = #1/1/1998#
 

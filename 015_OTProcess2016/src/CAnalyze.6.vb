@@ -483,8 +483,8 @@ Partial Public Class CAnalyze
     Private Sub DumpLabSignals(ByVal oAnalyze As CAnalyze, ByVal oDP As COTDPBase, ByVal oTP As INSTradePeriodPC, ByVal oSignals As INSVotingSignals, ByRef tSettings As TypeAnalyzeSettings, ByVal sStrategy As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal oPatternInfo As CPatternInfo)
         If Not goGlobals.LabmodeDump Then Exit Sub
         goProcess.ProcessMajor = TL("%1: Saving Labmode signals: %2", oAnalyze.Symbol, IIf(Len(sStrategy) = 0, "All Strategies", sStrategy))
-        Dim oDPData As INSDP
-        Dim oDPModel As INSDP
+        Dim oDPData As IOTDP
+        Dim oDPModel As IOTDP
         Dim dCurDate As DateTime
         Dim dEndDate As DateTime
         Dim dPrevDate As DateTime

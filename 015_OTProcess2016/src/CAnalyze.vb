@@ -127,7 +127,7 @@ Imports OTUtility2016
 
         Dim nPCIndex As Integer
 
-        Dim oNSDP As INSDP
+        Dim oNSDP As IOTDP
         Dim oSignals As INSVotingSignals
         Dim oCloseSignals As INSVotingSignals
 

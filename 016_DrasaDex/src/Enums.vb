@@ -104,6 +104,7 @@ Public Enum enuMode
     EOD_MODE ' 015 CRTData: end-of-day data only, no realtime feed
     COT_MODE ' 015 CRTData: the COT update run, which loads no realtime data
     UPDATE_MODE ' 015 CDPMgr: the data update run
+    PREDICTOR_TRAINING_MODE ' 015 CAnalyze: training the predictors, which analyzes symbols off the focus list too
 End Enum
 
 ''' <summary>

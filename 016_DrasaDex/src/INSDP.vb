@@ -32,6 +32,8 @@ Public Interface INSDP
     ReadOnly Property ArrDate() As Date()
 
 
+    ReadOnly Property Open(ByVal lRec As Integer) As Single
+
     'UICOMPLETED
     ReadOnly Property High(ByVal lRec As Integer) As Single
 

@@ -9,4 +9,5 @@ Public Enum enuProfileMode
     [enuEOD] = 0
     [enuRT] = 1
     [enuTest] = 2
+    [enuSingleSymbol] = 3 ' 015 CAnalyze: a one-symbol profile, whose focus-list row is refreshed at once
 End Enum

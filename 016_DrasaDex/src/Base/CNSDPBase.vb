@@ -273,7 +273,7 @@ Public Class CNSDPBase
         End Get
     End Property
 
-    Public ReadOnly Property Open(lRec As Integer) As Single
+    Public ReadOnly Property Open(lRec As Integer) As Single Implements INSDP.Open
         Get
             Return mafOpen(lRec)
         End Get
