@@ -108,6 +108,57 @@ Partial Public Class CRTData
 		End Get
 	End Property
 
+	' The trade period of the period/compression.
+	Public ReadOnly Property TP(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As INSTradePeriodPC
+		Get
+			Return maryPCS(PCRecord(nPeriodicity, nCompression)).oTradePeriodPC
+		End Get
+	End Property
+
+	' True once every period has its bars.
+	Public ReadOnly Property DataLoadDone() As Boolean
+		Get
+			For i As Integer = 0 To mnPCCount - 1
+				If Not maryPCS(i).InitialDataLoaded OrElse maryPCS(i).DataLoadIsPending Then Return False
+			Next
+			Return mnPCCount > 0
+		End Get
+	End Property
+
+	' Groups are their own class, funds trade as ETFs, the rest are plain symbols.
+	Public ReadOnly Property SymbolClass() As enuSymbolClass
+		Get
+			If mnSymbolType = enuSymbolType.enuSymbolTypeGroup Then Return enuSymbolClass.enuGroup
+			If mnSymbolType = enuSymbolType.enuSymbolTypeFund Then Return enuSymbolClass.enuETF
+			Return enuSymbolClass.enuDefault
+		End Get
+	End Property
+
+	Public ReadOnly Property IsETFSymbol() As Boolean
+		Get
+			Return (SymbolClass And enuSymbolClass.enuETF) <> 0
+		End Get
+	End Property
+
+	' The symbol the group statistics compare with: the symbol's index.
+	Public ReadOnly Property RelativeSymbol() As String
+		Get
+			Dim oSymbol As New CSymbol
+			oSymbol.SymType = mnSymbolType
+			oSymbol.SetSymbol(msSymbol, "CRTData.RelativeSymbol")
+			Return oSymbol.GetFieldString("IndexSymbol")
+		End Get
+	End Property
+
+	' Writes the last daily bar to the symbol's price fields.
+	Public Sub UpdateSymbolPriceData(ByVal oSymbol As CSymbol)
+		Dim i As Integer = PCRecordIndex(enuPeriodicity.enuPeriodDaily, 1)
+		If i < 0 OrElse maryPCS(i).oDP Is Nothing OrElse maryPCS(i).oDP.NumRec = 0 Then Exit Sub
+		Dim oDP As CDP = maryPCS(i).oDP, n As Integer = maryPCS(i).oDP.NumRec - 1
+		oSymbol.SetField("Open", oDP.Open(n)) : oSymbol.SetField("High", oDP.High(n)) : oSymbol.SetField("Low", oDP.Low(n))
+		oSymbol.SetField("Close", oDP.Close(n)) : oSymbol.SetField("Volume", oDP.Volume(n)) : oSymbol.SetField("Updated", oDP.Date(n))
+	End Sub
+
 	' ---- periods ----
 
 	' The record of the period/compression, -1 when the symbol has none.

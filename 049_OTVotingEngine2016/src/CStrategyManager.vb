@@ -142,7 +142,7 @@ Public Class CStrategyManager
         End Get
     End Property
 
-    Public Function StrategyLoaded(ByVal sStrategy As String) As Boolean
+    Public Function StrategyLoaded(ByVal sStrategy As String) As Boolean Implements IStrategyManager.StrategyLoaded
         Return GetStrategy(sStrategy) IsNot Nothing
     End Function
 
@@ -172,6 +172,20 @@ Public Class CStrategyManager
         Dim oStrategy As CStrategyMain = GetStrategy(sStrategy)
         If oStrategy Is Nothing OrElse Not oStrategy.Enabled Then Return Nothing
         Return oStrategy.GetSignals(oDP, oIndicators)
+    End Function
+
+    ' The stored analysis results of a symbol: AppPath\Results (ResultsDSS for the DSS analysis)\<symbol key>.
+    Public Function GetResult(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal bDSS As Boolean) As CVotingResultBase Implements IStrategyManager.GetResult
+        Dim sKey As String = String.Join("_", sSymbol, sCountry, sExchange, CInt(nSymbolType).ToString())
+        For Each c As Char In Path.GetInvalidFileNameChars() : sKey = sKey.Replace(c, "-"c) : Next
+        Return New CVotingResultBase(Path.Combine(modAppUtils.AppPath(), If(bDSS, "ResultsDSS", "Results"), sKey))
+    End Function
+
+    ' Signals written by CVotingSignalsBase.ToBinary, read back.
+    Public Function GetSignals(ByVal oReader As BinaryReader, ByVal adDates() As Date, ByVal oConditions As CConditionManager) As CVotingSignalsBase Implements IStrategyManager.GetSignals
+        Dim oSignals As New CVotingSignals
+        oSignals.ReadBinary(oReader, adDates, oConditions)
+        Return oSignals
     End Function
 
     Public Sub AddPeriod(ByVal oPeriod As CPeriod) Implements IStrategyManager.AddPeriod

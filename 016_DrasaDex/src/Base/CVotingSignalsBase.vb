@@ -21,7 +21,25 @@ Public Class CVotingSignalsBase
     Public Property Name As String = ""
     Public Property SymbolType As enuSymbolType
     Public Property Symbol As String = ""
+    Public Property Country As String = ""
+    Public Property Exchange As String = ""
     Public Property Database As dao.Database
+
+    Public Sub SetSymbol(ByVal sSymbol As String)
+        Symbol = sSymbol
+    End Sub
+
+    Public Sub SetCountry(ByVal sCountry As String)
+        Country = sCountry
+    End Sub
+
+    Public Sub SetExchange(ByVal sExchange As String)
+        Exchange = sExchange
+    End Sub
+
+    Public Sub SetSymbolType(ByVal nSymbolType As enuSymbolType)
+        SymbolType = nSymbolType
+    End Sub
 
     Private Function PeriodSignals(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As CPeriodSignals
         Dim sKey As String = CInt(nPeriodicity) & "_" & nCompression
@@ -207,7 +225,7 @@ Public Class CVotingSignalsBase
     ' Writes every period's vote line, statistics and orders, then the children, for ReadBinary.
     Public Sub ToBinary(ByVal oWriter As BinaryWriter, ByVal oPrices As CNSDPBase, ByVal bVoteLine As Boolean, ByVal bIndicators As Boolean, ByVal bConditions As Boolean,
                         ByVal bPatterns As Boolean, ByVal bSetups As Boolean, ByVal nVersion As Integer, ByVal oConditions As CConditionManager)
-        oWriter.Write(Name) : oWriter.Write(CInt(SymbolType)) : oWriter.Write(Symbol)
+        oWriter.Write(Name) : oWriter.Write(CInt(SymbolType)) : oWriter.Write(Symbol) : oWriter.Write(Country) : oWriter.Write(Exchange)
         oWriter.Write(mcolPeriods.Count)
         For Each kv As KeyValuePair(Of String, CPeriodSignals) In mcolPeriods
             Dim o As CPeriodSignals = kv.Value
@@ -229,7 +247,7 @@ Public Class CVotingSignalsBase
 
     ' Reads what ToBinary wrote; the orders' signal bars are found again by date in adDates.
     Public Overridable Sub ReadBinary(ByVal oReader As BinaryReader, ByVal adDates() As Date, ByVal oConditions As CConditionManager)
-        Name = oReader.ReadString() : SymbolType = CType(oReader.ReadInt32(), enuSymbolType) : Symbol = oReader.ReadString()
+        Name = oReader.ReadString() : SymbolType = CType(oReader.ReadInt32(), enuSymbolType) : Symbol = oReader.ReadString() : Country = oReader.ReadString() : Exchange = oReader.ReadString()
         mcolPeriods.Clear() : mcolChildren.Clear()
         For nPeriod As Integer = 1 To oReader.ReadInt32()
             Dim o As New CPeriodSignals
