@@ -111,7 +111,7 @@ Imports OTUtility2016
             ' Only the minimized state is reported. Restoring the window does not change
             ' mdiWindowState here.
             If Me.WindowState = System.Windows.Forms.FormWindowState.Minimized Then
-                goOTProcessCallback.mdiWindowState = 1
+                goOTProcessCallback.mdiWindowState = System.Windows.Forms.FormWindowState.Minimized
             End If
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)

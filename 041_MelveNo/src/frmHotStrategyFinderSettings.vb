@@ -273,7 +273,7 @@ Friend Class frmHotStrategyFinderSettings
            OTUtility2016.CGrid.LoadGrid(oINI, tdbStrategies, anGridWidthArray)
 
            ' Instantiate Strategy grid object
-           moGridStrategies = New OTUtility2016.CGrid(Me.tdbStrategies, OTUtility2016.CGrid.enuMultiSelect.MultipleSimple, True)
+           moGridStrategies = New OTUtility2016.CGrid(Me.tdbStrategies, OTUtility2016.CGrid.enuMultiSelect.Simple, True)
            moGridStrategies.PageOneRow = True
 
            Me.tdbStrategies.MarqueeStyle = C1.Win.C1TrueDBGrid.MarqueeEnum.NoMarquee
@@ -303,17 +303,17 @@ Friend Class frmHotStrategyFinderSettings
            optAllLists.Checked = CBool(tSettings.nList = 2)
 
            ' Evaluate these trades in:
-           optBackTest.Checked = CBool(tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.BACKTESTDATA)
-           optForwardTest.Checked = CBool(tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.FORWARDTESTDATA)
-           ' The Both option is stored as STARTFORWARD.
-           optBothBTFT.Checked = CBool(tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.STARTFORWARD)
+           optBackTest.Checked = CBool(tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.enuBackTest)
+           optForwardTest.Checked = CBool(tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.enuForwardTest)
+           ' The Both option is stored as enuBoth.
+           optBothBTFT.Checked = CBool(tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.enuBoth)
 
            ' Trades to Evaluate
-           optLongs.Checked = CBool(tSettings.nTradeType = DrasaDex.enuTradeTypes.Longs)
-           optShorts.Checked = CBool(tSettings.nTradeType = DrasaDex.enuTradeTypes.Shorts)
+           optLongs.Checked = CBool(tSettings.nTradeType = DrasaDex.enuTradeTypes.enuLongs)
+           optShorts.Checked = CBool(tSettings.nTradeType = DrasaDex.enuTradeTypes.enuShorts)
            ' Both is stored as the bitwise Or of Shorts and Longs, and GetSettings writes the
            ' same combination back.
-           optBothLS.Checked = CBool(tSettings.nTradeType = (DrasaDex.enuTradeTypes.Shorts Or DrasaDex.enuTradeTypes.Longs))
+           optBothLS.Checked = CBool(tSettings.nTradeType = (DrasaDex.enuTradeTypes.enuShorts Or DrasaDex.enuTradeTypes.enuLongs))
 
            ' Number of Test Segments
            nudTestBins.Value = CDec(tSettings.nNumBins)
@@ -344,14 +344,14 @@ Friend Class frmHotStrategyFinderSettings
            txtNumPlot.Text = tSettings.nPlotTop.ToString
 
            '''' Strategy Type
-           optMechanicalExits.Checked = CBool(tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.Mechanical)
-           optReversalExits.Checked = CBool(tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.MarketReversal)
-           optBothExits.Checked = CBool(tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.All)
+           optMechanicalExits.Checked = CBool(tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.enuMechanical)
+           optReversalExits.Checked = CBool(tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.enuNextPivotPoint)
+           optBothExits.Checked = CBool(tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.enuAny)
 
            '''' Strategy Optimization
-           optNonOptimized.Checked = CBool(tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.PureFunction)
-           optOptimized.Checked = CBool(tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.Optimized)
-           optBothOptimized.Checked = CBool(tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.Both)
+           optNonOptimized.Checked = CBool(tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.enuNonOptimized)
+           optOptimized.Checked = CBool(tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.enuOptimized)
+           optBothOptimized.Checked = CBool(tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.enuAny)
 
 
            '''' Strategies
@@ -374,29 +374,29 @@ Friend Class frmHotStrategyFinderSettings
            ' Run Strategies On
            Select Case True
                Case optCurrentList.Checked
-                   tSettings.nList = DrasaDex.enuListRunOptions.ListRunOptionCurrentList
+                   tSettings.nList = DrasaDex.enuListRunOptions.enuCurrentList
                Case optAllLists.Checked
-                   tSettings.nList = DrasaDex.enuListRunOptions.ListRunOptionEntireProfile
+                   tSettings.nList = DrasaDex.enuListRunOptions.enuAllListsInProfile
            End Select
 
            ' Evaluate these trades in:
            Select Case True
                Case optBackTest.Checked
-                   tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.BACKTESTDATA
+                   tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.enuBackTest
                Case optForwardTest.Checked
-                   tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.FORWARDTESTDATA
+                   tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.enuForwardTest
                Case optBothBTFT.Checked
-                   tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.STARTFORWARD
+                   tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.enuBoth
            End Select
 
            ' Trades to Evaluate
            Select Case True
                Case optLongs.Checked
-                   tSettings.nTradeType = DrasaDex.enuTradeTypes.Longs
+                   tSettings.nTradeType = DrasaDex.enuTradeTypes.enuLongs
                Case optShorts.Checked
-                   tSettings.nTradeType = DrasaDex.enuTradeTypes.Shorts
+                   tSettings.nTradeType = DrasaDex.enuTradeTypes.enuShorts
                Case optBothLS.Checked
-                   tSettings.nTradeType = CType((DrasaDex.enuTradeTypes.Shorts Or DrasaDex.enuTradeTypes.Longs), DrasaDex.enuTradeTypes)
+                   tSettings.nTradeType = CType((DrasaDex.enuTradeTypes.enuShorts Or DrasaDex.enuTradeTypes.enuLongs), DrasaDex.enuTradeTypes)
            End Select
 
            ' Number of Test Segments
@@ -415,21 +415,21 @@ Friend Class frmHotStrategyFinderSettings
            '''' Strategy Type
            Select Case True
                Case optMechanicalExits.Checked
-                   tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.Mechanical
+                   tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.enuMechanical
                Case optReversalExits.Checked
-                   tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.MarketReversal
+                   tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.enuNextPivotPoint
                Case optBothExits.Checked
-                   tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.All
+                   tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.enuAny
            End Select
 
            '''' Strategy Optimization
            Select Case True
                Case optNonOptimized.Checked
-                   tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.PureFunction
+                   tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.enuNonOptimized
                Case optOptimized.Checked
-                   tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.Optimized
+                   tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.enuOptimized
                Case optBothOptimized.Checked
-                   tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.Both
+                   tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.enuAny
            End Select
 
 
@@ -523,21 +523,21 @@ Friend Class frmHotStrategyFinderSettings
            ' Where strategy type is concerned
            Select Case True
                Case optMechanicalExits.Checked
-                   nStrategyExitType = DrasaDex.enuStrategyExitType.Mechanical
+                   nStrategyExitType = DrasaDex.enuStrategyExitType.enuMechanical
                Case optReversalExits.Checked
-                   nStrategyExitType = DrasaDex.enuStrategyExitType.MarketReversal
+                   nStrategyExitType = DrasaDex.enuStrategyExitType.enuNextPivotPoint
                Case optBothExits.Checked
-                   nStrategyExitType = DrasaDex.enuStrategyExitType.All
+                   nStrategyExitType = DrasaDex.enuStrategyExitType.enuAny
            End Select
 
            '''' Strategy Optimization
            Select Case True
                Case optNonOptimized.Checked
-                   nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.PureFunction
+                   nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.enuNonOptimized
                Case optOptimized.Checked
-                   nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.Optimized
+                   nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.enuOptimized
                Case optBothOptimized.Checked
-                   nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.Both
+                   nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.enuAny
            End Select
 
        End Sub
@@ -554,11 +554,11 @@ Friend Class frmHotStrategyFinderSettings
            Dim sStrategyOptimizationRowFilter As String
 
            Select Case nStrategyExitType
-               Case DrasaDex.enuStrategyExitType.All
+               Case DrasaDex.enuStrategyExitType.enuAny
                    sStrategyExitRowFilter = ""
-               Case DrasaDex.enuStrategyExitType.Mechanical
+               Case DrasaDex.enuStrategyExitType.enuMechanical
                    sStrategyExitRowFilter = "[MechanicalExits] = True"
-               Case DrasaDex.enuStrategyExitType.MarketReversal
+               Case DrasaDex.enuStrategyExitType.enuNextPivotPoint
                    sStrategyExitRowFilter = "[MechanicalExits] = False"
 
                ' An exit type outside the three listed values adds no exit criterion.
@@ -568,11 +568,11 @@ Friend Class frmHotStrategyFinderSettings
            End Select
 
            Select Case nStrategyOptimizationType
-               Case DrasaDex.enuStrategyOptimizationType.Both
+               Case DrasaDex.enuStrategyOptimizationType.enuAny
                    sStrategyOptimizationRowFilter = ""
-               Case DrasaDex.enuStrategyOptimizationType.PureFunction
+               Case DrasaDex.enuStrategyOptimizationType.enuNonOptimized
                    sStrategyOptimizationRowFilter = "[NonOptimized] = True"
-               Case DrasaDex.enuStrategyOptimizationType.Optimized
+               Case DrasaDex.enuStrategyOptimizationType.enuOptimized
                    sStrategyOptimizationRowFilter = "[NonOptimized] = False"
 
                ' An optimization type outside the three listed values adds no optimization

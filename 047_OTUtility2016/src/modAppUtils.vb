@@ -6,13 +6,13 @@ Public Module modAppUtils
     ' A combo/list box entry: the text shown and the value it stands for.
     Public Class ListItem
         Public oData As Object
-        Public sText As String
+        Public sCaption As String
         Public Sub New(ByVal vData As Object, ByVal sItemText As String)
             oData = vData
-            sText = sItemText
+            sCaption = sItemText
         End Sub
         Public Overrides Function ToString() As String
-            Return sText
+            Return sCaption
         End Function
     End Class
 
@@ -55,6 +55,11 @@ Public Module modAppUtils
     ' The name without the characters a file name cannot hold (\ / : ? * " < > |).
     Public Function FileNameFixup(ByVal sName As String) As String
         Return String.Concat(sName.Where(Function(c) "\/:?*""<>|".IndexOf(c) < 0))
+    End Function
+
+    ' The name without the characters a table name cannot hold (' " [ ] | ` . ! ;).
+    Public Function SafeTableName(ByVal sName As String) As String
+        Return String.Concat(sName.Where(Function(c) "'""[]|`.!;".IndexOf(c) < 0))
     End Function
 
 End Module
