@@ -101,6 +101,16 @@ Public Enum enuMode
     ImRdWrOnly ' OTUtility2016.CMsgBox.MessageBox: centre the box on the window given
     AUDIT_MODE ' 014 CDrawFulcrum: audit and review read the newest bar like real trading
     REVIEW_MODE
+    ' 041 mdiMain: the main window's own states besides the operating modes (menus enabled by state)
+    en_Init
+    en_Evaluate
+    en_Closing
+    en_ProfileMode
+    en_NewSessionCheck
+    en_PaperTrade_CopyDB
+    en_Optimize
+    en_ExchangeMode
+    OTResearchUserLimited
 End Enum
 
 ''' <summary>

@@ -16,4 +16,6 @@ Public Enum enuProcessRequire
     EmptyCallstack = 64
     NoUserInteraction = 128
     AlwaysRunThroughTheQueue = 256
+    ' 041 mdiMain: the command works on the focus list only
+    FocusListOnly = 512
 End Enum

@@ -9,4 +9,6 @@ Public Enum enuProfileType
     [enuStocks] = 0
     [enuFutures] = 1
     [enuFunds] = 2
+    ' 041 mdiMain: a profile on a remote database
+    [enuRemote] = 3
 End Enum

@@ -20,4 +20,8 @@ Public Enum enuSymbolType
     enuSymbolTypeForexBase = 12
     enuSymbolTypeOptionableEquity = 13
     enuSymbolTypeOptionableEquityV2 = 14
+    ' 041 mdiMain: the module products that AuthorizedARM2/ARM3 are asked about
+    Contract = 15
+    RefData = 16
+    PerformanceProfile = 17
 End Enum

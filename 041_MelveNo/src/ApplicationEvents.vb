@@ -12,6 +12,8 @@ Namespace My
             Dim oSplash As frmSplash
             Dim oMain As mdiMain
             Dim aoToolPads() As OTToolbars2016.INSToolPad = Nothing
+            Dim frmFL As frmFocusList
+            Dim oToolbarExecute As CToolbarExecute
 
             ' First of all: the log, and with it the Catch filters under Mono
             DrasaDex.modOTError.InitError(AppPath(), "\Logs\" & PROJECT_NAMESPACE & ".log")
@@ -40,8 +42,9 @@ Namespace My
             goMainWindow = Nothing
 
             oMain.InitToolPads(aoToolPads)
-            goToolbarExecute = New CToolbarExecute(oMain)
-            Call New OTToolbars2016.CToolBars().Initialize(AppPath() & INI_DB, goToolbarExecute, goToolbarExecute, Nothing, aoToolPads, oMain.Handle.ToInt32)
+            frmFL = New frmFocusList
+            oToolbarExecute = New CToolbarExecute(oMain, frmFL)
+            Call New OTToolbars2016.CToolBars().Initialize(AppPath() & INI_DB, oToolbarExecute, oToolbarExecute, frmFL, aoToolPads, oMain.Handle.ToInt32)
 
             goOTProcessCallback = New CCoreLib(oMain)
 

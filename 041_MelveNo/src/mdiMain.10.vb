@@ -168,12 +168,12 @@ Partial Public Class mdiMain
 
 			' At most one mode item ends up checked. A mode not listed here leaves all of them
 			' unchecked.
-			Me.mnuModeReal.Checked = (nMode = DrasaDex.enuMode.kModeRealData)
-			Me.mnuModeLab.Checked = (nMode = DrasaDex.enuMode.kModeLab)
-			Me.mnuModeGame.Checked = (nMode = DrasaDex.enuMode.kModeGame)
-			Me.mnuModeAuto.Checked = (nMode = DrasaDex.enuMode.kModeAuto)
-			Me.mnuModeRemote.Checked = (nMode = DrasaDex.enuMode.kModeRemote)
-			Me.mnuModeSimulation.Checked = (nMode = DrasaDex.enuMode.kModeSimulation)
+			Me.mnuModeReal.Checked = (nMode = DrasaDex.enuMode.REAL_MODE)
+			Me.mnuModeLab.Checked = (nMode = DrasaDex.enuMode.LAB_MODE)
+			Me.mnuModeGame.Checked = (nMode = DrasaDex.enuMode.GAME_MODE)
+			Me.mnuModeAuto.Checked = (nMode = DrasaDex.enuMode.AUTO_MODE)
+			Me.mnuModeRemote.Checked = (nMode = DrasaDex.enuMode.REMOTE_MODE)
+			Me.mnuModeSimulation.Checked = (nMode = DrasaDex.enuMode.SIMULATION_MODE)
 
 		Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)

@@ -32,7 +32,7 @@ Partial Public Class mdiMain
         If goProfile Is Nothing Then
             bDisabled = True
         Else
-            bDisabled = goProfile.ProfileMode = enuProfileMode.enuPM_Analysis
+            bDisabled = goProfile.ProfileMode = enuProfileMode.enuRT
         End If
 
         ' Removal needs more than two items, so the process image panel and at least one other
@@ -159,7 +159,7 @@ Partial Public Class mdiMain
 
             If goProfile Is Nothing Then Exit Sub
             ' Pausing and resuming happen only in analysis mode. Other modes ignore the click.
-            If goProfile.ProfileMode = enuProfileMode.enuPM_Analysis Then
+            If goProfile.ProfileMode = enuProfileMode.enuRT Then
                 If Not goDataServer Is Nothing Then
                     bHasConnection = goDataServer.RTConnected()
                 End If
@@ -233,7 +233,7 @@ Partial Public Class mdiMain
 
             sbStatus.Height = 18
 
-            nPanelCount = goGlobals.goIni.LoadData(INI_SECT_STATUSBAR, INI_ITEM_SB_COUNT, 1)
+            nPanelCount = CInt(goGlobals.goIni.LoadData(INI_SECT_STATUSBAR, INI_ITEM_SB_COUNT, 1))
             ' A count of zero or less still yields the process image panel, so the bar is never
             ' empty.
             If nPanelCount < 1 Then

@@ -1,6 +1,8 @@
 Option Strict Off
 Option Explicit On
 
+Imports OTUtility2016
+
 ' mdiMain's fields, constants and status-bar enum that its other pieces use and none declares.
 Partial Public Class mdiMain
 

@@ -108,7 +108,7 @@ Partial Public Class mdiMain
         ' INI_ITEM_MRU_ & "2". A missing entry gives an empty name, and that empty name is still
         ' passed to the load request.
         sProfileName = goGlobals.goIni.LoadData(INI_SECT_PROFILES, INI_ITEM_MRU_ & nIndex, "")
-        Call goOTProcessCallback.CmdRequest(DrasaDex.enuCommandId.ocmdLoadProfile, sProfileName, DrasaDex.enuProcessRequire.pNoConditions)
+        Call goOTProcessCallback.CmdRequest(DrasaDex.enuCommandId.enuSelectProfile, sProfileName, DrasaDex.enuProcessRequire.None)
 
     End Sub
     Private Sub mnuFilePrintCharts_Click( _
@@ -148,7 +148,7 @@ Partial Public Class mdiMain
         Try
             ' The flag is a bitwise And with Not pAll, so it keeps only the bits of pFocusListOnly
             ' that are not in pAll. For example, 0110 And Not 0011 gives 0100.
-            Call goOTProcessCallback.CmdRequest(DrasaDex.enuCommandId.cmdPrintReports, Nothing, DrasaDex.enuProcessRequire.pFocusListOnly And Not DrasaDex.enuProcessRequire.pAll)
+            Call goOTProcessCallback.CmdRequest(DrasaDex.enuCommandId.enuMDI_PrintReports, Nothing, DrasaDex.enuProcessRequire.FocusListOnly And Not DrasaDex.enuProcessRequire.ALL)
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeCrashInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeCrashInfo, True)
@@ -204,7 +204,7 @@ Partial Public Class mdiMain
         Dim sNativeCrashInfo As String = String.Empty
 
         Try
-            Call goOTProcessCallback.CmdRequest(DrasaDex.enuCommandId.cmdSettingsData, Nothing, DrasaDex.enuProcessRequire.pAll)
+            Call goOTProcessCallback.CmdRequest(DrasaDex.enuCommandId.enuMDI_ViewDataSettings, Nothing, DrasaDex.enuProcessRequire.ALL)
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeCrashInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeCrashInfo, True)
         End Try
@@ -244,7 +244,7 @@ Partial Public Class mdiMain
             Call goOTProcessCallback.FLRefresh()
             ' The True argument is what sets this apart from the To Do List command, which sends
             ' the same command with False.
-            Call goOTProcessCallback.CmdRequest(DrasaDex.enuCommandId.cmdEditStrategy, True, DrasaDex.enuProcessRequire.pFocusListOnly)
+            Call goOTProcessCallback.CmdRequest(DrasaDex.enuCommandId.enuProfile_EditStrategy, True, DrasaDex.enuProcessRequire.FocusListOnly)
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeCrashInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeCrashInfo, True)
         End Try
@@ -301,8 +301,8 @@ Partial Public Class mdiMain
             ' The three defaults below are written to the INI after the exchange dialog returns.
             ' They are written every time, whether or not anything changed.
             Call goTradePeriodMgr.DoExchangeSettings(True)
-            Call goGlobals.goIni.SaveData(INI_SECT_OPTIONS, INI_ITEM_DEFAULTCOUNTRY, goTradePeriodMgr.DefaultCountry)
-            Call goGlobals.goIni.SaveData(INI_SECT_OPTIONS, INI_ITEM_DEFAULTEXCHANGENAME, goTradePeriodMgr.DefaultExchange)
+            Call goGlobals.goIni.SaveData(INI_SECT_OPTIONS, INI_ITEM_OPTIONS_DEFCOUNTRY, goTradePeriodMgr.DefaultCountry)
+            Call goGlobals.goIni.SaveData(INI_SECT_OPTIONS, INI_ITEM_OPTIONS_DEFEXCHANGE, goTradePeriodMgr.DefaultExchange)
             ' This key is a literal string, not a named constant like the two above.
             Call goGlobals.goIni.SaveData(INI_SECT_OPTIONS, "CountrySymbolsDB", goTradePeriodMgr.SymbolsDBCountry)
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeCrashInfo)
@@ -353,7 +353,7 @@ Partial Public Class mdiMain
         Dim sNativeCrashInfo As String = String.Empty
 
         Try
-            Call goOTProcessCallback.CmdRequest(DrasaDex.enuCommandId.cmdSettingsBrokerage, Nothing, DrasaDex.enuProcessRequire.pAll)
+            Call goOTProcessCallback.CmdRequest(DrasaDex.enuCommandId.enuMDI_ViewBrokerageSettings, Nothing, DrasaDex.enuProcessRequire.ALL)
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeCrashInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeCrashInfo, True)
         End Try
@@ -420,7 +420,7 @@ Partial Public Class mdiMain
 
         Try
             ' Sends the same command as Edit Strategy, but with False as the argument.
-            Call goOTProcessCallback.CmdRequest(enuCommandId.cmdEditStrategy, False, enuProcessRequire.pFocusListOnly)
+            Call goOTProcessCallback.CmdRequest(enuCommandId.enuProfile_EditStrategy, False, enuProcessRequire.FocusListOnly)
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeCrashInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeCrashInfo, True)
         End Try
@@ -546,7 +546,7 @@ Partial Public Class mdiMain
             ' Any running process is cancelled before the mode changes. The request uses
             ' pNoConditions so the switch is not held back by focus-list or other requirements.
             Call CancelProcess()
-            Call goOTProcessCallback.CmdRequest(enuCommandId.cmdOperatingMode, DrasaDex.enuMode.REAL, DrasaDex.enuProcessRequire.pNoConditions)
+            Call goOTProcessCallback.CmdRequest(enuCommandId.enuModeChange, DrasaDex.enuMode.REAL_MODE, DrasaDex.enuProcessRequire.None)
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeCrashInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeCrashInfo, True)
         End Try
@@ -565,7 +565,7 @@ Partial Public Class mdiMain
             ' Same order as the Real mode switch: cancel first, then request the new mode with no
             ' conditions.
             Call CancelProcess()
-            Call goOTProcessCallback.CmdRequest(enuCommandId.cmdOperatingMode, DrasaDex.enuMode.MYSQL_REMOTE, DrasaDex.enuProcessRequire.pNoConditions)
+            Call goOTProcessCallback.CmdRequest(enuCommandId.enuModeChange, DrasaDex.enuMode.REMOTE_MODE, DrasaDex.enuProcessRequire.None)
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeCrashInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeCrashInfo, True)
         End Try
@@ -584,7 +584,7 @@ Partial Public Class mdiMain
             ' Same order as the other mode switches: cancel first, then request the new mode with
             ' no conditions.
             Call CancelProcess()
-            Call goOTProcessCallback.CmdRequest(enuCommandId.cmdOperatingMode, DrasaDex.enuMode.GAME, DrasaDex.enuProcessRequire.pNoConditions)
+            Call goOTProcessCallback.CmdRequest(enuCommandId.enuModeChange, DrasaDex.enuMode.GAME_MODE, DrasaDex.enuProcessRequire.None)
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeCrashInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeCrashInfo, True)
         End Try

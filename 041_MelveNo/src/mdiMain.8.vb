@@ -77,7 +77,7 @@ Partial Public Class mdiMain
         Dim saNames() As String
         Dim lCnt As Int32
         Dim lNames As Int32
-        Dim oStrat As INSStrategyBlock
+        Dim oStrat As OTVotingEngine2016.CStrategyMain
         Dim sMsg As String
 
         Try
@@ -509,7 +509,7 @@ Partial Public Class mdiMain
 
             ' Exit goes out as a command with prcIndependent rather than by closing this form
             ' directly.
-            goOTProcessCallback.CmdRequest(enuCommandId.cidProcessExit, Nothing, enuProcessRequire.prcIndependent)
+            goOTProcessCallback.CmdRequest(enuCommandId.enuExit, Nothing, enuProcessRequire.AllowDuringExiting)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sNFE)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & sNFE, False)

@@ -48,7 +48,7 @@ Partial Public Class mdiMain
             ' case of no profile. ImageListAnimation therefore needs at least 15 images.
             If AnimationEnabled = False Then
                 If goProfile IsNot Nothing Then
-                    If goProfile.ProfileMode = DrasaDex.enuProfileMode.Simulated Then
+                    If goProfile.ProfileMode = DrasaDex.enuProfileMode.enuTest Then
                         sbStatus.Items(0).Image = ImageListAnimation.Images(13)
                     Else
                         sbStatus.Items(0).Image = ImageListAnimation.Images(14)
@@ -431,55 +431,55 @@ Partial Public Class mdiMain
         lEnabled = Not goProfile Is Nothing
         ' Items that need a loaded profile test lEnabled; the rest depend only on the mode.
         If lEnabled Then
-            bIsStandardProfile = (goProfile.ProfileMode = DrasaDex.enuProfileMode.Standard)
-            bIsRemoteProfile = (goProfile.ProfileType = DrasaDex.enuProfileType.Remote)
-            bIsHistoricalProfile = (goProfile.ProfileMode = DrasaDex.enuProfileMode.Historical)
+            bIsStandardProfile = (goProfile.ProfileMode = DrasaDex.enuProfileMode.enuEOD)
+            bIsRemoteProfile = (goProfile.ProfileType = DrasaDex.enuProfileType.enuRemote)
+            bIsHistoricalProfile = (goProfile.ProfileMode = DrasaDex.enuProfileMode.enuTest)
         End If
 
         'on the main menu
-        mnuFileNew.Enabled = goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.en_Init Or goGlobals.Mode = enuMode.en_NewSessionCheck
-        mnuFileCopy.Enabled = goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.en_Init Or goGlobals.Mode = enuMode.en_NewSessionCheck
-        mnuFileImport.Enabled = lEnabled And (goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ProfileMode)
-        mnuFileDelete.Enabled = goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.en_Init Or goGlobals.Mode = enuMode.en_NewSessionCheck
-        mnuFilePrintCharts.Enabled = lEnabled And ChartHasFocus And (goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.en_Evaluate Or goGlobals.Mode = enuMode.en_Trade)
-        mnuFilePrintReports.Enabled = lEnabled And (goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ProfileMode)
+        mnuFileNew.Enabled = goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.en_Init Or goGlobals.Mode = enuMode.en_NewSessionCheck
+        mnuFileCopy.Enabled = goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.en_Init Or goGlobals.Mode = enuMode.en_NewSessionCheck
+        mnuFileImport.Enabled = lEnabled And (goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ProfileMode)
+        mnuFileDelete.Enabled = goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.en_Init Or goGlobals.Mode = enuMode.en_NewSessionCheck
+        mnuFilePrintCharts.Enabled = lEnabled And ChartHasFocus And (goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.en_Evaluate Or goGlobals.Mode = enuMode.TRADES_MODE)
+        mnuFilePrintReports.Enabled = lEnabled And (goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ProfileMode)
         ' This item is shown or hidden rather than disabled, and it appears only for Historical
         ' profiles.
         mnuFileImportDataFile.Visible = lEnabled And (bIsHistoricalProfile)
 
 
-        mnuEditDataSettings.Enabled = Not goGlobals.Mode = enuMode.en_PaperTrade_CopyDB And Not goGlobals.Mode = enuMode.en_OptimizeMode
-        mnuEditPatterns.Enabled = goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_Trade Or goGlobals.Mode = enuMode.en_Evaluate
-        mnuEditStrategy.Enabled = lEnabled And (goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ProfileMode)
-        mnuEditOmniLanguage.Enabled = goSecurity.AuthorizedPRO() And (goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_Trade Or goGlobals.Mode = enuMode.en_Evaluate)
-        mnuEditDataPeriods.Enabled = lEnabled And (goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ProfileMode)
-        mnuEditExchangeInfo.Enabled = goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_NewSessionCheck
-        mnuEditHolidayInfo.Enabled = goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_NewSessionCheck
-        mnuEditTemplates.Enabled = goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_Trade Or goGlobals.Mode = enuMode.en_Evaluate Or goGlobals.Mode = enuMode.en_NewSessionCheck
-        mnuEditBrokerage.Enabled = goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ProfileMode
-        mnuEditTradeplans.Enabled = goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ProfileMode
+        mnuEditDataSettings.Enabled = Not goGlobals.Mode = enuMode.en_PaperTrade_CopyDB And Not goGlobals.Mode = enuMode.en_Optimize
+        mnuEditPatterns.Enabled = goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.TRADES_MODE Or goGlobals.Mode = enuMode.en_Evaluate
+        mnuEditStrategy.Enabled = lEnabled And (goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ProfileMode)
+        mnuEditOmniLanguage.Enabled = goSecurity.AuthorizedPRO() And (goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.TRADES_MODE Or goGlobals.Mode = enuMode.en_Evaluate)
+        mnuEditDataPeriods.Enabled = lEnabled And (goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ProfileMode)
+        mnuEditExchangeInfo.Enabled = goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_NewSessionCheck
+        mnuEditHolidayInfo.Enabled = goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_NewSessionCheck
+        mnuEditTemplates.Enabled = goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.TRADES_MODE Or goGlobals.Mode = enuMode.en_Evaluate Or goGlobals.Mode = enuMode.en_NewSessionCheck
+        mnuEditBrokerage.Enabled = goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ProfileMode
+        mnuEditTradeplans.Enabled = goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ProfileMode
 
-        mnuViewFL.Enabled = lEnabled And (goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.en_Trade Or goGlobals.Mode = enuMode.en_Optimize)
-        mnuViewToDoList.Enabled = lEnabled And (goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.en_Trade Or goGlobals.Mode = enuMode.en_Optimize)
-        mnuViewPortfolio.Enabled = lEnabled And (goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.en_Trade Or goGlobals.Mode = enuMode.en_Optimize)
-        mnuViewAlerts.Enabled = lEnabled And (goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.en_Optimize)
-        mnuViewChartOptions.Enabled = goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.en_Trade Or goGlobals.Mode = enuMode.en_Evaluate Or goGlobals.Mode = enuMode.en_ExchangeMode
+        mnuViewFL.Enabled = lEnabled And (goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.TRADES_MODE Or goGlobals.Mode = enuMode.en_Optimize)
+        mnuViewToDoList.Enabled = lEnabled And (goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.TRADES_MODE Or goGlobals.Mode = enuMode.en_Optimize)
+        mnuViewPortfolio.Enabled = lEnabled And (goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.TRADES_MODE Or goGlobals.Mode = enuMode.en_Optimize)
+        mnuViewAlerts.Enabled = lEnabled And (goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.en_Optimize)
+        mnuViewChartOptions.Enabled = goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ProfileMode Or goGlobals.Mode = enuMode.TRADES_MODE Or goGlobals.Mode = enuMode.en_Evaluate Or goGlobals.Mode = enuMode.en_ExchangeMode
 
         mnuViewModeBar.Checked = goToolBars.ModeBarVis
 
         ' The whole Windows menu is hidden in these modes rather than disabled.
-        mnuWindows.Visible = Not goGlobals.Mode = enuMode.en_PaperTrade_CopyDB And Not goGlobals.Mode = enuMode.en_OptimizeMode And Not goGlobals.Mode = enuMode.en_NewSessionCheck And Not goGlobals.Mode = enuMode.en_ProfileMode And Not goGlobals.Mode = enuMode.en_ExchangeMode
+        mnuWindows.Visible = Not goGlobals.Mode = enuMode.en_PaperTrade_CopyDB And Not goGlobals.Mode = enuMode.en_Optimize And Not goGlobals.Mode = enuMode.en_NewSessionCheck And Not goGlobals.Mode = enuMode.en_ProfileMode And Not goGlobals.Mode = enuMode.en_ExchangeMode
         mnuWindowCloseAll.Enabled = Not goGlobals.Mode = enuMode.en_Closing And Not goGlobals.Mode = enuMode.en_Evaluate
 
         mnuModeGame.Enabled = lEnabled
         mnuModeLab.Enabled = lEnabled And bIsStandardProfile
-        mnuModeRemote.Enabled = lEnabled And (goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ExchangeMode)
+        mnuModeRemote.Enabled = lEnabled And (goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ExchangeMode)
         ' And binds tighter than Or, so ExchangeMode enables this item even when no profile is
         ' loaded.
-        mnuModeSimulation.Enabled = lEnabled And (goGlobals.Mode = enuMode.en_StartOmniTrader Or goGlobals.Mode = enuMode.en_ProfileMode) Or goGlobals.Mode = enuMode.en_ExchangeMode
+        mnuModeSimulation.Enabled = lEnabled And (goGlobals.Mode = enuMode.STARTUP_MODE Or goGlobals.Mode = enuMode.en_ProfileMode) Or goGlobals.Mode = enuMode.en_ExchangeMode
 
         'we reserve this for OT Pros primarily man....
-        mnuHelpOnlineMellaNor.Visible = goSecurity.AuthorizedARM2(DrasaDex.enuSymbolType.Contract) Or goSecurity.AuthorizedARM3(DrasaDex.enuSymbolType.Contract) Or goSecurity.AuthorizedARM2(DrasaDex.enuSymbolType.RefData) Or goSecurity.AuthorizedARM3(DrasaDex.enuSymbolType.RefData) Or goSecurity.AuthorizedARM2(DrasaDex.enuSymbolType.PerformanceProfile) Or goSecurity.AuthorizedARM3(DrasaDex.enuSymbolType.PerformanceProfile)
+        mnuHelpOnlineNirvana.Visible = goSecurity.AuthorizedARM2(DrasaDex.enuSymbolType.Contract) Or goSecurity.AuthorizedARM3(DrasaDex.enuSymbolType.Contract) Or goSecurity.AuthorizedARM2(DrasaDex.enuSymbolType.RefData) Or goSecurity.AuthorizedARM3(DrasaDex.enuSymbolType.RefData) Or goSecurity.AuthorizedARM2(DrasaDex.enuSymbolType.PerformanceProfile) Or goSecurity.AuthorizedARM3(DrasaDex.enuSymbolType.PerformanceProfile)
 
     End Sub
 
@@ -513,7 +513,7 @@ Partial Public Class mdiMain
             ' application name.
             If goGlobals.Mode <> enuMode.en_ProfileMode Then
 
-                If goGlobals.Mode = enuMode.en_NewSessionCheck Or goGlobals.Mode = enuMode.en_PaperTrade_CopyDB Or goGlobals.Mode = enuMode.en_Optimize Or goGlobals.Mode = enuMode.en_OptimizeMode Or goGlobals.Mode = enuMode.en_Init Then
+                If goGlobals.Mode = enuMode.en_NewSessionCheck Or goGlobals.Mode = enuMode.en_PaperTrade_CopyDB Or goGlobals.Mode = enuMode.en_Optimize Or goGlobals.Mode = enuMode.en_Optimize Or goGlobals.Mode = enuMode.en_Init Then
                     Me.Text = AppName()
                 Else
                     If Not goProfile Is Nothing Then

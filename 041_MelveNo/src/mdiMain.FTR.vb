@@ -50,7 +50,7 @@ Public Sub Initialize()
 		
 		' Startup begins with no process running.
 		mbProcessIsDone = True
-		goGlobals.MainPeriodicity = enuPeriodicity.TICK
+		goGlobals.MainPeriodicity = enuPeriodicity.enuPeriodTicks
 		goGlobals.MainCompression = 1
 		
 		mbProcessLog = goGlobals.goIni.LoadData(INI_SECT_PROCESS, INI_ITEM_LOG, False)
@@ -130,13 +130,13 @@ Private Sub mdiMain_Resize(ByVal eventSender As System.Object, ByVal eventArgs A
 		
 		' Simulation resizing runs before the early exit below, so it also happens during init or
 		' while the form is disabled.
-		If goGlobals.Mode = enuMode.modeSimulate Then
+		If goGlobals.Mode = enuMode.SIMULATION_MODE Then
 			
 			SimulationModeResize()
 			
 		End If
 		
-		If goGlobals.Mode = enuMode.modeInit Or (Me.Enabled = False) Then Exit Sub
+		If goGlobals.Mode = enuMode.en_Init Or (Me.Enabled = False) Then Exit Sub
 		
 		' This point is reached only outside modeInit and only while the form is enabled.
 		goToolBars.Redraw()
@@ -200,7 +200,7 @@ Private Sub tmrAnimation_Timer(ByVal eventSender As System.Object, ByVal eventAr
 		
 		If (Not goDataServer Is Nothing) Then
 			'Here's our hack - when we lose a data server connection, we go offline
-			If Not goDataServer.RTConnected(enuService.None) Or goDataServer.Paused Then mnIndex = 12
+			If Not goDataServer.RTConnected() Or goDataServer.Paused Then mnIndex = 12
 		End If
 		
 		sbStatus.Items(0).Image = ImageListAnimation.Images(mnIndex)
@@ -218,7 +218,7 @@ Private Sub tmrSimulationMode_Timer(ByVal eventSender As System.Object, ByVal ev
 	Dim sNativeStack As String = String.Empty
 	Try
 		
-		If goGlobals.Mode = enuMode.modeSimulate Then
+		If goGlobals.Mode = enuMode.SIMULATION_MODE Then
 			
 			SimulationModeResize()
 			
@@ -368,7 +368,7 @@ Private Sub mnuFileNew_Click(ByVal eventSender As System.Object, ByVal eventArgs
 		' Any running process is cancelled before the profile command is queued, so a profile
 		' change does not start while a process still runs.
 		CancelProcess()
-		goOTProcessCallback.CmdRequest(enuCommandId.CmdProfileNew, Nothing, CType(67, enuProcessRequire))
+		goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, Nothing, CType(67, enuProcessRequire))
 		
     Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
 		
@@ -387,7 +387,7 @@ Private Sub mnuFileOpen_Click(ByVal eventSender As System.Object, ByVal eventArg
 		' Any running process is cancelled before the open request is queued.
 		CancelProcess()
 		
-		goOTProcessCallback.CmdRequest(enuCommandId.CmdProfileOpen, Nothing, CType(67, enuProcessRequire))
+		goOTProcessCallback.CmdRequest(enuCommandId.enuOpenProfile, Nothing, CType(67, enuProcessRequire))
 		
     Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
 		
@@ -404,7 +404,7 @@ Private Sub mnuFileCopy_Click(ByVal eventSender As System.Object, ByVal eventArg
 		
 		' Any running process is cancelled before the copy request is queued.
 		CancelProcess()
-		goOTProcessCallback.CmdRequest(enuCommandId.CmdProfileCopy, Nothing, CType(67, enuProcessRequire))
+		goOTProcessCallback.CmdRequest(enuCommandId.enuCopyProfile, Nothing, CType(67, enuProcessRequire))
 		
     Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
 		
@@ -435,7 +435,7 @@ Private Sub mnuFileImport_Click(ByVal eventSender As System.Object, ByVal eventA
 		
 		' Any running process is cancelled before the import request is queued.
 		CancelProcess()
-		goOTProcessCallback.CmdRequest(enuCommandId.CmdProfileImportSymbols, Nothing, CType(67, enuProcessRequire))
+		goOTProcessCallback.CmdRequest(enuCommandId.enuImportSymbols, Nothing, CType(67, enuProcessRequire))
 		
     Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
 		
@@ -485,7 +485,7 @@ Private Sub mnuFileImportListGeneric(ByVal sender As Object, ByVal e As EventArg
 		' Symbols are imported into the Custom scan list only when the file passes
 		' ValidProfileToImport.
 		If goOTProcessCallback.ValidProfileToImport(sPath, True) Then
-			goOTProcessCallback.ImportSymbols(sPath, enuScanList.Custom, "")
+			goOTProcessCallback.ImportSymbols(sPath, enuScanList.enuScanListSpecific, "")
 		End If
 		
     Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)

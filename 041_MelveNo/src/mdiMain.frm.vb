@@ -37,7 +37,7 @@ Partial Public Class mdiMain
             ' order.
             CancelProcess()
 
-            goOTProcessCallback.CmdRequest(enuCommandId.CmdMode, enuMode.Lab, enuProcessRequire.All)
+            goOTProcessCallback.CmdRequest(enuCommandId.enuModeChange, enuMode.LAB_MODE, enuProcessRequire.ALL)
 
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), lsInfoPtr)
             ' This runs only when the When filter above returned True. The filter is evaluated
@@ -62,7 +62,7 @@ Partial Public Class mdiMain
             ' Same order as the Lab handler: cancel first, then request the mode.
             CancelProcess()
 
-            goOTProcessCallback.CmdRequest(enuCommandId.CmdMode, enuMode.Auto, enuProcessRequire.All)
+            goOTProcessCallback.CmdRequest(enuCommandId.enuModeChange, enuMode.AUTO_MODE, enuProcessRequire.ALL)
 
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), lsInfoPtr)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & lsInfoPtr, True)
@@ -82,7 +82,7 @@ Partial Public Class mdiMain
             ' Same order as the Lab handler: cancel first, then request the mode.
             CancelProcess()
 
-            goOTProcessCallback.CmdRequest(enuCommandId.CmdMode, enuMode.Simulation, enuProcessRequire.All)
+            goOTProcessCallback.CmdRequest(enuCommandId.enuModeChange, enuMode.SIMULATION_MODE, enuProcessRequire.ALL)
 
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), lsInfoPtr)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & lsInfoPtr, True)
@@ -102,7 +102,7 @@ Partial Public Class mdiMain
         Try
 
             If Not (goProfile Is Nothing) Then
-                mbProfileIsRT = (goProfile.ProfileMode = DrasaDex.enuProfileMode.RealTime)
+                mbProfileIsRT = (goProfile.ProfileMode = DrasaDex.enuProfileMode.enuRT)
             End If
 
             ' And and Or do not short-circuit, so AuthorizedRT, RTInitialized and Paused are read
@@ -130,7 +130,7 @@ Partial Public Class mdiMain
             ' Start takes precedence over resume: a feed that was never initialized is started
             ' even if Paused is set. An initialized feed that is not paused is left as it is.
             If Not goDataServer.RTInitialized Then
-                goOTProcessCallback.StartupRealtime(enuRTStartup.Start)
+                goOTProcessCallback.StartupRealtime(enuRTStartup.enuManual)
             ElseIf goDataServer.Paused Then
                 goDataServer.PauseDone()
             End If

@@ -52,4 +52,21 @@ Public Class CUtility
         If oForm IsNot Nothing Then oForm.TopMost = bOnTop
     End Sub
 
+    ' Opens the web page that key sKey of section sSection of the .ini file sIniPath names (041's Help > Online),
+    ' with the customer number and sParameters added to its query; returns the address handed on ("" when none).
+    Public Shared Function JumpToWeb(ByVal sCustomerNumber As String, ByVal sIniPath As String, ByVal sSection As String, ByVal sKey As String, ByVal sParameters As String) As String
+        Dim sURL As String = CIni.LoadStringFromIni(sIniPath, sSection, sKey, "")
+        If sURL = "" Then
+            DrasaDex.modOTError.Log("JumpToWeb: no address for " & sSection & "\" & sKey & " in " & sIniPath)
+            Return ""
+        End If
+        sURL &= If(sURL.Contains("?"), "&", "?") & "CustomerNumber=" & Uri.EscapeDataString(sCustomerNumber) & If(sParameters = "", "", "&" & sParameters)
+        Try
+            Process.Start(sURL)
+        Catch ex As Exception
+            DrasaDex.modOTError.Log("JumpToWeb: " & sURL & ": " & ex.Message)
+        End Try
+        Return sURL
+    End Function
+
 End Class

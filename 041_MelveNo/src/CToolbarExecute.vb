@@ -1,0 +1,246 @@
+Option Strict Off
+Option Explicit On
+
+Imports OTToolbars2016
+Imports OTUtility2016
+
+' The toolbars' side of the main window: what 028's toolbar buttons execute (INSToolbarExecute) and what they
+' read of the window (INSToolbarsInfo), over mdiMain, the command processor and the chart book.
+' Buttons whose job belongs to a part not in the build yet (brokerage, chart date, drawing) do nothing.
+Public Class CToolbarExecute
+    Implements INSToolbarExecute, INSToolbarsInfo
+
+    Private ReadOnly moMain As mdiMain
+    Private ReadOnly mfrmFL As frmFocusList
+
+    Public Sub New(ByVal oMain As mdiMain, ByVal frmFL As frmFocusList)
+        moMain = oMain
+        mfrmFL = frmFL
+    End Sub
+
+    Private Sub Cmd(ByVal nCommand As enuCommandId, Optional ByVal vParam As Object = Nothing)
+        goOTProcessCallback.CmdRequest(nCommand, vParam, enuProcessRequire.None)
+    End Sub
+
+    ' ---- INSToolbarExecute ----
+
+    Public Sub AdvanceDate() Implements INSToolbarExecute.AdvanceDate
+    End Sub
+    Public Sub BrokerageEnterLong() Implements INSToolbarExecute.BrokerageEnterLong
+    End Sub
+    Public Sub BrokerageEnterShort() Implements INSToolbarExecute.BrokerageEnterShort
+    End Sub
+    Public Sub BrokerageClosePosition() Implements INSToolbarExecute.BrokerageClosePosition
+    End Sub
+    Public Sub BrokerageViewNotifications() Implements INSToolbarExecute.BrokerageViewNotifications
+    End Sub
+    Public Sub BrokerageViewPortfolio() Implements INSToolbarExecute.BrokerageViewPortfolio
+        Cmd(enuCommandId.enuUpdatePortfolio)
+    End Sub
+    Public Sub BrokerageViewAlerts() Implements INSToolbarExecute.BrokerageViewAlerts
+    End Sub
+    Public Sub BrokerageViewEliteTraderSettings() Implements INSToolbarExecute.BrokerageViewEliteTraderSettings
+        Cmd(enuCommandId.enuEditEliteTraderSettings)
+    End Sub
+    Public Sub BrokerageSelectBroker(ByVal sBroker As String) Implements INSToolbarExecute.BrokerageSelectBroker
+    End Sub
+
+    Public Sub ChartBookNewTab(ByVal sCaption As String) Implements INSToolbarExecute.ChartBookNewTab
+        goChartBook.NewTab(sCaption)
+    End Sub
+    Public Sub ChartbookCurrentTab(ByVal nTab As Integer) Implements INSToolbarExecute.ChartbookCurrentTab
+        goChartBook.SelectPage(goToolBars.TB.ChartBookTabCaption)
+    End Sub
+    Public Sub ChartBookInsertTab() Implements INSToolbarExecute.ChartBookInsertTab
+        goChartBook.InsertTab("")
+    End Sub
+    Public Sub ChartBookLabelTab() Implements INSToolbarExecute.ChartBookLabelTab
+        goChartBook.LabelTab()
+    End Sub
+    Public Sub ChartBookPrint() Implements INSToolbarExecute.ChartBookPrint
+        goChartBook.PrintBook()
+    End Sub
+    Public Sub ChartBookRemoveTab() Implements INSToolbarExecute.ChartBookRemoveTab
+        goChartBook.RemoveTab()
+    End Sub
+    Public Sub ChartBookReset() Implements INSToolbarExecute.ChartBookReset
+        goChartBook.Reset()
+    End Sub
+
+    Public Sub ChartDateSetTBO(ByVal nTBO As Integer, ByVal bLastBar As Boolean) Implements INSToolbarExecute.ChartDateSetTBO
+    End Sub
+    Public Sub ChartDateSetDate(ByVal dDate As Date, ByVal nCurrentTBO As Integer, ByVal nMinTBO As Integer, ByVal nMaxTBO As Integer) Implements INSToolbarExecute.ChartDateSetDate
+    End Sub
+    Public Sub ChartMonths(ByVal nMonths As Integer) Implements INSToolbarExecute.ChartMonths
+    End Sub
+    Public Sub ChartPeriodsSetPeriods(ByVal nPeriods As Integer) Implements INSToolbarExecute.ChartPeriodsSetPeriods
+    End Sub
+    Public Sub DrawCommand(ByVal nCommand As enuDrawCommand) Implements INSToolbarExecute.DrawCommand
+    End Sub
+    Public Sub DrawDynamicTarget(ByVal nMode As enuTargetMode) Implements INSToolbarExecute.DrawDynamicTarget
+    End Sub
+    Public Sub FastCharting(ByVal bChartFast As Boolean) Implements INSToolbarExecute.FastCharting
+    End Sub
+
+    Public Sub PatternsEdit() Implements INSToolbarExecute.PatternsEdit
+        Cmd(enuCommandId.enuViewPatternSettings)
+    End Sub
+    Public Sub PatternsSetPower(ByVal nPower As enuPatternPower) Implements INSToolbarExecute.PatternsSetPower
+    End Sub
+    Public Sub PeriodicitySetPeriodicityCompression(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) Implements INSToolbarExecute.PeriodicitySetPeriodicityCompression
+        goGlobals.MainPeriodicity = nPeriodicity
+        goGlobals.MainCompression = nCompression
+    End Sub
+    Public Sub QuickChartChartSymbol(ByVal sSymbol As String) Implements INSToolbarExecute.QuickChartChartSymbol
+        Cmd(enuCommandId.enuFL_SetQuickChart, sSymbol)
+    End Sub
+
+    Public Sub RemoteChangeMode(ByVal nMode As enuMode) Implements INSToolbarExecute.RemoteChangeMode
+        SwitchMode(nMode)
+    End Sub
+    Public Sub MoneyZoneDisplay() Implements INSToolbarExecute.MoneyZoneDisplay
+    End Sub
+    Public Sub SeasonalityDisplay() Implements INSToolbarExecute.SeasonalityDisplay
+    End Sub
+    Public Sub StrategiesEditStrategy(ByVal sStrategy As String) Implements INSToolbarExecute.StrategiesEditStrategy
+        Cmd(enuCommandId.enuProfile_EditStrategy, True)
+    End Sub
+    Public Sub StrategiesSwitchStrategy(ByVal sStrategy As String) Implements INSToolbarExecute.StrategiesSwitchStrategy
+        goVote.BestStrategy = sStrategy
+    End Sub
+    Public Sub TradeScopesSwitchTradeScope(ByVal bSymbol As Boolean, ByVal sTradeScope As String) Implements INSToolbarExecute.TradeScopesSwitchTradeScope
+        goOTProcessCallback.InitializeTradeScopes(sTradeScope, False, bSymbol)
+    End Sub
+    Public Sub TradeScopesEditTradeScope() Implements INSToolbarExecute.TradeScopesEditTradeScope
+    End Sub
+
+    Public Sub SwitchMode(ByVal nMode As enuMode) Implements INSToolbarExecute.SwitchMode
+        goProcess.CancelProcess()
+        Cmd(enuCommandId.enuModeChange, nMode)
+    End Sub
+
+    Public Sub ViewChartOptions() Implements INSToolbarExecute.ViewChartOptions
+    End Sub
+    Public Sub ViewFocuslist() Implements INSToolbarExecute.ViewFocuslist
+        FLVisible = Not FLVisible
+        moMain.mnuViewFLChecked = FLVisible
+    End Sub
+    Public Sub ViewToDo() Implements INSToolbarExecute.ViewToDo
+        Cmd(enuCommandId.enuViewTODOList)
+    End Sub
+    Public Sub ViewFulcrumList() Implements INSToolbarExecute.ViewFulcrumList
+    End Sub
+
+    Public Sub WindowsTile(ByVal nTile As Integer) Implements INSToolbarExecute.WindowsTile
+        moMain.Tile(CType(nTile, MdiLayout), True, True)
+    End Sub
+    Public Sub WindowsTileAuto(ByVal bLock As Boolean) Implements INSToolbarExecute.WindowsTileAuto
+        moMain.TileLock = bLock
+    End Sub
+
+    Public Sub ScreenCaptureFrom(ByVal sImgpath As String) Implements INSToolbarExecute.ScreenCaptureFrom
+    End Sub
+
+    Public Sub UpdateAllSessions(ByVal bAllSessions As Boolean) Implements INSToolbarExecute.UpdateAllSessions
+        Cmd(enuCommandId.enuUpdateAllSessions, bAllSessions)
+    End Sub
+
+    ' ---- INSToolbarsInfo: the window in pixels, as the toolbars place themselves ----
+
+    Public Sub FLMove(ByVal fLeft As Single, ByVal fTop As Single) Implements INSToolbarsInfo.FLMove
+        mfrmFL.Location = New Point(CInt(fLeft), CInt(fTop))
+    End Sub
+    Public Property FLVisible As Boolean Implements INSToolbarsInfo.FLVisible
+        Get
+            Return mfrmFL.Visible
+        End Get
+        Set(ByVal bVisible As Boolean)
+            mfrmFL.Visible = bVisible
+        End Set
+    End Property
+    Public ReadOnly Property MDILeft As Single Implements INSToolbarsInfo.MDILeft
+        Get
+            Return moMain.Left
+        End Get
+    End Property
+    Public ReadOnly Property MDITop As Single Implements INSToolbarsInfo.MDITop
+        Get
+            Return moMain.Top
+        End Get
+    End Property
+    Public ReadOnly Property MDIWidth As Single Implements INSToolbarsInfo.MDIWidth
+        Get
+            Return moMain.Width
+        End Get
+    End Property
+    Public ReadOnly Property MDIHeight As Single Implements INSToolbarsInfo.MDIHeight
+        Get
+            Return moMain.Height
+        End Get
+    End Property
+    Public ReadOnly Property MDITitleHeight As Single Implements INSToolbarsInfo.MDITitleHeight
+        Get
+            Return SystemInformation.CaptionHeight
+        End Get
+    End Property
+    Public ReadOnly Property MDIBorderWidth As Single Implements INSToolbarsInfo.MDIBorderWidth
+        Get
+            Return SystemInformation.FrameBorderSize.Width
+        End Get
+    End Property
+    Public ReadOnly Property MDIEnabled As Boolean Implements INSToolbarsInfo.MDIEnabled
+        Get
+            Return moMain.Enabled
+        End Get
+    End Property
+    Public ReadOnly Property MDIMenuEnabled As Boolean Implements INSToolbarsInfo.MDIMenuEnabled
+        Get
+            Return moMain.MenusEnabled
+        End Get
+    End Property
+    Public ReadOnly Property MDIWindowState As Integer Implements INSToolbarsInfo.MDIWindowState
+        Get
+            Return moMain.WindowState
+        End Get
+    End Property
+    Public ReadOnly Property MDIWindowHandle As Integer Implements INSToolbarsInfo.MDIWindowHandle
+        Get
+            Return moMain.Handle.ToInt32
+        End Get
+    End Property
+    Public Sub MDIRetile() Implements INSToolbarsInfo.MDIRetile
+        moMain.Retile(True, False)
+    End Sub
+    Public Sub MDISetModeBarStatus(ByVal bModeBarVisible As Boolean) Implements INSToolbarsInfo.MDISetModeBarStatus
+        moMain.mnuViewModeBar.Checked = bModeBarVisible
+    End Sub
+    Public ReadOnly Property MDISTBStatusBarTop As Single Implements INSToolbarsInfo.MDISTBStatusBarTop
+        Get
+            Return moMain.SBTop
+        End Get
+    End Property
+    Public ReadOnly Property MDISTBStatusBarHeight As Single Implements INSToolbarsInfo.MDISTBStatusBarHeight
+        Get
+            Return moMain.SBHeight
+        End Get
+    End Property
+    Public Property MDISTBStatusBarVisible As Boolean Implements INSToolbarsInfo.MDISTBStatusBarVisible
+        Get
+            Return moMain.sbStatusVisible
+        End Get
+        Set(ByVal bVisible As Boolean)
+            moMain.sbStatusVisible = bVisible
+        End Set
+    End Property
+    Public Sub ShowChartBookCharts(ByVal bVisible As Boolean) Implements INSToolbarsInfo.ShowChartBookCharts
+        For Each oForm As Form In moMain.MdiChildren
+            oForm.Visible = bVisible
+        Next
+    End Sub
+    Public ReadOnly Property Mode As enuMode Implements INSToolbarsInfo.Mode
+        Get
+            Return goGlobals.Mode
+        End Get
+    End Property
+
+End Class

@@ -1,0 +1,102 @@
+Option Strict Off
+Option Explicit On
+
+Imports OTToolbars2016
+Imports OTUtility2016
+
+' The Focus List window: the profile's symbols, docked and placed by the toolbars as their "Focus List" (INSfrmToolbar).
+Public Class frmFocusList
+    Inherits Form
+    Implements INSfrmToolbar
+
+    Friend WithEvents lstSymbols As New ListBox
+    Private mbHidden As Boolean
+
+    Public Sub New()
+        Text = "Focus List"
+        Name = "frmFocusList"
+        FormBorderStyle = FormBorderStyle.SizableToolWindow
+        ShowInTaskbar = False
+        StartPosition = FormStartPosition.Manual
+        lstSymbols.Dock = DockStyle.Fill
+        lstSymbols.IntegralHeight = False
+        Controls.Add(lstSymbols)
+    End Sub
+
+    ' Shows the symbols of the profile's focus list
+    Public Sub RefreshList()
+        lstSymbols.Items.Clear()
+        Dim atSymbols() As tSymbol = Nothing
+        If goProfile Is Nothing Then Exit Sub
+        goProfile.GetProfileListSymbols("", atSymbols)
+        For Each tSym As tSymbol In atSymbols
+            lstSymbols.Items.Add(tSym.sDisplaySymbol)
+        Next
+    End Sub
+
+    Public Property Left1 As Single Implements INSfrmToolbar.Left
+        Get
+            Return Left
+        End Get
+        Set(ByVal fValue As Single)
+            Left = CInt(fValue)
+        End Set
+    End Property
+    Public Property Top1 As Single Implements INSfrmToolbar.Top
+        Get
+            Return Top
+        End Get
+        Set(ByVal fValue As Single)
+            Top = CInt(fValue)
+        End Set
+    End Property
+    Public Property Width1 As Single Implements INSfrmToolbar.Width
+        Get
+            Return Width
+        End Get
+        Set(ByVal fValue As Single)
+            Width = CInt(fValue)
+        End Set
+    End Property
+    Public Property Height1 As Single Implements INSfrmToolbar.Height
+        Get
+            Return Height
+        End Get
+        Set(ByVal fValue As Single)
+            Height = CInt(fValue)
+        End Set
+    End Property
+    Public Property Visible1 As Boolean Implements INSfrmToolbar.Visible
+        Get
+            Return Visible
+        End Get
+        Set(ByVal bValue As Boolean)
+            Visible = bValue
+        End Set
+    End Property
+    Public Property Hidden As Boolean Implements INSfrmToolbar.Hidden
+        Get
+            Return mbHidden
+        End Get
+        Set(ByVal bValue As Boolean)
+            mbHidden = bValue
+        End Set
+    End Property
+    Public Sub ModeChange(ByVal nMode As enuMode) Implements INSfrmToolbar.ModeChange
+        RefreshList()
+    End Sub
+    Public Sub Refresh1() Implements INSfrmToolbar.Refresh
+        Refresh()
+    End Sub
+    Public ReadOnly Property Handle1 As IntPtr Implements INSfrmToolbar.Handle
+        Get
+            Return Handle
+        End Get
+    End Property
+    Public ReadOnly Property WindowState1 As Integer Implements INSfrmToolbar.WindowState
+        Get
+            Return WindowState
+        End Get
+    End Property
+
+End Class
