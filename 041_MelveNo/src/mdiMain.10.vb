@@ -264,7 +264,7 @@ Partial Public Class mdiMain
 				' Substring drops the last 4 characters, i.e. the ".pdf" extension. "&" makes
 				' the first character the access key.
 				manViewer.Text = "&" & sManual.Substring(0, sManual.Length - 4)
-				manViewer.Tag = AppPath & "\Manuals\" & manViewer.Text & ".pdf"
+				manViewer.Tag = AppPath & "\Manuals\" & sManual
 				AddHandler manViewer.Click, AddressOf mnuHelpManualGeneric
 				' Manuals whose name contains "ARM2", in any case, go under their own submenu.
 				If InStr(1, sManual, "ARM2", CompareMethod.Text) > 0 Then

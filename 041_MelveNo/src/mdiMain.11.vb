@@ -99,12 +99,12 @@ Partial Public Class mdiMain
     End Function
 
     ''' <summary>
-    ''' Appends an untyped panel at the end of the bar. InitializePanel assigns its real type.
+    ''' Inserts an untyped panel after panel nIndex. InitializePanel assigns its real type.
     ''' </summary>
     Private Sub SB_InsertPanel(ByVal nIndex As Integer)
         Dim oPanel As New ToolStripStatusLabel
 
-        sbStatus.Items.Add(oPanel)
+        sbStatus.Items.Insert(nIndex + 1, oPanel)
         oPanel.Tag = enumStatusBarType.OTSB_None
 
 
@@ -113,7 +113,7 @@ Partial Public Class mdiMain
     End Sub
 
 
-    Private Sub sbStatus_ItemClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs)
+    Private Sub sbStatus_ItemClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles sbStatus.ItemClicked
         Dim oPanel As ToolStripStatusLabel
         Dim oSBar As Control
         Dim sCallstack As String = String.Empty

@@ -38,15 +38,15 @@ Partial Public Class mdiMain
 	Private Const NUMRECENTPROFILES As Integer = 10
 	Private Const WM_RELOADCHARTS As Integer = &H400 + 100
 
-	' UpdateStatusBar's panel codes (numbered apart from enumStatusBarType, which InitializePanel writes to the same Tag)
-	Private Const STATUS_CASE_EMPTY As Integer = 100
+	' UpdateStatusBar's panel codes, read from the Tag that InitializePanel writes: the panel types where one is meant, the rest apart
+	Private Const STATUS_CASE_EMPTY As Integer = enumStatusBarType.OTSB_None
 	Private Const STATUS_CASE_MARKETPLACE As Integer = 101
-	Private Const STATUS_CASE_DOWNLOADS_REMAINING As Integer = 102
-	Private Const STATUS_CASE_BAR_COUNT As Integer = 103
-	Private Const STATUS_CASE_PROCESSED_BARS As Integer = 104
-	Private Const STATUS_CASE_REMAINING_BARS As Integer = 105
-	Private Const STATUS_CASE_BARS_PER_SEC As Integer = 106
-	Private Const STATUS_CASE_BARS_PER_SEC_INDIVIDUAL As Integer = 107
+	Private Const STATUS_CASE_DOWNLOADS_REMAINING As Integer = enumStatusBarType.OTSB_EventsQueued
+	Private Const STATUS_CASE_BAR_COUNT As Integer = enumStatusBarType.OTSB_Events
+	Private Const STATUS_CASE_PROCESSED_BARS As Integer = enumStatusBarType.OTSB_EventsProcessed
+	Private Const STATUS_CASE_REMAINING_BARS As Integer = enumStatusBarType.OTSB_EventsUnProcessed
+	Private Const STATUS_CASE_BARS_PER_SEC As Integer = enumStatusBarType.OTSB_EventsPerSecond
+	Private Const STATUS_CASE_BARS_PER_SEC_INDIVIDUAL As Integer = enumStatusBarType.OTSB_EventsPerSymbolSecond
 	Private Const STATUS_CASE_SPEED_PER_CHART As Integer = 108
 	Private Const STATUS_CASE_PROGRESS_PHASE_CYCLE As Integer = 109
 	Private Const STATUS_CASE_PROGRESS_PERCENT As Integer = 110
@@ -78,6 +78,16 @@ Partial Public Class mdiMain
 	Private mbTileAuto As Boolean
 	Private mnTileMode As MdiLayout
 	Private moPanel As ToolStripStatusLabel
+
+	' File > recent profiles: the item's number is the MRU index
+	Private Sub mnuFileRecentProfile_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFileRecentProfile1.Click, mnuFileRecentProfile2.Click, mnuFileRecentProfile3.Click, mnuFileRecentProfile4.Click, mnuFileRecentProfile5.Click, mnuFileRecentProfile6.Click, mnuFileRecentProfile7.Click, mnuFileRecentProfile8.Click, mnuFileRecentProfile9.Click, mnuFileRecentProfile10.Click
+		mnuFileSelection_Click(CInt(CType(sender, ToolStripMenuItem).Name.Substring("mnuFileRecentProfile".Length)))
+	End Sub
+
+	' Window > Close All
+	Private Sub mnuWindowCloseAll_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuWindowCloseAll.Click
+		goOTProcessCallback.CloseAllCharts()
+	End Sub
 
 	' The deferred chart reload that ProcessIsDone posts
 	Protected Overrides Sub WndProc(ByRef m As Message)

@@ -20,7 +20,7 @@ Partial Public Class mdiMain
 
 #Region " Menus: Help "
 
-    Private Sub mnuHelpRegistration_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuHelpRegistration_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpRegistration.Click
 
         Const cProcName As String = "mnuHelpRegistration_Click"
         Dim sNFE As String = String.Empty
@@ -44,7 +44,7 @@ Partial Public Class mdiMain
 
 #Region " Debug Menus "
 
-    Private Sub mnuDebugPatternManagerTool_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuDebugPatternManagerTool_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDebugPatternManagerTool.Click
 
         Const cProcName As String = "mnuDebugPatternManagerTool_Click"
         Dim sNFE As String = String.Empty
@@ -69,7 +69,7 @@ Partial Public Class mdiMain
 
     End Sub
 
-    Private Sub mnuDebugStrategyModified_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuDebugStrategyModified_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDebugStrategyModified.Click
 
         Const cProcName As String = "mnuDebugStrategyModified_Click"
         Dim sNFE As String = String.Empty
@@ -114,7 +114,7 @@ Partial Public Class mdiMain
 
     End Sub
 
-    Private Sub mnuDebugForceGC_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuDebugForceGC_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDebugForceGC.Click
 
         Const cProcName As String = "mnuDebugForceGC_Click"
         Dim sNFE As String = String.Empty
@@ -129,7 +129,7 @@ Partial Public Class mdiMain
 
     End Sub
 
-    Private Sub mpicToolpadGeneric_MouseUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs)
+    Private Sub mpicToolpadGeneric_MouseUp(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles picToolpadTop.MouseUp, picToolpadBottom.MouseUp, picToolpadLeft.MouseUp, picToolpadRight.MouseUp
 
         Const cProcName As String = "mpicToolpadGeneric_MouseUp"
         Dim sNFE As String = String.Empty
@@ -150,7 +150,7 @@ Partial Public Class mdiMain
 
 #Region " Menus: Status Bar Format (right-click menu) "
 
-    Private Sub mnuSB_InsertPanel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSB_InsertPanel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSB_InsertPanel.Click
         Const cProcName As String = "mnuSB_InsertPanel_Click"
         Dim sNFE As String = String.Empty
 
@@ -197,7 +197,7 @@ Partial Public Class mdiMain
 
     End Sub
 
-    Private Sub mnuSB_RemovePanel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSB_RemovePanel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSB_RemovePanel.Click
         Const cProcName As String = "mnuSB_RemovePanel_Click"
         Dim sNFE As String = String.Empty
 
@@ -244,7 +244,7 @@ Partial Public Class mdiMain
 
     End Sub
 
-    Private Sub mnuSB_LocalTime_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSB_LocalTime_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSB_LocalTime.Click
         Const cProcName As String = "mnuSB_LocalTime_Click"
         Dim sNFE As String = String.Empty
 
@@ -266,7 +266,7 @@ Partial Public Class mdiMain
 
     End Sub
 
-    Private Sub mnuSB_ProcessMajor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSB_ProcessMajor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSB_ProcessMajor.Click
         Const cProcName As String = "mnuSB_ProcessMajor_Click"
         Dim sNFE As String = String.Empty
 
@@ -283,7 +283,7 @@ Partial Public Class mdiMain
         End Try
     End Sub
 
-    Private Sub mnuSB_ProcessMajorPercent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSB_ProcessMajorPercent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSB_ProcessMajorPercent.Click
         Const cProcName As String = "mnuSB_ProcessMajorPercent_Click"
         Dim sNFE As String = String.Empty
 
@@ -300,7 +300,7 @@ Partial Public Class mdiMain
         End Try
     End Sub
 
-    Private Sub mnuSB_SymbolsDone_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSB_SymbolsDone_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSB_SymbolsDone.Click
         Const cProcName As String = "mnuSB_SymbolsDone_Click"
         Dim sNFE As String = String.Empty
 
@@ -317,7 +317,7 @@ Partial Public Class mdiMain
         End Try
     End Sub
 
-    Private Sub mnuSB_Events_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSB_Events_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSB_Events.Click
         Const cProcName As String = "mnuSB_Events_Click"
         Dim sNFE As String = String.Empty
 
@@ -334,7 +334,7 @@ Partial Public Class mdiMain
         End Try
     End Sub
 
-    Private Sub mnuSB_EventsProcessed_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSB_EventsProcessed_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSB_EventsProcessed.Click
         Const cProcName As String = "mnuSB_EventsProcessed_Click"
         Dim sNFE As String = String.Empty
 
@@ -351,7 +351,7 @@ Partial Public Class mdiMain
         End Try
     End Sub
 
-    Private Sub mnuSB_EventsUnProcessed_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSB_EventsUnProcessed_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSB_EventsUnprocessed.Click
         Const cProcName As String = "mnuSB_EventsUnProcessed_Click"
         Dim sNFE As String = String.Empty
 
@@ -368,7 +368,7 @@ Partial Public Class mdiMain
         End Try
     End Sub
 
-    Private Sub mnuSB_EventsPerSecond_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSB_EventsPerSecond_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSB_EventsPerSecond.Click
         Const cProcName As String = "mnuSB_EventsPerSecond_Click"
         Dim sNFE As String = String.Empty
 
@@ -385,7 +385,7 @@ Partial Public Class mdiMain
         End Try
     End Sub
 
-    Private Sub mnuSB_EventsQueued_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSB_EventsQueued_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSB_EventsQueued.Click
         Const cProcName As String = "mnuSB_EventsQueued_Click"
         Dim sNFE As String = String.Empty
 
@@ -402,7 +402,7 @@ Partial Public Class mdiMain
         End Try
     End Sub
 
-    Private Sub mnuSB_EventsPerSymbolSecond_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSB_EventsPerSymbolSecond_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSB_EventsPerSymbolSecond.Click
         Const cProcName As String = "mnuSB_EventsPerSymbolSecond_Click"
         Dim sNFE As String = String.Empty
 
@@ -419,7 +419,7 @@ Partial Public Class mdiMain
         End Try
     End Sub
 
-    Private Sub mnuSB_TimeSinceLastUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSB_TimeSinceLastUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSB_TimeSinceLastUpdate.Click
         Const cProcName As String = "mnuSB_TimeSinceLastUpdate_Click"
         Dim sNFE As String = String.Empty
 
@@ -436,7 +436,7 @@ Partial Public Class mdiMain
         End Try
     End Sub
 
-    Private Sub mnuSB_AnalyzeTime_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSB_AnalyzeTime_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSB_AnalyzeTime.Click
         Const cProcName As String = "mnuSB_AnalyzeTime_Click"
         Dim sNFE As String = String.Empty
 
@@ -453,7 +453,7 @@ Partial Public Class mdiMain
         End Try
     End Sub
 
-    Private Sub mnuSB_AnalyzeCommandsQueued_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSB_AnalyzeCommandsQueued_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSB_AnalyzeCommandsQueued.Click
         Const cProcName As String = "mnuSB_AnalyzeCommandsQueued_Click"
         Dim sNFE As String = String.Empty
 
@@ -470,7 +470,7 @@ Partial Public Class mdiMain
         End Try
     End Sub
 
-    Private Sub mnuSB_Stats_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnuSB_Stats_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSB_Stats.Click
         Const cProcName As String = "mnuSB_Stats_Click"
         Dim sNFE As String = String.Empty
 

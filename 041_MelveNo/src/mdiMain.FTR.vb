@@ -70,7 +70,7 @@ Public Sub Initialize()
 	
 End Sub
 
-Private Sub mdiMain_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs)
+Private Sub mdiMain_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 	
 	Dim sNativeStack As String = String.Empty
 	Try
@@ -104,7 +104,7 @@ End Sub
 
 
 
-Private Sub mdiMain_Move(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+Private Sub mdiMain_Move(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Move
 	
 	Dim sNativeStack As String = String.Empty
 	Try
@@ -123,7 +123,7 @@ Private Sub mdiMain_Move(ByVal eventSender As System.Object, ByVal eventArgs As 
 End Sub
 
 'UPGRADE_NOTE: Event mdiMain.MDIForm_Resize was upgraded to mdiMain_Resize. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="A9E4979A-37FA-4718-9994-97DD76ED70A7"'
-Private Sub mdiMain_Resize(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+Private Sub mdiMain_Resize(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Resize
 	
 	Dim sNativeStack As String = String.Empty
 	Try
@@ -180,7 +180,7 @@ Public Sub CallbackTerm()
 	
 End Sub
 
-Private Sub tmrAnimation_Timer(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+Private Sub tmrAnimation_Timer(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles tmrAnimation.Tick
 	
 	Dim sNativeStack As String = String.Empty
 	Try
@@ -213,7 +213,7 @@ Private Sub tmrAnimation_Timer(ByVal eventSender As System.Object, ByVal eventAr
 	
 End Sub
 
-Private Sub tmrSimulationMode_Timer(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+Private Sub tmrSimulationMode_Timer(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles tmrSimulationMode.Tick
 	
 	Dim sNativeStack As String = String.Empty
 	Try
@@ -232,7 +232,7 @@ Private Sub tmrSimulationMode_Timer(ByVal eventSender As System.Object, ByVal ev
 	
 End Sub
 
-Private Sub tmrTesting_Timer(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+Private Sub tmrTesting_Timer(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles tmrTesting.Tick
 	
 	Dim sNativeStack As String = String.Empty
 	Try
@@ -246,7 +246,7 @@ Private Sub tmrTesting_Timer(ByVal eventSender As System.Object, ByVal eventArgs
 	
 End Sub
 
-Private Sub tmrPeriodicTasks_Timer(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+Private Sub tmrPeriodicTasks_Timer(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles tmrPeriodicTasks.Tick
 	
 	' DateAndTime.Timer is seconds since midnight. These statics start at 0, so the first tick
 	' runs both the analyze-status check and the GC.
@@ -296,7 +296,7 @@ Private Sub tmrPeriodicTasks_Timer(ByVal eventSender As System.Object, ByVal eve
 	End Try
 End Sub
 
-Private Sub tmrProcessSymbol_Timer(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+Private Sub tmrProcessSymbol_Timer(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles tmrProcessSymbol.Tick
 	
 	Dim sNativeStack As String = String.Empty
 	Try
@@ -313,7 +313,7 @@ Private Sub tmrProcessSymbol_Timer(ByVal eventSender As System.Object, ByVal eve
 	
 End Sub
 
-Private Sub tmrProcessCmds_Timer(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+Private Sub tmrProcessCmds_Timer(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles tmrProcessCmds.Tick
 	
 	Dim sNativeStack As String = String.Empty
 	Try
@@ -328,7 +328,7 @@ Private Sub tmrProcessCmds_Timer(ByVal eventSender As System.Object, ByVal event
 	
 End Sub
 
-Private Sub tmrGame_Timer(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+Private Sub tmrGame_Timer(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles tmrGame.Tick
 	
 	Dim sNativeStack As String = String.Empty
 	Try
@@ -343,7 +343,7 @@ Private Sub tmrGame_Timer(ByVal eventSender As System.Object, ByVal eventArgs As
 	
 End Sub
 
-Private Sub mnuFile_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+Private Sub mnuFile_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFile.Click
 	
 	Dim sNativeStack As String = String.Empty
 	Try
@@ -360,7 +360,7 @@ Private Sub mnuFile_Click(ByVal eventSender As System.Object, ByVal eventArgs As
 	
 End Sub
 
-Private Sub mnuFileNew_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+Private Sub mnuFileNew_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileNew.Click
 	
 	Dim sNativeStack As String = String.Empty
 	Try
@@ -379,7 +379,7 @@ Private Sub mnuFileNew_Click(ByVal eventSender As System.Object, ByVal eventArgs
 End Sub
 
 'UPGRADE_NOTE: Event mnuFileOpen.Click was upgraded to mnuFileOpen_Click. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="A9E4979A-37FA-4718-9994-97DD76ED70A7"'
-Private Sub mnuFileOpen_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+Private Sub mnuFileOpen_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileOpen.Click
 	
 	Dim sNativeStack As String = String.Empty
 	Try
@@ -397,7 +397,7 @@ Private Sub mnuFileOpen_Click(ByVal eventSender As System.Object, ByVal eventArg
 	
 End Sub
 
-Private Sub mnuFileCopy_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+Private Sub mnuFileCopy_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileCopy.Click
 	
 	Dim sNativeStack As String = String.Empty
 	Try
@@ -414,7 +414,7 @@ Private Sub mnuFileCopy_Click(ByVal eventSender As System.Object, ByVal eventArg
 	
 End Sub
 
-Private Sub mnuFileDelete_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+Private Sub mnuFileDelete_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileDelete.Click
 	
 	Dim sNativeStack As String = String.Empty
 	Try
@@ -428,7 +428,7 @@ Private Sub mnuFileDelete_Click(ByVal eventSender As System.Object, ByVal eventA
 	
 End Sub
 
-Private Sub mnuFileImport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+Private Sub mnuFileImport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuFileImportProfile.Click
 	
 	Dim sNativeStack As String = String.Empty
 	Try
@@ -445,7 +445,7 @@ Private Sub mnuFileImport_Click(ByVal eventSender As System.Object, ByVal eventA
 	
 End Sub
 
-Private Sub mnuFileImportSymbolListBrowseGeneric(ByVal sender As Object, ByVal e As EventArgs)
+Private Sub mnuFileImportSymbolListBrowseGeneric(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFileImportSymbolListBrowse.Click
 	
 	Dim sNativeStack As String = String.Empty
 	Try
@@ -460,6 +460,14 @@ Private Sub mnuFileImportSymbolListBrowseGeneric(ByVal sender As Object, ByVal e
 		' InStr with CompareMethod.Text ignores case. bCustomDir is True only when the literal
 		' does not occur anywhere in sPath.
 		bCustomDir = (InStr(sPath, "VisualTrader", CompareMethod.Text) = 0)
+		' Browse from there for the profile (or, in the older maps' folders, any file) whose symbols are imported
+		Using oDialog As New OpenFileDialog
+			oDialog.InitialDirectory = sPath
+			oDialog.Filter = If(bCustomDir, "Profiles (*.otp)|*.otp", "All files (*.*)|*.*")
+			If oDialog.ShowDialog(Me) = DialogResult.OK AndAlso goOTProcessCallback.ValidProfileToImport(oDialog.FileName, True) Then
+				goOTProcessCallback.ImportSymbols(oDialog.FileName, enuScanList.enuScanListSpecific, "")
+			End If
+		End Using
 		
     Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
 		

@@ -25,7 +25,7 @@ Partial Public Class mdiMain
     '****
     '   The Mode = Lab item was selected from the Modes menu.
     '***
-    Private Sub mnuModeLab_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuModeLab_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuModeLab.Click
 
         ' Starts empty so the native section of the log text is empty rather than missing when the
         ' filter adds nothing to it.
@@ -53,7 +53,7 @@ Partial Public Class mdiMain
     '****
     '   The Mode = Auto item was selected from the Modes menu.
     '***
-    Private Sub mnuModeAuto_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuModeAuto_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuModeAuto.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -73,7 +73,7 @@ Partial Public Class mdiMain
     '****
     '   The Mode = Simulation item was selected from the Modes menu.
     '***
-    Private Sub mnuModeSimulation_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuModeSimulation_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuModeSimulation.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -93,7 +93,7 @@ Partial Public Class mdiMain
     '****
     '   The Tools menu is about to become visible.
     '***
-    Private Sub mnuTools_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuTools_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuTools.Click
 
         Dim lsInfoPtr As String = String.Empty
         ' Stays False when goProfile is Nothing, which disables the real-time item.
@@ -121,7 +121,7 @@ Partial Public Class mdiMain
     '****
     '   The Tools menu whas clicked. The option Initialize RealtimeData is selected.
     '***
-    Private Sub mnuToolsInitRealtime_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuToolsInitRealtime_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolsInitRealtime.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -144,7 +144,7 @@ Partial Public Class mdiMain
     '****
     '   The Tools menu whas clicked. The option Import Prior Settings is selected.
     '***
-    Private Sub mnuToolsImportPriorSettings_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuToolsImportPriorSettings_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolsImportPriorSettings.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -161,7 +161,7 @@ Partial Public Class mdiMain
     '****
     '   The Tools menu whas clicked. The option Repair Database is selected.
     '***
-    Private Sub mnuToolsRepairDB_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuToolsRepairDB_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolsRepairDB.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -178,7 +178,7 @@ Partial Public Class mdiMain
     '****
     '   The Window menu is about to become visible. The needed entries are enabled.
     '***
-    Private Sub mnuWindows_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuWindows_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuWindows.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -200,7 +200,7 @@ Partial Public Class mdiMain
     '****
     '   The Window menu whas clicked. The option Arrange Automatically is selected.
     '***
-    Private Sub mnuWindowArrangeAutomatically_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuWindowArrangeAutomatically_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuWindowArrangeAutomatically.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -223,7 +223,7 @@ Partial Public Class mdiMain
     '****
     '   The Window menu whas clicked. The option Cascade is selected.
     '***
-    Private Sub mnuWindowCascade_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuWindowCascade_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuWindowCascade.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -240,7 +240,7 @@ Partial Public Class mdiMain
     '****
     '   The Window menu whas clicked. The option Tile Horizontal is selected.
     '***
-    Private Sub mnuWindowTileHorizontal_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuWindowTileHorizontal_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuWindowTileHorizontal.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -257,7 +257,7 @@ Partial Public Class mdiMain
     '****
     '   The Window menu whas clicked. The option Tile Vertical is selected.
     '***
-    Private Sub mnuWindowTileVertical_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuWindowTileVertical_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuWindowTileVertical.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -274,7 +274,7 @@ Partial Public Class mdiMain
     '****
     '   The Help menu whas clicked. The option Contents is selected.
     '***
-    Private Sub mnuHelpContents_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpContents_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpContents.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -293,7 +293,7 @@ Partial Public Class mdiMain
     '****
     '   The Help menu whas clicked. The option Index is selected.
     '***
-    Private Sub mnuHelpIndex_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpIndex_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpIndex.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -310,7 +310,7 @@ Partial Public Class mdiMain
     '****
     '   The Help menu whas clicked. The option Search is selected.
     '***
-    Private Sub mnuHelpSearch_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpSearch_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpSearch.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -353,7 +353,7 @@ Partial Public Class mdiMain
     '****
     '   The Help menu whas clicked. The option Online/Nirvana Home is selected.
     '***
-    Private Sub mnuHelpOnlineNirvana_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpOnlineNirvana_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpOnlineNirvana.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -372,7 +372,7 @@ Partial Public Class mdiMain
     '***
     '   The Help menu whas clicked. The option Online/Signal Watch is selected.
     '***
-    Private Sub mnuHelpOnlineSignalWatch_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpOnlineSignalWatch_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpOnlineSignalWatch.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -389,7 +389,7 @@ Partial Public Class mdiMain
     '****
     '   The Help menu whas clicked. The option Online/Nirvana Club is selected.
     '***
-    Private Sub mnuHelpOnlineNirvanaClub_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpOnlineNirvanaClub_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpOnlineNirvanaClub.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -406,7 +406,7 @@ Partial Public Class mdiMain
     '****
     '   The Help menu whas clicked. The option Online/Tech Info is selected.
     '***
-    Private Sub mnuHelpOnlineTechSupport_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpOnlineTechSupport_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpOnlineTechSupport.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -423,7 +423,7 @@ Partial Public Class mdiMain
     '****
     '   The Help menu whas clicked. The option Online/Nirvana Club Forum is selected.
     '***
-    Private Sub mnuHelpOnlineForum_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpOnlineForum_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpOnlineForum.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -443,7 +443,7 @@ Partial Public Class mdiMain
     '****
     '   The Help menu whas clicked. The option Message Center (was Online/Nirvana Message Board) is selected.
     '***
-    Private Sub mnuHelpOnlineMessageCenter_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpOnlineMessageCenter_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpOnlineMessageCenter.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -460,7 +460,7 @@ Partial Public Class mdiMain
     '****
     '   The Help Quick Start Guide is selected.
     '***
-    Private Sub mnuHelpQuickStart_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpQuickStart_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpQuickStart.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -477,7 +477,7 @@ Partial Public Class mdiMain
     '****
     '   The Help menu whas clicked. The option Systems is selected.
     '***
-    Private Sub mnuHelpSystems_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpSystems_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpSystems.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -494,7 +494,7 @@ Partial Public Class mdiMain
     '****
     '   The Help menu whas clicked. The option OmniScan is selected.
     '***
-    Private Sub mnuHelpOmniScan_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpOmniScan_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpOmniScan.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -513,7 +513,7 @@ Partial Public Class mdiMain
     '****
     '   The Help menu whas clicked. The option Whats New is selected.
     '***
-    Private Sub mnuHelpWhatsNew_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpWhatsNew_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpWhatsNew.Click
 
         Dim lsInfoPtr As String = String.Empty
 
@@ -532,7 +532,7 @@ Partial Public Class mdiMain
     '****
     '   The Help menu whas clicked. The option About OmniTrader is selected.
     '***
-    Private Sub mnuHelpAbout_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub mnuHelpAbout_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuHelpAbout.Click
 
         Dim lsInfoPtr As String = String.Empty
 
