@@ -21,7 +21,7 @@ Public Enum enuSymbolType
     enuSymbolTypeOptionableEquity = 13
     enuSymbolTypeOptionableEquityV2 = 14
     ' 041 mdiMain: the module products that AuthorizedARM2/ARM3 are asked about
-    Contract = 15
-    RefData = 16
-    PerformanceProfile = 17
+    Contract = 101
+    RefData = 102
+    PerformanceProfile = 103
 End Enum

@@ -9,60 +9,71 @@ Namespace My
     Partial Friend Class MyApplication
 
         Protected Overrides Sub OnCreateMainForm()
-            Dim oSplash As frmSplash
-            Dim oMain As mdiMain
-            Dim aoToolPads() As OTToolbars2016.INSToolPad = Nothing
-            Dim frmFL As frmFocusList
-            Dim oToolbarExecute As CToolbarExecute
-
-            ' First of all: the log, and with it the Catch filters under Mono
-            DrasaDex.modOTError.InitError(AppPath(), "\Logs\" & PROJECT_NAMESPACE & ".log")
-            goBaseLib = New CBaseLib
-            goBaseLib.InitError(AppPath(), "\Logs\" & PROJECT_NAMESPACE & ".log", New CBusy, Nothing)
-
-            goGlobals = New CGlobals
-            goGlobals.goIni = New CIni(AppPath() & INI_DB, INI_TABLE)
-            goSecurity = New CSecurity
-            goSecurity.Initialize()
-            goVotingEngineLib = New OTVotingEngine2016.CVotingEngineLib
-            goPatternEngineLib = New OTPatternEngine2016.CPatternEngineLib
-
-            oSplash = New frmSplash
-            oSplash.Initialize("", Application.Info.Version.ToString)
-            oSplash.Show()
-            oSplash.Refresh()
-
-            oMain = New mdiMain
-            oMain.Initialize()
-            oMain.StatusDisplayInit()
-            oMain.LoadStatusBarConfig()
-            oMain.InitMenus()
-            oMain.SetProfileMenuSelections()
-            goProcess = oMain
-            goMainWindow = Nothing
-
-            oMain.InitToolPads(aoToolPads)
-            frmFL = New frmFocusList
-            oToolbarExecute = New CToolbarExecute(oMain, frmFL)
-            Call New OTToolbars2016.CToolBars().Initialize(AppPath() & INI_DB, oToolbarExecute, oToolbarExecute, frmFL, aoToolPads, oMain.Handle.ToInt32)
-
-            goOTProcessCallback = New CCoreLib(oMain)
-
-            oMain.FormSizeAndPositionRestore()
-            oMain.ChartControlsRestore()
-            ' The designer sets no timer going; the IOTProcessStatus properties do
-            goProcess.tmrProcessCmdsInterval = 100 : goProcess.tmrProcessCmdsEnabled = True
-            goProcess.tmrProcessSymbolInterval = 100 : goProcess.tmrProcessSymbolEnabled = True
-            goProcess.tmrPeriodicTasksInterval = 1000 : goProcess.tmrPeriodicTasksEnabled = True
-            goProcess.tmrAnimationInterval = 100 : goProcess.tmrAnimationEnabled = True
-            oMain.MenusEnabled = True
-            oMain.Display()
-            oMain.Redraw()
-
-            oSplash.Close()
-            Me.MainForm = oMain
+            Me.MainForm = modStart.StartProgram()
         End Sub
 
     End Class
 
 End Namespace
+
+Public Module modStart
+
+    ' Everything up to the message loop: returns the main window, shown
+    Public Function StartProgram() As mdiMain
+        Dim oSplash As frmSplash
+        Dim oMain As mdiMain
+        Dim aoToolPads() As OTToolbars2016.INSToolPad = Nothing
+        Dim frmFL As frmFocusList
+        Dim oToolbarExecute As CToolbarExecute
+
+        ' First of all: the log, and with it the Catch filters under Mono
+        DrasaDex.modOTError.InitError(AppPath(), "\Logs\" & PROJECT_NAMESPACE & ".log")
+        goBaseLib = New CBaseLib
+        goBaseLib.InitError(AppPath(), "\Logs\" & PROJECT_NAMESPACE & ".log", New CBusy, Nothing)
+
+        goGlobals = New CGlobals
+        goGlobals.goIni = New CIni(AppPath() & INI_DB, INI_TABLE)
+        goSecurity = New CSecurity
+        goSecurity.Initialize()
+        goDataServer = New CDataServer
+        goAnalyzeServer = New CAnalyzeServer
+        goVotingEngineLib = New OTVotingEngine2016.CVotingEngineLib
+        goPatternEngineLib = New OTPatternEngine2016.CPatternEngineLib
+
+        oSplash = New frmSplash
+        oSplash.Initialize("", My.Application.Info.Version.ToString)
+        oSplash.Show()
+        oSplash.Refresh()
+
+        oMain = New mdiMain
+        oMain.Initialize()
+        oMain.StatusDisplayInit()
+        oMain.LoadStatusBarConfig()
+        oMain.InitMenus()
+        oMain.SetProfileMenuSelections()
+        goProcess = oMain
+        goGlobals.DotNetMainWindow = oMain
+
+        oMain.InitToolPads(aoToolPads)
+        frmFL = New frmFocusList
+        oToolbarExecute = New CToolbarExecute(oMain, frmFL)
+        Call New OTToolbars2016.CToolBars().Initialize(AppPath() & INI_DB, oToolbarExecute, oToolbarExecute, frmFL, aoToolPads, oMain.Handle.ToInt32)
+
+        goOTProcessCallback = New CCoreLib(oMain)
+
+        oMain.FormSizeAndPositionRestore()
+        oMain.ChartControlsRestore()
+        ' The designer sets no timer going; the IOTProcessStatus properties do
+        goProcess.tmrProcessCmdsInterval = 100 : goProcess.tmrProcessCmdsEnabled = True
+        goProcess.tmrProcessSymbolInterval = 100 : goProcess.tmrProcessSymbolEnabled = True
+        goProcess.tmrPeriodicTasksInterval = 1000 : goProcess.tmrPeriodicTasksEnabled = True
+        goProcess.tmrAnimationInterval = 100 : goProcess.tmrAnimationEnabled = True
+        oMain.MenusEnabled = True
+        oMain.Display()
+        oMain.Redraw()
+
+        oSplash.Close()
+        Return oMain
+    End Function
+
+End Module

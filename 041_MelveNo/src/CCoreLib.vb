@@ -2,6 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports OTUtility2016
+Imports OTToolbars2016
 
 ' The program's command processor (CCoreLib in modGUIDs) behind goOTProcessCallback: mdiMain and the
 ' libraries queue commands with CmdRequest, mdiMain's timers run them through ProcessCommands.
@@ -27,6 +28,11 @@ Public Class CCoreLib
                 goChartBook.SaveBook()
                 moMain.CloseVB6()
                 Application.Exit()
+            Case enuCommandId.enuModeChange
+                ' The operating mode: menus checked, toolbars of that mode shown
+                goGlobals.Mode = CType(vParam, enuMode)
+                moMain.SetMenuCheckBoxes(goGlobals.Mode)
+                goToolBars.Mode = goGlobals.Mode
             Case enuCommandId.enuReloadAllData, enuCommandId.enuMenuReloadData
                 goChartBook.ReLoad(True, "")
             Case enuCommandId.enuCloseProfile

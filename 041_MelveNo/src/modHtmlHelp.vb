@@ -4,7 +4,7 @@ Option Explicit On
 ' The help viewer calls of mdiMain's Help menu (the HTML Help API's commands: 0 topic, 1 contents, 2 index, 3 search).
 ' The help file (with its topic) is handed to the system's viewer for .chm files; where none can open it, the
 ' failure is logged and the target stays in LastHelpTarget.
-Module modHtmlHelp
+Public Module modHtmlHelp
 
     Public LastHelpTarget As String = ""
 

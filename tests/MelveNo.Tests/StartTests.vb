@@ -1,0 +1,85 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DrasaDex
+Imports MelveNo
+Imports Xunit
+Imports Xunit.Abstractions
+Imports Xunit.Sdk
+
+' Runs a class's tests by name, so the one that closes the program comes last.
+Public Class ByNameOrderer
+    Implements ITestCaseOrderer
+    Public Function OrderTestCases(Of TTestCase As ITestCase)(ByVal testCases As IEnumerable(Of TTestCase)) As IEnumerable(Of TTestCase) Implements ITestCaseOrderer.OrderTestCases
+        Return testCases.OrderBy(Function(t) t.TestMethod.Method.Name)
+    End Function
+End Class
+
+' The program as it starts (its own start, as Sub Main runs it) and its main window's menus, clicked as a user does.
+<TestCaseOrderer("MelveNo.Tests.ByNameOrderer", "MelveNo.Tests")>
+Public Class StartTests
+
+    Private Shared moMain As mdiMain
+
+    Public Sub New()
+        If moMain Is Nothing Then moMain = modStart.StartProgram()
+    End Sub
+
+    Private Shared Function Member(Of T)(ByVal sName As String) As T
+        Return CType(GetType(mdiMain).GetProperty(sName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(moMain), T)
+    End Function
+
+    Private Shared Sub Click(ByVal sItem As String)
+        Dim oItem As ToolStripMenuItem = Member(Of ToolStripMenuItem)(sItem)
+        oItem.Enabled = True
+        oItem.PerformClick()
+    End Sub
+
+    Private Shared Function WaitFor(ByVal fDone As Func(Of Boolean)) As Boolean
+        Dim dEnd As Date = Now.AddSeconds(5)
+        Do Until fDone() OrElse Now > dEnd
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Return fDone()
+    End Function
+
+    <Fact>
+    Public Sub A_StartShowsTheMainWindowWithItsMenusAndStatusBar()
+        Assert.True(moMain.Visible)
+        Assert.Same(moMain, DrasaDex.modMain.goProcess)
+        Assert.NotNull(OTToolbars2016.modMain.goToolBars)
+        Dim asMenus As String() = Member(Of MenuStrip)("MenuStripMain").Items.Cast(Of ToolStripItem).Where(Function(o) o.Visible).Select(Function(o) o.Name).ToArray()
+        Assert.Subset(New HashSet(Of String)(asMenus), New HashSet(Of String)({"mnuFile", "mnuEdit", "mnuView", "mnuMode", "mnuTools", "mnuWindows", "mnuHelp"}))
+        Dim sbStatus As StatusStrip = Member(Of StatusStrip)("sbStatus")
+        Assert.True(sbStatus.Visible AndAlso sbStatus.Items.Count >= 1)
+    End Sub
+
+    ' Mode > Lab goes through the command queue that the running timer works off
+    <Fact>
+    Public Sub B_ModeLabSwitchesTheModeThroughTheCommandQueue()
+        Click("mnuModeLab")
+        Assert.True(WaitFor(Function() OTUtility2016.modUtilityMain.goGlobals.Mode = enuMode.LAB_MODE))
+        Assert.True(Member(Of ToolStripMenuItem)("mnuModeLab").Checked)
+    End Sub
+
+    <Fact>
+    Public Sub C_WindowTileVerticalTilesTheCharts()
+        Click("mnuWindowTileVertical")
+        Assert.Equal(MdiLayout.TileVertical, moMain.TileMode)
+    End Sub
+
+    ' Help > Contents hands the main help file on to the viewer
+    <Fact>
+    Public Sub D_HelpContentsOpensTheMainHelpFile()
+        Click("mnuHelpContents")
+        Assert.StartsWith(OTUtility2016.modAppUtils.AppPath() & "\", modHtmlHelp.LastHelpTarget)
+        Assert.EndsWith("_Help.chm", modHtmlHelp.LastHelpTarget)
+    End Sub
+
+    <Fact>
+    Public Sub Z_FileExitClosesTheProgram()
+        Click("mnuFileExit")
+        Assert.True(WaitFor(Function() Not moMain.Visible))
+    End Sub
+
+End Class
