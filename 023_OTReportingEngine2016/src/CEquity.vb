@@ -5,7 +5,7 @@ Imports System.Reflection
 Imports OTUtility2016
 
 ' The portfolio simulation: its parameters and methods kept in a profile's INI section, the equity
-' curve of each method run over the orders of all strategies (table "Orders_All Strategies", see
+' curve of each method run over the orders of the parameters' strategy or of all strategies (table "Orders_All Strategies", see
 ' COrders), and its statistics stored in the results database's table EquityResults for
 ' LoadEquityResults. A method is named in the INI by its class's full name ("SimulationMethod n"),
 ' with "SimulationMethod n Enabled" and "SimulationMethod n Parameters" (values split by ";").
@@ -84,7 +84,7 @@ Public Class CEquity
     Public Function CalculateEquityCurve(ByVal oParams As CEquityParameters, ByVal oDPManager As IOTDPMgr, ByVal oTradePeriod As INSTradePeriodPC, ByVal oSignalWatch As IOTSignalWatch,
                                          ByVal aoCalcs As Object, ByVal oProgress As Object, ByRef aoStats() As CEquityStatistics, ByVal bSilent As Boolean) As Boolean
         Dim oOrders As New COrders(moDB)
-        oOrders.InitializeDB("All Strategies", IIf(oParams.nTradeSource = enuSymbolSource.enuSymbol, oParams.sSymbol, ""))
+        oOrders.InitializeDB(If(String.IsNullOrEmpty(oParams.sStrategy), "All Strategies", oParams.sStrategy), IIf(oParams.nTradeSource = enuSymbolSource.enuSymbol, oParams.sSymbol, ""))
         oOrders.LoadOrders(oParams.nPeriodicity, oParams.nCompression)
         Dim aoTrades() As COrderData = If(oOrders.OrderData, New COrderData() {}).Where(Function(o) InTest(o, oParams) AndAlso
             (oParams.nTradeSource <> enuSymbolSource.enuSymbolList OrElse oDPManager Is Nothing OrElse oDPManager.InList(oParams.sList, o.sSymbol, "", "", 0))).OrderBy(Function(o) o.dEntryDate).ToArray

@@ -162,6 +162,8 @@ Public Class CExperiment
                     ' is empty.
                     bOK = sCopiedProfilePath.Length = 0 OrElse CProfile.ValidateProfileName(sCopiedProfilePath)
                 End While
+                ' An empty name cancels the profile copy.
+                If sCopiedProfilePath.Length = 0 Then Exit Sub
                 sCopiedProfilePath = AppPath() & "\PROFILES\" & sCopiedProfilePath & ".otp"
                 FileCopy(AppPath() & "\PROFILES\" & goProfile.Name & ".otp", sCopiedProfilePath)
 

@@ -17,6 +17,20 @@ Public Class CADOConnection
         msPath = If(m.Success, m.Groups(1).Value.Trim(), sConnection)
     End Sub
 
+    ' The connection string of a Jet database file.
+    Public Shared Function FormatDSNJET(ByVal sPath As String) As String
+        Return "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & sPath
+    End Function
+
+    ' A copy of dt whose rows are all new, so Update inserts them.
+    Public Shared Function CopyAdd(ByVal dt As DataTable) As DataTable
+        Dim dtNew As DataTable = dt.Clone()
+        For Each oRow As DataRow In dt.Rows
+            If oRow.RowState <> DataRowState.Deleted Then dtNew.Rows.Add(oRow.ItemArray)
+        Next
+        Return dtNew
+    End Function
+
     Public ReadOnly Property Path() As String
         Get
             Return msPath

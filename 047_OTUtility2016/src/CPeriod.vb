@@ -61,6 +61,11 @@ Public Class CPeriod
     End Sub
 
     Public Sub New(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal nBasePeriodicity As enuPeriodicity, ByVal nBaseCompression As Short, ByVal sParameters As String)
+        Initialize(nPeriodicity, nCompression, nBasePeriodicity, nBaseCompression, sParameters)
+    End Sub
+
+    ' Sets the period and its descriptions anew.
+    Public Sub Initialize(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal nBasePeriodicity As enuPeriodicity, ByVal nBaseCompression As Short, ByVal sParameters As String)
         mnPeriodicity = nPeriodicity
         mnCompression = nCompression
         mnBasePeriodicity = nBasePeriodicity
@@ -293,5 +298,9 @@ Public Class CPeriod
             mnNumBarsToLoad = value
         End Set
     End Property
+
+    ' Whether the period is analysed, and the number of bars it is analysed over (a profile's period settings).
+    Public Property Analyze As Boolean
+    Public Property MinRecs As Integer
 
 End Class

@@ -30,4 +30,17 @@ Public Module modFileUtils
         End If
     End Sub
 
+    ' Moves sSource over sDest (replacing it), trying nTries times a second apart while a file is in use.
+    Public Sub RenameFile(ByVal sSource As String, ByVal sDest As String, ByVal nTries As Integer)
+        For nTry As Integer = 1 To Math.Max(nTries, 1)
+            Try
+                If IO.File.Exists(sDest) Then IO.File.Delete(sDest)
+                IO.File.Move(sSource, sDest)
+                Exit Sub
+            Catch ex As IO.IOException When nTry < nTries
+                Threading.Thread.Sleep(1000)
+            End Try
+        Next
+    End Sub
+
 End Module

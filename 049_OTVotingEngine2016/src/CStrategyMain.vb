@@ -53,7 +53,8 @@ Public Class CStrategyMain
         Return moTree
     End Function
 
-    Public Function LoadSettings(ByVal sPath As String) As Boolean
+    ' The profile, results and other paths callers hand in play no part in reading the strategy file.
+    Public Function LoadSettings(ByVal sPath As String, Optional ByVal sProfilePath As String = "", Optional ByVal sResultsPath As String = "", Optional ByVal sOther As String = "") As Boolean
         Dim oDoc As New XmlDocument
         oDoc.Load(sPath)
         Dim oRoot As XmlElement = oDoc.DocumentElement

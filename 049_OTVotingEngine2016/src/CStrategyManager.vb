@@ -228,4 +228,22 @@ Public Class CStrategyManager
         Next
     End Sub
 
+    ' Readies oStrategy for the strategy file sPath: read from it when it exists, else named after it.
+    Public Sub InitStrategy(ByVal oStrategy As CStrategyMain, ByVal sPath As String)
+        If File.Exists(sPath) Then
+            oStrategy.LoadSettings(sPath)
+        Else
+            oStrategy.Path = sPath
+            oStrategy.Name = IO.Path.GetFileNameWithoutExtension(sPath)
+        End If
+    End Sub
+
+    ' Deletes the orders a run of sStrategy left in the results database sResultsPath.
+    Public Sub DeleteStrategyResults(ByVal sResultsPath As String, ByVal sStrategy As String)
+        If Not File.Exists(sResultsPath) Then Exit Sub
+        Using oConn As New CADOConnection(CADOConnection.FormatDSNJET(sResultsPath))
+            If oConn.TableExists("Orders_" & sStrategy) Then oConn.ExecuteNonQuery("DELETE FROM [Orders_" & sStrategy & "]")
+        End Using
+    End Sub
+
 End Class

@@ -1,6 +1,7 @@
 ' Settings of one portfolio-simulation run.
 Public Class CEquityParameters
     Public sSymbol As String
+    Public sStrategy As String
     Public sProfile As String
     Public sAccount As String
     Public sList As String
