@@ -10,6 +10,8 @@ Public Class CGrid
         None
         Simple
         ctrlShift
+        ' each clicked row is added to the selection (the spelling frmTimeframes uses)
+        MultiJournal = Simple
     End Enum
 
     Private WithEvents moGrid As C1TrueDBGrid
