@@ -66,6 +66,21 @@ Public Class COptimizerFastSearch
     Private mnDeviationType As CStatistics.enuFitnessType
 
 
+    ' The search settings as SaveSettings writes them to the experiment file.
+    Public Sub New(ByVal oIni As OTUtility2016.CIni)
+        mnPopulationSize = oIni.LoadData("Strategy Wizard", "Candidates", 25)
+        mnRandomization = oIni.LoadData("Strategy Wizard", "SearchRandomization", 80)
+        mnMutationRate = oIni.LoadData("Strategy Wizard", "Randomization", 10)
+        mbManualStop = oIni.LoadData("Strategy Wizard", "ManualStop", False)
+        mnMaxIterations = oIni.LoadData("Strategy Wizard", "MaxIterations", 10000)
+        mnMinNumTrades = oIni.LoadData("Strategy Wizard", "MinTrades", 10)
+        mfMaxDrawDown = oIni.LoadData("Strategy Wizard", "MaxDrawDown", 50)
+        mfMaxDeviation = oIni.LoadData("Strategy Wizard", "MaxDeviation", 100)
+        mnReinitialize = oIni.LoadData("Strategy Wizard", "Reinitialize", 5000)
+        mnFitnessType = oIni.LoadData("Strategy Wizard", "Function", CStatistics.enuFitnessType.enuProfitFactor)
+        mnDeviationType = oIni.LoadData("Strategy Wizard", "DeviationFunction", CStatistics.enuFitnessType.enuProfitFactor)
+    End Sub
+
     ''' <summary>
     ''' Iteration 0 both builds a random population and evolves it. A dblPermutations of 0 turns off
     ''' the permutation cap in Evolve.

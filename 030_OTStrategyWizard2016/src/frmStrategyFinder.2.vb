@@ -42,7 +42,7 @@ Partial Friend Class frmStrategyFinder
 
             moExperiment.SaveExperiment(False)
 
-            goMouse.CancelProcess()
+            DirectCast(goMouse, IOTProcessStatus).CancelProcess()
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, True)
@@ -130,7 +130,7 @@ Partial Friend Class frmStrategyFinder
             SaveFileDialog1.FileName = ""
             SaveFileDialog1.Filter = "Results files (*.otd)|*.otd"
             SaveFileDialog1.AddExtension = True
-            SaveFileDialog1.DefaultExt = ".otr"
+            SaveFileDialog1.DefaultExt = ".otd"
             SaveFileDialog1.CheckPathExists = True
             SaveFileDialog1.Title = TL("Select the file to save the results to.")
 
@@ -209,7 +209,7 @@ Partial Friend Class frmStrategyFinder
                 ' The parameter is read before moExperiment.Delete removes it. List rows and
                 ' experiment entries share indices because DisplayExperiment adds one row per
                 ' entry, in order.
-                If moExperiment.Expt(nIndex).bTimeframe = True Then
+                If moExperiment.Parameter(nIndex).bTimeframe = True Then
                     ' Removing the timeframe entry puts the radio buttons back to a single
                     ' timeframe.
                     optTimeframe.Checked = True
@@ -260,7 +260,7 @@ Partial Friend Class frmStrategyFinder
             End If
 
             Dim nIndex As Integer = lstExperiment.SelectedIndex
-            Dim oParam As CParam = moExperiment.Expt(nIndex)
+            Dim oParam As CParam = moExperiment.Parameter(nIndex)
 
             If oParam.bTimeframe Then
                 ' A timeframe entry has no value range, so it is edited through the timeframe
@@ -428,7 +428,7 @@ Partial Friend Class frmStrategyFinder
         oForm.Initialize(oParam, bEdit Or bDisplayCurrentValues, Not bEdit And bDisplayCurrentValues)
 
         If oForm.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
-            If oParam.nType = enuFieldType.enuFTCheckbox Then
+            If oParam.nType = enuFieldType.enuFieldTypeBoolean Then
                 oForm.GetValues(nMethod, bFixedValue)
                 If nMethod = enuOptimizationMethod.enuFixedValue Then
                     ' CInt(True) is -1 in Visual Basic, so a fixed "checked" value is stored as -1
@@ -503,7 +503,7 @@ Partial Friend Class frmStrategyFinder
 
         For X As Integer = 0 To moExperiment.Count - 1
 
-            oParam = moExperiment.Expt(X)
+            oParam = moExperiment.Parameter(X)
 
             sName = oParam.FullName
             If oParam.bTimeframe Then
@@ -511,7 +511,7 @@ Partial Friend Class frmStrategyFinder
                 ' The number of periods in the sweep is shown next to the timeframe entry.
                 If Not moExperiment.maoPeriods Is Nothing Then sDisplay &= " (" & moExperiment.maoPeriods.Length & ")"
                 lstExperiment.Items.Add(sDisplay)
-            ElseIf oParam.nType = enuFieldType.enuFTCheckbox Then
+            ElseIf oParam.nType = enuFieldType.enuFieldTypeBoolean Then
                 ' Equal min and max means a fixed checkbox value.
                 If oParam.fMin = oParam.fMax Then
                     lstExperiment.Items.Add(sName & ": " & TIIf(oParam.fMin <> 0, TL("Checked"), TL("Unchecked")))

@@ -57,14 +57,14 @@ Partial Friend Class frmStrategyFinder
                     ' Only the last parameter is checked for a timeframe, so a timeframe parameter
                     ' elsewhere in the list never fills the Timeframe column. The column is also
                     ' filled only under AuthorizedStrategyWizard3.
-                    If goSecurity.AuthorizedStrategyWizard3 AndAlso i = .Count - 1 AndAlso .Item(i).bTimeframe Then
+                    If goSecurity.AuthorizedStrategyWizard3 AndAlso i = .Count - 1 AndAlso .Parameter(i).bTimeframe Then
                         oRow("Timeframe") = moExperiment.PeriodDescription
                     End If
                     ' The table needs one "Param n" column for each index from 0 to Count - 1.
-                    oRow("Param " & i) = .Item(i).fValue
+                    oRow("Param " & i) = .Parameter(i).fValue
                     ' Builds the comma list, e.g. values 10 and 2.5 give "10, 2.5". The 2D footer
                     ' shows this text when there are more than five parameters.
-                    sParams = sParams & TIIf(i > 0, ", ", "") & .Item(i).fValue
+                    sParams = sParams & TIIf(i > 0, ", ", "") & .Parameter(i).fValue
                 Next
                 oRow("Parameters") = sParams
             End With
@@ -510,17 +510,17 @@ Partial Friend Class frmStrategyFinder
                         For nIndex = 0 To moExperiment.Count - 1
                             If nIndex > 0 Then sFooterText = sFooterText & "; "
                             fParam = moExperiment.mdtStatistics.Rows(nPoint).Item("Param " & nIndex)
-                            If moExperiment.Item(nIndex).bTimeframe Then
+                            If moExperiment.Parameter(nIndex).bTimeframe Then
                                 ' A timeframe parameter value is an index into maoPeriods, not a
                                 ' period length.
                                 sParam = moExperiment.maoPeriods(fParam).Description
-                            ElseIf moExperiment.Item(nIndex).nType = enuFieldType.VEFT_BOOLEAN Then
+                            ElseIf moExperiment.Parameter(nIndex).nType = enuFieldType.enuFieldTypeBoolean Then
                                 ' True is stored as -1; any other value shows False.
                                 sParam = IIf(fParam = -1, "True", "False")
                             Else
                                 sParam = fParam.ToString
                             End If
-                            sFooterText = sFooterText & moExperiment.Item(nIndex).ShortName() & ": " & sParam
+                            sFooterText = sFooterText & moExperiment.Parameter(nIndex).ShortName() & ": " & sParam
                         Next
                     End If
                 End If
@@ -553,22 +553,22 @@ Partial Friend Class frmStrategyFinder
                 ' x maps to the first chosen parameter, y to the second and z to the chosen
                 ' output.
                 If c1cOutput3D.ChartGroups(0).ChartData.CoordToDataCoord(e.X, e.Y, x, y, z) Then
-                    If moExperiment.Item(cmb3DParam1.SelectedIndex).bTimeframe Then
+                    If moExperiment.Parameter(cmb3DParam1.SelectedIndex).bTimeframe Then
                         sParamValue1 = moExperiment.maoPeriods(x).Description
-                    ElseIf moExperiment.Item(cmb3DParam1.SelectedIndex).nType = enuFieldType.VEFT_BOOLEAN Then
+                    ElseIf moExperiment.Parameter(cmb3DParam1.SelectedIndex).nType = enuFieldType.enuFieldTypeBoolean Then
                         sParamValue1 = IIf(x = -1, "True", "False")
                     Else
                         sParamValue1 = x.ToString
                     End If
-                    If moExperiment.Item(cmb3DParam2.SelectedIndex).bTimeframe Then
+                    If moExperiment.Parameter(cmb3DParam2.SelectedIndex).bTimeframe Then
                         sParamValue2 = moExperiment.maoPeriods(y).Description
-                    ElseIf moExperiment.Item(cmb3DParam2.SelectedIndex).nType = enuFieldType.VEFT_BOOLEAN Then
+                    ElseIf moExperiment.Parameter(cmb3DParam2.SelectedIndex).nType = enuFieldType.enuFieldTypeBoolean Then
                         sParamValue2 = IIf(y = -1, "True", "False")
                     Else
                         sParamValue2 = y.ToString
                     End If
 
-                    sFooterText = moExperiment.Item(cmb3DParam1.SelectedIndex).ShortName() & ": " & sParamValue1 & "; " & moExperiment.Item(cmb3DParam2.SelectedIndex).ShortName() & ": " & sParamValue2 & Chr(13) & Chr(10) & cmb3DOutput.Text & ": " & z.ToString
+                    sFooterText = moExperiment.Parameter(cmb3DParam1.SelectedIndex).ShortName() & ": " & sParamValue1 & "; " & moExperiment.Parameter(cmb3DParam2.SelectedIndex).ShortName() & ": " & sParamValue2 & Chr(13) & Chr(10) & cmb3DOutput.Text & ": " & z.ToString
                 Else
                     ' Two blank lines keep the footer the same height as the two-line text above.
                     sFooterText = " " & Chr(13) & Chr(10) & " "

@@ -45,7 +45,7 @@ Partial Friend Class frmStrategyFinder
 
         If cmbParam1.SelectedIndex >= 0 Then
             If cmbParam1.SelectedIndex < moExperiment.Count Then
-                oParam = moExperiment.Item(cmbParam1.SelectedIndex)
+                oParam = moExperiment.Parameter(cmbParam1.SelectedIndex)
             End If
         End If
 
@@ -144,7 +144,7 @@ Partial Friend Class frmStrategyFinder
         cmb3DParam2.Items.Clear()
 
         For i As Integer = 0 To moExperiment.Count - 1
-            oFormat = moExperiment.Item(i)
+            oFormat = moExperiment.Parameter(i)
             cmb3DParam1.Items.Add(oFormat.FullName)
             cmb3DParam2.Items.Add(oFormat.FullName)
         Next
@@ -199,8 +199,8 @@ Partial Friend Class frmStrategyFinder
                 If cmb3DOutput.SelectedIndex >= 0 Then
                     ' Both parameters stay as new, empty CParam objects unless all three
                     ' selections are valid.
-                    oParam1 = moExperiment.Item(cmb3DParam1.SelectedIndex)
-                    oParam2 = moExperiment.Item(cmb3DParam2.SelectedIndex)
+                    oParam1 = moExperiment.Parameter(cmb3DParam1.SelectedIndex)
+                    oParam2 = moExperiment.Parameter(cmb3DParam2.SelectedIndex)
                 End If
             End If
         End If

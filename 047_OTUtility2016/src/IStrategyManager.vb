@@ -20,4 +20,5 @@ Public Interface IStrategyManager
     Sub Reset()
     Sub ClearPeriods()
     Sub AddPeriod(ByVal oPeriod As CPeriod)
+    Function EditSettingsEx(ByVal sProfileName As String, ByVal sPath As String, ByVal delAddParam As CStrategyBlockBase.DelegateAddStrategyFinderParameter, ByVal oParent As Object) As Boolean
 End Interface

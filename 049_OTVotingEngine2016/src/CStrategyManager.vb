@@ -246,4 +246,63 @@ Public Class CStrategyManager
         End Using
     End Sub
 
+    ' The block parameters of the loaded strategies as SetParameters takes them: strategy name, block name,
+    ' then each parameter's name (the system's, or "#n" for the n-th) and "Weight" with its value.
+    Public Sub GetParameterList(ByVal colList As SortedList)
+        For Each oStrategy As CStrategyMain In mcolStrategies.Values
+            colList(oStrategy.Name) = GetParameterList(oStrategy)
+        Next
+    End Sub
+
+    Private Shared Function GetParameterList(ByVal oStrategy As CStrategyMain) As SortedList
+        Dim colBlocks As New SortedList
+        For Each oNode As CVotingTree In oStrategy.GetVotingTree.GetTreeCollection.Values
+            Dim oBlock As CSystemBlock = TryCast(oNode.moBlock, CSystemBlock)
+            If oBlock Is Nothing Then Continue For
+            Dim oSystem As CSystemBase = oBlock.CreateSystem()
+            Dim colParams As New SortedList
+            For i As Integer = 0 To Math.Max(oBlock.Parameters.Count, If(oSystem Is Nothing, 0, oSystem.NumParameters)) - 1
+                Dim sName As String = If(oSystem IsNot Nothing AndAlso i < oSystem.NumParameters, oSystem.ParameterName(i), "#" & (i + 1))
+                colParams(sName) = If(i < oBlock.Parameters.Count, oBlock.Parameters(i), oSystem.ParameterValue(i))
+            Next
+            colParams("Weight") = oBlock.Weight
+            colBlocks(oBlock.Name) = colParams
+        Next
+        Return colBlocks
+    End Function
+
+    ' Lists the block parameters of the strategy file sPath; each one chosen is handed to delAddParam with its
+    ' current value. True when one was chosen.
+    Public Function EditSettingsEx(ByVal sProfileName As String, ByVal sPath As String, ByVal delAddParam As CStrategyBlockBase.DelegateAddStrategyFinderParameter, ByVal oParent As Object) As Boolean Implements IStrategyManager.EditSettingsEx
+        Dim oStrategy As New CStrategyMain
+        Dim bAdded As Boolean
+        InitStrategy(oStrategy, sPath)
+        Dim colBlocks As SortedList = GetParameterList(oStrategy)
+        Using oForm As New Form With {.Text = "Strategy Parameters: " & oStrategy.Name, .ClientSize = New Size(360, 330), .StartPosition = FormStartPosition.CenterParent, .MinimizeBox = False, .MaximizeBox = False}
+            Dim lstParams As New ListBox With {.Left = 8, .Top = 8, .Width = 344, .Height = 280, .Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right}
+            Dim cmdAdd As New Button With {.Text = "Add", .Left = 196, .Top = 298, .Width = 75, .Anchor = AnchorStyles.Bottom Or AnchorStyles.Right}
+            Dim cmdClose As New Button With {.Text = "Close", .Left = 277, .Top = 298, .Width = 75, .DialogResult = DialogResult.Cancel, .Anchor = AnchorStyles.Bottom Or AnchorStyles.Right}
+            Dim colEntries As New List(Of String())
+            For Each oBlock As DictionaryEntry In colBlocks
+                For Each oParam As DictionaryEntry In CType(oBlock.Value, SortedList)
+                    colEntries.Add(New String() {oStrategy.Name, CStr(oBlock.Key), CStr(oParam.Key), CStr(oParam.Value)})
+                    lstParams.Items.Add(oBlock.Key & "\" & oParam.Key & " = " & oParam.Value)
+                Next
+            Next
+            Dim delAdd As EventHandler = Sub()
+                                             If lstParams.SelectedIndex < 0 Then Exit Sub
+                                             Dim asEntry() As String = colEntries(lstParams.SelectedIndex)
+                                             Dim fValue As Single = CSng(asEntry(3))
+                                             delAddParam(New String() {asEntry(0), asEntry(1), asEntry(2)}, enuFieldType.enuFieldTypeSingle, True, fValue, fValue, 1)
+                                             bAdded = True
+                                         End Sub
+            AddHandler cmdAdd.Click, delAdd
+            AddHandler lstParams.DoubleClick, delAdd
+            oForm.Controls.AddRange(New Control() {lstParams, cmdAdd, cmdClose})
+            oForm.CancelButton = cmdClose
+            oForm.ShowDialog(TryCast(oParent, IWin32Window))
+        End Using
+        Return bAdded
+    End Function
+
 End Class
