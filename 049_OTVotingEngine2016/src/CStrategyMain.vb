@@ -59,7 +59,8 @@ Public Class CStrategyMain
         oDoc.Load(sPath)
         Dim oRoot As XmlElement = oDoc.DocumentElement
         Path = sPath
-        Name = If(oRoot.HasAttribute("Name"), oRoot.GetAttribute("Name"), IO.Path.GetFileNameWithoutExtension(sPath))
+        ' A strategy goes by its file's name, so a copied file (GetNewPath) is a strategy of its own.
+        Name = IO.Path.GetFileNameWithoutExtension(sPath)
         If oRoot.HasAttribute("Threshold") Then Threshold = Single.Parse(oRoot.GetAttribute("Threshold"), Globalization.CultureInfo.InvariantCulture)
         Enabled = Not String.Equals(oRoot.GetAttribute("Enabled"), "False", StringComparison.OrdinalIgnoreCase)
         Setup = oRoot.GetAttribute("Setup")

@@ -37,4 +37,67 @@ Public Class WizardTests
             Assert.False(oOption.Visible)
         End Using
     End Sub
+    ' A strategy of one system block (no system: its parameters go by number) saved in the program's Strategies folder.
+    Private Shared Function SaveStrategy(ByVal sName As String) As OTVotingEngine2016.CStrategyManager
+        Dim oStrategy As New OTVotingEngine2016.CStrategyMain With {.Name = sName}
+        Dim oBlock As New OTVotingEngine2016.CSystemBlock With {.Name = "Block", .UniqueID = "B1"}
+        oBlock.Parameters.AddRange({10, 3})
+        oStrategy.GetVotingTree().AddChild(New OTVotingEngine2016.CVotingTree(oBlock))
+        Dim oMgr As New OTVotingEngine2016.CStrategyManager
+        oMgr.AddStrategy(oStrategy)
+        Return oMgr
+    End Function
+
+    Private Shared Function ResultRow(ByVal ParamArray afValues() As Single) As DataRowView
+        Dim dt As New DataTable
+        For i As Integer = 0 To afValues.Length - 1
+            dt.Columns.Add("Param " & i, GetType(Single))
+        Next
+        dt.Rows.Add(afValues.Cast(Of Object).ToArray)
+        Return dt.DefaultView(0)
+    End Function
+
+    ' A result row becomes a new strategy: a copy of the tested one with the row's values, saved under a free name.
+    <Fact>
+    Public Sub CreateStrategySavesTheRowsValuesAsANewStrategy()
+        Dim sName As String = "SW" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim oMgr As OTVotingEngine2016.CStrategyManager = SaveStrategy(sName)
+        Dim oExperiment As New CExperiment With {.Strategy = sName}
+        oExperiment.maoParameters = {New CParam With {.asParam = {sName, "Block", "#2"}}, New CParam With {.asParam = {sName, "Block", "Weight"}}}
+        oExperiment.CreateStrategy(oMgr, ResultRow(7, 0.5))
+
+        Dim oCopy As New OTVotingEngine2016.CStrategyMain
+        oCopy.LoadSettings(IO.Path.Combine(OTVotingEngine2016.CStrategyManager.StrategyFolder, sName & " 2.ots"))
+        Dim oBlock = CType(CType(oCopy.GetVotingTree.GetTreeCollection()("B1"), OTVotingEngine2016.CVotingTree).moBlock, OTVotingEngine2016.CSystemBlock)
+        Assert.Equal(sName & " 2", oCopy.Name)
+        Assert.Equal({10.0!, 7.0!}, oBlock.Parameters.ToArray)
+        Assert.Equal(0.5!, oBlock.Weight)
+        Assert.Equal(3.0!, CType(CType(oMgr.GetStrategy(sName).GetVotingTree.GetTreeCollection()("B1"), OTVotingEngine2016.CVotingTree).moBlock, OTVotingEngine2016.CSystemBlock).Parameters(1))
+    End Sub
+
+    ' With the timeframe swept, the profile copy for the row's timeframe stays behind the licence check.
+    <Fact>
+    Public Sub CreateStrategyLeavesTheProfileCopyBehindTheLicence()
+        Dim sName As String = "SW" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim sProfiles As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PROFILES")
+        IO.Directory.CreateDirectory(sProfiles)
+        Dim nProfiles As Integer = IO.Directory.GetFiles(sProfiles).Length
+        Dim oExperiment As New CExperiment With {.Strategy = sName}
+        oExperiment.maoParameters = {New CParam With {.asParam = {sName, "Block", "#1"}}, New CParam With {.asParam = {"Timeframe"}, .bTimeframe = True}}
+        oExperiment.maoPeriods = {New OTUtility2016.CPeriod(enuPeriodicity.enuPeriodWeekly, 1)}
+        oExperiment.CreateStrategy(SaveStrategy(sName), ResultRow(12, 0))
+        Assert.True(IO.File.Exists(IO.Path.Combine(OTVotingEngine2016.CStrategyManager.StrategyFolder, sName & " 2.ots")))
+        Assert.Equal(nProfiles, IO.Directory.GetFiles(sProfiles).Length)
+    End Sub
+
+    ' The results table offers the Profit Factor and Timeframe columns only behind the licence check.
+    <Fact>
+    Public Sub ProfitFactorColumnsStayBehindTheLicence()
+        Dim oExperiment As New CExperiment
+        oExperiment.maoParameters = {New CParam With {.asParam = {"S", "B", "#1"}}, New CParam With {.asParam = {"Timeframe"}, .bTimeframe = True}}
+        oExperiment.InitializeDataTables()
+        Assert.True(oExperiment.mdtStatistics.Columns.Contains("Param 1"))
+        Assert.DoesNotContain(oExperiment.mdtStatistics.Columns.Cast(Of DataColumn), Function(c) c.ColumnName.Contains("Profit Factor") OrElse c.ColumnName = "Timeframe")
+    End Sub
+
 End Class
