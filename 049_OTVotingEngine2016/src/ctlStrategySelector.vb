@@ -11,7 +11,7 @@ Imports OTUtility2016
 Imports OTVotingEngine2016
 Imports VB6 = DrasaDex.Compatibility.VB6
 Imports ADODB
-Friend Class ctlStrategySelector
+Public Class ctlStrategySelector
     Inherits DrasaDex.ctlBase
 
     Public Event SelectedStrategyChanged()
