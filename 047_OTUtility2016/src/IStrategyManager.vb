@@ -23,4 +23,5 @@ Public Interface IStrategyManager
     Function StrategyLoaded(ByVal sStrategy As String) As Boolean
     Function GetResult(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal bDSS As Boolean) As CVotingResultBase
     Function GetSignals(ByVal oReader As System.IO.BinaryReader, ByVal adDates() As Date, ByVal oConditions As CConditionManager) As CVotingSignalsBase
+    Function EditSettingsEx(ByVal sProfileName As String, ByVal sPath As String, ByVal delAddParam As CStrategyBlockBase.DelegateAddStrategyFinderParameter, ByVal oParent As Object) As Boolean
 End Interface

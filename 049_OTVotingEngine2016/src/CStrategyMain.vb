@@ -53,12 +53,14 @@ Public Class CStrategyMain
         Return moTree
     End Function
 
-    Public Function LoadSettings(ByVal sPath As String) As Boolean
+    ' The profile, results and other paths callers hand in play no part in reading the strategy file.
+    Public Function LoadSettings(ByVal sPath As String, Optional ByVal sProfilePath As String = "", Optional ByVal sResultsPath As String = "", Optional ByVal sOther As String = "") As Boolean
         Dim oDoc As New XmlDocument
         oDoc.Load(sPath)
         Dim oRoot As XmlElement = oDoc.DocumentElement
         Path = sPath
-        Name = If(oRoot.HasAttribute("Name"), oRoot.GetAttribute("Name"), IO.Path.GetFileNameWithoutExtension(sPath))
+        ' A strategy goes by its file's name, so a copied file (GetNewPath) is a strategy of its own.
+        Name = IO.Path.GetFileNameWithoutExtension(sPath)
         If oRoot.HasAttribute("Threshold") Then Threshold = Single.Parse(oRoot.GetAttribute("Threshold"), Globalization.CultureInfo.InvariantCulture)
         Enabled = Not String.Equals(oRoot.GetAttribute("Enabled"), "False", StringComparison.OrdinalIgnoreCase)
         Setup = oRoot.GetAttribute("Setup")
