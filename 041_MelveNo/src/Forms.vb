@@ -214,14 +214,14 @@ Public Class CFLField
             ' case, and msField itself is never changed, so Save always writes the stored name
             ' whatever the mode.
             If StrComp(msField, "IndSector", CompareMethod.Text) = 0 Then 'temp-sb-30259
-               Field = OTUtility2016.modUtility.TIIf(Not goProfile Is Nothing AndAlso goProfile.ProfileMode = enuProfileMode.enuProfEODMode, "MGSECT", "IndSector") 'sb-30259
+               Field = OTUtility2016.modUtility.TIIf(Not goProfile Is Nothing AndAlso goProfile.ProfileMode = enuProfileMode.enuEOD, "MGSECT", "IndSector") 'sb-30259
                Exit Property
 
             ElseIf StrComp(msField, "IndGroup", CompareMethod.Text) = 0 Then 'temp-sb-31858
-               Field = OTUtility2016.modUtility.TIIf(Not goProfile Is Nothing AndAlso goProfile.ProfileMode = enuProfileMode.enuProfEODMode, "MG_IG2", "IndGroup") 'sb-31858
+               Field = OTUtility2016.modUtility.TIIf(Not goProfile Is Nothing AndAlso goProfile.ProfileMode = enuProfileMode.enuEOD, "MG_IG2", "IndGroup") 'sb-31858
 
             ElseIf StrComp(msField, "IndSubGroup", CompareMethod.Text) = 0 Then 'sb-31858
-               Field = OTUtility2016.modUtility.TIIf(Not goProfile Is Nothing AndAlso goProfile.ProfileMode = enuProfileMode.enuProfEODMode, "MG_IG3", "IndSubGroup") 'sb-31858
+               Field = OTUtility2016.modUtility.TIIf(Not goProfile Is Nothing AndAlso goProfile.ProfileMode = enuProfileMode.enuEOD, "MG_IG3", "IndSubGroup") 'sb-31858
             Else
                Field = msField
             End If

@@ -124,7 +124,7 @@ Public Class ctlFLField
         If moField.CustomFont Then
             ' With neither flag set, the style is 0 (Regular). FontSize must be above zero or the
             ' Font constructor throws.
-            lblField.Font = New Font(lblField.Font.Name, moField.FontSize, CInt(IIf(moField.FontBold, FontStyle.Bold, 0)) Or CInt(IIf(moField.FontItalic, FontStyle.Italic, 0)))
+            lblField.Font = New Font(lblField.Font.Name, moField.FontSize, CType(CInt(IIf(moField.FontBold, FontStyle.Bold, 0)) Or CInt(IIf(moField.FontItalic, FontStyle.Italic, 0)), FontStyle))
         End If
 
         lblField.Invalidate()

@@ -60,6 +60,10 @@ Public Class CIni
         Return colRows
     End Function
 
+    Public Function IsExistSection(ByVal sSection As String) As Boolean
+        Return ReadSection(sSection).Count > 0
+    End Function
+
     Private Function ReadValue(ByVal sSection As String, ByVal sItem As String, ByRef sValue As String) As Boolean
         For Each kv As KeyValuePair(Of String, String) In ReadSection(sSection)
             If String.Compare(kv.Key, sItem, True) = 0 Then

@@ -36,6 +36,8 @@ namespace DAO
         internal readonly SqliteConnection Connection;
         readonly string path;
         public int RecordsAffected { get; private set; }
+        /// <summary>The database file's path.</summary>
+        public string Name => path;
         public TableDefs TableDefs { get; }
         public QueryDefs QueryDefs { get; }
 
