@@ -11,4 +11,6 @@ Public Enum enuProfileType
     [enuFunds] = 2
     ' 041 mdiMain: a profile on a remote database
     [enuRemote] = 3
+    ' 041 frmPairTraderSettings: the starter-pack (demo) profile
+    [enuStarterPack] = 4
 End Enum

@@ -120,7 +120,7 @@ Public Class ctlSnapAnalyzerTab
 
         'GROUP STRENGTH
         If Not (sGroup Is Nothing) AndAlso sGroup.Length > 0 Then
-            oIndexChart = oDP.GetDPEx(sGroup, "US", "", DrasaDex.enuSymbolType.enuIndex, oDP.Periodicity, oDP.Compression)
+            oIndexChart = oDP.GetDPEx(sGroup, "US", "", DrasaDex.enuSymbolType.enuSymbolTypeIndex, oDP.Periodicity, oDP.Compression)
             If oIndicators.indTrendIntensityIndex(0, oIndexChart.NumRec, oIndexChart.ArrClose, 30, 15, fTrendIntensityIndex) Then
                 fData1(1) = fTrendIntensityIndex(oIndexChart.NumRec - 1) - 50
             End If
@@ -137,7 +137,7 @@ Public Class ctlSnapAnalyzerTab
         If sBarrometerSymbol.Length = 0 Then
             sBarrometerSymbol = "$SPX"
         End If
-        oSymbolChart = oDP.GetDPEx(sBarrometerSymbol, oDP.Country, "", DrasaDex.enuSymbolType.enuStock, oDP.Periodicity, oDP.Compression)
+        oSymbolChart = oDP.GetDPEx(sBarrometerSymbol, oDP.Country, "", DrasaDex.enuSymbolType.enuSymbolTypeStock, oDP.Periodicity, oDP.Compression)
         DrasaDex.modMain.goProcess.ProcessMajor = ""
         lblNotSupported.Text = ""
         If oSymbolChart Is Nothing Then
@@ -167,7 +167,7 @@ Public Class ctlSnapAnalyzerTab
         ' Tradability is 10 × (R2V ratio − gap count − 5), clamped to 0..100. For example, a ratio
         ' of 12 with 2 gaps gives 10 × (12 − 2 − 5) = 50. If either indicator fails, the single
         ' bar stays at 0.
-        If oIndicators.indGapCounter(0, oDP.NumRec, oDP.ArrOpen, oDP.ArrHigh, oDP.ArrLow, oDP.ArrClose, 60, 0.5, DrasaDex.enuPriceUnit.enuUnitPercent, 60, True, True, fGapCount) AndAlso oIndicators.indR2VRatio(oDP, 120, fR2VRatio) Then
+        If oIndicators.indGapCounter(0, oDP.NumRec, oDP.ArrOpen, oDP.ArrHigh, oDP.ArrLow, oDP.ArrClose, 60, 0.5, DrasaDex.enuPriceUnit.enuPriceUnitPercent, 60, True, True, fGapCount) AndAlso oIndicators.indR2VRatio(oDP, 120, fR2VRatio) Then
             fData1Vals(0) = Math.Min(100, Math.Max(0, (10 * (fR2VRatio(oDP.NumRec - 1) - fGapCount(oDP.NumRec - 1) - 5))))
         End If
         c1cTradability.ChartGroups(0).ChartData.SeriesList(0).FillStyle.Color1 = System.Drawing.Color.Blue

@@ -29,25 +29,25 @@ Public Class frmPairTraderSettings
             ' outside that range makes the SelectedIndex assignment throw.
             With oSettings
                 ' The Starter Pack profile hides the dynamic spread option and its lookback box. A
-                ' stored nDynamic would leave no visible spread option checked, so it is switched
-                ' to nCurrent. This changes oSettings itself, not only the controls.
-                If goProfile.ProfileType = enuProfileType.StarterPack Then
+                ' stored Dynamic would leave no visible spread option checked, so it is switched
+                ' to Current. This changes oSettings itself, not only the controls.
+                If goProfile.ProfileType = enuProfileType.enuStarterPack Then
                     optRatioDynamic.Visible = False
                     lblSpreadRatioLookback.Visible = False
                     txtSpreadRatioLookback.Visible = False
 
                     'switch back and forth in demo
-                    If .nRatioType = enuPairRatioDateType.nDynamic Then
-                        .nRatioType = enuPairRatioDateType.nCurrent
+                    If .nRatioType = enuPairRatioDateType.Dynamic Then
+                        .nRatioType = enuPairRatioDateType.Current
                     End If
                 End If
 
                 'ratio method
                 cmbRatioMethod.SelectedIndex = .nRatioMethod 'set ratio method
                 ' Setting SelectedIndex above may already have raised SelectedIndexChanged, which
-                ' tests index 1. This test uses nBetaWeighted, so the two agree only while
-                ' nBetaWeighted equals 1.
-                If .nRatioMethod = enuSymPairRatioMethod.nBetaWeighted Then
+                ' tests index 1. This test uses BetaRatio, so the two agree only while
+                ' BetaRatio equals 1.
+                If .nRatioMethod = enuSymPairRatioMethod.BetaRatio Then
                     Me.txtRatioPeriod.Enabled = True
                 Else
                     Me.txtRatioPeriod.Enabled = False
@@ -97,11 +97,11 @@ Public Class frmPairTraderSettings
                 Me.txtSpreadRatioLookback.Enabled = False
                 ' Any nRatioType other than the three named ones falls to the Specific Date
                 ' branch.
-                If .nRatioType = enuPairRatioDateType.nBacktest Then
+                If .nRatioType = enuPairRatioDateType.BacketestEnd Then
                     Me.optRatioBacktestEndDate.Checked = True
-                ElseIf .nRatioType = enuPairRatioDateType.nCurrent Then
+                ElseIf .nRatioType = enuPairRatioDateType.Current Then
                     Me.optRatioCurrent.Checked = True
-                ElseIf .nRatioType = enuPairRatioDateType.nDynamic Then
+                ElseIf .nRatioType = enuPairRatioDateType.Dynamic Then
                     Me.optRatioDynamic.Checked = True
                     Me.txtSpreadRatioLookback.Enabled = True
                 Else
@@ -241,13 +241,13 @@ Public Class frmPairTraderSettings
                 'ratio date
                 nRatioTemp = .nRatioType
                 If optRatioBacktestEndDate.Checked = True Then
-                    .nRatioType = enuPairRatioDateType.nBacktest
+                    .nRatioType = enuPairRatioDateType.BacketestEnd
                 ElseIf optRatioCurrent.Checked = True Then
-                    .nRatioType = enuPairRatioDateType.nCurrent
+                    .nRatioType = enuPairRatioDateType.Current
                 ElseIf optRatioDynamic.Checked = True Then
-                    .nRatioType = enuPairRatioDateType.nDynamic
+                    .nRatioType = enuPairRatioDateType.Dynamic
                 Else
-                    .nRatioType = enuPairRatioDateType.nFloat
+                    .nRatioType = enuPairRatioDateType.FloatDate
                 End If
                 If Not bSettingChanged Then
                     If nRatioTemp <> .nRatioType Then
