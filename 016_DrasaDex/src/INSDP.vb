@@ -90,4 +90,8 @@ Public Interface INSDP
     'UICOMPLETED
     ReadOnly Property TradePeriod(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As INSTradePeriodPC
 
+    ReadOnly Property NumRec() As Integer
+
+    ReadOnly Property Open(ByVal lRec As Integer) As Single
+
 End Interface

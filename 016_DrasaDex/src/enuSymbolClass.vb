@@ -10,4 +10,5 @@ Public Enum enuSymbolClass
     enuGroup = 2
     enuETF = 4
     enuOptionable = 8
+    enuUserGroup = 16
 End Enum

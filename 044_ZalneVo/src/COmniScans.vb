@@ -545,7 +545,7 @@ Public Class COmniScans
                 Return False
             End If
 
-            If oList.ListType = IOmniScansList.enuListType.enuSymbolList Then
+            If oList.ListType = IOmniScansList.enuListType.enuStaticSymbolList Then
                 MessageBox.Show(TL("This OmniScan list is already an editable list."), TL("Already an Editable List"), MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Return False
             End If
@@ -665,7 +665,7 @@ Public Class COmniScans
 
     End Function
 
-    Public Function GetETFFamilies(ByRef anIDs() As Integer, ByRef asNames() As String) As Integer
+    Public Function GetETFFamilies(ByRef anIDs() As Integer, ByRef asNames() As String) As Integer Implements IOmniScans.GetETFFamilies
 
         Dim sNativeInfo As String = String.Empty
 
@@ -679,7 +679,7 @@ Public Class COmniScans
 
     End Function
 
-    Public Function GetETFCategories(ByRef anIDs() As Integer, ByRef asNames() As String) As Integer
+    Public Function GetETFCategories(ByRef anIDs() As Integer, ByRef asNames() As String) As Integer Implements IOmniScans.GetETFCategories
 
         Dim sNativeInfo As String = String.Empty
 
@@ -726,7 +726,7 @@ Public Class COmniScans
 
     End Function
 
-    Public ReadOnly Property IsInitialized() As Boolean
+    Public ReadOnly Property IsInitialized() As Boolean Implements IOmniScans.IsInitialized
         Get
             Dim sNativeInfo As String = String.Empty
 
@@ -816,7 +816,7 @@ Public Class COmniScans
         End Get
     End Property
 
-    Public ReadOnly Property ETFDataReady() As Boolean
+    Public ReadOnly Property ETFDataReady() As Boolean Implements IOmniScans.ETFDataReady
         Get
             Dim sNativeInfo As String = String.Empty
 
@@ -916,7 +916,7 @@ Public Class COmniScans
     ''' </summary>
     Public Function GetComponentSymbols(ByVal oComponentSymbol As CNSSymbol, ByRef aoSymbols() As CNSSymbol, ByRef sFilter As String) As Integer
 
-        Dim oCmd As System.Data.OleDb.OleDbDataReader
+        Dim oCmd As System.Data.Common.DbDataReader
         Dim sSQL As String
         Dim tInfo As TypeHistoryInfo
         Dim nCount As Int32
@@ -937,7 +937,7 @@ Public Class COmniScans
             sFilter = GetComponentFilter(tInfo.tSymbol)
             If sFilter.Length = 0 Then Return 0
 
-            If goSecurity.AuthorizedGroupTrader3() AndAlso (tInfo.tSymbol.nClass And enuSymbolClass.enuSymbolClassUDGroup) <> 0 Then
+            If goSecurity.AuthorizedGroupTrader3() AndAlso (tInfo.tSymbol.nClass And enuSymbolClass.enuUserGroup) <> 0 Then
                 ' The join gives two Symbol columns, so this one is qualified and aliased.
                 ' GetOrdinal("Symbol") below then still resolves.
                 sSQL = String.Format("SELECT [Symbols].[Symbol]As [Symbol], [Country], [Exchange], [Type] FROM [Symbols] INNER JOIN [SymbolStats] ON [Symbols].[Symbol] = [SymbolStats].[Symbol] WHERE {0}", sFilter)
@@ -1018,9 +1018,9 @@ Public Class COmniScans
 
         Try
             If goSecurity.AuthorizedGroupTrader3 Then
-                Return (TypeSymbol.SymbolClassEnum(sClass) And (enuSymbolClass.enuSymbolClassNSDef Or enuSymbolClass.enuSymbolClassUDGroup)) <> 0
+                Return (TypeSymbol.SymbolClassEnum(sClass) And (enuSymbolClass.enuGroup Or enuSymbolClass.enuUserGroup)) <> 0
             Else
-                Return (TypeSymbol.SymbolClassEnum(sClass) And enuSymbolClass.enuSymbolClassNSDef) <> 0
+                Return (TypeSymbol.SymbolClassEnum(sClass) And enuSymbolClass.enuGroup) <> 0
             End If
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1038,19 +1038,19 @@ Public Class COmniScans
 
             ' nSymbolClass returns enuSymbolClassMember when the lookup fails. Symbols of group
             ' type always get the NSDef flag added.
-            nSymbolClass = enuSymbolClass.enuSymbolClassMember
+            nSymbolClass = enuSymbolClass.enuDefault
             If Not goDBCD.GetSymbolInfo(sCountry, sSymbol, tInfo) Then Return False
 
             nSymbolClass = tInfo.tSymbol.nClass
 
             If tInfo.tSymbol.nType = enuSymbolType.enuSymbolTypeGroup Then
-                nSymbolClass = nSymbolClass Or enuSymbolClass.enuSymbolClassNSDef
+                nSymbolClass = nSymbolClass Or enuSymbolClass.enuGroup
             End If
 
             If goSecurity.AuthorizedGroupTrader3 Then
-                Return ((nSymbolClass And enuSymbolClass.enuSymbolClassNSDef) <> 0) Or ((nSymbolClass And enuSymbolClass.enuSymbolClassUDGroup) <> 0)
+                Return ((nSymbolClass And enuSymbolClass.enuGroup) <> 0) Or ((nSymbolClass And enuSymbolClass.enuUserGroup) <> 0)
             Else
-                Return (nSymbolClass And enuSymbolClass.enuSymbolClassNSDef) <> 0
+                Return (nSymbolClass And enuSymbolClass.enuGroup) <> 0
             End If
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
@@ -1080,11 +1080,11 @@ Public Class COmniScans
                 Case 4 : sFilter = "[MG_IG2]=" & tSymbol.sSymbol.Substring(2, 2)
                 Case 3 : sFilter = "[MGSECT]=" & tSymbol.sSymbol.Substring(2, 1)
             End Select
-        ElseIf (tSymbol.nClass And enuSymbolClass.enuSymbolClassUDGroup) <> 0 Then
+        ElseIf (tSymbol.nClass And enuSymbolClass.enuUserGroup) <> 0 Then
             If goSecurity.AuthorizedGroupTrader3() Then
                 sFilter = "[ParentSymbol]='" & SQLFixup(tSymbol.sSymbol) & "'"
             End If
-        ElseIf (tSymbol.nClass And enuSymbolClass.enuSymbolClassNSDef) <> 0 Then
+        ElseIf (tSymbol.nClass And enuSymbolClass.enuGroup) <> 0 Then
             ' Membership names are delimited by "~", so the surrounding tildes stop a partial
             ' match. For example, "AB" does not match "~ABC~".
             sFilter = "[MemberOf] LIKE '*~" & SQLFixup(tSymbol.sSymbol) & "~*'"
@@ -1180,7 +1180,7 @@ Public Class COmniScans
     ''' return SQLTextActive. An unknown list returns Nothing with bListExists False and leaves
     ''' bStaticList unchanged.
     ''' </summary>
-    Public Function GetListFilter(ByVal sListID As String, ByVal bAnalyzedOnly As Boolean, ByRef bStaticList As Boolean, ByRef bListExists As Boolean) As String
+    Public Function GetListFilter(ByVal sListID As String, ByVal bAnalyzedOnly As Boolean, ByRef bStaticList As Boolean, ByRef bListExists As Boolean) As String Implements IOmniScans.GetListFilter
 
         Dim sNativeInfo As String = String.Empty
 
@@ -1248,8 +1248,8 @@ Public Class COmniScans
             anData = moFundamentalsCache.GetDataArraySingle(sSymbol, sCountry, String.Empty, nSymbolType, sField, adDates, nNumRec, dtHistDate)
             If anData IsNot Nothing And dtFundDate = dtHistDate Then Return anData
 
-            If nFundamental <> enuFundamentalHistoricalField.enuFundEarningsDate And
-                nFundamental <> enuFundamentalHistoricalField.enuFundEarningsReportedDate Then
+            If nFundamental <> enuFundamentalHistoricalField.enuEarningsDate And
+                nFundamental <> enuFundamentalHistoricalField.enuDaysToEarnings Then
 
                 anData = oDB.GetFundamentalsTypeSingle(sSymbol, sField, adDates)
             Else
@@ -1262,13 +1262,10 @@ Public Class COmniScans
                         anData(nCurDate) = Single.MinValue
                         nPrevDate += 1
                     Else
-                        If adDates(nCurDate) > adDate(nPrevDate) Then
-                            nPrevDate = nCurDate
-                        Else
-                            ' Day count from the requested date to the earnings date, stored as
-                            ' Single. For example, a request on 3/1 with earnings on 3/10 gives 9.
-                            anData(nCurDate) = CInt(DateDiff(DateInterval.Day, adDates(nCurDate), adDate(nPrevDate)))
-                        End If
+                        If adDates(nCurDate) > adDate(nPrevDate) Then nPrevDate = nCurDate
+                        ' Day count from the requested date to the earnings date, stored as
+                        ' Single. For example, a request on 3/1 with earnings on 3/10 gives 9.
+                        anData(nCurDate) = CInt(DateDiff(DateInterval.Day, adDates(nCurDate), adDate(nPrevDate)))
                     End If
                 Next
             End If
@@ -1325,20 +1322,20 @@ Public Class COmniScans
     Private Function GetFundamentalFieldString(ByVal nFundamentalField As enuFundamentalHistoricalField) As String
 
         Select Case nFundamentalField
-            Case enuFundamentalHistoricalField.enuFundEPS : Return "EPS"
-            Case enuFundamentalHistoricalField.enuFundNETINC : Return "NETINC"
-            Case enuFundamentalHistoricalField.enuFundOPINC : Return "OPINC"
-            Case enuFundamentalHistoricalField.enuFundCASHEQ : Return "CASHEQ"
-            Case enuFundamentalHistoricalField.enuFundCASHFLW : Return "CASHFLW"
-            Case enuFundamentalHistoricalField.enuFundCASHOP : Return "CASHOP"
-            Case enuFundamentalHistoricalField.enuFundDEBTEQ : Return "DEBTEQ"
-            Case enuFundamentalHistoricalField.enuFundEBIT : Return "EBIT"
-            Case enuFundamentalHistoricalField.enuFundEBITDA : Return "EBITDA"
-            Case enuFundamentalHistoricalField.enuFundGMRG : Return "GMRG"
-            Case enuFundamentalHistoricalField.enuFundLTMPMRG : Return "LTMPMRG"
+            Case enuFundamentalHistoricalField.enuBasicEPS : Return "EPS"
+            Case enuFundamentalHistoricalField.enuNetIncome : Return "NETINC"
+            Case enuFundamentalHistoricalField.enuOperatingIncome : Return "OPINC"
+            Case enuFundamentalHistoricalField.enuCashAndEquivalents : Return "CASHEQ"
+            Case enuFundamentalHistoricalField.enuFreeCashFlow : Return "CASHFLW"
+            Case enuFundamentalHistoricalField.enuNetCashFromOperatingActivities : Return "CASHOP"
+            Case enuFundamentalHistoricalField.enuTotalDebtEquityRatio : Return "DEBTEQ"
+            Case enuFundamentalHistoricalField.enuOperatingProfit : Return "EBIT"
+            Case enuFundamentalHistoricalField.enuOperatingIncomeBeforeDepreciation : Return "EBITDA"
+            Case enuFundamentalHistoricalField.enuGrossMargin : Return "GMRG"
+            Case enuFundamentalHistoricalField.enuLTMProfitMarginFromTotalOperations : Return "LTMPMRG"
             ' Both earnings fields read the same column, so they also share cache entries.
-            Case enuFundamentalHistoricalField.enuFundEarningsDate, enuFundamentalHistoricalField.enuFundEarningsReportedDate : Return "EarningsDate"
-            Case enuFundamentalHistoricalField.enuFundEarningsEstimate : Return "EarningsEstimate"
+            Case enuFundamentalHistoricalField.enuEarningsDate, enuFundamentalHistoricalField.enuDaysToEarnings : Return "EarningsDate"
+            Case enuFundamentalHistoricalField.enuEarningsEstimate : Return "EarningsEstimate"
             ' An unsupported field throws, and the public callers' exception filter decides
             ' whether it is logged.
             Case Else : Throw New ApplicationException("Field " & nFundamentalField & " not supported.")
@@ -1656,7 +1653,7 @@ Public Class COmniScans
                 mfrmStatus.SetProgressOverall(0)
 
                 'get those num bars in the past
-                oTP = goTradePeriodMgr.DefaultTP(enuPeriodicity.tpDaily, 1)
+                oTP = goTradePeriodMgr.DefaultTP(enuPeriodicity.enuPeriodDaily, 1)
 
                 dtLastRunDate = goProfile.DynamicScanLastRunDate(sScanId)
                 ' An incremental run needs all three: not a full run, the list not edited since
@@ -1725,6 +1722,8 @@ Public Class COmniScans
                 If oList.HasSortCriteria Then oSortBy = New CVBAFuncFloat(oList.ListFileName() & "_Sort_1")
                 dictDateResults = New SortedDictionary(Of Date, SortedDictionary(Of Double, TypeSymbol))
                 bIsDescending = (nNumSymbols > 10)
+                ' The sort is ascending when SortOrder starts with "A" in any case.
+                bIsAscending = oList.SortOrder.ToUpper.StartsWith("A")
                 ' Loads 250 bars beyond the trading span between the start and end dates, so
                 ' formulas have earlier history before the first scanned date.
                 nNumBars = oTP.NumTradeBarsBetween(dStartDate, dEndDate) + 250
@@ -1811,8 +1810,6 @@ Public Class COmniScans
 
                 nLastBar = 0
                 lProgressStart = mfrmStatus.ProgressOverall
-                ' The sort is ascending when SortOrder starts with "A" in any case.
-                bIsAscending = oList.SortOrder.ToUpper.StartsWith("A")
                 For m = 0 To dictDateResults.Count - 1
                     If mfrmStatus.Cancelled Then
                         Log("{0}: Saving dynamic scan results canceled.", oList.ListName)

@@ -1,6 +1,10 @@
 Option Explicit On
 
+Imports System.IO
+Imports System.Collections.Specialized
 Imports DrasaDex
+Imports OTUtility2016
+Imports OTVBA2016
 
 ' A symbol list of a folder: a scan (its SQL over the symbols database) or a static list of symbols; the symbols
 ' it holds are its members (static lists) or those of its last analysis.
@@ -8,17 +12,21 @@ Public Class CSymbolList
     Implements IOmniScansList
 
     Private ReadOnly mcolSymbols As New List(Of TypeSymbol)
-    Public ListID As String = Guid.NewGuid.ToString("N")
+    Public Property ListID As String = Guid.NewGuid.ToString("N")
     Public ListName As String
     Public FolderID As String
     Public ListType As IOmniScansList.enuListType = IOmniScansList.enuListType.enuStaticSymbolList
-    Public BasedOn As String = ""
+    Public Property BasedOn As String = ""
     Public SQLText As String = ""
     Public IsAnalyzed As Boolean
     Public IsAlwaysAnalyzed As Boolean
     Public LastEdited As Date = Now
     Public SortOrder As String = ""
     Public TopSymbolsCount As Integer
+    Public SortFormula As String = ""
+    Public DynamicScanList As Boolean
+    Public ReadOnly CriteriaRules As New List(Of CCriteriaRule)
+    Public ReadOnly StartListIDs As New List(Of String)
 
     Public Sub New(ByVal sListName As String, ByVal sFolderID As String)
         ListName = sListName
@@ -57,6 +65,62 @@ Public Class CSymbolList
         End Get
     End Property
 
+    ' The lists whose symbols a scan starts from.
+    Public ReadOnly Property StartLists() As List(Of CSymbolList)
+        Get
+            Dim colLists As New List(Of CSymbolList)
+            If goSymbolListManager Is Nothing Then Return colLists
+            For Each sID As String In StartListIDs
+                Dim oList As CSymbolList = goSymbolListManager.FindListByID(Nothing, sID)
+                If oList IsNot Nothing Then colLists.Add(oList)
+            Next
+            Return colLists
+        End Get
+    End Property
+
+    ' True when a scan that starts from this list is analyzed.
+    Public ReadOnly Property IsAnyChildAnalyzed() As Boolean
+        Get
+            If goSymbolListManager Is Nothing Then Return False
+            For Each oList As CSymbolList In goSymbolListManager.GetLists(True, "")
+                If oList.StartListIDs.Contains(ListID) Then Return True
+            Next
+            Return False
+        End Get
+    End Property
+
+    ' The path (without extension) of the scan's compiled formulas: "_1" the criteria, "_Sort_1" the sort value.
+    Public Function ListFileName() As String
+        Return AppPath() & "\VBA\Scans\" & ListID & If(DynamicScanList, "_Dynamic", "")
+    End Function
+
+    Public Function TechnicalFormula() As String
+        Return String.Join(" AndAlso ", CriteriaRules.Where(Function(r) r.RuleType = enuCriteriaRuleType.enuTechnicalFormula).Select(Function(r) "(" & r.RuleText & ")"))
+    End Function
+
+    ' Writes the technical criteria and the sort formula to their scripts and compiles them; sErrors tells what failed.
+    Public Function Compile(ByRef sErrors As String) As Boolean
+        sErrors = ""
+        Directory.CreateDirectory(AppPath() & "\VBA\Scans")
+        If TechnicalFormula() <> "" Then
+            File.WriteAllText(ListFileName() & "_1.txt", TechnicalFormula)
+            sErrors = New CVBAFuncBool(ListFileName() & "_1").CompileError
+        End If
+        If sErrors = "" AndAlso HasSortCriteria Then
+            File.WriteAllText(ListFileName() & "_Sort_1.txt", SortFormula)
+            sErrors = New CVBAFuncFloat(ListFileName() & "_Sort_1").CompileError
+        End If
+        Return sErrors = ""
+    End Function
+
+    Public Function ContainsAnyField(ByVal colFields As StringCollection) As Boolean
+        For Each sField As String In colFields
+            If SQLText.IndexOf(sField, StringComparison.OrdinalIgnoreCase) >= 0 Then Return True
+            If CriteriaRules.Any(Function(r) r.RuleText.IndexOf(sField, StringComparison.OrdinalIgnoreCase) >= 0 OrElse String.Compare(r.FieldName, sField, True) = 0) Then Return True
+        Next
+        Return False
+    End Function
+
     Public Sub AddSymbol(ByVal tSymbol As TypeSymbol)
         mcolSymbols.Add(tSymbol)
     End Sub
@@ -77,6 +141,13 @@ Public Class CSymbolList
         Return True
     End Function
 
+    Public Function GetSymbolsUsedInVb60(ByRef atSymbols() As tSymbol, ByRef nNumSymbols As Integer) As Boolean
+        nNumSymbols = mcolSymbols.Count
+        atSymbols = mcolSymbols.Select(Function(t) New tSymbol With {.sSymbol = t.sSymbol, .sCountry = t.sCountry, .sExchange = t.sExchange, .nSymbolType = t.nType,
+                                                                      .sSector = t.sSector, .sGroup = t.sGroup, .sSubGroup = t.sSubGroup}).ToArray
+        Return True
+    End Function
+
     Public Sub CopyTo(ByVal oList As CSymbolList, ByVal bAnalyzedOnly As Boolean)
         oList.ListID = ListID
         oList.ListType = ListType
@@ -87,6 +158,11 @@ Public Class CSymbolList
         oList.LastEdited = LastEdited
         oList.SortOrder = SortOrder
         oList.TopSymbolsCount = TopSymbolsCount
+        oList.SortFormula = SortFormula
+        oList.CriteriaRules.Clear()
+        oList.CriteriaRules.AddRange(CriteriaRules.Select(Function(r) New CCriteriaRule(r.RuleText, r.FieldName, r.RuleType)))
+        oList.StartListIDs.Clear()
+        oList.StartListIDs.AddRange(StartListIDs)
         oList.ClearSymbols()
         If bAnalyzedOnly AndAlso Not IsStatic AndAlso Not IsAnalyzed Then Exit Sub
         For Each tSymbol As TypeSymbol In mcolSymbols

@@ -22,4 +22,19 @@ Public Structure TypeSymbol
         sGroup = tSymbol.sGroup
         sSubGroup = tSymbol.sSubGroup
     End Sub
+
+    ' The class a symbols database writes ("G" a group of the database, "U" a user's group, "E" an ETF, "O" optionable;
+    ' letters may be combined), as flags.
+    Public Shared Function SymbolClassEnum(ByVal sClass As String) As enuSymbolClass
+        Dim nClass As enuSymbolClass = enuSymbolClass.enuDefault
+        For Each c As Char In If(sClass, "").ToUpperInvariant
+            Select Case c
+                Case "G"c : nClass = nClass Or enuSymbolClass.enuGroup
+                Case "U"c : nClass = nClass Or enuSymbolClass.enuUserGroup
+                Case "E"c : nClass = nClass Or enuSymbolClass.enuETF
+                Case "O"c : nClass = nClass Or enuSymbolClass.enuOptionable
+            End Select
+        Next
+        Return nClass
+    End Function
 End Structure

@@ -83,6 +83,14 @@ Public Class CIni
         End Try
     End Function
 
+    Public Function LoadData(ByVal sSection As String, ByVal sItem As String, ByVal sDefault As String) As String
+        Return CStr(LoadData(sSection, sItem, CObj(sDefault)))
+    End Function
+
+    Public Function LoadData(ByVal sSection As String, ByVal sItem As String, ByVal dDefault As Date) As Date
+        Return CDate(LoadData(sSection, sItem, CObj(dDefault)))
+    End Function
+
     Public Sub SaveData(ByVal sSection As String, ByVal sItem As String, ByVal vValue As Object)
         Dim sValue As String
         If TypeOf vValue Is Byte() Then
@@ -154,7 +162,10 @@ Public Class CIni
     Public Function LoadStringFromIniVB6(ByVal sPath As String, ByVal sSection As String, ByVal sItem As String, ByVal sDefault As String) As String Implements DrasaDex.INSINI.LoadStringFromIniVB6
         Return LoadStringFromIni(sPath, sSection, sItem, sDefault)
     End Function
-    Public Function LoadStringBooleanFromIni(ByVal sPath As String, ByVal sSection As String, ByVal sItem As String, ByVal bDefault As Boolean) As Boolean Implements DrasaDex.INSINI.LoadStringBooleanFromIni
+    Private Function INSINI_LoadStringBooleanFromIni(ByVal sPath As String, ByVal sSection As String, ByVal sItem As String, ByVal bDefault As Boolean) As Boolean Implements DrasaDex.INSINI.LoadStringBooleanFromIni
+        Return LoadStringBooleanFromIni(sPath, sSection, sItem, bDefault)
+    End Function
+    Public Shared Function LoadStringBooleanFromIni(ByVal sPath As String, ByVal sSection As String, ByVal sItem As String, ByVal bDefault As Boolean) As Boolean
         Dim bValue As Boolean
         Return If(Boolean.TryParse(LoadStringFromIni(sPath, sSection, sItem, ""), bValue), bValue, bDefault)
     End Function

@@ -143,7 +143,7 @@ Public Class CNSDPBase
         Return b
     End Function
 
-    Public ReadOnly Property NumRec As Integer Implements IOTDP.NumRec
+    Public ReadOnly Property NumRec As Integer Implements IOTDP.NumRec, INSDP.NumRec
         Get
             Return mnNumRec
         End Get
@@ -249,7 +249,7 @@ Public Class CNSDPBase
         End Get
     End Property
 
-    Public ReadOnly Property Open(lRec As Integer) As Single
+    Public ReadOnly Property Open(lRec As Integer) As Single Implements INSDP.Open
         Get
             Return mafOpen(lRec)
         End Get
