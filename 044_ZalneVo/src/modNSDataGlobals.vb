@@ -8,7 +8,7 @@ Imports OTUtility2016
 ' the history cache and the lists of the symbol type in use.
 Public Module modNSDataGlobals
 
-    Public ReadOnly OMNISCAN_VERSION As New Version(1, 0)
+    Public ReadOnly OMNISCAN_VERSION As New Version(1, 0, 0)
     Public goDBCD As CClientDatabaseDirectory
     Public goOneHistoryFile As COneHistoryFile
     Public goTechnicalScans As CTechnicalScans

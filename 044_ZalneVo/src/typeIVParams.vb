@@ -201,7 +201,7 @@ Public Structure TypeIVParams
         Dim sProcName As String = String.Empty
         Dim sTemp As String
         Try
-            sTemp = String.Format("IVA={0},IVB={1},IVC={2},IVC={3},IVC={4},IVAvg={5},VolAvg={6},OIAvg={7}",
+            sTemp = String.Format("IVA={0},IVB={1},IVC={2},IVD={3},IVE={4},IVAvg={5},VolAvg={6},OIAvg={7}",
                 Format(fIVA, "G"), Format(fIVB, "G"), Format(fIVC, "G"), Format(fIVD, "G"), Format(fIVE, "G"),
                 Format(fIVAvg, "G"), Format(fVolSum, "G"), Format(fOISum, "G"))
             Return sTemp
