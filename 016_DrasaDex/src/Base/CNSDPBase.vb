@@ -167,7 +167,7 @@ Public Class CNSDPBase
         Return b
     End Function
 
-    Public ReadOnly Property NumRec As Integer Implements IOTDP.NumRec
+    Public ReadOnly Property NumRec As Integer Implements IOTDP.NumRec, INSDP.NumRec
         Get
             Return mnNumRec
         End Get
