@@ -8,6 +8,13 @@ Imports OTUtility2016
 Public NotInheritable Class CPairCorrelation
     Inherits CIndicatorBase
 
+    Public Sub New()
+        Name = "Pair Correlation" : ShortName = "PairCorrelation"
+        AddParameter("Period", enuParamType.enuParamTypeInteger, 20)
+        AddParameter("Normalized", enuParamType.enuParamTypeBoolean, 0)
+        AddLine("Correlation", &HFF0000, enuLineStyle.enuLineStyleSolid, 1)
+    End Sub
+
     ''' <summary>
     ''' Parameter 0 is the period. A window of one bar has no spread, so periods below 2 are
     ''' rejected. The early exit returns the default False along with the message.

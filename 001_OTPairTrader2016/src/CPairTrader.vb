@@ -8,6 +8,12 @@ Imports OTUtility2016
 Public Class CPairTrader
     Inherits CIndicatorBase
 
+    Public Sub New()
+        Name = "Pair Trader Indicator" : ShortName = "PairTrader"
+        AddLine("Leg 1", &HFF0000, enuLineStyle.enuLineStyleSolid, 1)
+        AddLine("Leg 2", &HFF, enuLineStyle.enuLineStyleSolid, 1)
+    End Sub
+
     ''' <summary>
     ''' Leg 1 is returned as the long series and the ratio-adjusted leg 2 as the short series, in
     ''' separate arrays. Calculate reports no failure, so this returns True whenever no exception

@@ -7,6 +7,11 @@ Imports OTUtility2016
 Public Class CPairTraderRatio
     Inherits CIndicatorBase
 
+    Public Sub New()
+        Name = "Pair Trader Ratio" : ShortName = "PairTraderRatio"
+        AddLine("Ratio", &HFF0000, enuLineStyle.enuLineStyleSolid, 1)
+    End Sub
+
     ''' <summary>
     ''' Returns False when the range is not a pair range or the ratio array is missing or empty.
     ''' Otherwise the ratio is returned for both long and short.

@@ -6,6 +6,14 @@ Imports DrasaDex
 Public Class CSystemBOLOnClose
     Inherits CSystemBase
 
+    Public Sub New()
+        Name = "Bollinger On Close" : ShortName = "Pair Bollinger On Close"
+        AddParameter("Length", enuParamType.enuParamTypeInteger, 20)
+        AddParameter("Deviations", enuParamType.enuParamTypeFloat, 2)
+        AddLine("Upper Band", &H8000, enuLineStyle.enuLineStyleSolid, 1)
+        AddLine("Lower Band", &HFF, enuLineStyle.enuLineStyleSolid, 1)
+    End Sub
+
     ''' <summary>
     ''' The warmup equals the band length parameter; afMaxParm is not read here.
     ''' </summary>

@@ -8,6 +8,13 @@ Imports DrasaDex
 Public Class CFixedRiskSimMethod
     Inherits CSimulationMethodBase
 
+    Public Sub New()
+        Name = "Turtle Fixed Risk" : ShortName = "Fixed Risk"
+        AddParameter("Risk Per Trade (% of Equity)", enuParamType.enuParamTypeFloat, 2)
+        AddParameter("ATR Multiplier", enuParamType.enuParamTypeFloat, 2)
+        AddParameter("ATR Periods", enuParamType.enuParamTypeInteger, 20)
+    End Sub
+
     'PARAMETERS
     ' [0] Percentage Risk Per Trade (% of Equity)
     ' [1] ATR Multiplier to Calculate Risk Per Unit

@@ -8,6 +8,15 @@ Imports DrasaDex
 Public Class CLongTurtleInd
     Inherits CIndicatorBase
 
+    Public Sub New()
+        Name = "Turtle Trade Long Indicator" : ShortName = "TTLong"
+        AddParameter("Entry Periods", enuParamType.enuParamTypeInteger, 20)
+        AddParameter("Exit Periods", enuParamType.enuParamTypeInteger, 10)
+        AddParameter("Risk Exit Size", enuParamType.enuParamTypeFloat, 2)
+        AddParameter("ATR Periods", enuParamType.enuParamTypeInteger, 20)
+        AddLine("Profit", &H8000, enuLineStyle.enuLineStyleSolid, 1)
+    End Sub
+
     '[0]    Standard Entry: Channel Breakout Periods Used to Enter Long (2 to 360)
     '[1]    Standard Exit: Channel Breakout Periods Used to Exit Long  (2 to 360)
     '[2]    Risk Exit Size: Coefficent for ATR in the Risk Exit        (0 to 10)

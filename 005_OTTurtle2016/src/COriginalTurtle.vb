@@ -8,6 +8,13 @@ Imports DrasaDex
 Public Class COriginalTurtle
     Inherits CSystemBase
 
+    Public Sub New()
+        Name = "Original Turtle" : ShortName = "Turtle Original"
+        AddParameter("Breakout Periods", enuParamType.enuParamTypeInteger, 20)
+        AddLine("High Channel", &H8000, enuLineStyle.enuLineStyleSolid, 1)
+        AddLine("Low Channel", &HFF, enuLineStyle.enuLineStyleSolid, 1)
+    End Sub
+
     'PARAMETERS
     '[0] Long Period to Breakout
 

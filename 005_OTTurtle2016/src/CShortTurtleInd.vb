@@ -8,6 +8,15 @@ Imports DrasaDex
 Public Class CShortTurtleInd
     Inherits CIndicatorBase
 
+    Public Sub New()
+        Name = "Turtle Trade Short Indicator" : ShortName = "TTShort"
+        AddParameter("Entry Periods", enuParamType.enuParamTypeInteger, 20)
+        AddParameter("Exit Periods", enuParamType.enuParamTypeInteger, 10)
+        AddParameter("Risk Exit Size", enuParamType.enuParamTypeFloat, 2)
+        AddParameter("ATR Periods", enuParamType.enuParamTypeInteger, 20)
+        AddLine("Profit", &HFF, enuLineStyle.enuLineStyleSolid, 1)
+    End Sub
+
     '[0]    Standard Entry: Channel Breakout Periods Used to Enter Short  (2 to 360)
     '[1]    Standard Exit: Channel Breakout Periods Used to Exit Short    (2 to 360)
     '[2]    Risk Exit Size: Coefficient for ATR in the Risk Exit          (0 to 10)

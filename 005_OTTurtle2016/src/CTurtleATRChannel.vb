@@ -13,6 +13,17 @@ Imports DrasaDex
 Public Class CTurtleATRChannel
     Inherits CSystemBase
 
+    Public Sub New()
+        Name = "Turtle ATR Channel" : ShortName = "Turtle ATR Channel"
+        AddParameter("SMA Periods", enuParamType.enuParamTypeInteger, 350)
+        AddParameter("Upper Multiple", enuParamType.enuParamTypeFloat, 7)
+        AddParameter("Lower Multiple", enuParamType.enuParamTypeFloat, 3)
+        AddParameter("ATR Periods", enuParamType.enuParamTypeInteger, 20)
+        AddLine("SMA", &HFF0000, enuLineStyle.enuLineStyleSolid, 1)
+        AddLine("Upper Band", &H8000, enuLineStyle.enuLineStyleSolid, 1)
+        AddLine("Lower Band", &HFF, enuLineStyle.enuLineStyleSolid, 1)
+    End Sub
+
 #Region "Create Signals Method"
 
     Public Overrides Sub CreatePlot(ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase,

@@ -12,6 +12,15 @@ Imports DrasaDex
 Public Class CTurtleBollingerBreak
     Inherits CSystemBase
 
+    Public Sub New()
+        Name = "Turtle Bollinger Breakout" : ShortName = "Turtle Bollinger Breakout"
+        AddParameter("Periods", enuParamType.enuParamTypeInteger, 20)
+        AddParameter("Band Width", enuParamType.enuParamTypeFloat, 2)
+        AddLine("SMA", &HFF0000, enuLineStyle.enuLineStyleSolid, 1)
+        AddLine("Upper Band", &H8000, enuLineStyle.enuLineStyleSolid, 1)
+        AddLine("Lower Band", &HFF, enuLineStyle.enuLineStyleSolid, 1)
+    End Sub
+
 #Region "Create Signals Method"
 
     Public Overrides Sub CreatePlot(ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase,

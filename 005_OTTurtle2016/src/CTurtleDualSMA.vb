@@ -12,6 +12,14 @@ Imports DrasaDex
 Public Class CTurtleDualSMA
     Inherits CSystemBase
 
+    Public Sub New()
+        Name = "Turtle Dual SMA" : ShortName = "Turtle Dual SMA"
+        AddParameter("Fast Periods", enuParamType.enuParamTypeInteger, 50)
+        AddParameter("Slow Periods", enuParamType.enuParamTypeInteger, 200)
+        AddLine("Fast SMA", &H8000, enuLineStyle.enuLineStyleSolid, 1)
+        AddLine("Slow SMA", &HFF, enuLineStyle.enuLineStyleSolid, 1)
+    End Sub
+
 #Region "Create Signals Method"
 
     Public Overrides Sub CreatePlot(ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase,

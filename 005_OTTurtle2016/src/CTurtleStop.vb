@@ -11,6 +11,12 @@ Imports DrasaDex
 Public Class CTurtleStop
     Inherits CStopBase
 
+    Public Sub New()
+        Name = "Turtle Stop" : ShortName = "Turtle Stop"
+        AddParameter("Lookback Periods", enuParamType.enuParamTypeInteger, 10)
+        AddLine("Stop", &HFF, enuLineStyle.enuLineStyleDash, 1)
+    End Sub
+
 #Region "Calculate Exit"
     Public Overrides Sub _
         CalculateExit(ByVal bLong As Boolean, ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase,

@@ -8,6 +8,17 @@ Imports System.Security.Permissions
 Public Class CRS1IntelligentStop
     Inherits CStopBase
 
+    Public Sub New()
+        Name = "RS1 Intelligent Stop" : ShortName = "RS1I"
+        AddParameter("Threshold", enuParamType.enuParamTypeFloat, 5)
+        AddParameter("Trailing Stop", enuParamType.enuParamTypeFloat, 3)
+        AddParameter("Fixed Stop", enuParamType.enuParamTypeFloat, 8)
+        AddParameter("ATR Periods", enuParamType.enuParamTypeInteger, 14)
+        AddLine("Armed Trailing Stop", &H8000, enuLineStyle.enuLineStyleSolid, 1)
+        AddLine("Trailing Stop", &H8000, enuLineStyle.enuLineStyleDot, 1)
+        AddLine("Fixed Stop", &HFF, enuLineStyle.enuLineStyleDash, 1)
+    End Sub
+
 
     ''' <summary>
     ''' Scans from the entry bar to the exit bar for the first stop hit. Parameter 0 sets an arming

@@ -8,6 +8,11 @@ Imports System.Security.Permissions
 Public Class CRS1ProfitTargetStop
     Inherits CStopBase
 
+    Public Sub New()
+        Name = "RS1 Profit Target Stop" : ShortName = "RS1PT"
+        AddParameter("Periods", enuParamType.enuParamTypeInteger, 10)
+    End Sub
+
     ''' <summary>
     ''' Exits at the first bar from entry to the current exit bar where the close is beyond the
     ''' average of parameter 0 bars: above it for longs, below it for shorts.

@@ -13,6 +13,15 @@ Imports OTIndi2016
 Public NotInheritable Class CRS1SmoothStrength
     Inherits CIndicatorBase
 
+    Public Sub New()
+        Name = "RS1 Smooth Strength" : ShortName = "RSS"
+        AddParameter("Periods", enuParamType.enuParamTypeInteger, 20)
+        AddParameter("Smoothing Periods", enuParamType.enuParamTypeInteger, 5)
+        AddParameter("Unit", enuParamType.enuParamTypeEnum, enuUnitType.enuUnitPrice)
+        AddParameter("Index Symbol", enuParamType.enuParamTypeString, 0, "$SPX")
+        AddLine("Strength", &HFF0000, enuLineStyle.enuLineStyleSolid, 1)
+    End Sub
+
 #Region "Local Constants"
     ''' <summary>
     ''' Parameter slot indices. Each one must match the position of its parameter, or the checks

@@ -12,6 +12,10 @@ Imports DrasaDex
 Public Class CRS1System
     Inherits CSystemBase
 
+    Public Sub New()
+        Name = "RS1 System" : ShortName = "RS1"
+    End Sub
+
     Public Overrides Sub CreatePlot(ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotBase)
         Const FUNCTION_NAME As String = "CreatePlot"
 

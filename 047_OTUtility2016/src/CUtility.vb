@@ -69,4 +69,13 @@ Public Class CUtility
         Return sURL
     End Function
 
+    ' The closes of oDP dated dStart to dEnd (both included), in date order; empty when none is.
+    Public Shared Sub GetDataSetByDateRange(ByVal oDP As DrasaDex.CNSDPBase, ByVal dStart As Date, ByVal dEnd As Date, ByRef afData() As Single)
+        Dim colData As New List(Of Single)
+        For i As Integer = 0 To oDP.NumRec - 1
+            If oDP.Date(i) >= dStart AndAlso oDP.Date(i) <= dEnd Then colData.Add(oDP.Close(i))
+        Next
+        afData = colData.ToArray()
+    End Sub
+
 End Class

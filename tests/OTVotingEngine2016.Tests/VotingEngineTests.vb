@@ -9,12 +9,13 @@ Public Class VotingEngineTests
 
     Private Shared ReadOnly msPlugins As String = LayOutPlugins()
 
-    ' The program's Plugins folder with one plug-in library (005 OTTurtle2016) in it.
+    ' The program's Plugins folder with the plug-in libraries 005, 001, 025 and 042 in it.
     Private Shared Function LayOutPlugins() As String
         Dim sFolder As String = Path.Combine(Path.GetTempPath(), "ve-tests-" & Guid.NewGuid().ToString("N"), "Plugins")
         Directory.CreateDirectory(sFolder)
-        Dim sSource As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "plugin-src", "OTTurtle2016.dll")
-        File.Copy(sSource, Path.Combine(sFolder, "OTTurtle2016.dll"))
+        For Each sDll As String In {"OTTurtle2016.dll", "OTPairTrader2016.dll", "OTRS12016.dll", "OTMoneyZoneTwo2016.dll"}
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "plugin-src", sDll), Path.Combine(sFolder, sDll))
+        Next
         CVotingEngineLib.LoadPlugins(sFolder)
         Return sFolder
     End Function
@@ -47,19 +48,40 @@ Public Class VotingEngineTests
     <Fact>
     Public Sub Loader_ListsThePluginFoldersPlottables_WithTheirLibraryLicence()
         Assert.Equal(0, CVotingEngineLib.LoadPlugins(Path.Combine(msPlugins, "none")))
-        Assert.Equal("OTTurtle2016.CTurtleDualSMA", modSDK.gcolAllSystems("CTurtleDualSMA"))
-        Assert.True(modSDK.gcolAllSystemObjects.ContainsKey("COriginalTurtle"))
-        Assert.True(modSDK.gcolAllIndicatorObjects.ContainsKey("CLongTurtleInd"))
-        Assert.True(modSDK.gcolAllMethods.ContainsKey("CFixedRiskSimMethod"))
+        Assert.Equal("OTTurtle2016.CTurtleDualSMA", modSDK.gcolAllSystems("Turtle Dual SMA"))
+        Assert.True(modSDK.gcolAllSystemObjects.ContainsKey("Original Turtle"))
+        Assert.True(modSDK.gcolAllIndicatorObjects.ContainsKey("Turtle Trade Long Indicator"))
+        Assert.True(modSDK.gcolAllMethods.ContainsKey("Turtle Fixed Risk"))
         Assert.Contains(CVotingEngineLib.Libraries, Function(l) l.Name = "Turtle Trader")
         ' Every plottable carries its library's licence number, which the callers' gate checks.
         Dim oPlottable As CPlottableBase = CVotingEngineLib.CreatePlottableObject("OTTurtle2016.CTurtleDualSMA")
         Assert.IsAssignableFrom(Of CSystemBase)(oPlottable)
         Assert.Equal(213, oPlottable.LibraryID)
-        Assert.Equal(213, CVotingEngineLib.CreateIndicatorObject("CLongTurtleInd").LibraryID)
+        Assert.Equal(213, CVotingEngineLib.CreateIndicatorObject("Turtle Trade Long Indicator").LibraryID)
         Assert.Null(CVotingEngineLib.CreatePlottableObject("OTTurtle2016.CNoSuchClass"))
         ' The language's plug-in functions create plottables through DrasaDex's delegate.
         Assert.IsAssignableFrom(Of CIndicatorBase)(DrasaDex.modMain.gdelCreatePlottable("OTTurtle2016.CLongTurtleInd"))
+    End Sub
+
+    ' What the menus and the language read of each plottable: its name, the systems' short names (the
+    ' Systems menu's keys, which may be neither empty nor alike), and the parameter slots the language fills.
+    <Fact>
+    Public Sub Loader_ListsEachLibrarysPlottablesByName_AsTheMenusAndTheLanguageRead()
+        Dim colByShortName As New SortedList(Of String, CSystemBase)
+        For Each oSystem As CSystemBase In modSDK.gcolAllSystemObjects.Values
+            Assert.NotEqual("", oSystem.ShortName)
+            colByShortName.Add(oSystem.ShortName, oSystem)
+        Next
+        Assert.True(colByShortName.ContainsKey("RS1") AndAlso colByShortName.ContainsKey("Pair Bollinger On Close"))
+        For Each sName As String In {"Turtle Trade Short Indicator", "Pair Trader Indicator", "Pair Trader Ratio", "Pair Correlation", "RS1 Smooth Strength", "Money Zone"}
+            Assert.Equal(sName, CVotingEngineLib.CreateIndicatorObject(sName).Name)
+        Next
+        Assert.Equal(4, CVotingEngineLib.CreateIndicatorObject("Turtle Trade Short Indicator").NumParameters)
+        Dim oRS1 As CIndicatorBase = CVotingEngineLib.CreateIndicatorObject("RS1 Smooth Strength")
+        Assert.Equal(4, oRS1.NumParameters)
+        Assert.Equal(254, oRS1.LibraryID)
+        Assert.Equal(7, CVotingEngineLib.CreateIndicatorObject("Money Zone").NumParameters)
+        Assert.Equal(233, CVotingEngineLib.CreateIndicatorObject("Pair Correlation").LibraryID)
     End Sub
 
     <Fact>

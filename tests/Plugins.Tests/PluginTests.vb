@@ -24,8 +24,7 @@ Public Class PluginTests
     <Fact>
     Public Sub PairTrader_BollingerOnClose_SignalsReentry()
         Dim oSys As New OTPairTrader2016.CSystemBOLOnClose
-        oSys.AddParameter("Length", enuParamType.enuParamTypeInteger, 4)
-        oSys.AddParameter("Deviations", enuParamType.enuParamTypeFloat, 1.5)
+        oSys.ParameterValue(0) = 4 : oSys.ParameterValue(1) = 1.5
         Dim oSignals As New CSignalsBase
         oSys.RunSignals(MakeDP(New Single() {10, 10.5, 10, 10.5, 10, 10.5, 13, 11, 10.5}), oSignals, New OTIndi2016.CIndicatorLib)
         Assert.Equal("S1 S1 S7 S7", Recs(oSignals))
@@ -35,8 +34,7 @@ Public Class PluginTests
     <Fact>
     Public Sub Turtle_DualSMA_CrossAndWarmup()
         Dim oSys As New OTTurtle2016.CTurtleDualSMA
-        oSys.AddParameter("Fast", enuParamType.enuParamTypeInteger, 2)
-        oSys.AddParameter("Slow", enuParamType.enuParamTypeInteger, 4)
+        oSys.ParameterValue(0) = 2 : oSys.ParameterValue(1) = 4
         Dim oSignals As New CSignalsBase
         oSys.RunSignals(MakeDP(New Single() {10, 9, 8, 7, 6, 5, 6, 7, 8, 9, 10, 11}), oSignals, New OTIndi2016.CIndicatorLib)
         Assert.Equal("L7", Recs(oSignals))
@@ -51,12 +49,49 @@ Public Class PluginTests
         For i As Integer = 0 To 99 : afClose(i) = 100 + (i Mod 2) : Next
         afClose(98) = 90 : afClose(99) = 91
         Dim oStop As New OTRS12016.CRS1IntelligentStop
-        For Each f As Single In New Single() {5, 3, 8, 14} : oStop.AddParameter("", enuParamType.enuParamTypeFloat, f) : Next
+        oStop.ParameterValue(0) = 5 : oStop.ParameterValue(1) = 3 : oStop.ParameterValue(2) = 8 : oStop.ParameterValue(3) = 14
         Dim tExit As INSStops.TypeExitInfo
         oStop.CalculateExit(True, MakeDP(afClose), New OTIndi2016.CIndicatorLib, 95, 101, False, Nothing, Nothing, tExit)
         Assert.True(tExit.bActive)
         Assert.Equal(98, tExit.nExitBar)
         Assert.Equal(enuStops.enuStopSystemDefined, tExit.nSigExit)
+    End Sub
+
+    ' 025: the profit target exits a long on the first close above the average of the last 3 highs,
+    ' which the series works out as its calculation (GetDPCalculation).
+    <Fact>
+    Public Sub RS1_ProfitTargetStop_ExitsAboveTheAverageOfHighs()
+        Dim afClose() As Single = {10, 10, 10, 10, 9, 9, 9, 12, 13}
+        Dim adDate(afClose.Length - 1) As Date
+        For i As Integer = 0 To afClose.Length - 1 : adDate(i) = #1/5/2015#.AddDays(i) : Next
+        Dim oDP As New COTDPBase
+        oDP.SetPriceArr(afClose.Length, afClose, afClose, afClose, afClose, Nothing, adDate, Nothing)
+        Dim oStop As New OTRS12016.CRS1ProfitTargetStop
+        oStop.ParameterValue(0) = 3
+        Dim tExit As INSStops.TypeExitInfo
+        tExit.nExitBar = afClose.Length - 1
+        oStop.CalculateExit(True, oDP, New OTIndi2016.CIndicatorLib, 4, 9, False, Nothing, Nothing, tExit)
+        Assert.Equal(7, tExit.nExitBar)
+        Assert.Equal(enuStops.enuStopSystemDefined, tExit.nSigExit)
+    End Sub
+
+    ' 042: over the 3 daily bars before it, 70% of the time spent at each price (no volumes) lies
+    ' between 10 and 12 although the range reaches 14; bars without 3 sessions before them get none.
+    <Fact>
+    Public Sub MoneyZone_IsTheValueAreaOfTheLookbackSessions()
+        Dim afHigh() As Single = {14, 11, 11, 11}, afLow() As Single = {10, 10, 10, 10}
+        Dim adDate(3) As Date
+        For i As Integer = 0 To 3 : adDate(i) = #1/5/2015#.AddDays(i) : Next
+        Dim oDP As New CNSDPBase
+        oDP.SetPriceArr(4, afLow, afHigh, afLow, afLow, Nothing, adDate, Nothing)
+        oDP.SetPeriod(enuPeriodicity.enuPeriodDaily, 1)
+        Dim oMZ As New OTMoneyZoneTwo2016.CMoneyZone
+        oMZ.ParameterValue(1) = enuMoneyZoneUnit.enuMoneyZoneUnitPointsPerIncrement : oMZ.ParameterValue(2) = 3
+        Dim afUpper() As Single = Nothing, afLower() As Single = Nothing, bStalled As Boolean
+        Assert.True(oMZ.GetEntryFilterDataWithStartRec(oDP, 0, New OTIndi2016.CIndicatorLib, afUpper, afLower, bStalled))
+        Assert.Equal(New Single() {0, 0, 0, 12}, afUpper)
+        Assert.Equal(New Single() {0, 0, 0, 10}, afLower)
+        Assert.False(bStalled)
     End Sub
 
 End Class

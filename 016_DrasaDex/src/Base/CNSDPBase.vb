@@ -407,8 +407,8 @@ Public Class CNSDPBase
         Dim tRef As New tSymbol With {.sSymbol = msSymbol, .sCountry = msCountry, .sExchange = msExchange, .nSymbolType = mnSymbolType}
         Return moDPMgr.GetDPExEx(sSymbol, sCountry, sExchange, nSymbolType, tRef, nPeriodicity, nCompression, False, bKeepReference)
     End Function
-    Public Function GetDPEx(sSymbol As String, Optional sCountry As String = "", Optional sExchange As String = "", Optional nSymbolType As enuSymbolType = 0, Optional nPeriodicity As enuPeriodicity = 0, Optional nCompression As Short = 0) As INSDP
-        Return GetDPExEx(sSymbol, sCountry, sExchange, nSymbolType, nPeriodicity, nCompression, False)
+    Public Function GetDPEx(sSymbol As String, Optional sCountry As String = "", Optional sExchange As String = "", Optional nSymbolType As enuSymbolType = 0, Optional nPeriodicity As enuPeriodicity = 0, Optional nCompression As Short = 0) As CNSDPBase
+        Return TryCast(GetDPExEx(sSymbol, sCountry, sExchange, nSymbolType, nPeriodicity, nCompression, False), CNSDPBase)
     End Function
     Private Function INSDP_GetDPEx(sSymbol As String, sCountry As String, sExchange As String, nSymbolType As enuSymbolType, nPeriodicity As enuPeriodicity, nCompression As Short) As INSDP Implements INSDP.GetDPEx
         Return GetDPEx(sSymbol, sCountry, sExchange, nSymbolType, nPeriodicity, nCompression)

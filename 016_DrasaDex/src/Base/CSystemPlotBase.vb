@@ -9,6 +9,7 @@ Public Class CSystemPlotBase
         FullSignals
         FullScaleCustom
         FullHeatmap
+        FullText
     End Enum
 
     Public Class CPlotItem
@@ -26,6 +27,8 @@ Public Class CSystemPlotBase
         Public nWidth As Short
         Public asNames() As String
         Public oSignals As CSignalsBase
+        Public sText As String
+        Public nFormat As enuTextFormat
     End Class
 
     Protected mcolItems As New List(Of CPlotItem)

@@ -29,4 +29,11 @@ Public Class CSystemPlotExBase
         End With
     End Sub
 
+    ' sText in the pane scaled by afMin/afMax at bar nRec and value fY; fWidth/fHeight give its size, nFormat its anchor.
+    Public Overridable Sub PlotFullText(nRec As Integer, fY As Single, sText As String, afMin() As Single, afMax() As Single, fWidth As Single, fHeight As Single, nColor As Integer, Optional oFont As System.Drawing.Font = Nothing, Optional nFormat As enuTextFormat = enuTextFormat.enuTextFormatLeftBottom)
+        With AddItem(enuPlotItemKind.FullText, nRec, nRec)
+            .fY1 = fY : .sText = sText : .afMin = afMin : .afMax = afMax : .afValues = New Single() {fWidth, fHeight} : .nColor = nColor : .nFormat = nFormat
+        End With
+    End Sub
+
 End Class
