@@ -28,16 +28,25 @@ Public Class CSeasonalityIndicator
     End Function
 End Class
 
-' Commitments of Traders indicators: the series hold no COT report data and no part of the program
-' supplies it, so these find nothing to compute and say so (False), which the language reports as a
-' failed function.
+' Commitments of Traders indicators: the net long position of the commercials per bar, as the series
+' keeps it in its COT net-long calculation (filled from the commodity's COT reports), and the COT
+' index, where that position stands between its lowest (0) and highest (100) of the last Periods bars.
 Public Class CCOTNetLongs
     Inherits CLibIndicator
     Public Sub New()
         Define("COT Net Longs", "COT_NET", False, New String() {}, New Single() {}, New String() {"Net Longs"}, New Single() {0})
     End Sub
     Protected Overrides Function Compute(o As CNSDPBase, x As CIndicatorLibBase, ByRef aLines()() As Single) As Boolean
-        Return False
+        Dim af() As Single = NetLongs(o)
+        aLines = {af}
+        Return af IsNot Nothing
+    End Function
+    Friend Shared Function NetLongs(o As CNSDPBase) As Single()
+        Dim oDP As COTDPBase = TryCast(o, COTDPBase)
+        If oDP Is Nothing Then Return Nothing
+        Dim af() As Single = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeCOTNetLongData, enuTerm.enuTermNone, Nothing).ArraySingleData(0)
+        If af Is Nothing OrElse af.Length < o.NumRec Then Return Nothing
+        Return af
     End Function
 End Class
 
@@ -47,6 +56,17 @@ Public Class CCOTIndex
         Define("COT Index", "COT_INDEX", False, New String() {"Periods"}, New Single() {26}, New String() {"COT Index"}, New Single() {20, 80})
     End Sub
     Protected Overrides Function Compute(o As CNSDPBase, x As CIndicatorLibBase, ByRef aLines()() As Single) As Boolean
-        Return False
+        Dim afNet() As Single = CCOTNetLongs.NetLongs(o)
+        If afNet Is Nothing OrElse P(0) < 1 Then Return False
+        Dim afOut(o.NumRec - 1) As Single
+        For i = P(0) - 1 To o.NumRec - 1
+            Dim fMin As Single = Single.MaxValue, fMax As Single = Single.MinValue
+            For j = i - P(0) + 1 To i
+                fMin = Math.Min(fMin, afNet(j)) : fMax = Math.Max(fMax, afNet(j))
+            Next
+            afOut(i) = If(fMax > fMin, 100.0F * (afNet(i) - fMin) / (fMax - fMin), 50.0F)
+        Next
+        aLines = {afOut}
+        Return True
     End Function
 End Class
