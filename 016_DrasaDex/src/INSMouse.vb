@@ -13,4 +13,6 @@ Public Interface INSMouse
     Property DropSupported() As Boolean
     Sub AddNotify(ByVal oMouseCB As INSMouseCB, ByVal sKey As String)
     Sub RemoveNotify(ByVal sKey As String)
+    ' Lets go of the form and the callbacks (027 frmMain_Closed).
+    Sub Dispose()
 End Interface

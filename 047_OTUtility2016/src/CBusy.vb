@@ -264,6 +264,11 @@ Partial Public Class CBusy
         End Try
     End Sub
 
+    Public Sub Dispose() Implements INSMouse.Dispose
+        mfrmMouseForm = Nothing
+        mcolCBObjects.Clear()
+    End Sub
+
 #Region " IOTProcessStatus Members "
 
     ''' <summary>

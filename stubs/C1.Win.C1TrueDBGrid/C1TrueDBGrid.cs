@@ -185,7 +185,7 @@ namespace C1.Win.C1TrueDBGrid
             {
                 var p = Find(props, c.DataField);
                 DataGridViewColumn col = p != null && (p.PropertyType == typeof(bool)) ? (DataGridViewColumn)new DataGridViewCheckBoxColumn() : new DataGridViewTextBoxColumn();
-                col.DataPropertyName = c.DataField; col.Name = c.DataField; col.HeaderText = c.Caption;
+                col.DataPropertyName = c.DataField; col.Name = c.DataField; col.HeaderText = string.IsNullOrEmpty(c.Caption) ? c.DataField : c.Caption;
                 col.SortMode = allowSort ? DataGridViewColumnSortMode.Automatic : DataGridViewColumnSortMode.NotSortable;
                 View.Columns.Add(col);
                 c.GridColumn = col;
@@ -349,7 +349,16 @@ namespace C1.Win.C1TrueDBGrid
         internal void Clear() { list.Clear(); }
         internal void Add(C1DataColumn c) { list.Add(c); }
         public int Count { get { return list.Count; } }
-        public C1DataColumn this[int index] { get { return list[index]; } }
+        // The layout (PropBag) that predefines a form's columns is not in the repository: a column asked for by
+        // position before binding is made then, with the ones before it.
+        public C1DataColumn this[int index]
+        {
+            get
+            {
+                while (index >= list.Count && grid.DataSource == null) list.Add(new C1DataColumn(grid, "", ""));
+                return list[index];
+            }
+        }
         public C1DataColumn this[string name]
         {
             get
