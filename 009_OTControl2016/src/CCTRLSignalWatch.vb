@@ -8,6 +8,7 @@ Imports DrasaDex
 <ComClass("20A54545-6A32-4038-AE17-6782C88CE33C", "20A54545-6A32-4038-AE17-6782C88CE33C")>
 Public Class CCTRLSignalWatch
     Implements IDisposable
+    Implements IOTSignalWatch
 
 #Region "Constructor / Destructor"
     ''' <summary>
@@ -48,6 +49,10 @@ Public Class CCTRLSignalWatch
     ''' </summary>
     Private moSignalWatch As IOTSignalWatch
 
+    Public Sub New()
+        moSignalWatch = DrasaDex.modMain.goOTSignalWatch
+    End Sub
+
     Sub OpenProfile(ByVal sProfileName As String)
 
         ' Declared outside the Try so that both the exception filter and the Catch block can see
@@ -68,7 +73,7 @@ Public Class CCTRLSignalWatch
         End Try
     End Sub
 
-    Sub CloseProfile()
+    Sub CloseProfile() Implements IOTSignalWatch.CloseProfile
 
         Dim sNETErrorInfo As String = String.Empty
         Try
@@ -83,7 +88,7 @@ Public Class CCTRLSignalWatch
                          ByVal nPeriodicity As enuPeriodicity, _
                          ByVal nCompression As Short, _
                          ByVal dSigDate As Date, _
-                         ByVal nSignal As enuSignals)
+                         ByVal nSignal As enuSignals) Implements IOTSignalWatch.AddSignalToChart
 
         Dim sNETErrorInfo As String = String.Empty
         Try
@@ -97,7 +102,7 @@ Public Class CCTRLSignalWatch
     Function AddSymbol(ByVal sSymbol As String, _
                        ByVal sCountry As String, _
                        ByVal sExchange As String, _
-                       ByVal nSymbolType As enuSymbolType) As Boolean
+                       ByVal nSymbolType As enuSymbolType) As Boolean Implements IOTSignalWatch.AddSymbol
 
         Dim sNETErrorInfo As String = String.Empty
         ' Starts at False so a logged failure reports the symbol as not added.
@@ -114,7 +119,7 @@ Public Class CCTRLSignalWatch
 
     End Function
 
-    Function MakeTradeDate(ByVal dDate As Date) As Date
+    Function MakeTradeDate(ByVal dDate As Date) As Date Implements IOTSignalWatch.MakeTradeDate
 
         Dim sNETErrorInfo As String = String.Empty
         ' With no initializer this is Date's default, 1/1/0001 00:00, and that is what a caller
@@ -131,7 +136,7 @@ Public Class CCTRLSignalWatch
 
     End Function
 
-    Function PrevTradeDate(ByVal dDate As Date) As Date
+    Function PrevTradeDate(ByVal dDate As Date) As Date Implements IOTSignalWatch.PrevTradeDate
 
         Dim sNETErrorInfo As String = String.Empty
         Dim PrevTradeDate_ As Date
@@ -145,7 +150,7 @@ Public Class CCTRLSignalWatch
 
     End Function
 
-    Function NextTradeDate(ByVal dCurrentDate As Date) As Date
+    Function NextTradeDate(ByVal dCurrentDate As Date) As Date Implements IOTSignalWatch.NextTradeDate
 
         Dim sNETErrorInfo As String = String.Empty
         Dim NextTradeDate_ As Date
@@ -159,7 +164,7 @@ Public Class CCTRLSignalWatch
 
     End Function
 
-    Sub CloseCharts()
+    Sub CloseCharts() Implements IOTSignalWatch.CloseCharts
 
         Dim sNETErrorInfo As String = String.Empty
         Try
@@ -170,7 +175,7 @@ Public Class CCTRLSignalWatch
         End Try
     End Sub
 
-    Sub DisableFLFilter(ByVal nNumProfiles As Integer, ByRef asProfiles() As String)
+    Sub DisableFLFilter(ByVal nNumProfiles As Integer, ByRef asProfiles() As String) Implements IOTSignalWatch.DisableFLFilter
 
         Dim sNETErrorInfo As String = String.Empty
         Try
@@ -185,7 +190,7 @@ Public Class CCTRLSignalWatch
         End Try
     End Sub
 
-    Sub EnableFLFilter(ByVal nNumProfiles As Integer, ByRef asProfiles() As String)
+    Sub EnableFLFilter(ByVal nNumProfiles As Integer, ByRef asProfiles() As String) Implements IOTSignalWatch.EnableFLFilter
 
         Dim sNETErrorInfo As String = String.Empty
         Try
@@ -196,7 +201,7 @@ Public Class CCTRLSignalWatch
         End Try
     End Sub
 
-    Function GetRTField(ByVal sSymbol As String, ByVal nFieldID As enuField) As String
+    Function GetRTField(ByVal sSymbol As String, ByVal nFieldID As enuField) As String Implements IOTSignalWatch.GetRTField
 
         Dim sNETErrorInfo As String = String.Empty
         ' Stays Nothing on a logged failure, so callers must tell Nothing apart from an empty
@@ -213,7 +218,7 @@ Public Class CCTRLSignalWatch
     End Function
 
     Sub PeriodicityCompression(ByVal nPeriodicity As enuPeriodicity, _
-                               ByVal nCompression As Short)
+                               ByVal nCompression As Short) Implements IOTSignalWatch.PeriodicityCompression
 
         Dim sNETErrorInfo As String = String.Empty
         Try
@@ -226,7 +231,7 @@ Public Class CCTRLSignalWatch
 
     Sub ReplaceChart(ByVal sSymbol As String, _
                      ByVal bRequireInProfile As Boolean, _
-                     ByVal bAddIfNotInProfile As Boolean)
+                     ByVal bAddIfNotInProfile As Boolean) Implements IOTSignalWatch.ReplaceChart
 
         Dim sNETErrorInfo As String = String.Empty
         Try
@@ -242,7 +247,7 @@ Public Class CCTRLSignalWatch
                     ByVal nCollectData As IOTSignalWatch.enuCheckState, _
                     ByVal nUpdatePortfolio As IOTSignalWatch.enuCheckState, _
                     ByVal nAnalyze As IOTSignalWatch.enuCheckState, _
-                    ByVal nOptionAsNeeded As IOTSignalWatch.enuCheckState)
+                    ByVal nOptionAsNeeded As IOTSignalWatch.enuCheckState) Implements IOTSignalWatch.RunAutoMode
 
         Dim sNETErrorInfo As String = String.Empty
         Try
@@ -261,7 +266,7 @@ Public Class CCTRLSignalWatch
                        ByVal bEndOfDay As Boolean, _
                        ByVal bIntraday As Boolean, _
                        ByVal bRealtime As Boolean, _
-                       ByVal nTab As Short)
+                       ByVal nTab As Short) Implements IOTSignalWatch.SetDataService
 
         Dim sNETErrorInfo As String = String.Empty
         Try
@@ -279,7 +284,7 @@ Public Class CCTRLSignalWatch
                    ByVal nChartType As enuChartType, _
                    ByVal nColorScheme As enuChartColorScheme, _
                    ByVal lWidth As Integer, _
-                   ByVal lHeight As Integer)
+                   ByVal lHeight As Integer) Implements IOTSignalWatch.SetupChart
 
         Dim sNETErrorInfo As String = String.Empty
         Try
@@ -290,7 +295,7 @@ Public Class CCTRLSignalWatch
         End Try
     End Sub
 
-    Sub CloseOT()
+    Sub CloseOT() Implements IOTSignalWatch.CloseOT
 
         Dim sNETErrorInfo As String = String.Empty
         Try
@@ -326,7 +331,7 @@ Public Class CCTRLSignalWatch
         End Get
     End Property
 
-    Property ChartBars() As Short
+    Property ChartBars() As Short Implements IOTSignalWatch.ChartBars
 
         Get
             Dim sNETErrorInfo As String = String.Empty
@@ -347,7 +352,7 @@ Public Class CCTRLSignalWatch
         End Set
     End Property
 
-    Property ChartDate() As Date
+    Property ChartDate() As Date Implements IOTSignalWatch.ChartDate
 
         Get
             Dim sNETErrorInfo As String = String.Empty
@@ -364,7 +369,7 @@ Public Class CCTRLSignalWatch
         End Set
     End Property
 
-    ReadOnly Property Compression() As Short
+    ReadOnly Property Compression() As Short Implements IOTSignalWatch.Compression
 
         Get
             Dim sNETErrorInfo As String = String.Empty
@@ -377,7 +382,7 @@ Public Class CCTRLSignalWatch
         End Get
     End Property
 
-    Property FLVisible() As Boolean
+    Property FLVisible() As Boolean Implements IOTSignalWatch.FLVisible
 
         Get
             Dim sNETErrorInfo As String = String.Empty
@@ -398,7 +403,7 @@ Public Class CCTRLSignalWatch
     ''' an Object, whose type depends on what the engine returns for that field.
     ''' </summary>
     ReadOnly Property GetField(ByVal sSymbol As String, _
-                               ByVal sField As String) As Object
+                               ByVal sField As String) As Object Implements IOTSignalWatch.GetField
 
         Get
             Dim sNETErrorInfo As String = String.Empty
@@ -414,7 +419,7 @@ Public Class CCTRLSignalWatch
 
     Property IniFile(ByVal sFile As String, _
                      ByVal sSection As String, _
-                     ByVal sItem As String) As String
+                     ByVal sItem As String) As String Implements IOTSignalWatch.IniFile
 
         Get
             Dim sNETErrorInfo As String = String.Empty
@@ -435,7 +440,7 @@ Public Class CCTRLSignalWatch
 
     ReadOnly Property LastDPDate(ByVal sSymbol As String, _
                                  ByVal nPeriodicity As enuPeriodicity, _
-                                 ByVal nCompression As Short) As Date
+                                 ByVal nCompression As Short) As Date Implements IOTSignalWatch.LastDPDate
 
         Get
             Dim sNETErrorInfo As String = String.Empty
@@ -448,7 +453,7 @@ Public Class CCTRLSignalWatch
         End Get
     End Property
 
-    Property Mode() As enuMode
+    Property Mode() As enuMode Implements IOTSignalWatch.Mode
 
         Get
             Dim sNETErrorInfo As String = String.Empty
@@ -464,7 +469,7 @@ Public Class CCTRLSignalWatch
         End Set
     End Property
 
-    ReadOnly Property Periodicity() As enuPeriodicity
+    ReadOnly Property Periodicity() As enuPeriodicity Implements IOTSignalWatch.Periodicity
 
         Get
             Dim sNETErrorInfo As String = String.Empty
@@ -477,7 +482,7 @@ Public Class CCTRLSignalWatch
         End Get
     End Property
 
-    ReadOnly Property ProfileDate() As Date
+    ReadOnly Property ProfileDate() As Date Implements IOTSignalWatch.ProfileDate
 
         Get
             Dim sNETErrorInfo As String = String.Empty
@@ -490,7 +495,7 @@ Public Class CCTRLSignalWatch
         End Get
     End Property
 
-    ReadOnly Property SymbolExists(ByVal sSymbol As String) As Boolean
+    ReadOnly Property SymbolExists(ByVal sSymbol As String) As Boolean Implements IOTSignalWatch.SymbolExists
 
         Get
             Dim sNETErrorInfo As String = String.Empty
@@ -503,7 +508,7 @@ Public Class CCTRLSignalWatch
         End Get
     End Property
 
-    ReadOnly Property AppPath() As String
+    ReadOnly Property AppPath() As String Implements IOTSignalWatch.AppPath
 
         Get
             Dim sNETErrorInfo As String = String.Empty
@@ -519,7 +524,7 @@ Public Class CCTRLSignalWatch
     ''' <summary>
     ''' On a logged failure this returns 0.
     ''' </summary>
-    ReadOnly Property Version() As Short
+    ReadOnly Property Version() As Short Implements IOTSignalWatch.Version
 
         Get
             Dim sNETErrorInfo As String = String.Empty
@@ -532,7 +537,7 @@ Public Class CCTRLSignalWatch
         End Get
     End Property
 
-    ReadOnly Property Initialized() As Boolean
+    ReadOnly Property Initialized() As Boolean Implements IOTSignalWatch.Initialized
 
         Get
             Dim sNETErrorInfo As String = String.Empty
@@ -547,7 +552,7 @@ Public Class CCTRLSignalWatch
         End Get
     End Property
 
-    ReadOnly Property CommandCount() As Integer
+    ReadOnly Property CommandCount() As Integer Implements IOTSignalWatch.CommandCount
 
         Get
             Dim sNETErrorInfo As String = String.Empty
@@ -561,4 +566,40 @@ Public Class CCTRLSignalWatch
     End Property
 
 #End Region
+
+    Private Function OpenProfileBy(ByVal sProfileName As String, ByVal bWait As Boolean, ByVal bHidden As Boolean) As Boolean Implements IOTSignalWatch.OpenProfile
+        Return moSignalWatch.OpenProfile(sProfileName, bWait, bHidden)
+    End Function
+    Private ReadOnly Property FLList() As String Implements IOTSignalWatch.FLList
+        Get
+            Return moSignalWatch.FLList
+        End Get
+    End Property
+    Private ReadOnly Property ProcessIsCancellable() As Boolean Implements IOTSignalWatch.ProcessIsCancellable
+        Get
+            Return moSignalWatch.ProcessIsCancellable
+        End Get
+    End Property
+    Private Function GetProfileLists(ByVal sProfileName As String) As String() Implements IOTSignalWatch.GetProfileLists
+        Return moSignalWatch.GetProfileLists(sProfileName)
+    End Function
+    Private Sub GetAnalyzeSettings(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByRef tSettings As TypeAnalyzeSettings) Implements IOTSignalWatch.GetAnalyzeSettings
+        moSignalWatch.GetAnalyzeSettings(nPeriodicity, nCompression, tSettings)
+    End Sub
+    Private Function GetMarketDate(ByVal oTradePeriod As INSTradePeriodPC) As Date Implements IOTSignalWatch.GetMarketDate
+        Return moSignalWatch.GetMarketDate(oTradePeriod)
+    End Function
+    Private Sub MainChartDetails(ByRef oWindowInfo As IWindowInfo) Implements IOTSignalWatch.MainChartDetails
+        moSignalWatch.MainChartDetails(oWindowInfo)
+    End Sub
+    Private Sub MainWindowDetails(ByRef oWindowInfo As IWindowInfo) Implements IOTSignalWatch.MainWindowDetails
+        moSignalWatch.MainWindowDetails(oWindowInfo)
+    End Sub
+    Private Sub CancelProcess() Implements IOTSignalWatch.CancelProcess
+        moSignalWatch.CancelProcess()
+    End Sub
+    Private Sub SubscribeAnalyzeNotification(ByVal oNotify As INSAnalyzeNotify, ByVal sName As String) Implements IOTSignalWatch.SubscribeAnalyzeNotification
+        moSignalWatch.SubscribeAnalyzeNotification(oNotify, sName)
+    End Sub
+
 End Class

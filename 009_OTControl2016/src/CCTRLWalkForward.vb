@@ -12,6 +12,7 @@ Imports DrasaDex
 <ComClass(modGUIDs.CCTRLWalkForwardClassID, modGUIDs.CCTRLWalkForwardInterfaceID)> _
 Public Class CCTRLWalkForward
     Implements IDisposable
+    Implements IOTWalkForward
 
     ''' <summary>
     ''' Every public member forwards to this reference, and Dispose sets it to Nothing. ComClass
@@ -20,6 +21,10 @@ Public Class CCTRLWalkForward
     ''' interface ID.
     ''' </summary>
     Private moWalkForward As IOTWalkForward
+
+    Public Sub New()
+        moWalkForward = DrasaDex.modMain.goOTWalkForward
+    End Sub
 
     ''' <summary>
     ''' This only drops this wrapper's reference. It does not close charts, profiles or the
@@ -52,7 +57,7 @@ Public Class CCTRLWalkForward
 
     End Sub
 
-    Public Sub ChangeMode(nMode As enuMode)
+    Public Sub ChangeMode(nMode As enuMode) Implements IOTWalkForward.ChangeMode
 
         Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
                                       NameOf(ChangeMode)
@@ -70,7 +75,7 @@ Public Class CCTRLWalkForward
 
     End Sub
 
-    Public Sub CloseAllCharts()
+    Public Sub CloseAllCharts() Implements IOTWalkForward.CloseAllCharts
 
         Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
                                       NameOf(CloseAllCharts)
@@ -88,7 +93,7 @@ Public Class CCTRLWalkForward
 
     End Sub
 
-    Public Sub CloseOpenProfileWindow()
+    Public Sub CloseOpenProfileWindow() Implements IOTWalkForward.CloseOpenProfileWindow
 
         Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
                                       NameOf(CloseOpenProfileWindow)
@@ -126,7 +131,7 @@ Public Class CCTRLWalkForward
 
     End Sub
 
-    Public Sub FreeDataReference()
+    Public Sub FreeDataReference() Implements IOTWalkForward.FreeDataReference
 
         Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
                                       NameOf(FreeDataReference)
@@ -165,7 +170,7 @@ Public Class CCTRLWalkForward
 
     End Function
 
-    Public Function OpenProfile(sProfileName As String) As Boolean
+    Public Function OpenProfile(sProfileName As String) As Boolean Implements IOTWalkForward.OpenProfile
 
         Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
                                       NameOf(OpenProfile)
@@ -211,7 +216,7 @@ Public Class CCTRLWalkForward
 
     End Function
 
-    Public Function OTPath() As String
+    Public Function OTPath() As String Implements IOTWalkForward.OTPath
 
         Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
                                       NameOf(OTPath)
@@ -230,7 +235,7 @@ Public Class CCTRLWalkForward
 
     End Function
 
-    Public Sub ProcessCommands()
+    Public Sub ProcessCommands() Implements IOTWalkForward.ProcessCommands
 
         Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
                                       NameOf(ProcessCommands)
@@ -248,7 +253,7 @@ Public Class CCTRLWalkForward
 
     End Sub
 
-    Public Sub ReOpenProfile()
+    Public Sub ReOpenProfile() Implements IOTWalkForward.ReOpenProfile
 
         Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
                                       NameOf(ReOpenProfile)
@@ -290,7 +295,7 @@ Public Class CCTRLWalkForward
 
     End Sub
 
-    Public ReadOnly Property FloatingBackTestPeriod As Boolean
+    Public ReadOnly Property FloatingBackTestPeriod As Boolean Implements IOTWalkForward.FloatingBackTestPeriod
         Get
 
             Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
@@ -312,7 +317,7 @@ Public Class CCTRLWalkForward
         End Get
     End Property
 
-    Public ReadOnly Property LimitDataToFTBTPeriod As Boolean
+    Public ReadOnly Property LimitDataToFTBTPeriod As Boolean Implements IOTWalkForward.LimitDataToFTBTPeriod
         Get
 
             Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
@@ -334,7 +339,7 @@ Public Class CCTRLWalkForward
         End Get
     End Property
 
-    Public ReadOnly Property ProfileDBPath As String
+    Public ReadOnly Property ProfileDBPath As String Implements IOTWalkForward.ProfileDBPath
         Get
 
             Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
@@ -356,7 +361,7 @@ Public Class CCTRLWalkForward
         End Get
     End Property
 
-    Public ReadOnly Property ProfileName As String
+    Public ReadOnly Property ProfileName As String Implements IOTWalkForward.ProfileName
         Get
 
             Const cstrModName As String = modMain.PROJECT_NAME & ".CCTRLWalkForward." & _
@@ -377,5 +382,54 @@ Public Class CCTRLWalkForward
 
         End Get
     End Property
+
+    Private Sub OTStatus(ByRef bInitialized As Boolean, ByRef bExisting As Boolean) Implements IOTWalkForward.OTStatus
+        moWalkForward.OTStatus(bInitialized, bExisting)
+    End Sub
+    Private Sub CloseOTBy(ByVal nMethod As enumShutdownMethod) Implements IOTWalkForward.CloseOT
+        moWalkForward.CloseOT(nMethod)
+    End Sub
+    Private Sub CloseProfile() Implements IOTWalkForward.CloseProfile
+        moWalkForward.CloseProfile()
+    End Sub
+    Private Function GetIOTDP(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType) As IOTDP Implements IOTWalkForward.GetDP
+        Return moWalkForward.GetDP(sSymbol, sCountry, sExchange, nSymbolType)
+    End Function
+    Private Function GetDPEx(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As IOTDP Implements IOTWalkForward.GetDPEx
+        Return moWalkForward.GetDPEx(sSymbol, sCountry, sExchange, nSymbolType, nPeriodicity, nCompression)
+    End Function
+    Private Sub RunToDoAll(ByVal bUpdateCOT As Boolean, ByVal bUpdatePortfolio As Boolean, ByVal bConfirmOrders As Boolean, ByVal bDownloadData As Boolean, ByVal bRunLists As Boolean, ByVal bRecalcAllOmniScanLists As Boolean, ByVal bAnalyze As Boolean, ByVal bForceALL As Boolean, ByVal bAnalyzeCurrentListOnly As Boolean, ByVal bTrain As Boolean, ByVal bIncludeGroupComponents As Boolean, ByVal bRunPortfolioSimulation As Boolean, ByVal bWaitForCompletion As Boolean) Implements IOTWalkForward.RunToDo
+        moWalkForward.RunToDo(bUpdateCOT, bUpdatePortfolio, bConfirmOrders, bDownloadData, bRunLists, bRecalcAllOmniScanLists, bAnalyze, bForceALL, bAnalyzeCurrentListOnly, bTrain, bIncludeGroupComponents, bRunPortfolioSimulation, bWaitForCompletion)
+    End Sub
+    Private Sub RunToDoDefault(ByVal bWaitForCompletion As Boolean) Implements IOTWalkForward.RunToDoDefault
+        moWalkForward.RunToDoDefault(bWaitForCompletion)
+    End Sub
+    Private Function GetDPMgr() As IOTDPMgr Implements IOTWalkForward.GetDPMgr
+        Return moWalkForward.GetDPMgr()
+    End Function
+    Private Function GetFLField(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal sStrategy As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Integer, ByVal sField As String, ByVal bSymbols32 As Boolean) As Object Implements IOTWalkForward.GetFLField
+        Return moWalkForward.GetFLField(sSymbol, sCountry, sExchange, nSymbolType, sStrategy, nPeriodicity, nCompression, sField, bSymbols32)
+    End Function
+    Private Sub ReloadAllData() Implements IOTWalkForward.ReloadAllData
+        moWalkForward.ReloadAllData()
+    End Sub
+    Private Sub SetModeReal() Implements IOTWalkForward.SetModeReal
+        moWalkForward.SetModeReal()
+    End Sub
+    Private Sub SetModeLab(ByVal dMarketdate As Date, ByVal dStartBal As Double) Implements IOTWalkForward.SetModeLab
+        moWalkForward.SetModeLab(dMarketdate, dStartBal)
+    End Sub
+    Private Function AdvanceBar() As Date Implements IOTWalkForward.AdvanceBar
+        Return moWalkForward.AdvanceBar()
+    End Function
+    Private Sub DumpTrades(ByVal sStrategy As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal dStartDate As Date, ByVal dEndDate As Date, ByVal sFile As String) Implements IOTWalkForward.DumpTrades
+        moWalkForward.DumpTrades(sStrategy, nPeriodicity, nCompression, dStartDate, dEndDate, sFile)
+    End Sub
+    Private Function PublishStrategyStarted(ByVal sStrategy As String, ByRef sErrors As String) As Boolean Implements IOTWalkForward.PublishStrategyStarted
+        Return moWalkForward.PublishStrategyStarted(sStrategy, sErrors)
+    End Function
+    Private Function PublishStrategyFinished(ByVal sStrategy As String, ByVal sClientErrors As String, ByRef sServerErrors As String) As Boolean Implements IOTWalkForward.PublishStrategyFinished
+        Return moWalkForward.PublishStrategyFinished(sStrategy, sClientErrors, sServerErrors)
+    End Function
 
 End Class

@@ -12,5 +12,8 @@ Public Module modMain
     Public Delegate Function DelegateLoadPlottableStrategyBlock(ByVal oPlottable As INSPlottable) As INSPlottable
     Public gdelLoadPlottableStrategyBlock As DelegateLoadPlottableStrategyBlock
     Public gbDebug As Boolean
+    ' The main program's walk-forward and signal-watch engines, set at its start: 009's OT2016.CCtrl* objects forward to them.
+    Public goOTWalkForward As IOTWalkForward
+    Public goOTSignalWatch As IOTSignalWatch
 
 End Module
