@@ -20,6 +20,7 @@ Imports DrasaDex.modOTDebug
 <ComClass("E25AF857-1579-4CF4-8E4B-9EBE3FE77225")>
 Public Class CStoreEngine
     Inherits ServicedComponent
+    Implements DrasaDex.IStoreEngine
 
 #Region "Class Data"
 
@@ -30,7 +31,7 @@ Public Class CStoreEngine
 
 #End Region
 
-    Public Sub Initialize()
+    Public Sub Initialize() Implements DrasaDex.IStoreEngine.Initialize
         Const lProcId As Long = 1
 
         Dim bFilterNativeError As Boolean
@@ -72,7 +73,7 @@ Public Class CStoreEngine
     End Sub
 
 
-    Public Sub Dispose1()
+    Public Sub Dispose1() Implements DrasaDex.IStoreEngine.Terminate
         Const lProcId As Long = 1806
 
         Dim bFilterNativeError As Boolean
