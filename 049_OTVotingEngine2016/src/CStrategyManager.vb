@@ -46,7 +46,7 @@ Public Class CStrategyManager
         mcolStrategies.Clear()
         If Directory.Exists(StrategyFolder) Then
             For Each sFile As String In Directory.GetFiles(StrategyFolder, "*" & STRATEGY_EXT)
-                Dim sName As String = AddStrategy(sFile)
+                Dim sName As String = AddStrategy(sFile).Name
                 If oIni IsNot Nothing AndAlso Not CBool(oIni.LoadData("Strategies", sName, False)) Then mcolStrategies.Remove(sName)
             Next
         End If
@@ -60,12 +60,12 @@ Public Class CStrategyManager
         msBestStrategy = ""
     End Sub
 
-    ' Loads the strategy file sPath (replacing a loaded one of its name); returns its name.
-    Public Function AddStrategy(ByVal sPath As String) As String
+    ' Loads the strategy file sPath (replacing a loaded one of its name); returns it.
+    Public Function AddStrategy(ByVal sPath As String) As CStrategyMain
         Dim oStrategy As New CStrategyMain
         oStrategy.LoadSettings(sPath)
         mcolStrategies(oStrategy.Name) = oStrategy
-        Return oStrategy.Name
+        Return oStrategy
     End Function
 
     ' Adds a strategy made in code and writes it to the strategy folder.
@@ -128,7 +128,7 @@ Public Class CStrategyManager
     ' The newest change of the loaded strategies' settings.
     Public ReadOnly Property SettingsDate() As Date Implements IStrategyManager.SettingsDate
         Get
-            Dim d As Date = Date.MinValue
+            Dim d As Date = mdStrategyManagerSettingsDate
             For Each oStrategy As CStrategyMain In mcolStrategies.Values
                 If oStrategy.SettingsDate > d Then d = oStrategy.SettingsDate
             Next
@@ -151,7 +151,7 @@ Public Class CStrategyManager
         Return asNames.Length
     End Function
 
-    Public Sub EnableStrategy(ByVal sStrategy As String, ByVal bEnable As Boolean)
+    Public Sub EnableStrategy(ByVal sStrategy As String, Optional ByVal bEnable As Boolean = True)
         Dim oStrategy As CStrategyMain = GetStrategy(sStrategy)
         If oStrategy Is Nothing Then Exit Sub
         oStrategy.Enabled = bEnable
