@@ -1168,7 +1168,7 @@ Public Class CMakerExperiment
 
     Try
       oStats = New CEquityStatistics
-      tTradeType = enuTradeTypes.eBuy Or enuTradeTypes.eShort
+      tTradeType = enuTradeTypes.enuLongs Or enuTradeTypes.enuShorts
       ' Percent values are divided by 100 and stored as fractions, while dblNetProfit, the trade
       ' length and the dollar figures keep their own units.
       oStats.dblHR = oOrders.AverageHitRate("", bBackTest, tTradeType) / 100
@@ -1216,12 +1216,12 @@ Public Class CMakerExperiment
       If bBackTest Then
         ' The test period and symbol list are saved to the profile and loaded back before the run
         ' below. The parameters object is shared, so these values stay set for later callers.
-        oStatistics.moEquityParameters.nTestPeriod = enuSimulationPeriod.eBackTest
+        oStatistics.moEquityParameters.nTestPeriod = enuSimulationPeriod.enuBackTest
       Else
-        oStatistics.moEquityParameters.nTestPeriod = enuSimulationPeriod.eForwardTest
+        oStatistics.moEquityParameters.nTestPeriod = enuSimulationPeriod.enuForwardTest
       End If
 
-      oStatistics.moEquityParameters.nTradeSource = enuSymbolSource.eProvidedList
+      oStatistics.moEquityParameters.nTradeSource = enuSymbolSource.enuSymbolList
       oStatistics.moEquityParameters.sList = oOTSW.FLList
 
       oEquity = New OTReportingEngine2016.CEquity(goDBResults)

@@ -60,6 +60,23 @@ Public Class CMakerOptimizerFastSearch
     Private mnFitnessType As CStatistics.enuFitnessType
     Private mnDeviationType As CStatistics.enuFitnessType
 
+    ' The search settings as SaveSettings writes them to the experiment file; the survivors as InitializePopulation
+    ' counts them, so a saved population is read back whole.
+    Public Sub New(ByVal oIni As OTUtility2016.CIni)
+        mnPopulationSize = oIni.LoadData("Strategy Maker", "Candidates", 25)
+        mnRandomization = oIni.LoadData("Strategy Maker", "SearchRandomization", 80)
+        mnMutationRate = oIni.LoadData("Strategy Maker", "Randomization", 10)
+        mbManualStop = oIni.LoadData("Strategy Maker", "ManualStop", False)
+        mnMaxIterations = oIni.LoadData("Strategy Maker", "MaxIterations", 10000)
+        mnMinNumTrades = oIni.LoadData("Strategy Maker", "MinTrades", 10)
+        mfMaxDrawDown = oIni.LoadData("Strategy Maker", "MaxDrawDown", 50)
+        mfMaxDeviation = oIni.LoadData("Strategy Maker", "MaxDeviation", 100)
+        mnReinitialize = oIni.LoadData("Strategy Maker", "Reinitialize", 5000)
+        mnFitnessType = oIni.LoadData("Strategy Maker", "Function", CStatistics.enuFitnessType.enuProfitFactor)
+        mnDeviationType = oIni.LoadData("Strategy Maker", "DeviationFunction", CStatistics.enuFitnessType.enuProfitFactor)
+        mnSurvivors = CInt(Math.Max(1, ((100 - mnRandomization) / 100) * mnPopulationSize))
+    End Sub
+
     ''' <summary>
     ''' Runs as iteration 0, which goes through the same path that rebuilds and breeds the
     ''' population.

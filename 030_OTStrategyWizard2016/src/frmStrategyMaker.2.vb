@@ -81,7 +81,7 @@ Partial Friend Class frmStrategyMaker
             AddHandler moExperiment.StatusBarUpdate, AddressOf Experiment_StatusBarUpdate
             AddHandler moExperiment.StatusComplete, AddressOf Experiment_StatusComplete
 
-            moExperiment.Execute(moStrategyMgr, moOTWalkforward, moOTSignalWatch, goProfile.Name, mtSettings, enuTradeTypes.SimulationType_BackTest)
+            moExperiment.Execute(moStrategyMgr, moOTWalkforward, moOTSignalWatch, goProfile.Name, mtSettings, enuTradeTypes.enuBoth)
         Finally
             RemoveHandler moExperiment.Progress, AddressOf Experiment_Progress
             RemoveHandler moExperiment.StatusBarUpdate, AddressOf Experiment_StatusBarUpdate

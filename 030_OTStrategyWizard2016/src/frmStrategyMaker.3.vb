@@ -127,7 +127,7 @@ Partial Friend Class frmStrategyMaker
 			SaveFileDialog1.FileName = ""
 			SaveFileDialog1.Filter = "Results files (*.otd)|*.otd"
 			SaveFileDialog1.AddExtension = True
-			SaveFileDialog1.DefaultExt = ".otr"
+			SaveFileDialog1.DefaultExt = ".otd"
 			SaveFileDialog1.CheckPathExists = True
 			
 			SaveFileDialog1.Title = TL("Select the file to save the results to.")
@@ -353,7 +353,7 @@ Partial Friend Class frmStrategyMaker
 		
 		For nBlock = 0 To moExperiment.Count - 1
 			
-			oBlock = moExperiment.Item(nBlock)
+			oBlock = moExperiment.Block(nBlock)
 			
 			sStrategy = msStrategyRoot & cmbStrategy.Text & ".ots"
 			oStrategy = moStrategyMgr.GetStrategy(sStrategy)
@@ -384,7 +384,7 @@ Partial Friend Class frmStrategyMaker
 					
 				Else
 					'Strategy file has been removed.
-					moExperiment.Item(nBlock).RemoveBlock(nStrategy)
+					moExperiment.Block(nBlock).RemoveBlock(nStrategy)
 					' Step back so the entry that shifted into this index is visited on the next
 					' pass.
 					nStrategy = nStrategy - 1

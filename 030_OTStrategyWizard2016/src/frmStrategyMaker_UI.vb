@@ -105,7 +105,7 @@ Partial Friend Class frmStrategyMaker
         Dim col As C1DisplayColumn
 
         CGrid.InitGrid(tdbStatistics)
-        moGridStatistics = New CGrid(tdbStatistics, OTUtility2016.CGrid.enuMultiSelect.MultiSelectSimple, True)
+        moGridStatistics = New CGrid(tdbStatistics, OTUtility2016.CGrid.enuMultiSelect.Simple, True)
 
         tdbStatistics.MultiSelect = MultiSelectEnum.Simple
         tdbStatistics.AllowRowSelect = True
@@ -188,9 +188,9 @@ Partial Friend Class frmStrategyMaker
 
         moExperiment.CSVOutputPath = ini.LoadData("Strategy Maker", "OutputFile", "StrategyMaker.txt")
 
-        nPeriodicity = ini.LoadData("Strategy Maker", "Periodicity", DrasaDex.enuPeriodicity.DAILY)
+        nPeriodicity = ini.LoadData("Strategy Maker", "Periodicity", DrasaDex.enuPeriodicity.enuPeriodDaily)
         nCompression = ini.LoadData("Strategy Maker", "Compression", 1)
-        nBasePeriodicity = ini.LoadData("Strategy Maker", "BasePeriodicity", DrasaDex.enuPeriodicity.DAILY)
+        nBasePeriodicity = ini.LoadData("Strategy Maker", "BasePeriodicity", DrasaDex.enuPeriodicity.enuPeriodDaily)
         nBaseCompression = ini.LoadData("Strategy Maker", "BaseCompression", 1)
         sParams = ini.LoadData("Strategy Maker", "Parameters", "")
         period = New CPeriod(nPeriodicity, nCompression, nBasePeriodicity, nBaseCompression, sParams)
@@ -229,8 +229,8 @@ Partial Friend Class frmStrategyMaker
         mtFastSearchSettings.fMaxDrawdown = ini.LoadData("Strategy Maker", "MaxDrawDown", 50)
         mtFastSearchSettings.fMaxDeviation = ini.LoadData("Strategy Maker", "MaxDeviation", 100)
         mtFastSearchSettings.nReinitialize = ini.LoadData("Strategy Maker", "Reinitialize", 5000)
-        mtFastSearchSettings.nFitness = ini.LoadData("Strategy Maker", "Function", CStatistics.enuFitnessType.ProfitFactor)
-        mtFastSearchSettings.nDeviationFunction = ini.LoadData("Strategy Maker", "DeviationFunction", CStatistics.enuFitnessType.ProfitFactor)
+        mtFastSearchSettings.nFitness = ini.LoadData("Strategy Maker", "Function", CStatistics.enuFitnessType.enuProfitFactor)
+        mtFastSearchSettings.nDeviationFunction = ini.LoadData("Strategy Maker", "DeviationFunction", CStatistics.enuFitnessType.enuProfitFactor)
 
 
         ini.Dispose()

@@ -66,6 +66,13 @@ Public Class CGrid
         Next
     End Sub
 
+    ' The column widths to the INI section of the grid, as LoadGrid reads them.
+    Public Shared Sub SaveGrid(ByVal oIni As CIni, ByVal oGrid As C1TrueDBGrid)
+        For i As Integer = 0 To oGrid.Splits(0).DisplayColumns.Count - 1
+            oIni.SaveData("Grid_" & oGrid.Name, "Col" & i, oGrid.Splits(0).DisplayColumns(i).Width)
+        Next
+    End Sub
+
     Private Sub moGrid_SelChange(ByVal sender As Object, ByVal e As CancelEventArgs) Handles moGrid.SelChange
         RaiseEvent SelectionChanged()
     End Sub

@@ -53,7 +53,7 @@ Public Class ctlStrategySelector
         Me.cmdEdit.Text = TL("&Edit")
     End Sub
 
-    Friend Sub Initialize(ByVal sProfilePath As String, ByVal sProfileName As String, ByVal oVote As CStrategyManager)
+    Public Sub Initialize(ByVal sProfilePath As String, ByVal sProfileName As String, ByVal oVote As CStrategyManager)
 
         moVote = oVote
         msProfilePath = sProfilePath

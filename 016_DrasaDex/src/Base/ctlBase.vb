@@ -14,4 +14,12 @@ Public Class ctlBase
         MyBase.OnLoad(e)
     End Sub
 
+    ' Takes the place, size and anchoring of the hidden placeholder label on its form.
+    Public Sub SetControlSize(ByVal oPlaceholder As System.Windows.Forms.Control)
+        Bounds = oPlaceholder.Bounds
+        Anchor = oPlaceholder.Anchor
+        If Parent IsNot oPlaceholder.Parent AndAlso oPlaceholder.Parent IsNot Nothing Then oPlaceholder.Parent.Controls.Add(Me)
+        BringToFront()
+    End Sub
+
 End Class
