@@ -57,12 +57,13 @@ Partial Public Class CStrategyManager
         Return atStrategies.Length
     End Function
 
-    ' The strategy named sStrategy (or at the path sStrategy), loaded or read from its file; Nothing when neither.
-    Private Function ReadStrategy(ByVal sStrategy As String) As CStrategyMain
+    ' The strategy named sStrategy (or at the path sStrategy), loaded or read from its file (with bFile as stored,
+    ' whether loaded or not); Nothing when neither.
+    Private Function ReadStrategy(ByVal sStrategy As String, Optional ByVal bFile As Boolean = False) As CStrategyMain
         Dim oStrategy As CStrategyMain = GetStrategy(sStrategy)
-        If oStrategy IsNot Nothing Then Return oStrategy
+        If oStrategy IsNot Nothing AndAlso Not bFile Then Return oStrategy
         Dim sPath As String = If(File.Exists(sStrategy), sStrategy, Path.Combine(StrategyFolder, sStrategy & STRATEGY_EXT))
-        If Not File.Exists(sPath) Then Return Nothing
+        If Not File.Exists(sPath) Then Return oStrategy
         oStrategy = New CStrategyMain
         oStrategy.LoadSettings(sPath)
         Return oStrategy
@@ -127,14 +128,15 @@ Partial Public Class CStrategyManager
     End Sub
 
     ' In strategy sStrategy, from index nStart on, the block whose UniqueID is asType(i) is replaced by a copy
-    ' of the block asUniqueID(i) of strategy asStrategy(i) (with its blocks); the copy keeps the UniqueID asType(i)
-    ' so the same place is found again. With bSaveSettings the strategy is written to its file.
+    ' of the block asUniqueID(i) of strategy asStrategy(i) as its file holds it (with its blocks); the copy keeps the
+    ' UniqueID asType(i) so the same place is found again. With bSaveSettings the strategy is written to its file, else
+    ' only the loaded strategy changes (and its file still holds its own blocks to put back).
     Public Sub SetBlocks(ByVal sStrategy As String, ByVal asType() As String, ByVal asStrategy() As String, ByVal asUniqueID() As String, ByVal nStart As Integer, ByVal bSaveSettings As Boolean)
         Dim oStrategy As CStrategyMain = GetStrategy(sStrategy)
         If oStrategy Is Nothing Then Exit Sub
         For i As Integer = nStart To asType.Length - 1
             Dim oTarget As CVotingTree = CType(oStrategy.GetVotingTree.GetTreeCollection()(asType(i)), CVotingTree)
-            Dim oSourceStrategy As CStrategyMain = ReadStrategy(asStrategy(i))
+            Dim oSourceStrategy As CStrategyMain = ReadStrategy(asStrategy(i), True)
             If oTarget Is Nothing OrElse oSourceStrategy Is Nothing Then Continue For
             Dim oSource As CVotingTree = CType(oSourceStrategy.GetVotingTree.GetTreeCollection()(asUniqueID(i)), CVotingTree)
             If oSource Is Nothing Then Continue For
