@@ -97,7 +97,7 @@ namespace C1.Win.C1Chart
 
     public class C1Chart : Control, ISupportInitialize
     {
-        public C1Chart() { ChartGroups = new ChartGroupsCollection(this); DoubleBuffered = true; }
+        public C1Chart() { ChartGroups = new ChartGroupsCollection(this); DoubleBuffered = true; SetStyle(ControlStyles.SupportsTransparentBackColor, true); }
         public ChartGroupsCollection ChartGroups { get; }
         public Area ChartArea { get; } = new Area();
         public Title Header { get; } = new Title { Visible = false };

@@ -117,7 +117,7 @@ namespace C1.Win.C1Chart3D
 
     public class C1Chart3D : Control, ISupportInitialize
     {
-        public C1Chart3D() { ChartGroups = new ChartGroupsCollection(this); DoubleBuffered = true; }
+        public C1Chart3D() { ChartGroups = new ChartGroupsCollection(this); DoubleBuffered = true; SetStyle(ControlStyles.SupportsTransparentBackColor, true); }
         public ChartGroupsCollection ChartGroups { get; }
         public Area ChartArea { get; } = new Area();
         public Title Header { get; } = new Title { Visible = false };

@@ -361,6 +361,8 @@ namespace C1.Win.C1TrueDBGrid
         }
         public void RemoveAt(int index)
         {
+            // Before binding, a column the missing layout (PropBag) would have predefined is not there to remove.
+            if (index >= list.Count && grid.DataSource == null) return;
             var c = list[index];
             list.RemoveAt(index);
             if (c.GridColumn != null && grid.View.Columns.Contains(c.GridColumn)) grid.View.Columns.Remove(c.GridColumn);
