@@ -427,6 +427,12 @@ End Enum
     enuRTData_StatusChanged
     enuRTData_StatusChangedPC ' same as above but calls ReduceApplication Charts afterwards
     enuRTData_Initialize ' 015 CRTData: a period's series was (re)loaded
+    ' 015 CAnalyze: the symbol's settings, an indicator, the signal statistics, the chart cursor or a parameter string changed
+    eSymbolUpdate
+    eIndicatorUpdate
+    eSignalStatsUpdate
+    eCursorLevelUpdate
+    eParamStringUpdate
 End Enum
 
 #End Region

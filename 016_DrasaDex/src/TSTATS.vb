@@ -39,4 +39,5 @@ Public Structure TSTATS
     Dim ftps As Single
     Dim fttdays As Integer
     Dim ftzs As Single
+    Dim dBTBeginDate As Date ' 015 CAnalyze: first bar of the backtest
 End Structure

@@ -183,6 +183,9 @@ Public Class CPeriod
         Return nPeriodicity >= enuPeriodicity.enuPeriodRange AndAlso nPeriodicity <= enuPeriodicity.enuPeriodMinutes
     End Function
 
+    ' Whether the vote line's analysis runs on this period.
+    Public Property Analyze As Boolean = True
+
     Public ReadOnly Property Periodicity() As enuPeriodicity Implements IPeriod.Periodicity
         Get
             Return mnPeriodicity

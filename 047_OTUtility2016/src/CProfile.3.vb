@@ -37,6 +37,56 @@ Partial Public Class CProfile
         End Try
     End Function
 
+    ' An indicator column's settings: <Indicator enabled library class label compact> with its <Parameters>.
+    Public Shared Function BuildIndicatorColumnSettings(ByVal bEnabled As Boolean, ByVal sLibraryIdentifier As String, ByVal sClassIdentifier As String, ByVal sLabel As String,
+                ByVal nNumParameters As Integer, ByVal asParameterName() As String, ByVal anParameterType() As enuParamType,
+                ByVal afParameterSingle() As Single, ByVal asParameterString() As String, ByVal bCompactResult As Boolean) As String
+        Dim oText As New IO.StringWriter
+        Dim xmlWriter As New Xml.XmlTextWriter(oText)
+        xmlWriter.WriteStartElement("Indicator")
+        xmlWriter.WriteAttributeString("enabled", CStr(bEnabled))
+        xmlWriter.WriteAttributeString("library", sLibraryIdentifier)
+        xmlWriter.WriteAttributeString("class", sClassIdentifier)
+        xmlWriter.WriteAttributeString("label", sLabel)
+        xmlWriter.WriteAttributeString("compact", CStr(bCompactResult))
+        AddIndicatorParameters(xmlWriter, nNumParameters, asParameterName, anParameterType, afParameterSingle, asParameterString)
+        xmlWriter.WriteEndElement()
+        Return oText.ToString()
+    End Function
+
+    ' Reads what BuildIndicatorColumnSettings wrote; False when sSettings is none.
+    Public Shared Function ReadIndicatorColumnSettings(ByVal sSettings As String, ByRef bEnabled As Boolean, ByRef sLibraryIdentifier As String, ByRef sClassIdentifier As String,
+                ByRef sLabel As String, ByRef nNumParameters As Integer, ByRef asParameterName() As String, ByRef anParameterType() As enuParamType,
+                ByRef afParameterSingle() As Single, ByRef asParameterString() As String, ByRef bCompactResult As Boolean) As Boolean
+        Dim oDoc As New XmlDocument
+        Try
+            oDoc.LoadXml(sSettings)
+        Catch ex As XmlException
+            Return False
+        End Try
+        Dim oRoot As XmlElement = oDoc.DocumentElement
+        If oRoot Is Nothing OrElse oRoot.Name <> "Indicator" Then Return False
+        bEnabled = CBool(oRoot.GetAttribute("enabled"))
+        sLibraryIdentifier = oRoot.GetAttribute("library")
+        sClassIdentifier = oRoot.GetAttribute("class")
+        sLabel = oRoot.GetAttribute("label")
+        bCompactResult = CBool(oRoot.GetAttribute("compact"))
+        Dim colParams As XmlNodeList = oRoot.SelectNodes("Parameters/Parameter")
+        nNumParameters = colParams.Count
+        ReDim asParameterName(nNumParameters - 1), anParameterType(nNumParameters - 1), afParameterSingle(nNumParameters - 1), asParameterString(nNumParameters - 1)
+        For i As Integer = 0 To nNumParameters - 1
+            Dim oParam As XmlElement = CType(colParams(i), XmlElement)
+            asParameterName(i) = oParam.GetAttribute("name")
+            anParameterType(i) = CType(CInt(oParam.GetAttribute("type")), enuParamType)
+            If anParameterType(i) = enuParamType.enuParamTypeString Then
+                asParameterString(i) = oParam.GetAttribute("value")
+            Else
+                afParameterSingle(i) = CSng(oParam.GetAttribute("value"))
+            End If
+        Next
+        Return True
+    End Function
+
     Private Shared Sub AddIndicatorParameters(ByRef xmlOmniScript As Xml.XmlTextWriter, _
                 ByVal nNumParameters As Integer, ByVal asParameterName() As String, ByVal anParameterType() As enuParamType, _
                 ByVal afParameterSingle() As Single, ByVal asParameterString() As String)

@@ -5,6 +5,13 @@ Option Explicit On
 Public Class CUtility
 
     ' The complementary RGB colour: &H000000 gives &HFFFFFF.
+    ' A strategy name as stored with results (a folder, the .ots extension) made plain.
+    Public Shared Sub CleanStrategyNameEx(ByRef sStrategy As String)
+        If sStrategy Is Nothing Then Exit Sub
+        sStrategy = Trim(Mid(sStrategy, InStrRev(sStrategy, "\") + 1))
+        If LCase(sStrategy).EndsWith(".ots") Then sStrategy = Left(sStrategy, Len(sStrategy) - 4)
+    End Sub
+
     Public Shared Function ReverseColor(ByVal nColor As Integer) As Integer
         Return (Not nColor) And &HFFFFFF
     End Function

@@ -47,4 +47,36 @@ Public Module modDBUtils
         moDBEngine = Nothing
     End Sub
 
+    Public Function DAOTableExists(ByVal oDB As dao.Database, ByVal sTable As String) As Boolean
+        oDB.TableDefs.Refresh()
+        For i As Integer = 0 To oDB.TableDefs.Count - 1
+            If String.Compare(oDB.TableDefs(i).Name, sTable, True) = 0 Then Return True
+        Next
+        Return False
+    End Function
+
+    ' Adds a column to a stored table (Jet DDL).
+    Public Sub DAOCreateField(ByVal oDB As dao.Database, ByVal sTable As String, ByVal sField As String, ByVal nType As dao.DataTypeEnum, ByVal bRequired As Boolean, ByVal vDefault As Object)
+        Dim sType As String
+        Select Case nType
+            Case dao.DataTypeEnum.dbBoolean : sType = "BIT"
+            Case dao.DataTypeEnum.dbInteger : sType = "SHORT"
+            Case dao.DataTypeEnum.dbLong : sType = "LONG"
+            Case dao.DataTypeEnum.dbSingle : sType = "SINGLE"
+            Case dao.DataTypeEnum.dbDouble : sType = "DOUBLE"
+            Case dao.DataTypeEnum.dbDate : sType = "DATETIME"
+            Case dao.DataTypeEnum.dbMemo : sType = "MEMO"
+            Case Else : sType = "TEXT(255)"
+        End Select
+        If bRequired Then sType &= " NOT NULL"
+        If vDefault IsNot Nothing Then sType &= " DEFAULT " & If(TypeOf vDefault Is String, "'" & Replace(CStr(vDefault), "'", "''") & "'", NumericToUS(vDefault))
+        oDB.Execute("ALTER TABLE [" & sTable & "] ADD COLUMN [" & sField & "] " & sType)
+        oDB.TableDefs.Refresh()
+    End Sub
+
+    ' Copies one field of the current record of rsFrom into the edited record of rsTo.
+    Public Sub DAOCopyField(ByVal rsTo As dao.Recordset, ByVal rsFrom As dao.Recordset, ByVal sFieldTo As String, ByVal sFieldFrom As String)
+        rsTo.Fields(sFieldTo).Value = rsFrom.Fields(sFieldFrom).Value
+    End Sub
+
 End Module
