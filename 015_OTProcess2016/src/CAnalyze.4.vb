@@ -7,6 +7,7 @@ Imports DrasaDex.modMain
 Imports DrasaDex.modStrategy
 Imports DrasaDex.modTrade
 Imports DrasaDex.modWork
+Imports OTPatternEngine2016
 Imports OTPatternEngine2016.modPatterns
 Imports OTPatternEngine2016.CPatternInfo
 Imports OTToolbars2016.modMain

@@ -294,7 +294,7 @@ Partial Public Class CAnalyze
 
             ' The error is rethrown wrapped in CException after logging, so callers still see the
             ' failure.
-            Throw New CException(ex.Message, ex)
+            Throw New CException(Err.Number, ex.Message, ex)
 
         End Try
 

@@ -19,7 +19,19 @@ Public Class CProcessUtils
 
 End Class
 
-Friend Module modReport
+Friend Module modProcessUtils
+
+    Private moConditionsMgr As New CConditionManager
+    Private moConditionsMgrDSS As New CConditionManager
+
+    ' The conditions the regular and the DSS voting signals are read with.
+    Friend Function goConditionsMgr() As CConditionManager
+        Return moConditionsMgr
+    End Function
+
+    Friend Function goConditionsMgrDSS() As CConditionManager
+        Return moConditionsMgrDSS
+    End Function
 
     ' A problem worth keeping in the log that is not an exception.
     Friend Sub Report(ByVal sMessage As String)

@@ -21,6 +21,7 @@ Public Interface IStrategyManager
     Sub ClearPeriods()
     Sub AddPeriod(ByVal oPeriod As CPeriod)
     Function StrategyLoaded(ByVal sStrategy As String) As Boolean
+    Function GetSignals(ByVal sStrategy As String, ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase) As CSignalsBase
     Function GetResult(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal bDSS As Boolean) As CVotingResultBase
     Function GetSignals(ByVal oReader As System.IO.BinaryReader, ByVal adDates() As Date, ByVal oConditions As CConditionManager) As CVotingSignalsBase
 End Interface

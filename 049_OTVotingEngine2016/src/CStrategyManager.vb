@@ -168,7 +168,7 @@ Public Class CStrategyManager
     End Property
 
     ' The voted signals of sStrategy on oDP; Nothing when it is not loaded or switched off.
-    Public Function GetSignals(ByVal sStrategy As String, ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase) As CSignalsBase
+    Public Function GetSignals(ByVal sStrategy As String, ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase) As CSignalsBase Implements IStrategyManager.GetSignals
         Dim oStrategy As CStrategyMain = GetStrategy(sStrategy)
         If oStrategy Is Nothing OrElse Not oStrategy.Enabled Then Return Nothing
         Return oStrategy.GetSignals(oDP, oIndicators)

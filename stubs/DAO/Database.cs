@@ -284,5 +284,8 @@ namespace DAO
         public string Name { get; }
         public DataTypeEnum Type { get; }
         public object Value { get; set; }
+        public ParameterDirectionEnum Direction { get; } = ParameterDirectionEnum.dbParamInput;
     }
+
+    public enum ParameterDirectionEnum { dbParamInput = 1, dbParamOutput = 2, dbParamInputOutput = 3, dbParamReturnValue = 4 }
 }
