@@ -105,6 +105,16 @@ Public Enum enuMode
     COT_MODE ' 015 CRTData: the COT update run, which loads no realtime data
     UPDATE_MODE ' 015 CDPMgr: the data update run
     PREDICTOR_TRAINING_MODE ' 015 CAnalyze: training the predictors, which analyzes symbols off the focus list too
+    ' 041 mdiMain: the main window's own states besides the operating modes (menus enabled by state)
+    en_Init
+    en_Evaluate
+    en_Closing
+    en_ProfileMode
+    en_NewSessionCheck
+    en_PaperTrade_CopyDB
+    en_Optimize
+    en_ExchangeMode
+    OTResearchUserLimited
 End Enum
 
 ''' <summary>

@@ -24,4 +24,8 @@ Public Enum enuSymbolType
     enuSymbolTypeBondMaturity = 16
     enuSymbolTypeOptionSpread = 17 ' 015 CRTData: a spread of options, weekly bars built like a spread's
     enuSymbolTypeOptionSpreadIndex = 18
+    ' 041 mdiMain: the module products that AuthorizedARM2/ARM3 are asked about
+    Contract = 101
+    RefData = 102
+    PerformanceProfile = 103
 End Enum

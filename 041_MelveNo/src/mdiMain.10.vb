@@ -168,12 +168,12 @@ Partial Public Class mdiMain
 
 			' At most one mode item ends up checked. A mode not listed here leaves all of them
 			' unchecked.
-			Me.mnuModeReal.Checked = (nMode = DrasaDex.enuMode.kModeRealData)
-			Me.mnuModeLab.Checked = (nMode = DrasaDex.enuMode.kModeLab)
-			Me.mnuModeGame.Checked = (nMode = DrasaDex.enuMode.kModeGame)
-			Me.mnuModeAuto.Checked = (nMode = DrasaDex.enuMode.kModeAuto)
-			Me.mnuModeRemote.Checked = (nMode = DrasaDex.enuMode.kModeRemote)
-			Me.mnuModeSimulation.Checked = (nMode = DrasaDex.enuMode.kModeSimulation)
+			Me.mnuModeReal.Checked = (nMode = DrasaDex.enuMode.REAL_MODE)
+			Me.mnuModeLab.Checked = (nMode = DrasaDex.enuMode.LAB_MODE)
+			Me.mnuModeGame.Checked = (nMode = DrasaDex.enuMode.GAME_MODE)
+			Me.mnuModeAuto.Checked = (nMode = DrasaDex.enuMode.AUTO_MODE)
+			Me.mnuModeRemote.Checked = (nMode = DrasaDex.enuMode.REMOTE_MODE)
+			Me.mnuModeSimulation.Checked = (nMode = DrasaDex.enuMode.SIMULATION_MODE)
 
 		Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -264,7 +264,7 @@ Partial Public Class mdiMain
 				' Substring drops the last 4 characters, i.e. the ".pdf" extension. "&" makes
 				' the first character the access key.
 				manViewer.Text = "&" & sManual.Substring(0, sManual.Length - 4)
-				manViewer.Tag = AppPath & "\Manuals\" & manViewer.Text & ".pdf"
+				manViewer.Tag = AppPath & "\Manuals\" & sManual
 				AddHandler manViewer.Click, AddressOf mnuHelpManualGeneric
 				' Manuals whose name contains "ARM2", in any case, go under their own submenu.
 				If InStr(1, sManual, "ARM2", CompareMethod.Text) > 0 Then

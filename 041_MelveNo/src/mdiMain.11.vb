@@ -32,7 +32,7 @@ Partial Public Class mdiMain
         If goProfile Is Nothing Then
             bDisabled = True
         Else
-            bDisabled = goProfile.ProfileMode = enuProfileMode.enuPM_Analysis
+            bDisabled = goProfile.ProfileMode = enuProfileMode.enuRT
         End If
 
         ' Removal needs more than two items, so the process image panel and at least one other
@@ -99,12 +99,12 @@ Partial Public Class mdiMain
     End Function
 
     ''' <summary>
-    ''' Appends an untyped panel at the end of the bar. InitializePanel assigns its real type.
+    ''' Inserts an untyped panel after panel nIndex. InitializePanel assigns its real type.
     ''' </summary>
     Private Sub SB_InsertPanel(ByVal nIndex As Integer)
         Dim oPanel As New ToolStripStatusLabel
 
-        sbStatus.Items.Add(oPanel)
+        sbStatus.Items.Insert(nIndex + 1, oPanel)
         oPanel.Tag = enumStatusBarType.OTSB_None
 
 
@@ -113,7 +113,7 @@ Partial Public Class mdiMain
     End Sub
 
 
-    Private Sub sbStatus_ItemClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs)
+    Private Sub sbStatus_ItemClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles sbStatus.ItemClicked
         Dim oPanel As ToolStripStatusLabel
         Dim oSBar As Control
         Dim sCallstack As String = String.Empty
@@ -159,7 +159,7 @@ Partial Public Class mdiMain
 
             If goProfile Is Nothing Then Exit Sub
             ' Pausing and resuming happen only in analysis mode. Other modes ignore the click.
-            If goProfile.ProfileMode = enuProfileMode.enuPM_Analysis Then
+            If goProfile.ProfileMode = enuProfileMode.enuRT Then
                 If Not goDataServer Is Nothing Then
                     bHasConnection = goDataServer.RTConnected()
                 End If
@@ -233,7 +233,7 @@ Partial Public Class mdiMain
 
             sbStatus.Height = 18
 
-            nPanelCount = goGlobals.goIni.LoadData(INI_SECT_STATUSBAR, INI_ITEM_SB_COUNT, 1)
+            nPanelCount = CInt(goGlobals.goIni.LoadData(INI_SECT_STATUSBAR, INI_ITEM_SB_COUNT, 1))
             ' A count of zero or less still yields the process image panel, so the bar is never
             ' empty.
             If nPanelCount < 1 Then
