@@ -94,6 +94,4 @@ Public Interface INSDP
 
     ReadOnly Property NumRec() As Integer
 
-    ReadOnly Property Open(ByVal lRec As Integer) As Single
-
 End Interface
