@@ -79,4 +79,14 @@ Public Module modDBUtils
         rsTo.Fields(sFieldTo).Value = rsFrom.Fields(sFieldFrom).Value
     End Sub
 
+    ' A number written by NumericToUS read back: "" is 0.
+    Public Function StringToNumericUS(ByVal sValue As String) As Double
+        If String.IsNullOrEmpty(sValue) Then Return 0
+        Return Double.Parse(sValue, Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    Public Function StringToIntegerUS(ByVal sValue As String) As Integer
+        Return CInt(StringToNumericUS(sValue))
+    End Function
+
 End Module

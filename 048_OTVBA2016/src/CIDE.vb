@@ -88,4 +88,67 @@ Public Class CIDE
         Return colRefs
     End Function
 
+    ' The one IDE object (modGlobals.goIDE), made on first use.
+    Public Shared Function GetInstance() As CIDE
+        If goIDE Is Nothing Then goIDE = New CIDE
+        Return goIDE
+    End Function
+
+    ' The kind of the function scripts a compile project is made of.
+    Private Shared Function ProjectScriptType(ByVal nProject As enuVBACompileProject) As enumVBAScriptType
+        Select Case nProject
+            Case enuVBACompileProject.enuCompileDSSSignalRanks : Return enumVBAScriptType.enuDSSSignalRankFunc
+            Case enuVBACompileProject.enuCompileDSSMarketFilters : Return enumVBAScriptType.enuDSSMarketFilterFunc
+        End Select
+        Return enumVBAScriptType.enuInvalid
+    End Function
+
+    ' A script file's text without its directive lines.
+    Public Shared Function ScriptText(ByVal sFile As String) As String
+        Return String.Join(vbNewLine, File.ReadAllLines(sFile).Where(Function(s) Not s.TrimStart().StartsWith("#")))
+    End Function
+
+    ' Writes AppPath\VBA\<kind>[\sName]\sScriptName.txt; an existing file stays unless bOverwrite.
+    Public Shared Sub SaveScript(ByVal nType As enumVBAScriptType, ByVal sName As String, ByVal sScriptName As String, ByVal sScript As String, ByVal bOverwrite As Boolean)
+        Dim sDir As String = AppPath() & "\VBA" & GetScriptDirectory(nType, sName)
+        Dim sFile As String = sDir & "\" & sScriptName & ".txt"
+        If Not bOverwrite AndAlso File.Exists(sFile) Then Exit Sub
+        Directory.CreateDirectory(sDir)
+        File.WriteAllText(sFile, sScript)
+    End Sub
+
+    ' Deletes the script files of a compile project (sProject: its sub folder).
+    Public Shared Sub DeleteProjectScripts(ByVal nProject As enuVBACompileProject, ByVal sProject As String)
+        Dim sDir As String = AppPath() & "\VBA" & GetScriptDirectory(ProjectScriptType(nProject), sProject)
+        If Not Directory.Exists(sDir) Then Exit Sub
+        For Each sFile As String In Directory.GetFiles(sDir, "*.txt")
+            File.Delete(sFile)
+        Next
+    End Sub
+
+    ' Compiles each function script of the project; False with the errors by script in sErrorLog.
+    Public Function Compile(ByVal nCompileType As enuVBACompileProject, ByVal sProject As String, ByVal bDebug As Boolean, ByVal bStrict As Boolean,
+            ByVal bAllowPartialCompile As Boolean, ByVal bForce As Boolean, ByVal dKnownModified As Date, ByRef sErrorLog As String) As Boolean
+        Dim nType As enumVBAScriptType = ProjectScriptType(nCompileType)
+        If nType = enumVBAScriptType.enuInvalid Then sErrorLog = "No scripts make up the project " & nCompileType.ToString() : Return False
+        Dim sDir As String = AppPath() & "\VBA" & GetScriptDirectory(nType, sProject)
+        Dim sb As New System.Text.StringBuilder
+        For Each sFile As String In If(Directory.Exists(sDir), Directory.GetFiles(sDir, "*.txt"), New String() {})
+            Dim sError As String = ""
+            CVBAIndicator.Compile(ScriptText(sFile), sError)
+            If sError <> "" Then sb.AppendLine(Path.GetFileNameWithoutExtension(sFile) & ": " & sError)
+        Next
+        sErrorLog = sb.ToString()
+        Return sErrorLog = ""
+    End Function
+
+    ' Function scripts are compiled by their instances (CVBAIndicator) when first used, so there are no delegates to rebind.
+    Public Sub UpdateDelegates(ByVal nCompileType As enuVBACompileProject)
+    End Sub
+
+    ' A name usable as a VB identifier (script function, module): no keyword.
+    Public Shared Function IsValidNETName(ByVal sName As String) As Boolean
+        Return SyntaxFacts.IsValidIdentifier(sName) AndAlso SyntaxFacts.GetKeywordKind(sName) = SyntaxKind.None
+    End Function
+
 End Class

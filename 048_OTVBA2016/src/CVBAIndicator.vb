@@ -20,7 +20,7 @@ Public Class CVBAIndicator
             msFormula = sScriptPath
         Else
             Dim sFile As String = If(File.Exists(sScriptPath), sScriptPath, sScriptPath & ".txt")
-            msFormula = If(File.Exists(sFile), File.ReadAllText(sFile), "")
+            msFormula = If(File.Exists(sFile), CIDE.ScriptText(sFile), "")
             Name = Path.GetFileNameWithoutExtension(sScriptPath)
         End If
         AddLine("Formula", &HFF0000, enuLineStyle.enuLineStyleSolid, 1)

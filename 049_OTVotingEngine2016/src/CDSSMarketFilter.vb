@@ -27,6 +27,13 @@ Public Class CDSSMarketFilter
 	Public MinLongsPerc As Single
 	Public MaxLongsPerc As Single
 
+	Public Sub New()
+	End Sub
+
+	Public Sub New(ByVal sName As String)
+		Rename(sName)
+	End Sub
+
 	Public Sub Dispose() Implements System.IDisposable.Dispose
 		Dim sTrace As String = ""
 
@@ -97,7 +104,7 @@ Public Class CDSSMarketFilter
 				' The script instance is built on first use and then cached. A later Rename does
 				' not rebuild it until DisposeVBA clears it.
 				If moFunctionInstance Is Nothing Then
-					sPath = AppPath & "\VBA" & GetScriptDirectory(eStrategyGeneratorScript, "")
+					sPath = AppPath & "\VBA" & GetScriptDirectory(enuDSSMarketFilterFunc, "")
 					moFunctionInstance = New OTVBA2016.CVBAIndicator(sPath & "\" & msFunctionName, False)
 				End If
 
@@ -240,8 +247,8 @@ Public Class CDSSMarketFilter
 			' already starts with it, so "Close > Open" becomes "Return Close > Open".
 			If InStr(sScript, "Return", CompareMethod.Text) <> 1 Then sScript = "Return " & sScript
 
-			sScript = GetScriptDirective(eStrategyGeneratorScript) & vbCrLf & sScript
-			OTVBA2016.CIDE.SaveScript(eStrategyGeneratorScript, "", msFunctionName, sScript, True)
+			sScript = GetScriptDirective(enuDSSMarketFilterFunc) & vbCrLf & sScript
+			OTVBA2016.CIDE.SaveScript(enuDSSMarketFilterFunc, "", msFunctionName, sScript, True)
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sTrace)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTrace, False)
 		End Try

@@ -275,6 +275,7 @@ Public Class CDSSMarketFilterManager
 
             Dim oMarketFilter As CDSSMarketFilter
             For Each sMarketFilterFile As String In saMarketFilterFiles
+                If String.Compare(IO.Path.GetFileName(sMarketFilterFile), "Settings" & MARKET_FILTER_FILE_EXTENSION, True) = 0 Then Continue For
                 oMarketFilter = New CDSSMarketFilter()
                 oMarketFilter.Load(sMarketFilterFile)
                 mcolMarketFilters.Add(oMarketFilter.Name, oMarketFilter)
@@ -301,7 +302,7 @@ Public Class CDSSMarketFilterManager
 
             ' Old scripts are cleared first so that scripts of removed or renamed filters are
             ' not compiled again.
-            CIDE.DeleteProjectScripts(enuVBACompileProject.enuMarketFilter, "")
+            CIDE.DeleteProjectScripts(enuVBACompileProject.enuCompileDSSMarketFilters, "")
 
             For Each oMarketFilter As CDSSMarketFilter In mcolMarketFilters.Values
                 oMarketFilter.SaveScript()
@@ -317,13 +318,13 @@ Public Class CDSSMarketFilterManager
 
             ' On a compile error the message is shown and False returned, and the delegates
             ' are left as they were.
-            If Not OIDE.Compile(enuVBACompileProject.enuMarketFilter, "", False, False, False, False, dLastModifed, sErrorMessage) Then
+            If Not OIDE.Compile(enuVBACompileProject.enuCompileDSSMarketFilters, "", False, False, False, False, dLastModifed, sErrorMessage) Then
                 MsgBox("Compile error: " & vbCrLf & sErrorMessage, MsgBoxStyle.Exclamation, "Market Filters Compile Errors")
 
                 Return False
             End If
 
-            goIDE.UpdateDelegates(enuVBACompileProject.enuMarketFilter)
+            goIDE.UpdateDelegates(enuVBACompileProject.enuCompileDSSMarketFilters)
 
             Return True
 
@@ -360,9 +361,8 @@ Public Class CDSSMarketFilterManager
             End Try
 
 
-            ' Every filter file is deleted before the rewrite, so filters removed from the
-            ' dictionary leave no file behind; read-only filters are skipped by the loop
-            ' below.
+            ' The filter files Save rewrites are deleted first, so filters removed from the
+            ' dictionary leave no file behind; read-only filters keep their files.
             DeleteAllMarketFilterFiles()
 
 
@@ -379,16 +379,15 @@ Public Class CDSSMarketFilterManager
     End Sub
 
     Private Sub DeleteAllMarketFilterFiles()
-        Dim saFiles() As String
-
-        saFiles = IO.Directory.GetFiles(msPath, "*" & MARKET_FILTER_FILE_EXTENSION)
-
-        If saFiles.Length <= 0 Then
-            Return
-        End If
-
-        ' Kill raises an error when nothing matches the pattern, hence the count check first.
-        Kill(msPath & "*" & MARKET_FILTER_FILE_EXTENSION)
+        Dim oMarketFilter As CDSSMarketFilter
+        ' The settings file and the read-only filters' files, which Save does not rewrite, stay.
+        For Each sFile As String In IO.Directory.GetFiles(msPath, "*" & MARKET_FILTER_FILE_EXTENSION)
+            Dim sName As String = IO.Path.GetFileName(sFile)
+            sName = sName.Substring(0, sName.Length - MARKET_FILTER_FILE_EXTENSION.Length)
+            If String.Compare(sName, "Settings", True) <> 0 AndAlso Not (mcolMarketFilters.TryGetValue(sName, oMarketFilter) AndAlso oMarketFilter.IsReadOnly) Then
+                IO.File.Delete(sFile)
+            End If
+        Next
     End Sub
 
     Private Sub ReplacedMarketFilterFiles()

@@ -260,6 +260,7 @@ Public Class CDSSSignalRankManager
             mcolSignalRanks = New SortedList(Of String, CDSSSignalRank)(asSignalRankFiles.Length)
 
             For Each sSignalRankFile In asSignalRankFiles
+                If String.Compare(System.IO.Path.GetFileName(sSignalRankFile), "Settings" + SIGNAL_RANK_FILE_EXTENSION, True) = 0 Then Continue For
 
                 oSignalRank = New CDSSSignalRank
                 oSignalRank.Load(sSignalRankFile)
@@ -287,7 +288,7 @@ Public Class CDSSSignalRankManager
 
         Try
             ' Clears the project's old scripts so only ranks still in the list are compiled.
-            OTVBA2016.CIDE.DeleteProjectScripts(Global.DrasaDex.enuVBACompileProject.eg_VBA_SIGNALRANK_PROJECT, "")
+            OTVBA2016.CIDE.DeleteProjectScripts(Global.DrasaDex.enuVBACompileProject.enuCompileDSSSignalRanks, "")
             For Each oSignalRank As CDSSSignalRank In mcolSignalRanks.Values
                 oSignalRank.SaveScripts()
                 ' dtLastModifiedDate starts at Date.MinValue, so after the loop it holds the
@@ -303,12 +304,12 @@ Public Class CDSSSignalRankManager
 
             ' On failure the errors are shown to the user and False is returned without updating
             ' the delegates.
-            If Not OTVBA2016.CIDE.GetInstance.Compile(Global.DrasaDex.enuVBACompileProject.eg_VBA_SIGNALRANK_PROJECT, "", False, False, False, False, dtLastModifiedDate, sCompleResult) Then
+            If Not OTVBA2016.CIDE.GetInstance.Compile(Global.DrasaDex.enuVBACompileProject.enuCompileDSSSignalRanks, "", False, False, False, False, dtLastModifiedDate, sCompleResult) Then
                 MsgBox("Compile error: " + vbNewLine + sCompleResult, vbExclamation + vbOKOnly, "Signal Ranks Compile Errors")
                 Return False
             End If
 
-            OTVBA2016.modGlobals.goIDE.UpdateDelegates(DrasaDex.enuVBACompileProject.eg_VBA_SIGNALRANK_PROJECT)
+            OTVBA2016.modGlobals.goIDE.UpdateDelegates(DrasaDex.enuVBACompileProject.enuCompileDSSSignalRanks)
             Return True
 
         Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sEventDetails)
@@ -342,8 +343,8 @@ Public Class CDSSSignalRankManager
             Catch ex As Exception
                 modOTError.Log("Couldn't copy the files to the backup dir {0}->{1} - {2}.", msPath, sBackupDir, ex.Message)
             End Try
-            ' Every .sr.txt file is removed first, so a rank that was renamed or removed in memory
-            ' leaves no stale file behind.
+            ' The rank files Save rewrites are removed first, so a rank that was renamed or removed
+            ' in memory leaves no stale file behind.
             DeleteAllSignalRankFiles()
 
             For Each oSignalRank As CDSSSignalRank In mcolSignalRanks.Values
@@ -361,13 +362,15 @@ Public Class CDSSSignalRankManager
     End Sub
 
     Private Sub DeleteAllSignalRankFiles()
-        Dim oFiles As String()
-        ' Kill raises an error when no file matches the pattern, so it only runs if at least one
-        ' signal rank file exists.
-        oFiles = System.IO.Directory.GetFiles(msPath, "*.sr.txt")
-        If oFiles.Length <> 0 Then
-            FileSystem.Kill(msPath + "*.sr.txt")
-        End If
+        Dim oSignalRank As CDSSSignalRank
+        ' The settings file and the read-only ranks' files, which Save does not rewrite, stay.
+        For Each sFile As String In System.IO.Directory.GetFiles(msPath, "*.sr.txt")
+            Dim sName As String = System.IO.Path.GetFileName(sFile)
+            sName = sName.Substring(0, sName.Length - SIGNAL_RANK_FILE_EXTENSION.Length)
+            If String.Compare(sName, "Settings", True) <> 0 AndAlso Not (mcolSignalRanks.TryGetValue(sName, oSignalRank) AndAlso oSignalRank.IsReadOnly) Then
+                System.IO.File.Delete(sFile)
+            End If
+        Next
     End Sub
 
     Private Sub ReplaceSignalRankFiles()

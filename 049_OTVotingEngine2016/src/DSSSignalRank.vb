@@ -26,6 +26,15 @@ Public Class CDSSSignalRank
     Public SortingOrderLongsAscending As Boolean
     Public SortingOrderShortsAscending As Boolean
 
+    Public Sub New()
+        mcolConditions = New Dictionary(Of String, CDSSSignalRankCondition)
+    End Sub
+
+    Public Sub New(sName As String)
+        Me.New()
+        Rename(sName)
+    End Sub
+
     '******************************************************************************
     '* Dispose
     '******************************************************************************
@@ -130,7 +139,7 @@ Public Class CDSSSignalRank
                 ' DisposeVBA the next read builds a fresh instance, so scripts written by
                 ' SaveScripts are picked up.
                 If moLongsFunctionInstance Is Nothing Then
-                    Dim sVBAPath As String = AppPath() & "\VBA" & CIDE.GetScriptDirectory(enumVBAScriptType.enumIndicators, "")
+                    Dim sVBAPath As String = AppPath() & "\VBA" & CIDE.GetScriptDirectory(enumVBAScriptType.enuDSSSignalRankFunc, "")
                     moLongsFunctionInstance = New CVBAIndicator(sVBAPath & "\" & msLongsFunctionName, False)
                 End If
                 Return moLongsFunctionInstance
@@ -150,7 +159,7 @@ Public Class CDSSSignalRank
 
             Try
                 If moShortsFunctionInstance Is Nothing Then
-                    Dim sVBAPath As String = AppPath() & "\VBA" & CIDE.GetScriptDirectory(enumVBAScriptType.enumIndicators, "")
+                    Dim sVBAPath As String = AppPath() & "\VBA" & CIDE.GetScriptDirectory(enumVBAScriptType.enuDSSSignalRankFunc, "")
                     moShortsFunctionInstance = New CVBAIndicator(sVBAPath & "\" & msShortsFunctionName, False)
                 End If
                 Return moShortsFunctionInstance
@@ -423,9 +432,9 @@ Public Class CDSSSignalRank
         End If
 
         ' The indicator script directive must be the first line, ahead of the formula.
-        sScript = CIDE.GetScriptDirective(enumVBAScriptType.enumIndicators) & vbNewLine & sScript
+        sScript = CIDE.GetScriptDirective(enumVBAScriptType.enuDSSSignalRankFunc) & vbNewLine & sScript
 
-        CIDE.SaveScript(enumVBAScriptType.enumIndicators, "", sFunctionName, sScript, True)
+        CIDE.SaveScript(enumVBAScriptType.enuDSSSignalRankFunc, "", sFunctionName, sScript, True)
     End Sub
 End Class
 
@@ -440,6 +449,10 @@ Public Class CDSSSignalRankCondition
     Public SigsBack As Integer
     Public Comparison As Integer
     Public CompareValue As Single
+
+    Public Sub New(xmlNode As XmlNode)
+        Load(xmlNode)
+    End Sub
 
     '******************************************************************************
     '* Dispose

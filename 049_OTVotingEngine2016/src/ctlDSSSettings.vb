@@ -56,10 +56,10 @@ Public Class ctlDSSSettings
             chkCountInTradeSignals.Checked = goProfile.DSSSettings.CountInTradeSignals
             chkActivateDSS.Checked = goProfile.DSSSettings.DSSActivated
 
-            moGridSignalRanks = New OTUtility2016.CGrid(tdbSignalRanks, OTUtility2016.CGrid.enuMultiSelect.calMultiSelectNone, False)
+            moGridSignalRanks = New OTUtility2016.CGrid(tdbSignalRanks, OTUtility2016.CGrid.enuMultiSelect.None, False)
             Call LoadSignalRanksGrid()
 
-            moGridMarketFilters = New OTUtility2016.CGrid(tdbMarketFilters, OTUtility2016.CGrid.enuMultiSelect.calMultiSelectNone, False)
+            moGridMarketFilters = New OTUtility2016.CGrid(tdbMarketFilters, OTUtility2016.CGrid.enuMultiSelect.None, False)
             Call LoadMarketFiltersGrid(0, String.Empty)
 
             Call UpdateUI()

@@ -124,7 +124,7 @@ Public Class frmDSSMarketFilter
             ' that does not compile exits before any rename, and the dialog stays open.
             Call GetMarketFilterFromUI().SaveScript()
 
-            If Not OTVBA2016.CIDE.GetInstance.Compile(enuVBACompileProject.enuDSSMarketFilters, "", False, False, False, False, Date.Now, sErr) Then
+            If Not OTVBA2016.CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileDSSMarketFilters, "", False, False, False, False, Date.Now, sErr) Then
                 MsgBox("Compile error: " & vbNewLine & sErr, MsgBoxStyle.Exclamation, "Market Filter Compile Errors")
                 Exit Sub
             End If
@@ -259,7 +259,7 @@ Public Class frmDSSMarketFilter
         oDSSMarketFilter.SaveScript()
 
         'for now we are compiling all market filters together cause thats how they are run
-        If Not OTVBA2016.CIDE.GetInstance.Compile(enuVBACompileProject.enuDSSMarketFilters, "", False, False, False, False, Date.Now, sErr) Then
+        If Not OTVBA2016.CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileDSSMarketFilters, "", False, False, False, False, Date.Now, sErr) Then
             MsgBox("Compile error: " & vbNewLine & sErr, MsgBoxStyle.Exclamation, "Market Filter Compile Errors")
             Return False
         End If

@@ -222,7 +222,7 @@ Public Class frmDSSSignalRank
 
         Dim sCompileErrors As String
 
-        If CIDE.GetInstance.Compile(enuVBACompileProject.vbcpDSSSignalRank, "", False, False, False, False, Date.Now, sCompileErrors) = False Then
+        If CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileDSSSignalRanks, "", False, False, False, False, Date.Now, sCompileErrors) = False Then
             MsgBox("Compile error: " & vbNewLine & sCompileErrors, MsgBoxStyle.Exclamation, "Signal Ranks Compile Errors")
             Return False
         End If
@@ -245,7 +245,7 @@ Public Class frmDSSSignalRank
             ' under a new name.
             GetSignalRankFromUI.SaveScripts()
 
-            If CIDE.GetInstance.Compile(enuVBACompileProject.vbcpDSSSignalRank, "", False, False, False, False, Date.Now, sCompileErrors) = False Then
+            If CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileDSSSignalRanks, "", False, False, False, False, Date.Now, sCompileErrors) = False Then
                 MsgBox("Compile error: " & vbNewLine & sCompileErrors, MsgBoxStyle.Exclamation, "Signal Ranks Compile Errors")
                 Exit Sub
             End If
