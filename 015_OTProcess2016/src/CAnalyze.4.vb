@@ -137,7 +137,7 @@ Partial Public Class CAnalyze
 
         If moData Is Nothing Then Exit Sub
 
-        oDP = CType(moData.get_DPObject(oPeriod.Periodicity, oPeriod.Compression), DrasaDex.COTDPBase)
+        oDP = CType(moData.DPObject(oPeriod.Periodicity, oPeriod.Compression), DrasaDex.COTDPBase)
         If oDP Is Nothing Then Exit Sub
 
         'Exit If we don't have data... 

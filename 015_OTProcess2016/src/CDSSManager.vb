@@ -305,7 +305,7 @@ Public Class CDSSManager
             ' Make sure that we have access the needed symbols inside the list because we'll access
             ' their price data.
             For Each sKey In oSS
-                If Not goOTProcessCallback.ResolveSymbolEx(sKey, "", "", enuSymbolType.none, tSymbol1, tSymbol2) Then
+                If Not goOTProcessCallback.ResolveSymbolEx(sKey, "", "", enuSymbolType.enuSymbolTypeInvalid, tSymbol1, tSymbol2) Then
                     Log("DSS analysis - " & sKey & " symbol can't be resolved. Check the symbols database!")
                     Continue For
                 End If
@@ -424,7 +424,7 @@ Public Class CDSSManager
                         ' DPObj is refetched for each period, so it always matches the period
                         ' being analyzed.
                         If oMarketFilterData.FilterObj.Symbol <> String.Empty Then
-                            oMarketFilterData.DPObj = oDP.GetDPEx(oMarketFilterData.FilterObj.Symbol, "", "", enuSymbolType.none,
+                            oMarketFilterData.DPObj = oDP.GetDPEx(oMarketFilterData.FilterObj.Symbol, "", "", enuSymbolType.enuSymbolTypeInvalid,
                                                                   goVote.Period(nCount).Periodicity, goVote.Period(nCount).Compression)
 
                             If Not oMarketFilterData.DPObj Is Nothing AndAlso oMarketFilterData.DPObj.NumRec <> 0 AndAlso oMarketFilterData.FilterObj.Timeframe <> 0 Then
@@ -621,7 +621,7 @@ Public Class CDSSManager
             If dtTempMaxDate > dtMaxDate Then dtMaxDate = dtTempMaxDate
 
             ' Compute the main ProfitData object.
-            If Not ((oVS.SymbolType = enuSymbolType.forex) Or (oVS.SymbolType = enuSymbolType.txn) Or (oVS.SymbolType = enuSymbolType.warrants)) Then
+            If Not ((oVS.SymbolType = enuSymbolType.enuSymbolTypeForex) Or (oVS.SymbolType = enuSymbolType.enuSymbolTypeTxn) Or (oVS.SymbolType = enuSymbolType.enuSymbolTypeWarrant)) Then
                 oProfitData = CProfitData.GetProfitData(oDataObjects.SymbolObj, Nothing)
             Else
                 oProfitData = CProfitData.GetProfitData(oDataObjects.SymbolObj, oDP)

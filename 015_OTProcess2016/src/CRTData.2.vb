@@ -358,14 +358,18 @@ Partial Public Class CRTData
 		End With
 	End Function
 
-	' The prior bar is complete once a tick reaches the next bar's start.
-	Private Function MustNotifyPriorBarCompletion(ByVal nIndex As Integer, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Boolean
+	' The prior bar is complete once a tick reaches the next bar's start (nIndex -1: the period's record).
+	Public Function MustNotifyPriorBarCompletion(ByVal nIndex As Integer, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As Boolean
+		If nIndex < 0 Then nIndex = PCRecordIndex(nPeriodicity, nCompression)
+		If nIndex < 0 Then Return False
 		With maryPCS(nIndex)
 			Return .dNextBar <> Date.MinValue AndAlso .dLastTick >= .dNextBar
 		End With
 	End Function
 
-	Private Sub SetPriorBarCompletionStats(ByVal nIndex As Integer, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short)
+	Public Sub SetPriorBarCompletionStats(ByVal nIndex As Integer, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short)
+		If nIndex < 0 Then nIndex = PCRecordIndex(nPeriodicity, nCompression)
+		If nIndex < 0 Then Exit Sub
 		maryPCS(nIndex).dNextBar = Date.MinValue
 	End Sub
 

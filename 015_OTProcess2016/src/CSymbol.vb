@@ -2220,7 +2220,7 @@ Partial Public Class CSymbol
         End Get
     End Property
 
-    ReadOnly Property InFocusList() As Boolean
+    ReadOnly Property InFocusList() As Boolean Implements INSSymbol.InFocusList
         Get
 
             Dim strTraceInfoForNativeException As String = String.Empty

@@ -41,4 +41,5 @@ Public Interface INSSymbol
     Sub SetDate(ByVal sField As String, ByVal bConfirm As Boolean, ByVal dValue As Date)
     Function GetBoolean(ByVal sField As String) As Boolean
     Sub SetBoolean(ByVal sField As String, ByVal bValue As Boolean)
+    ReadOnly Property InFocusList() As Boolean
 End Interface

@@ -24,6 +24,8 @@ Public Enum enuSymbolType
     enuSymbolTypeBondMaturity = 16
     enuSymbolTypeOptionSpread = 17 ' 015 CRTData: a spread of options, weekly bars built like a spread's
     enuSymbolTypeOptionSpreadIndex = 18
+    enuSymbolTypeWarrant = 19 ' 015 CDSSManager: profit figures as of the price, like forex
+    enuSymbolTypeTxn = 20 ' 015 CDSSManager: the same
     ' 041 mdiMain: the module products that AuthorizedARM2/ARM3 are asked about
     Contract = 101
     RefData = 102

@@ -7,7 +7,7 @@ Imports DrasaDex
 ' The Shared members map periods to column-name prefixes and descriptions and back.
 <ComClass(CPeriodClassId, CPeriodInterfaceId)>
 Public Class CPeriod
-    Implements IPeriod
+    Implements IPeriod, IComparable
 
     Public Enum enuCPeriodDescription
         Compact
@@ -296,5 +296,12 @@ Public Class CPeriod
             mnNumBarsToLoad = value
         End Set
     End Property
+
+    ' Shorter periods first (015 CDSSManager keeps the profile's periods sorted to step from one to the next).
+    Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
+        Dim oOther As CPeriod = CType(obj, CPeriod)
+        If Periodicity <> oOther.Periodicity Then Return Periodicity.CompareTo(oOther.Periodicity)
+        Return Compression.CompareTo(oOther.Compression)
+    End Function
 
 End Class

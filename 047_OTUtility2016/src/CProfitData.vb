@@ -101,4 +101,14 @@ Public Class CProfitData
         mfPriceAdjustment = If(Pip > 0 AndAlso Pip < 1 AndAlso fClose * Pip >= 1, CSng(Pip), 1)
     End Sub
 
+    ' A symbol's profit figures from its record; with oDP the margin as of its last close.
+    Public Shared Function GetProfitData(ByVal oSymbol As INSSymbol, ByVal oDP As CNSDPBase) As CProfitData
+        Dim oProfit As New CProfitData With {.SymbolType = oSymbol.SymbolType, .CurrencyIndicator = oSymbol.GlobalCurrencyIndicator, .DefaultMargin = oSymbol.Margin, .Pip = oSymbol.Pip, .Spread = oSymbol.Spread}
+        If oSymbol.PriceFactor > 0 Then oProfit.PriceFactor = oSymbol.PriceFactor
+        If oSymbol.LotSize > 0 Then oProfit.LotSize = oSymbol.LotSize
+        If oSymbol.Leverage > 0 Then oProfit.Leverage = oSymbol.Leverage
+        If oDP IsNot Nothing AndAlso oDP.NumRec > 0 Then oProfit.Calculate(oDP.NumRec - 1, oDP.Close(oDP.NumRec - 1), oDP.NumRec - 1, 0)
+        Return oProfit
+    End Function
+
 End Class

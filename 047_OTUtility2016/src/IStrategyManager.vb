@@ -24,4 +24,5 @@ Public Interface IStrategyManager
     Function GetSignals(ByVal sStrategy As String, ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase) As CSignalsBase
     Function GetResult(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal bDSS As Boolean) As CVotingResultBase
     Function GetSignals(ByVal oReader As System.IO.BinaryReader, ByVal adDates() As Date, ByVal oConditions As CConditionManager) As CVotingSignalsBase
+    Sub DeleteSymbolOrders(ByVal sProfile As String, ByVal sSymbol As String, ByVal sCountry As String, ByVal nSymbolType As enuSymbolType, ByVal bDSS As Boolean, ByVal bAllStrategies As Boolean)
 End Interface

@@ -181,6 +181,17 @@ Public Class CStrategyManager
         Return New CVotingResultBase(Path.Combine(modAppUtils.AppPath(), If(bDSS, "ResultsDSS", "Results"), sKey))
     End Function
 
+    ' Drops a symbol's stored results (the core ones, or with bDSS the DSS ones; any exchange), so they are made anew.
+    Public Sub DeleteSymbolOrders(ByVal sProfile As String, ByVal sSymbol As String, ByVal sCountry As String, ByVal nSymbolType As enuSymbolType, ByVal bDSS As Boolean, ByVal bAllStrategies As Boolean) Implements IStrategyManager.DeleteSymbolOrders
+        Dim sDir As String = Path.Combine(modAppUtils.AppPath(), If(bDSS, "ResultsDSS", "Results"))
+        If Not Directory.Exists(sDir) Then Exit Sub
+        Dim sKey As String = String.Join("_", sSymbol, sCountry)
+        For Each c As Char In Path.GetInvalidFileNameChars() : sKey = sKey.Replace(c, "-"c) : Next
+        For Each sFolder As String In Directory.GetDirectories(sDir, sKey & "_*_" & CInt(nSymbolType).ToString())
+            Directory.Delete(sFolder, True)
+        Next
+    End Sub
+
     ' Signals written by CVotingSignalsBase.ToBinary, read back.
     Public Function GetSignals(ByVal oReader As BinaryReader, ByVal adDates() As Date, ByVal oConditions As CConditionManager) As CVotingSignalsBase Implements IStrategyManager.GetSignals
         Dim oSignals As New CVotingSignals
