@@ -47,7 +47,7 @@ Public Module modMain
     ''' </summary>
     Public Const RootDate As Date = #1/1/1970#
     Public Const DEF_DATE As Date = #1/1/1998#
-    Friend goSecurity As CSecurity
+    Friend goSecurity As New CSecurity
 
     ''' <summary>
     ''' The switch level is read from the "DebugRealTime" entry in the application configuration.
