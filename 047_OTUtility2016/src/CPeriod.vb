@@ -7,7 +7,7 @@ Imports DrasaDex
 ' The Shared members map periods to column-name prefixes and descriptions and back.
 <ComClass(CPeriodClassId, CPeriodInterfaceId)>
 Public Class CPeriod
-    Implements IPeriod
+    Implements IPeriod, IComparable
 
     Public Enum enuCPeriodDescription
         Compact
@@ -188,6 +188,9 @@ Public Class CPeriod
         Return nPeriodicity >= enuPeriodicity.enuPeriodRange AndAlso nPeriodicity <= enuPeriodicity.enuPeriodMinutes
     End Function
 
+    ' Whether the vote line's analysis runs on this period.
+    Public Property Analyze As Boolean = True
+
     Public ReadOnly Property Periodicity() As enuPeriodicity Implements IPeriod.Periodicity
         Get
             Return mnPeriodicity
@@ -299,8 +302,13 @@ Public Class CPeriod
         End Set
     End Property
 
-    ' Whether the period is analysed, and the number of bars it is analysed over (a profile's period settings).
-    Public Property Analyze As Boolean
+    ' The number of bars the period is analysed over (a profile's period settings).
     Public Property MinRecs As Integer
+    ' Shorter periods first (015 CDSSManager keeps the profile's periods sorted to step from one to the next).
+    Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
+        Dim oOther As CPeriod = CType(obj, CPeriod)
+        If Periodicity <> oOther.Periodicity Then Return Periodicity.CompareTo(oOther.Periodicity)
+        Return Compression.CompareTo(oOther.Compression)
+    End Function
 
 End Class
