@@ -40,6 +40,7 @@ Public Class CIni
     End Function
 
     Private Function Query(ByVal sSQL As String, ByVal ParamArray avValues() As Object) As dao.QueryDef
+        If moDB Is Nothing Then SwitchToMemory()
         Query = moDB.CreateQueryDef("", sSQL)
         For i As Integer = 0 To avValues.Length - 1
             Query.Parameters(i).Value = avValues(i)
@@ -49,6 +50,7 @@ Public Class CIni
     ' Item and value of every row of the section, in table order.
     Private Function ReadSection(ByVal sSection As String) As List(Of KeyValuePair(Of String, String))
         Dim colRows As New List(Of KeyValuePair(Of String, String))
+        If moDB Is Nothing Then SwitchToMemory()
         Dim rs As dao.Recordset = moDB.OpenRecordset("SELECT [Section], [Item], [Value] FROM [" & msTable & "]")
         Do While Not rs.EOF
             If String.Compare(CStr(rs.Fields("Section").Value), sSection, True) = 0 Then
@@ -113,6 +115,8 @@ Public Class CIni
     Public Sub Dispose() Implements DrasaDex.INSINI.Dispose, IDisposable.Dispose
         If mbOwnDB AndAlso moDB IsNot Nothing Then moDB.Close()
         moDB = Nothing
+        If moMemDB IsNot Nothing Then moMemDB.Close()
+        moMemDB = Nothing
     End Sub
 
     Public Sub SaveDate(ByVal sSection As String, ByVal sItem As String, ByVal dData As Date) Implements DrasaDex.INSINI.SaveDate
@@ -250,5 +254,44 @@ Public Class CIni
         Dim r As Rectangle = If(oForm.WindowState = FormWindowState.Normal, oForm.Bounds, oForm.RestoreBounds)
         SaveData("FormPosition", oForm.Name, String.Join(",", r.X, r.Y, r.Width, r.Height))
     End Sub
+
+    ' A CIni made with no database keeps its items in memory (a template's settings); SwitchToDB points it at a
+    ' table of a database file until SwitchToMemory returns it to the memory store.
+    Private moMemDB As dao.Database
+
+    Public Sub SwitchToDB(ByVal sDatabase As String, ByVal sTable As String)
+        If mbOwnDB AndAlso moDB IsNot Nothing Then moDB.Close()
+        Initialize(goDBEngine().OpenDatabase(sDatabase), sTable)
+        mbOwnDB = True
+    End Sub
+
+    Public Sub SwitchToMemory()
+        If mbOwnDB AndAlso moDB IsNot Nothing Then moDB.Close()
+        If moMemDB Is Nothing Then moMemDB = goDBEngine().OpenDatabase(":memory:")
+        Initialize(moMemDB, "Ini")
+        mbOwnDB = False
+    End Sub
+
+    ' Section, item and value of every row, sorted: two stores holding the same items compare equal (0).
+    Private Function AllRows() As List(Of String)
+        If moDB Is Nothing Then SwitchToMemory()
+        Dim colRows As New List(Of String)
+        Dim rs As dao.Recordset = moDB.OpenRecordset("SELECT [Section], [Item], [Value] FROM [" & msTable & "]")
+        Do While Not rs.EOF
+            colRows.Add(CStr(rs.Fields("Section").Value).ToUpperInvariant & vbTab & CStr(rs.Fields("Item").Value).ToUpperInvariant & vbTab & If(IsDBNull(rs.Fields("Value").Value), "", CStr(rs.Fields("Value").Value)))
+            rs.MoveNext()
+        Loop
+        rs.Close()
+        colRows.Sort(StringComparer.Ordinal)
+        Return colRows
+    End Function
+
+    Public Function CompareTo(ByVal oOther As CIni) As Integer
+        Dim asA As List(Of String) = AllRows(), asB As List(Of String) = oOther.AllRows()
+        For i As Integer = 0 To Math.Min(asA.Count, asB.Count) - 1
+            If asA(i) <> asB(i) Then Return String.CompareOrdinal(asA(i), asB(i))
+        Next
+        Return asA.Count.CompareTo(asB.Count)
+    End Function
 
 End Class
