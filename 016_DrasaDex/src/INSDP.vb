@@ -92,4 +92,6 @@ Public Interface INSDP
     'UICOMPLETED
     ReadOnly Property TradePeriod(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As INSTradePeriodPC
 
+    ReadOnly Property NumRec() As Integer
+
 End Interface
