@@ -5,7 +5,7 @@ Public Interface IOTSystemPlotEx
     Inherits IOTSystemPlot
     ReadOnly Property Name() As String
     ReadOnly Property ProgID() As String
-    ReadOnly Property PlotArea() As enuPCDChartZone
+    Property PlotArea() As enuPCDChartZone
     ReadOnly Property PlotType() As enuPlotType
     Property Selected() As Boolean
     Function GetChild() As Object

@@ -196,10 +196,11 @@ Partial Public Class ctlChart
     Return CreateUserDevScaleEx(False, fDevOriginX, fDevOriginY, fDevWidth, fDevHeight, fUserOriginX, fUserOriginY, fUserWidth, fUserHeight)
   End Function
 
-  ' A log scale maps log(price) linearly; its user origin and origin + height must be above 0.
+  ' The device rectangle is given by its top left corner and size; user Y runs up from its bottom edge, where the
+  ' user origin lies. A log scale maps log(price) linearly; its user origin and origin + height must be above 0.
   Public Function CreateUserDevScaleEx(ByVal bLogScale As Boolean, ByVal fDevOriginX As Single, ByVal fDevOriginY As Single, ByVal fDevWidth As Single, ByVal fDevHeight As Single, ByVal fUserOriginX As Single, ByVal fUserOriginY As Single, ByVal fUserWidth As Single, ByVal fUserHeight As Single) As Integer
     Dim t As New TypeUserScale With {.bUsed = True, .bLogScale = bLogScale AndAlso fUserOriginY > 0 AndAlso fUserOriginY + fUserHeight > 0, .nChartZone = enuPCDChartZone.enuChartZoneNone}
-    t.tDevScale = New tScale With {.fOriginX = fDevOriginX, .fOriginY = fDevOriginY, .fWidth = fDevWidth, .fHeight = fDevHeight}
+    t.tDevScale = New tScale With {.fOriginX = fDevOriginX, .fOriginY = fDevOriginY + fDevHeight, .fWidth = fDevWidth, .fHeight = -fDevHeight}
     t.tUserScale = New tScale With {.fOriginX = fUserOriginX, .fOriginY = fUserOriginY, .fWidth = fUserWidth, .fHeight = fUserHeight}
     Dim n As Integer = matScales.FindIndex(1, Function(s) Not s.bUsed)
     If n < 0 Then matScales.Add(t) : Return matScales.Count - 1

@@ -215,7 +215,7 @@ Partial Public Class frmChart
         End Get
     End Property
 
-    Public Property WindowID() As Short
+    Public Property WindowID() As Short Implements DrasaDex.IWindowInfo.WindowID
         Get
             Dim sNativeInfo As String = String.Empty
             Try
@@ -289,7 +289,7 @@ Partial Public Class frmChart
         End Get
     End Property
 
-    Public ReadOnly Property IsFormClosed() As Boolean
+    Public ReadOnly Property IsFormClosed() As Boolean Implements DrasaDex.IWindowInfo.IsFormClosed
         Get
             Dim sNativeInfo As String = String.Empty
             Try

@@ -69,4 +69,27 @@ Public Class CUtility
         Return sURL
     End Function
 
+    ' A scale's origin and extent.
+    Public Shared Sub SetScale(ByRef tScale As DrasaDex.tScale, ByVal fX As Single, ByVal fY As Single, ByVal fWidth As Single, ByVal fHeight As Single)
+        tScale.fOriginX = fX : tScale.fOriginY = fY : tScale.fWidth = fWidth : tScale.fHeight = fHeight
+    End Sub
+
+    ' Maps a point from one scale to another, origin to origin and extent to extent; a log scale maps
+    ' log(y) linearly (its origin and origin + height must be above 0).
+    Public Shared Sub ScaleCoordinates(ByRef tFrom As DrasaDex.tScale, ByVal bFromLog As Boolean, ByRef tTo As DrasaDex.tScale, ByVal bToLog As Boolean, ByVal fFromX As Single, ByVal fFromY As Single, ByRef fToX As Single, ByRef fToY As Single)
+        Dim fX As Double = If(tFrom.fWidth = 0, 0, (fFromX - tFrom.fOriginX) / tFrom.fWidth)
+        Dim fY As Double
+        If bFromLog AndAlso tFrom.fOriginY > 0 AndAlso tFrom.fOriginY + tFrom.fHeight > 0 Then
+            fY = (Math.Log(Math.Max(fFromY, 0.000001)) - Math.Log(tFrom.fOriginY)) / (Math.Log(tFrom.fOriginY + tFrom.fHeight) - Math.Log(tFrom.fOriginY))
+        Else
+            fY = If(tFrom.fHeight = 0, 0, (fFromY - tFrom.fOriginY) / tFrom.fHeight)
+        End If
+        fToX = CSng(tTo.fOriginX + fX * tTo.fWidth)
+        If bToLog AndAlso tTo.fOriginY > 0 AndAlso tTo.fOriginY + tTo.fHeight > 0 Then
+            fToY = CSng(Math.Exp(Math.Log(tTo.fOriginY) + fY * (Math.Log(tTo.fOriginY + tTo.fHeight) - Math.Log(tTo.fOriginY))))
+        Else
+            fToY = CSng(tTo.fOriginY + fY * tTo.fHeight)
+        End If
+    End Sub
+
 End Class

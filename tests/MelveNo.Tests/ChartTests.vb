@@ -23,7 +23,7 @@ Public Class ChartTests
     <Fact>
     Public Sub TrendLineDrawnByMouseStaysOnThePicture()
         Dim oChart As New ctlChart With {.Size = New Size(400, 200)}
-        Dim nScale As Integer = oChart.CreateUserDevScale(0, 200, 400, -200, 0, 0, 40, 100)
+        Dim nScale As Integer = oChart.CreateUserDevScale(0, 0, 400, 200, 0, 0, 40, 100)
         Dim ad(39) As Date, af(39) As Single
         For i As Integer = 0 To 39 : ad(i) = #1/5/2015#.AddDays(i) : af(i) = 50 : Next
         Dim oDP As New COTDPBase
