@@ -64,9 +64,9 @@ Partial Public Class CChartTemplate
     ' loading anything.
     Select Case oPlottable.PlotType
       ' The section format "<Type>_<Name>_0" must stay identical to the one in SavePlottable.
-      Case DrasaDex.enuPlotType.StopPlot : sSection = "Stop_" & oPlottable.Name & "_0"
-      Case DrasaDex.enuPlotType.PatternPlot : sSection = "Pattern_" & oPlottable.Name & "_0"
-      Case DrasaDex.enuPlotType.TradePlan : sSection = "TradePlan_" & oPlottable.Name & "_0"
+      Case DrasaDex.enuPlotType.enuPlotTypeStops : sSection = "Stop_" & oPlottable.Name & "_0"
+      Case DrasaDex.enuPlotType.enuPlotTypePatterns : sSection = "Pattern_" & oPlottable.Name & "_0"
+      Case DrasaDex.enuPlotType.enuPlotTypeTradePlans : sSection = "TradePlan_" & oPlottable.Name & "_0"
       Case Else : Exit Sub
     End Select
 
@@ -91,7 +91,7 @@ Partial Public Class CChartTemplate
     ' back to memory at the end.
     If msPath.Length > 0 Then moIni.SwitchToDB(msPath, msTable)
 
-    nFulcrumStyle = DrasaDex.enuLineStyle.ltStyleSolidLine
+    nFulcrumStyle = DrasaDex.enuLineStyle.enuLineStyleSolid
     For lFulcrum = 0 To atFulcrumInfo.Length - 1
       ' Missing values default to black, width 1 and the style above.
       atFulcrumInfo(lFulcrum).nColor = moIni.LoadData("Fulcrum_" & atFulcrumInfo(lFulcrum).sName, "Color", System.Drawing.ColorTranslator.ToWin32(System.Drawing.Color.Black))
@@ -99,7 +99,7 @@ Partial Public Class CChartTemplate
 
       ' The default style is solid for the long and short position lines and dashed from index 2
       ' on. Once set, dashed stays dashed for the remaining entries.
-      If (lFulcrum > 1) Then nFulcrumStyle = DrasaDex.enuLineStyle.ltStyleDashLine
+      If (lFulcrum > 1) Then nFulcrumStyle = DrasaDex.enuLineStyle.enuLineStyleDash
       atFulcrumInfo(lFulcrum).nStyle = CType(moIni.LoadData("Fulcrum_" & atFulcrumInfo(lFulcrum).sName, "Style", CInt(nFulcrumStyle)), DrasaDex.enuLineStyle)
     Next lFulcrum
 
@@ -117,9 +117,9 @@ Partial Public Class CChartTemplate
     If msPath.Length > 0 Then moIni.SwitchToDB(msPath, msTable)
 
     Select Case oPlottable.PlotType
-      Case DrasaDex.enuPlotType.StopPlot : sSection = "Stop_" & oPlottable.Name & "_0"
-      Case DrasaDex.enuPlotType.PatternPlot : sSection = "Pattern_" & oPlottable.Name & "_0"
-      Case DrasaDex.enuPlotType.TradePlan : sSection = "TradePlan_" & oPlottable.Name & "_0"
+      Case DrasaDex.enuPlotType.enuPlotTypeStops : sSection = "Stop_" & oPlottable.Name & "_0"
+      Case DrasaDex.enuPlotType.enuPlotTypePatterns : sSection = "Pattern_" & oPlottable.Name & "_0"
+      Case DrasaDex.enuPlotType.enuPlotTypeTradePlans : sSection = "TradePlan_" & oPlottable.Name & "_0"
       Case Else : Exit Sub
     End Select
 
@@ -271,7 +271,7 @@ Partial Public Class CChartTemplate
     Const csVotedSignalsName As String = "Voted Signals"
 
     lSubProgId = 0
-    pz = DrasaDex.enuPCDChartZone.ChartZone_1
+    pz = DrasaDex.enuPCDChartZone.enuChartZonePricePlot
     oPlottable = Nothing
 
     If mbPlotVotedSignals = True Then
@@ -297,7 +297,7 @@ Partial Public Class CChartTemplate
         '  //Create New PCD...
         oPlottable = OTVotingEngine2016.CVotingEngineLib.CreatePlottableObject(sProgId)
         lSubProgId = GetNextSubProgId(sProgId, colPlotTemplates)
-        colPlotTemplates.Add(pz, DrasaDex.enuPlotType.IndicatorPlot, oPlottable, sProgId, lSubProgId)
+        colPlotTemplates.Add(pz, DrasaDex.enuPlotType.enuPlotTypeIndicator, oPlottable, sProgId, lSubProgId)
         '  //Set...
         Call SetPlots(colPlotTemplates)
         Call UpdatePlotArea(sProgId, lSubProgId, pz)
@@ -341,7 +341,7 @@ Partial Public Class CChartTemplate
     Const csDynamicTargetName As String = "Dynamic Target"
 
     lSubProgId = 0
-    pz = DrasaDex.enuPCDChartZone.ChartZone_1
+    pz = DrasaDex.enuPCDChartZone.enuChartZonePricePlot
 
     bFound = False
     colPlotTemplates = New CPlotTemplateCollectionCore
@@ -397,7 +397,7 @@ Partial Public Class CChartTemplate
     lSubProgId = GetNextSubProgId(sProgId, colPlotTemplates)
     ' Only a newly created plottable is added. A found one is already in the collection.
     If Not bFound Then
-      colPlotTemplates.Add(pz, DrasaDex.enuPlotType.IndicatorPlot, oPlottable, sProgId, lSubProgId)
+      colPlotTemplates.Add(pz, DrasaDex.enuPlotType.enuPlotTypeIndicator, oPlottable, sProgId, lSubProgId)
     End If
     Call UpdatePlotArea(sProgId, lSubProgId, pz)
     '  //Set...
@@ -413,14 +413,14 @@ Partial Public Class CChartTemplate
 
     '  //Is the Stop Plotted...?
     If mbShowStops Then
-      lPos = mcolPlots.IndexOfKey(mcolPlots.GetKey(DrasaDex.enuPlotType.StopPlot))
+      lPos = mcolPlots.IndexOfKey(mcolPlots.GetKey(DrasaDex.enuPlotType.enuPlotTypeStops))
       If lPos = -1 Then
         '  //No...make sure stops are being plotted...
-        Call mcolPlots.Add(DrasaDex.enuPlotType.StopPlot)
+        Call mcolPlots.Add(DrasaDex.enuPlotType.enuPlotTypeStops)
       Else
         '  //Reinitialize...
         pz = mcolPlots.Item(lPos).PlotArea
-        Call mcolPlots.Item(lPos).Reset(DrasaDex.enuPlotType.StopPlot)
+        Call mcolPlots.Item(lPos).Reset(DrasaDex.enuPlotType.enuPlotTypeStops)
         mcolPlots.Item(lPos).PlotArea = pz
       End If
 
@@ -430,7 +430,7 @@ Partial Public Class CChartTemplate
       ' down. This removes every stop plot.
       Do While lPos < mcolPlots.Count
         '  //Is the Stop Plotted...? '  //No...make sure stops are removed...
-        If mcolPlots.Item(lPos).Type = DrasaDex.enuPlotType.StopPlot Then
+        If mcolPlots.Item(lPos).Type = DrasaDex.enuPlotType.enuPlotTypeStops Then
           Call RemovePlot(lPos)
         Else
           lPos = lPos + 1
@@ -443,15 +443,15 @@ Partial Public Class CChartTemplate
     Dim lPos As Integer
     Dim pz As DrasaDex.enuPCDChartZone
 
-    lPos = mcolPlots.IndexOfKey(mcolPlots.GetKey(DrasaDex.enuPlotType.PatternPlot))
+    lPos = mcolPlots.IndexOfKey(mcolPlots.GetKey(DrasaDex.enuPlotType.enuPlotTypePatterns))
 
     If lPos = -1 Then
       '  //No...make sure patterns are being plotted...
-      Call mcolPlots.Add(DrasaDex.enuPlotType.PatternPlot)
+      Call mcolPlots.Add(DrasaDex.enuPlotType.enuPlotTypePatterns)
     Else
       '  //Reinitialize...
       pz = mcolPlots.Item(lPos).PlotArea
-      Call mcolPlots.Item(lPos).Reset(DrasaDex.enuPlotType.PatternPlot)
+      Call mcolPlots.Item(lPos).Reset(DrasaDex.enuPlotType.enuPlotTypePatterns)
       mcolPlots.Item(lPos).PlotArea = pz
     End If
 
@@ -461,15 +461,15 @@ Partial Public Class CChartTemplate
     Dim lPos As Integer
     Dim pz As DrasaDex.enuPCDChartZone
 
-    lPos = mcolPlots.IndexOfKey(mcolPlots.GetKey(DrasaDex.enuPlotType.TradePlan))
+    lPos = mcolPlots.IndexOfKey(mcolPlots.GetKey(DrasaDex.enuPlotType.enuPlotTypeTradePlans))
 
     If lPos = -1 Then
       '  //No...make sure trade plans are being plotted...
-      Call mcolPlots.Add(DrasaDex.enuPlotType.TradePlan)
+      Call mcolPlots.Add(DrasaDex.enuPlotType.enuPlotTypeTradePlans)
     Else
       '  //Reinitialize...
       pz = mcolPlots.Item(lPos).PlotArea
-      Call mcolPlots.Item(lPos).Reset(DrasaDex.enuPlotType.TradePlan)
+      Call mcolPlots.Item(lPos).Reset(DrasaDex.enuPlotType.enuPlotTypeTradePlans)
       mcolPlots.Item(lPos).PlotArea = pz
     End If
 
@@ -481,17 +481,17 @@ Partial Public Class CChartTemplate
     mnChartColorScheme = nChartColorScheme
 
     Select Case nChartColorScheme
-      Case DrasaDex.enuChartColorScheme.ChartColorSchemeCustom
+      Case DrasaDex.enuChartColorScheme.enuChartColorSchemeCustom
         Call SetColorSchemeCustom()
-      Case DrasaDex.enuChartColorScheme.ChartColorSchemeNormal
+      Case DrasaDex.enuChartColorScheme.enuChartColorSchemeNormal
         Call SetColorSchemeNormal()
-      Case DrasaDex.enuChartColorScheme.ChartColorSchemeBlackWhite
+      Case DrasaDex.enuChartColorScheme.enuChartColorSchemeBlackWhite
         Call SetColorSchemeBlackWhite()
-      Case DrasaDex.enuChartColorScheme.ChartColorSchemeGrey
+      Case DrasaDex.enuChartColorScheme.enuChartColorSchemeGrey
         Call SetColorSchemeGrey()
-      Case DrasaDex.enuChartColorScheme.ChartColorSchemeReversed
+      Case DrasaDex.enuChartColorScheme.enuChartColorSchemeReversed
         Call SetColorSchemeReversed()
-      Case DrasaDex.enuChartColorScheme.ChartColorSchemeClassicOT
+      Case DrasaDex.enuChartColorScheme.enuChartColorSchemeClasssicOT
         Call SetColorSchemeClassicOT()
       Case Else
         Call SetColorSchemeNormal()

@@ -40,7 +40,6 @@ Public Class CIni
     End Function
 
     Private Function Query(ByVal sSQL As String, ByVal ParamArray avValues() As Object) As dao.QueryDef
-        If moDB Is Nothing Then SwitchToMemory()
         Query = moDB.CreateQueryDef("", sSQL)
         For i As Integer = 0 To avValues.Length - 1
             Query.Parameters(i).Value = avValues(i)
@@ -113,10 +112,12 @@ Public Class CIni
     End Sub
 
     Public Sub DeleteSection(ByVal sSection As String) Implements DrasaDex.INSINI.DeleteSection
+        If moDB Is Nothing Then SwitchToMemory()
         Query("PARAMETERS pSection TEXT(255); DELETE FROM [" & msTable & "] WHERE [Section]=pSection", sSection).Execute()
     End Sub
 
     Public Sub DeleteItem(ByVal sSection As String, ByVal sItem As String) Implements DrasaDex.INSINI.DeleteItem
+        If moDB Is Nothing Then SwitchToMemory()
         Query("PARAMETERS pSection TEXT(255), pItem TEXT(255); DELETE FROM [" & msTable & "] WHERE [Section]=pSection AND [Item]=pItem", sSection, sItem).Execute()
     End Sub
 

@@ -1,0 +1,41 @@
+Imports DrasaDex
+Imports MelveNo
+Imports Xunit
+
+Public Class TemplateTests
+
+    Shared Sub New()
+        modOTError.InitError(IO.Path.GetTempPath(), "melveno_tests.log")
+    End Sub
+
+    ' A template saved with an indicator (Williams %R over 21 bars in the first indicator pane) and the stops,
+    ' opened again by another manager, applies to a chart's plot collection: the same plots, the indicator as a
+    ' new object with its settings, not the template's own.
+    <Fact>
+    Public Sub TemplateAppliedPutsItsPlotsOnTheChartsCollection()
+        Dim sName As String = "T" & Guid.NewGuid.ToString("N")
+        Dim oTemplate As CChartTemplate = New CChartTemplateMgr().GetTemplate(sName, True)
+        Dim oIndicator As New OTIndi2016.CWILLR
+        oIndicator.ParameterValue(0) = 21
+        oIndicator.LineColor(0) = &H123456
+        Dim colPlots As New CPlotTemplateCollectionCore
+        colPlots.Add(enuPCDChartZone.enuChartZonePlot1, enuPlotType.enuPlotTypeIndicator, oIndicator, "OTIndi2016.CWILLR", 0)
+        colPlots.Add(enuPlotType.enuPlotTypeStops)
+        oTemplate.SetPlots(colPlots)
+        oTemplate.Save()
+
+        Dim oReopened As CChartTemplate = New CChartTemplateMgr().GetTemplate(sName, False)
+        Dim colChart As New CPlotTemplateCollectionCore
+        oReopened.GetPlots(colChart)
+        Assert.Equal(2, colChart.Count)
+        Dim oPlotted As CPlottableBase = CType(colChart.Item(0).Plottable, CPlottableBase)
+        Assert.IsType(Of OTIndi2016.CWILLR)(oPlotted)
+        Assert.NotSame(oIndicator, oPlotted)
+        Assert.Equal(21.0F, oPlotted.ParameterValue(0))
+        Assert.Equal(&H123456, oPlotted.LineColor(0))
+        Assert.Equal(enuPCDChartZone.enuChartZonePlot1, colChart.Item(0).PlotArea)
+        Assert.Equal(enuPlotType.enuPlotTypeStops, colChart.Item(1).Type)
+        Assert.Null(New CChartTemplateMgr().GetTemplate(sName & "x", False))
+    End Sub
+
+End Class
