@@ -115,6 +115,17 @@ Public Enum enuMode
     en_Optimize
     en_ExchangeMode
     OTResearchUserLimited
+    ' The chart's modes of the other editions (041's chart reads them)
+    Compare
+    enuModeDisabled
+    enuModeScroll
+    enuModeZoom
+    enuModeOmniVest
+    enuModeOTChartUrlLoader
+    enuModeAnalysis
+    modeDisableBalance
+    modeDisableCharts
+    modeSimpleSheet
 End Enum
 
 ''' <summary>
@@ -134,6 +145,8 @@ Public Enum enuMouseButtons
     ''' The middle button on a mouse.
     ''' </summary>
     enuMiddleButton = 4
+    ' No button pressed (a move).
+    enuNoButton = 0
 End Enum
 ''' <summary>
 ''' FilledWithClose is 0, so an unassigned fill type reads as a close fill. No member means unset.
@@ -279,6 +292,12 @@ Public Enum enuGraphType
     enuGraphTypeOutsideBar
     enuGraphTypeFibonacciFan
     enuGraphTypeEnvelope
+    enuGraphTypeChartPatternEx
+    enuGraphTypeThresholdEx
+    enuGraphTypeBasicLine
+    enuGraphTypeNewsMarker
+    enuGraphTypeIndicator
+    enuGraphTypeLineStudy
 End Enum
 
 <Guid("22A39AAD-907D-4AF0-909E-E927136337C4")>
@@ -606,6 +625,8 @@ Public Enum enuPairRatioDateType
     FloatDate = 1
     Current = 2
     Dynamic = 3
+    ' The ratio frozen over a fixed span of dates.
+    FixedDates = 4
 End Enum
 ''' <summary>
 ''' Specifies the type of fundamental data to return
@@ -686,7 +707,15 @@ Public Enum enuPlotType
     ''' The count is explicit and includes None (0 to 7), so it must be raised by hand when a plot
     ''' type is added.
     ''' </summary>
-    enuNumPlotTypes = 8
+    ' the chart's own plots (041): the price bars, the vote line, broker orders, reference and drawn lines
+    enuPlotTypePrice = 8
+    enuPlotTypeVoting = 9
+    enuPlotTypeBroker = 10
+    enuPlotTypeReference = 11
+    enuPlotTypeLine = 12
+    enuPlotTypePolyline = 13
+    enuPlotTypeFreehand = 14
+    enuNumPlotTypes = 15
 End Enum
 
 <Guid("F06DA13B-C877-45C5-9BEB-3B1A72CF87DE")>
@@ -1454,4 +1483,9 @@ Public Enum enuMousePointers
     ''' </summary>
     enuUpArrow = 10
 
+End Enum
+
+' The property numbers of a drawing tool (IOTGraph.GetProperties/SetProperties) callers name.
+Public Enum enuOTGraphPropertyTypes
+    enuAlertLine = 108
 End Enum

@@ -10,4 +10,5 @@ Public Enum enuProfileMode
     [enuRT] = 1
     [enuTest] = 2
     [enuSingleSymbol] = 3 ' 015 CAnalyze: a one-symbol profile, whose focus-list row is refreshed at once
+    [enuProjection] = 4 ' 041 CBook: printing waits for the projected signals
 End Enum

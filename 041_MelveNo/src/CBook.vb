@@ -658,7 +658,7 @@ Imports OTToolbars2016
     Private Sub FinishVoting()
 
         ' Waiting happens only in projection mode. In any other mode this returns at once.
-        If goProfile.ProfileMode = enuProfileMode.epmProjection Then
+        If goProfile.ProfileMode = enuProfileMode.enuProjection Then
 
             goProcess.ProcessMajor = "Printing: Waiting for signals to be generated"
 
@@ -1133,14 +1133,14 @@ Imports OTToolbars2016
                 ' And binds tighter than Or. The lock group is used only when the chart's lock
                 ' type matches and the security has a non-empty name at that level (sector, group
                 ' or subgroup).
-                bUseSector = oChart.LockType = enuLockType.SectorGroupSymbolLock And oSymbolInfo.sSector <> "" Or _
-                             oChart.LockType = enuLockType.GroupLock And oSymbolInfo.sGroup <> "" Or _
-                             oChart.LockType = enuLockType.SubgroupLock And oSymbolInfo.sSubGroup <> ""
+                bUseSector = oChart.LockType = enuLockType.enuLockSymbolSector And oSymbolInfo.sSector <> "" Or _
+                             oChart.LockType = enuLockType.enuLockSymbolGroup And oSymbolInfo.sGroup <> "" Or _
+                             oChart.LockType = enuLockType.enuLockSymbolSubGroup And oSymbolInfo.sSubGroup <> ""
                 ' Get the values of the lock chart.
                 If bUseSector Then
                     ' The group symbol is the sector, group or subgroup name that matches the lock
                     ' type. bUseSector stays True only if that name is itself a known symbol.
-                    sGroupSymbol = TIIf(oChart.LockType = enuLockType.SectorGroupSymbolLock, oSymbolInfo.sSector, TIIf(oChart.LockType = enuLockType.GroupLock, oSymbolInfo.sGroup, oSymbolInfo.sSubGroup))
+                    sGroupSymbol = TIIf(oChart.LockType = enuLockType.enuLockSymbolSector, oSymbolInfo.sSector, TIIf(oChart.LockType = enuLockType.enuLockSymbolGroup, oSymbolInfo.sGroup, oSymbolInfo.sSubGroup))
                     bUseSector = goGlobals.goLSNSData.GetSymbolInfo("", sGroupSymbol, tSectorInfo)
                 End If
             End If
@@ -1258,7 +1258,7 @@ Imports OTToolbars2016
                             ' An unlocked target that follows a locked source takes the source's
                             ' base security directly. This bypasses the lock lookup in
                             ' SetChartSymbol.
-                            If oFrmChart.Chart.LockType = enuLockType.NoLock And oChart.LockType <> enuLockType.NoLock Then
+                            If oFrmChart.Chart.LockType = enuLockType.enuLockSymbolCurrent And oChart.LockType <> enuLockType.enuLockSymbolCurrent Then
                                 ' If non-locked chart is synchronized to the locked one then set non-locked chart to base security.
                                 oSymbol = New CSymbol
                                 oSymbol.Initialize(oChart.SymbolInfoPureSymbol, "CBook.SynchronizeChartsTo")

@@ -90,7 +90,7 @@ Partial Public Class CChart
 	End Sub
 
 	Private Function IsLeftMouseDown(ByVal nButton As enuMouseButtons) As Boolean
-		IsLeftMouseDown = (nButton = enuMouseButtons.enuMouseButtonsLeft)
+		IsLeftMouseDown = (nButton = enuMouseButtons.enuLeftButton)
 	End Function
 
 	Private Function IsMouseClickSystemButtons(ByVal nChartArea As enuChartArea) As Boolean

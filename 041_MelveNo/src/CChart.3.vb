@@ -77,9 +77,9 @@ Partial Public Class CChart
 
             Select Case oSystemPlot.PlotType
 
-                Case enuPlotType.enuPricePlot
+                Case enuPlotType.enuPlotTypePrice
 
-                Case enuPlotType.enuTechnicalIndicatorPlot
+                Case enuPlotType.enuPlotTypeIndicator
                     oIndicator = CType(oSystemPlot.GetChild(), CIndicatorBase)
 
                     ' Library 0 skips the authorization check; other libraries draw only when
@@ -100,7 +100,7 @@ Partial Public Class CChart
 
                             ' Only integer, single and double parameters can be stepped. Any
                             ' other type draws nothing, not even the plain indicator.
-                            If oIndicator.ParameterType(oIndicator.HeatmapParameterIndex) = enuParamType.enuParamInteger OrElse oIndicator.ParameterType(oIndicator.HeatmapParameterIndex) = enuParamType.enuParamSingle OrElse oIndicator.ParameterType(oIndicator.HeatmapParameterIndex) = enuParamType.enuParamDouble Then
+                            If oIndicator.ParameterType(oIndicator.HeatmapParameterIndex) = enuParamType.enuParamTypeInteger OrElse oIndicator.ParameterType(oIndicator.HeatmapParameterIndex) = enuParamType.enuParamTypeFloat OrElse oIndicator.ParameterType(oIndicator.HeatmapParameterIndex) = enuParamType.enuParamTypeFloat Then
 
                                 colHeatmap = New SortedList(Of Single, Single())
                                 fParam = oIndicator.HeatmapParameterMinimum
@@ -231,9 +231,9 @@ Partial Public Class CChart
                         End If
                     End If
 
-                Case enuPlotType.enuVotingPlot
+                Case enuPlotType.enuPlotTypeVoting
 
-                Case enuPlotType.enuSystemPlot
+                Case enuPlotType.enuPlotTypeSystem
                     oSystem = CType(oSystemPlot.GetChild(), CSystemBase)
 
                     If oSystem.LibraryID = 0 OrElse modMain.goSecurity.AuthorizedSystem(oSystem.LibraryID) Then
@@ -247,7 +247,7 @@ Partial Public Class CChart
                         oSystemPlot.PlotPriceSignals(CType(oSignals, IOTSignals))
                     End If
 
-                Case enuPlotType.enuFilterPlot
+                Case enuPlotType.enuPlotTypeFilter
                     If moAnalyze IsNot Nothing Then
                         oPlottable = CType(oSystemPlot.GetChild(), INSPlottable)
                         oSymbol = New OTProcess2016.CSymbol
@@ -271,7 +271,7 @@ Partial Public Class CChart
                         End Try
                     End If
 
-                Case enuPlotType.enuPatternPlot
+                Case enuPlotType.enuPlotTypePatterns
                     ' A pattern key takes precedence over lab mode. In lab mode, patterns are
                     ' drawn only when the lab option to show them is on.
                     If Len(msPatternKey) > 0 Then
@@ -288,7 +288,7 @@ Partial Public Class CChart
                         modMain.goPatternMgr.PlotPatterns(modUtilityMain.goProfile.Name, moDP, New OTIndi2016.CIndicatorLib, oSystemPlot, moTemplate.PatternPowerToolbar, moDP.Date(0), moDP.Date(moDP.NumRec - 1), "", "")
                     End If
 
-                Case enuPlotType.enuStopsPlot
+                Case enuPlotType.enuPlotTypeStops
                     ' Stops are drawn only when voting signals exist, which requires an
                     ' analyzer.
                     If oVotingSignals IsNot Nothing Then
@@ -303,7 +303,7 @@ Partial Public Class CChart
                         End Try
                     End If
 
-                Case enuPlotType.enuBrokerPlot
+                Case enuPlotType.enuPlotTypeBroker
                     modUtilityMain.goBrokerManager.DrawIntoBuffers(moDP, CType(oSystemPlot, CSystemPlotBase), msChartID)
 
             End Select
@@ -453,7 +453,7 @@ Partial Public Class CChart
             For Each oPlot In mcolPlots
                 ' Pattern, stops and broker plots without a child are stored by plot type
                 ' alone, after the plots that have children.
-                If oPlot.GetChild() Is Nothing And (oPlot.PlotType = enuPlotType.enuPatternPlot Or oPlot.PlotType = enuPlotType.enuStopsPlot Or oPlot.PlotType = enuPlotType.enuBrokerPlot) Then
+                If oPlot.GetChild() Is Nothing And (oPlot.PlotType = enuPlotType.enuPlotTypePatterns Or oPlot.PlotType = enuPlotType.enuPlotTypeStops Or oPlot.PlotType = enuPlotType.enuPlotTypeBroker) Then
                     colTemplates.Add(oPlot.PlotType)
                 End If
             Next

@@ -52,7 +52,7 @@ Partial Public Class CChart
             ' Offered only in play mode with a real-time profile and real-time data. The
             ' caption names the view the user would switch to, so it is the opposite of
             ' AllSessions.
-            If goGlobals.Mode = enuMode.enuModePlay AndAlso ((goWorld IsNot Nothing) AndAlso goWorld.IsRTProfile) AndAlso moRTData IsNot Nothing Then
+            If goGlobals.Mode = enuMode.REAL_MODE AndAlso ((goWorld IsNot Nothing) AndAlso goWorld.IsRTProfile) AndAlso moRTData IsNot Nothing Then
                 If moRTData.AllSessions Then
                     oMenu.AddItem(TL("&View Floor Sessions"), "mnuViewAllSessions")
                 Else
@@ -254,7 +254,7 @@ Partial Public Class CChart
                     adblPlotHi(i) = sngPrice
                 Next i
 
-                Dim oPlot As IOTSystemPlotEx = SetupSystemPlot(Nothing, "", "Option Contract", enuPlotType.enuPlotTypeFreehand, "Option Contract ", enuPCDChartZone.enuPCDChartZoneMain)
+                Dim oPlot As IOTSystemPlotEx = SetupSystemPlot(Nothing, "", "Option Contract", enuPlotType.enuPlotTypeFreehand, "Option Contract ", enuPCDChartZone.enuChartZonePricePlot)
 
 
                 ' All three series get the same low/high arrays, so ask, bid and last share
@@ -300,7 +300,7 @@ Partial Public Class CChart
                 adblPlotLow = oIndiLib.indMinArray(0, moDP.NumRec, adblPlotLow, adblLast)
 
                 ' Both debug plots use the same "Option Contract" title.
-                Dim oPlot As IOTSystemPlotEx = SetupSystemPlot(Nothing, "", "Option Contract", enuPlotType.enuPlotTypeFreehand, "Option Contract ", enuPCDChartZone.enuPCDChartZoneMain)
+                Dim oPlot As IOTSystemPlotEx = SetupSystemPlot(Nothing, "", "Option Contract", enuPlotType.enuPlotTypeFreehand, "Option Contract ", enuPCDChartZone.enuChartZonePricePlot)
 
 
                 oPlot.PlotFullIndicator(0, moDP.NumRec - 1, adblAsk, Drawing.Color.Red.ToArgb, enuLineStyle.enuLineStyleSolid, 1, adblPlotLow, adblPlotHi)

@@ -114,8 +114,8 @@ ErrorHandler:
     End Get
   End Property
 
-  Public Property Font() As stdole.Font Implements DrasaDex.INSChart.Font
-    Set(ByVal oFont As stdole.Font)
+  Public Property Font() As System.Drawing.Font Implements DrasaDex.INSChart.Font
+    Set(ByVal oFont As System.Drawing.Font)
       ' Only the reference is stored, with no comparison, so assigning the same font object still
       ' marks the chart changed.
       moFont = oFont
@@ -137,7 +137,7 @@ ErrorHandler:
     Set(ByVal bScaleAtLeft As Boolean)
       ' In MarketExplorer mode the scale is always kept on the right, whatever value is passed.
       ' The chart is still marked changed.
-      If goGlobals.Mode = enuMode.MarketExplorer Then
+      If goGlobals.Mode = enuMode.MARKET_MODE Then
         mbScaleAtLeft = False
       Else
         mbScaleAtLeft = bScaleAtLeft
@@ -312,7 +312,7 @@ ErrorHandler:
         ' date. Any other ratio type keeps the current data and only reapplies the template.
         If Not bLock Then
           With moRTData.RatioSettings
-            If .RatioType = enuPairRatioDateType.FromLastRatioCalculationDate Then
+            If .RatioType = enuPairRatioDateType.Dynamic Then
               ' The pair inputs are copied before moDP is replaced, because the PairDP1/PairDP2
               ' reads go through moDP.
               Dp1 = moDP.PairDP1.Copy
@@ -329,7 +329,7 @@ ErrorHandler:
 
               ' For index symbols this flag is True only when the periodicity is neither daily nor
               ' weekly. For every other symbol type it is False.
-              If Dp1.SymbolType = enuSymbolType.Indexes AndAlso moDP.Periodicity <> enuPeriodicity.Daily AndAlso moDP.Periodicity <> enuPeriodicity.Weekly Then
+              If Dp1.SymbolType = enuSymbolType.enuSymbolTypeIndex AndAlso moDP.Periodicity <> enuPeriodicity.enuPeriodDaily AndAlso moDP.Periodicity <> enuPeriodicity.enuPeriodWeekly Then
                 bEndIsFriday = True
               Else
                 bEndIsFriday = False
@@ -337,7 +337,7 @@ ErrorHandler:
 
               ' The historic ratio is fixed at the last bar's price ratio. For example, with 250
               ' records it is PriceRatio(249).
-              fRatioHistoric = moDP.PriceRatio(moDP.NumRec - 1)
+              fRatioHistoric = moDP.ArrPairRatio(moDP.NumRec - 1)
 
               SpreadDp = CPairTraderModule.CreatePairTraderSpreadDp _
                     (Dp1, _

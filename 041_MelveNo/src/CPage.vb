@@ -607,9 +607,9 @@ Imports OTToolbars2016
 			
 			CreateDBFieldText(tblDef, "Exchange", 255, True, "")
 			
-			CreateDBField(tblDef, "SymbolType", dao.DataTypeEnum.dbInteger, True, enuSymbolType.Symbol)
+			CreateDBField(tblDef, "SymbolType", dao.DataTypeEnum.dbInteger, True, enuSymbolType.enuSymbolTypeStock)
 			
-			CreateDBField(tblDef, "LockSymbol", dao.DataTypeEnum.dbInteger, True, enuLockType.LockNone)
+			CreateDBField(tblDef, "LockSymbol", dao.DataTypeEnum.dbInteger, True, enuLockType.enuLockSymbolCurrent)
 			
 			CreateDBField(tblDef, "LockTimeFrame", dao.DataTypeEnum.dbBoolean, True, False)
 			
@@ -623,7 +623,7 @@ Imports OTToolbars2016
 			
 			CreateDBField(tblDef, "chartdays", dao.DataTypeEnum.dbLong, True, 60)
 			
-			CreateDBField(tblDef, "periodicity", dao.DataTypeEnum.dbInteger, True, enuPeriodicity.modeDaily)
+			CreateDBField(tblDef, "periodicity", dao.DataTypeEnum.dbInteger, True, enuPeriodicity.enuPeriodDaily)
 			
 			CreateDBField(tblDef, "Compression", dao.DataTypeEnum.dbInteger, True, 1)
 			' Compression must be positive. A row with 0 is rejected on save.

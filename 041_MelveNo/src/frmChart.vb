@@ -27,7 +27,7 @@ Partial Public Class frmChart
         ' getters in this class return the type's default value (Nothing, 0, False or 1/1/0001).
         Try
             Text = sTitle
-            ShowMinMaxButton(goGlobals.Mode <> DrasaDex.enuMode.Simulation)
+            ShowMinMaxButton(goGlobals.Mode <> DrasaDex.enuMode.SIMULATION_MODE)
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
@@ -39,7 +39,7 @@ Partial Public Class frmChart
         Try
             ' In Optimize mode, or while RaiseActivateEvent is False, activation leaves the global
             ' active chart, toolbar symbol and focus flag untouched.
-            If (goGlobals.Mode <> DrasaDex.enuMode.Optimize) And mbRaiseActivateEvent Then
+            If (goGlobals.Mode <> DrasaDex.enuMode.en_Optimize) And mbRaiseActivateEvent Then
 
                 gfrmActiveChart = Me
 
@@ -54,7 +54,7 @@ Partial Public Class frmChart
 
             ' This runs outside the condition, so the control box is re-evaluated on every
             ' activation, even when the rest is skipped.
-            ShowMinMaxButton(goGlobals.Mode <> DrasaDex.enuMode.Simulation)
+            ShowMinMaxButton(goGlobals.Mode <> DrasaDex.enuMode.SIMULATION_MODE)
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
@@ -96,7 +96,7 @@ Partial Public Class frmChart
 
             ' In Optimize mode a new chart never claims active-chart state and is opened
             ' minimized. In Backtest mode it claims that state and is opened maximized.
-            If (goGlobals.Mode <> DrasaDex.enuMode.Optimize) Then
+            If (goGlobals.Mode <> DrasaDex.enuMode.en_Optimize) Then
                 gfrmActiveChart = Me
                 gmdiMain.ChartHasFocus = True
                 ' No symbol has been assigned at load time, so the toolbar's quick-chart symbol is
@@ -105,11 +105,11 @@ Partial Public Class frmChart
             End If
 
 
-            If goGlobals.Mode = DrasaDex.enuMode.Backtest Then
+            If goGlobals.Mode = DrasaDex.enuMode.LAB_MODE Then
                 WindowState = FormWindowState.Maximized
             End If
 
-            If goGlobals.Mode = DrasaDex.enuMode.Optimize Then
+            If goGlobals.Mode = DrasaDex.enuMode.en_Optimize Then
                 WindowState = FormWindowState.Minimized
             End If
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
@@ -124,7 +124,7 @@ Partial Public Class frmChart
             ' Only closes started by the user are intercepted. Closes from code or from the MDI
             ' parent closing skip both branches.
             If e.CloseReason = CloseReason.UserClosing Then
-                If goGlobals.Mode = DrasaDex.enuMode.Backtest Then ' do nothing
+                If goGlobals.Mode = DrasaDex.enuMode.LAB_MODE Then ' do nothing
                     ' During a backtest the user cannot close the chart; the close is cancelled.
                     e.Cancel = True
                 Else
@@ -559,7 +559,7 @@ Partial Public Class frmChart
         Dim sNativeInfo As String = String.Empty
         Try
             ' The flag passed to the chart is False only in Optimize mode.
-            mctlChart.PrintChart(goGlobals.Mode <> DrasaDex.enuMode.Optimize)
+            mctlChart.PrintChart(goGlobals.Mode <> DrasaDex.enuMode.en_Optimize)
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try

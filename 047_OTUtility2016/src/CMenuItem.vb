@@ -29,7 +29,7 @@ Imports DrasaDex.modOTError
 	''' Must run before any property that touches the menu. Until then moMenu is Nothing, and the
 	''' property setters, which have no Try block, throw to the caller.
 	''' </summary>
-	Public Sub Initialize(ByVal sText As String, ByVal sId As String, ByVal bBarBreak As Boolean)
+	Public Sub Initialize(ByVal sText As String, ByVal sId As String, Optional ByVal bBarBreak As Boolean = False)
 		
 		Dim sOldDescription As String = String.Empty
 		
@@ -55,7 +55,7 @@ Imports DrasaDex.modOTError
 	''' Returns Nothing if an error is caught and logged, so callers should check the result before
 	''' using it.
 	''' </summary>
-	Public Function AddItem(ByVal sText As String, ByVal sId As String, ByVal bBarBreak As Boolean) As CMenuItem
+	Public Function AddItem(ByVal sText As String, ByVal sId As String, Optional ByVal bBarBreak As Boolean = False) As CMenuItem
 		
 		Dim sOldDescription As String = String.Empty
 		

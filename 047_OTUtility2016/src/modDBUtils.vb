@@ -47,4 +47,36 @@ Public Module modDBUtils
         moDBEngine = Nothing
     End Sub
 
+    Public Function DAOTableExists(ByVal db As dao.Database, ByVal sTable As String) As Boolean
+        db.TableDefs.Refresh()
+        For Each oTable As dao.TableDef In db.TableDefs
+            If StrComp(oTable.Name, sTable, CompareMethod.Text) = 0 Then Return True
+        Next
+        Return False
+    End Function
+
+    ' Drops the table when it exists.
+    Public Sub DAODeleteTable(ByVal db As dao.Database, ByVal sTable As String)
+        If DAOTableExists(db, sTable) Then db.TableDefs.Delete(sTable)
+    End Sub
+
+    ' A field of the table being defined, with its type, whether it must have a value, and its default.
+    Public Sub CreateDBField(ByVal oTable As dao.TableDef, ByVal sName As String, ByVal nType As dao.DataTypeEnum, ByVal bRequired As Boolean, ByVal vDefault As Object)
+        Dim oField As dao.Field = oTable.CreateField(sName, nType)
+        oField.Required = bRequired
+        oField.DefaultValue = vDefault
+        oTable.Fields.Append(oField)
+    End Sub
+
+    Public Sub CreateDBFieldText(ByVal oTable As dao.TableDef, ByVal sName As String, ByVal nSize As Integer, ByVal bRequired As Boolean, ByVal sDefault As String)
+        Dim oField As dao.Field = oTable.CreateField(sName, dao.DataTypeEnum.dbText, nSize)
+        oField.Required = bRequired
+        oField.DefaultValue = sDefault
+        oTable.Fields.Append(oField)
+    End Sub
+
+    Public Sub SetDBFieldDescription(ByVal oField As dao.Field, ByVal sDescription As String)
+        oField.Properties("Description").Value = sDescription
+    End Sub
+
 End Module

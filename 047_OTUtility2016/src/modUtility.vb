@@ -34,4 +34,25 @@ Public Module modUtility
         Return DrasaDex.modOTError.ErrorOccurred()
     End Function
 
+    ' The values as text joined by the separator.
+    Public Function ValConcat(ByVal sSeparator As String, ByVal ParamArray avValues() As Object) As String
+        Return String.Join(sSeparator, Array.ConvertAll(avValues, Function(v) CStr(v)))
+    End Function
+
+    ' Puts oForm inside the window hWndParent (an MDI parent takes it as an MDI child); IntPtr.Zero leaves it on its own.
+    Public Sub MakeChildWindow(ByVal oForm As System.Windows.Forms.Form, ByVal hWndParent As IntPtr)
+        Dim oParent As System.Windows.Forms.Control = System.Windows.Forms.Control.FromHandle(hWndParent)
+        If oParent Is Nothing Then Exit Sub
+        If TypeOf oParent Is System.Windows.Forms.Form AndAlso CType(oParent, System.Windows.Forms.Form).IsMdiContainer Then
+            oForm.MdiParent = CType(oParent, System.Windows.Forms.Form)
+        Else
+            oForm.TopLevel = False
+            oParent.Controls.Add(oForm)
+        End If
+    End Sub
+
+    Public Sub ShowTitleBar(ByVal oForm As System.Windows.Forms.Form, ByVal bShow As Boolean)
+        oForm.FormBorderStyle = If(bShow, System.Windows.Forms.FormBorderStyle.Sizable, System.Windows.Forms.FormBorderStyle.None)
+    End Sub
+
 End Module
