@@ -171,7 +171,7 @@ Public Class CPortfolioSimulation
 
         ' aoChart must hold at least SimulationMethods.Count + 1 entries. With 3 methods the data
         ' provider comes from aoChart(3).
-        oDP = aoChart(oEquity.SimulationMethods.Count).DPEx(oParameters.nBasePeriodicity, oParameters.nBaseCompression)
+        oDP = CType(aoChart(oEquity.SimulationMethods.Count), INSChart).DPEx(oParameters.nBasePeriodicity, oParameters.nBaseCompression)
 
         ' Must come after the base periodicity and compression are set above, because
         ' SetTestBoundaries reads them.
@@ -182,7 +182,7 @@ Public Class CPortfolioSimulation
             oSimMethod = oEquity.SimulationMethods.Item(nItem)
             ' Each calculation is keyed by the method's index, passed as a Single parameter. The
             ' method's name and enabled flag are then stored on it.
-            oCalcs(nItem) = oDP.GetDPCalculation(enuDPCalculationType.enuNS, enuTerm.Long, New Single() {nItem})
+            oCalcs(nItem) = oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationEquityCurve, enuTerm.enuTermNone, New Single() {nItem})
             oCalcs(nItem).StringValue(0) = oSimMethod.Name
             oCalcs(nItem).BooleanValue(0) = oSimMethod.Enabled
         Next

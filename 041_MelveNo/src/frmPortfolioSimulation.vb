@@ -7,9 +7,6 @@ Imports DrasaDex.IOTListBoxOwnerDrawn
 Imports OTUtility2016.ICollectionString
 Imports OTUtility2016.modDBUtils
 Imports OTUtility2016.COptimzation
-Imports DrasaDex.enuAllocationMode
-Imports DrasaDex.enuCommissionReference
-Imports DrasaDex.enuCalculationMethod
 Imports OTReportingEngine2016
 
 Partial Friend Class frmPortfolioSimulation
@@ -97,8 +94,8 @@ Partial Friend Class frmPortfolioSimulation
 
         ' Allocation modes other than these two add no row.
         Select Case moParameters.nAllocationMode
-            Case enuAllocationMode.TotalAllocation : ctlParameters.Add(TL("Allocation Mode:"), TL("Total Allocation"))
-            Case enuAllocationMode.PerTradeAllocation : ctlParameters.Add(TL("Allocation Mode:"), TL("Per Trade Allocation"))
+            Case enuAllocationMode.enuDefineBuyingPower : ctlParameters.Add(TL("Allocation Mode:"), TL("Total Allocation"))
+            Case enuAllocationMode.enuDefineSingleSymbolAllocation : ctlParameters.Add(TL("Allocation Mode:"), TL("Per Trade Allocation"))
         End Select
 
 
@@ -113,25 +110,25 @@ Partial Friend Class frmPortfolioSimulation
         ctlParameters.Add(enuOwnerDrawn.enuStyleNormal)
         ' Calculation methods or references outside the listed cases add no Stocks row.
         Select Case moParameters.oCommissions.CommissionTypeStocks
-            Case enuCalculationMethod.ByChargeCurrency
+            Case enuCalculationMethod.enuCalculationMethodNet
                 Select Case moParameters.oCommissions.CommissionReferenceStocks
                     ' PerContract and PerShare are both shown as "per Share" for stocks.
-                    Case enuCommissionReference.PerContract, enuCommissionReference.PerShare
+                    Case enuCommissionReference.enuShareContract
                         ' "0.00##" keeps two to four decimals: 5 shows as "5.00" and 0.0125 as
                         ' "0.0125".
                         ctlParameters.Add(TL("Stocks:"), TL("%1 per Share", sCurrencySymbol & Format(moParameters.oCommissions.CommissionStocks, "0.00##")))
-                    Case enuCommissionReference.PerTrade
+                    Case enuCommissionReference.enuTrade
                         ctlParameters.Add(TL("Stocks:"), TL("%1 per Trade", sCurrencySymbol & Format(moParameters.oCommissions.CommissionStocks, "0.00##")))
                     Case Else
                 End Select
-            Case enuCalculationMethod.ByChargePercent
+            Case enuCalculationMethod.enuCalculationMethodPercent
                 Select Case moParameters.oCommissions.CommissionReferenceStocks
-                    Case enuCommissionReference.PerContract, enuCommissionReference.PerShare
+                    Case enuCommissionReference.enuShareContract
                         ' Percent values are already in percent units and are not divided by 100.
                         ' The "%" here is literal text in the caption, and no currency symbol is
                         ' added.
                         ctlParameters.Add(TL("Stocks:"), TL("%1% per Share", Format(moParameters.oCommissions.CommissionStocks, "0.####")))
-                    Case enuCommissionReference.PerTrade
+                    Case enuCommissionReference.enuTrade
                         ctlParameters.Add(TL("Stocks:"), TL("%1% per Trade", Format(moParameters.oCommissions.CommissionStocks, "0.####")))
                     Case Else
                 End Select
@@ -140,9 +137,9 @@ Partial Friend Class frmPortfolioSimulation
 
         If moParameters.oCommissions.IncrementalCommissionEnabled Then
             Select Case moParameters.oCommissions.IncrementalCommissionType
-                Case enuCalculationMethod.ByChargeCurrency
+                Case enuCalculationMethod.enuCalculationMethodNet
                     ctlParameters.Add(TL("Stocks additional:"), TL("%1 per Share", sCurrencySymbol & Format(moParameters.oCommissions.IncrementalCommission, "0.00##")))
-                Case enuCalculationMethod.ByChargePercent
+                Case enuCalculationMethod.enuCalculationMethodPercent
                     ctlParameters.Add(TL("Stocks additional:"), TL("%1% per Share", Format(moParameters.oCommissions.IncrementalCommission, "0.####")))
                 Case Else
             End Select
@@ -155,9 +152,9 @@ Partial Friend Class frmPortfolioSimulation
         If moParameters.oCommissions.MinCommissionEnabled Then ctlParameters.Add(TL("Stocks Min:"), TL("%1 per Trade", sCurrencySymbol & Format(moParameters.oCommissions.MinCommission, "0.00##")))
         If moParameters.oCommissions.MaxCommissionEnabled Then
             Select Case moParameters.oCommissions.MaxCommissionType
-                Case enuCalculationMethod.ByChargeCurrency
+                Case enuCalculationMethod.enuCalculationMethodNet
                     ctlParameters.Add(TL("Stocks Max:"), TL("%1 per Trade", sCurrencySymbol & Format(moParameters.oCommissions.MaxCommission, "0.00##")))
-                Case enuCalculationMethod.ByChargePercent
+                Case enuCalculationMethod.enuCalculationMethodPercent
                     ctlParameters.Add(TL("Stocks Max:"), TL("%1% per Trade", Format(moParameters.oCommissions.MaxCommission, "0.####")))
                 Case Else
             End Select
@@ -166,28 +163,28 @@ Partial Friend Class frmPortfolioSimulation
 
         ' Fund commissions have no reference setting and are always described per trade.
         Select Case moParameters.oCommissions.CommissionTypeFunds
-            Case enuCalculationMethod.ByChargeCurrency
+            Case enuCalculationMethod.enuCalculationMethodNet
                 ctlParameters.Add(TL("Funds:"), TL("%1 per Trade", sCurrencySymbol & Format(moParameters.oCommissions.CommissionFunds, "0.00##")))
-            Case enuCalculationMethod.ByChargePercent
+            Case enuCalculationMethod.enuCalculationMethodPercent
                 ctlParameters.Add(TL("Funds:"), TL("%1% per Trade", Format(moParameters.oCommissions.CommissionFunds, "0.####")))
             Case Else
         End Select
 
         Select Case moParameters.oCommissions.CommissionTypeFutures
-            Case enuCalculationMethod.ByChargeCurrency
+            Case enuCalculationMethod.enuCalculationMethodNet
                 Select Case moParameters.oCommissions.CommissionReferenceFutures
                     ' For futures, PerShare is shown as "per Contract".
-                    Case enuCommissionReference.PerContract, enuCommissionReference.PerShare
+                    Case enuCommissionReference.enuShareContract
                         ctlParameters.Add(TL("Futures:"), TL("%1 per Contract", sCurrencySymbol & Format(moParameters.oCommissions.CommissionFutures, "0.00##")))
-                    Case enuCommissionReference.PerTrade
+                    Case enuCommissionReference.enuTrade
                         ctlParameters.Add(TL("Futures:"), TL("%1 per Trade", sCurrencySymbol & Format(moParameters.oCommissions.CommissionFutures, "0.00##")))
                     Case Else
                 End Select
-            Case enuCalculationMethod.ByChargePercent
+            Case enuCalculationMethod.enuCalculationMethodPercent
                 Select Case moParameters.oCommissions.CommissionReferenceFutures
-                    Case enuCommissionReference.PerContract, enuCommissionReference.PerShare
+                    Case enuCommissionReference.enuShareContract
                         ctlParameters.Add(TL("Futures:"), TL("%1% per Contract", Format(moParameters.oCommissions.CommissionFutures, "0.####")))
-                    Case enuCommissionReference.PerTrade
+                    Case enuCommissionReference.enuTrade
                         ctlParameters.Add(TL("Futures:"), TL("%1% per Trade", Format(moParameters.oCommissions.CommissionFutures, "0.####")))
                     Case Else
                 End Select
@@ -277,7 +274,7 @@ Partial Friend Class frmPortfolioSimulation
         ' Returns Nothing when no charts exist yet.
         If maoChart Is Nothing Then Return Nothing
 
-        Return maoChart(ActiveMethod).Template
+        Return CType(maoChart(ActiveMethod), INSChart).Template
 
     End Function
 
@@ -339,7 +336,7 @@ Partial Friend Class frmPortfolioSimulation
         ' + 1 entries, and the last one is the combined chart. Stopping at Count - 1 would leave
         ' that chart stale.
         For nMethod = 0 To moEquity.SimulationMethods.Count
-            maoChart(nMethod).SetDirty(sReason)
+            CType(maoChart(nMethod), INSChart).SetDirty(sReason)
             mapicPictureBox(nMethod).Invalidate()
         Next
 

@@ -92,4 +92,9 @@ Public Class CUtility
         End If
     End Sub
 
+    ' The folder of data shared by the users of this computer.
+    Public Function GetDirectoryCommonApplicationData() As String
+        Return Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
+    End Function
+
 End Class

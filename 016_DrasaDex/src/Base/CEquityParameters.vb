@@ -26,4 +26,9 @@ Public Class CEquityParameters
     Public bMaxShares As Boolean, nMaxShares As Integer
     Public bTradeinIncrementsOf As Boolean, nTradeinIncrementsOf As Integer
     Public bAdvisorFilter As Boolean, fAdvisorFilter As Single
+    ' Constraints a method's run must keep (drawdown and worst trade in percent).
+    Public bWorstDrawdown As Boolean, fWorstDrawdown As Single
+    Public bWorstTrade As Boolean, fWorstTrade As Single
+    Public bProfitFactor As Boolean, fProfitFactor As Single
+    Public bReturnDrawdownRatio As Boolean, fReturnDrawdownRatio As Single
 End Class

@@ -431,4 +431,17 @@ Public Class CNSDPBase
         End Get
     End Property
 
+    Private ReadOnly mcolCalculations As New Dictionary(Of String, CCalculationsBase)
+
+    ' The calculation of this data kept under its type, term and parameters; an empty one is made on first request.
+    Public Function GetDPCalculation(ByVal nType As enuDPCalculationType, ByVal nTerm As enuTerm, ByVal afParameters() As Single) As CCalculationsBase
+        Dim sKey As String = CInt(nType) & "|" & CInt(nTerm) & "|" & String.Join("|", If(afParameters, New Single() {}))
+        Dim oCalc As CCalculationsBase = Nothing
+        If Not mcolCalculations.TryGetValue(sKey, oCalc) Then
+            oCalc = New CCalculationsBase(nType, nTerm, afParameters)
+            mcolCalculations(sKey) = oCalc
+        End If
+        Return oCalc
+    End Function
+
 End Class
