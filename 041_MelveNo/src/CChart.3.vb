@@ -275,17 +275,17 @@ Partial Public Class CChart
                     ' A pattern key takes precedence over lab mode. In lab mode, patterns are
                     ' drawn only when the lab option to show them is on.
                     If Len(msPatternKey) > 0 Then
-                        modMain.goPatternMgr.PlotPatterns(modUtilityMain.goWorld.Name, moDP, New OTIndi2016.CIndicatorLib, oSystemPlot, moTemplate.PatternPowerToolbar, mdPatterStartDate, mdPatternBreakDate, msPatterName, msPatternKey)
+                        OTPatternEngine2016.modMain.goPatternMgr.PlotPatterns(modUtilityMain.goWorld.Name, moDP, New OTIndi2016.CIndicatorLib, oSystemPlot, moTemplate.PatternPowerToolbar, mdPatterStartDate, mdPatternBreakDate, msPatterName, msPatternKey)
                     ElseIf modUtilityMain.goGlobals.LabModeBegin Then
                         If modUtilityMain.goGlobals.LabShowPatterns Then
                             oDPLab = moDP.Copy(moDP.FindRecordByDate(modUtilityMain.goGlobals.OT_Now()) + 1)
 
                             If Not oDPLab Is Nothing And oDPLab.NumRec > 0 Then
-                                modMain.goPatternMgr.PlotPatterns(modUtilityMain.goProfile.Name, CType(oDPLab, COTDPBase), New OTIndi2016.CIndicatorLib, oSystemPlot, moTemplate.PatternPowerToolbar, oDPLab.Date(0), oDPLab.Date(oDPLab.NumRec - 1), "", "")
+                                OTPatternEngine2016.modMain.goPatternMgr.PlotPatterns(modUtilityMain.goProfile.Name, CType(oDPLab, COTDPBase), New OTIndi2016.CIndicatorLib, oSystemPlot, moTemplate.PatternPowerToolbar, oDPLab.Date(0), oDPLab.Date(oDPLab.NumRec - 1), "", "")
                             End If
                         End If
                     Else
-                        modMain.goPatternMgr.PlotPatterns(modUtilityMain.goProfile.Name, moDP, New OTIndi2016.CIndicatorLib, oSystemPlot, moTemplate.PatternPowerToolbar, moDP.Date(0), moDP.Date(moDP.NumRec - 1), "", "")
+                        OTPatternEngine2016.modMain.goPatternMgr.PlotPatterns(modUtilityMain.goProfile.Name, moDP, New OTIndi2016.CIndicatorLib, oSystemPlot, moTemplate.PatternPowerToolbar, moDP.Date(0), moDP.Date(moDP.NumRec - 1), "", "")
                     End If
 
                 Case enuPlotType.enuPlotTypeStops

@@ -90,9 +90,9 @@ Partial Public Class CChart
 
         nSignalsHeight = TIIf(mbSignalsVisible, 14, 0)
 
-        nFibSTWidth = CInt(TIIf(modMain.goPatternMgr.FibonacciEnabled(DrasaDex.enuTerm.enuTermShort), 12 * mfOnePixelSizeX, 0.0F))
-        nFibMTWidth = CInt(TIIf(modMain.goPatternMgr.FibonacciEnabled(DrasaDex.enuTerm.enuTermMedium), 12 * mfOnePixelSizeX, 0.0F))
-        nFibLTWidth = CInt(TIIf(modMain.goPatternMgr.FibonacciEnabled(DrasaDex.enuTerm.enuTermLong), 12 * mfOnePixelSizeX, 0.0F))
+        nFibSTWidth = CInt(TIIf(OTPatternEngine2016.modMain.goPatternMgr.FibonacciEnabled(DrasaDex.enuTerm.enuTermShort), 12 * mfOnePixelSizeX, 0.0F))
+        nFibMTWidth = CInt(TIIf(OTPatternEngine2016.modMain.goPatternMgr.FibonacciEnabled(DrasaDex.enuTerm.enuTermMedium), 12 * mfOnePixelSizeX, 0.0F))
+        nFibLTWidth = CInt(TIIf(OTPatternEngine2016.modMain.goPatternMgr.FibonacciEnabled(DrasaDex.enuTerm.enuTermLong), 12 * mfOnePixelSizeX, 0.0F))
 
         If moDP Is Nothing Then
             nChevronWidth = 0

@@ -58,7 +58,7 @@ Partial Public Class CChart
   Private Const mnCHEVRONWIDTHPX As Integer = 30
 
   Private moPicture As ctlChart
-  Private moDP As CDP
+  Private moDP As CNSDPBase
   Private moRTData As Object                 ' the symbol's data (015 CRTData); the pair-trader members are late-bound
   Private moAnalyze As OTProcess2016.CAnalyze
   Private moTemplate As CChartTemplate
@@ -122,6 +122,7 @@ Partial Public Class CChart
     matPlotInfo(1).bVisible = True : matPlotInfo(1).fHeightPercent = 0.75F
     matPlotInfo(3).bVisible = True : matPlotInfo(3).fHeightPercent = 0.2F
     mdRightDate = Date.MaxValue
+    moTemplate = New CChartTemplate
   End Sub
 
   Public Sub Dispose() Implements IDisposable.Dispose
@@ -371,14 +372,22 @@ Partial Public Class CChart
     End If
     mcolPlots.Add(oPlot)
     CountFullPlots()
-    If moDP IsNot Nothing AndAlso oPlottable IsNot Nothing Then PlotPlotObject(oPlot)
+    If moDP IsNot Nothing AndAlso HasPlot(oPlot) Then PlotPlotObject(oPlot)
     Return oPlot
+  End Function
+
+  ' A plot of a plottable, or one the chart fills itself (patterns, stops, broker orders).
+  Private Shared Function HasPlot(ByVal oPlot As IOTSystemPlotEx) As Boolean
+    Select Case oPlot.PlotType
+      Case enuPlotType.enuPlotTypePatterns, enuPlotType.enuPlotTypeStops, enuPlotType.enuPlotTypeBroker : Return True
+    End Select
+    Return oPlot.GetChild() IsNot Nothing
   End Function
 
   Private Sub ReplotAll()
     For Each oPlot As IOTSystemPlotEx In mcolPlots
       oPlot.Terminate(False)
-      If moDP IsNot Nothing Then PlotPlotObject(oPlot)
+      If moDP IsNot Nothing AndAlso HasPlot(oPlot) Then PlotPlotObject(oPlot)
     Next
     CountFullPlots()
   End Sub
