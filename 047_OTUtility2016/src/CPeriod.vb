@@ -302,7 +302,7 @@ Public Class CPeriod
         End Set
     End Property
 
-    ' The number of bars the period is analysed over (a profile's period settings).
+    ' The number of bars the period is analysed over (a profile's period settings; Analyze above says whether).
     Public Property MinRecs As Integer
     ' Shorter periods first (015 CDSSManager keeps the profile's periods sorted to step from one to the next).
     Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo

@@ -431,4 +431,19 @@ Public Class CNSDPBase
         End Get
     End Property
 
+    Private ReadOnly mcolCalculations As New Dictionary(Of String, CCalculationsBase)
+
+    ' The calculation of that type, term and parameters over this series: made on first use, kept after,
+    ' and worked out again from the current bars on each call (one whose arrays its owner sets keeps them).
+    Public Function GetDPCalculation(ByVal nType As enuDPCalculationType, ByVal nTerm As enuTerm, ByVal afParameters() As Single) As CCalculationsBase
+        Dim sKey As String = CInt(nType) & "|" & CInt(nTerm) & "|" & String.Join("|", If(afParameters, New Single() {}))
+        Dim oCalc As CCalculationsBase = Nothing
+        If Not mcolCalculations.TryGetValue(sKey, oCalc) Then
+            oCalc = New CCalculationsBase(nType, nTerm, afParameters)
+            mcolCalculations(sKey) = oCalc
+        End If
+        oCalc.Calculate(Me)
+        Return oCalc
+    End Function
+
 End Class
