@@ -428,9 +428,9 @@ namespace OTNaneXX2016
 			{
 				RTUtils.Log("OnLogon");
 
-				mbProcessIsPending = (nErrCode == enuErrorCode.NANO_NO_ERROR);
-				moProcessResult = (nErrCode == enuErrorCode.NANO_NO_ERROR);
-				if (nErrCode == enuErrorCode.NANO_NO_ERROR)
+				mbProcessIsPending = (nErrCode == enuErrorCode.enuSuccess);
+				moProcessResult = (nErrCode == enuErrorCode.enuSuccess);
+				if (nErrCode == enuErrorCode.enuSuccess)
 				{
 					msProcessStatus = "Logon succeded";
 				}
@@ -476,7 +476,7 @@ namespace OTNaneXX2016
 						msProcessStatus = string.Format("{0}: Not entited.", msSymbol, nErrCode.ToString().Substring(8));
 					else
 						msProcessStatus = string.Format("{0}: Errors occured ({1}).", msSymbol, nErrCode.ToString().Substring(8));
-				moProcessResult = (nErrCode == enuErrorCode.NANO_NO_ERROR);
+				moProcessResult = (nErrCode == enuErrorCode.enuSuccess);
 			}
 			catch (System.Exception e)
 			{
@@ -560,7 +560,7 @@ namespace OTNaneXX2016
 					// 1	Compression
 					// 1	priceType
 					// False	KeepCache
-					if (!moRTObject.RequestData(nHandle, dStartDate, dEndDate, -1, enuPeriodicity.DAILY, 1, 1, false))
+					if (!moRTObject.RequestData(nHandle, dStartDate, dEndDate, -1, enuPeriodicity.enuPeriodDaily, 1, 1, false))
 					{
 						return false;
 					}
