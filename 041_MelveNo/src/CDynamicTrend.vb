@@ -225,7 +225,7 @@ Public Class CDynamicTrend
         End Set
     End Property
 
-    Public Property SegmentTimeframe() As Integer
+    Public Property SegmentTimeframe() As Integer Implements IDynamicTrend.SegmentTimeframe
         Get
             Dim sPrevError As String = String.Empty
 
@@ -426,7 +426,7 @@ Public Class CDynamicTrend
         End Get
     End Property
 
-    Public Function ConvertValuesToColors(anValues() As Integer, ByRef anColors() As Integer) As Boolean
+    Public Function ConvertValuesToColors(anValues() As Integer, ByRef anColors() As Integer) As Boolean Implements IDynamicTrend.ConvertValuesToColors
         Dim sPrevError As String = String.Empty
 
         Try
@@ -486,7 +486,7 @@ Public Class CDynamicTrend
     ''' <summary>
     ''' Create a string with segments and colors 
     ''' </summary>
-    Public Function GetColors(oDP As CNSDPBase, oSegmentDP As CNSDPBase, ByRef sColors As String, ByRef fSortValue As Single) As Boolean
+    Public Function GetColors(oDP As CNSDPBase, oSegmentDP As CNSDPBase, ByRef sColors As String, ByRef fSortValue As Single) As Boolean Implements IDynamicTrend.GetColors
         Dim sPrevError As String = String.Empty
 
         Try
@@ -660,7 +660,7 @@ Public Class CDynamicTrend
 
                     ' The path is AppPath, then "\VBA", then the script directory for this name,
                     ' then the function name from GetFunctionName.
-                    Dim fullName As String = AppPath & "\VBA" & CIDE.GetScriptDirectory(enumVBAScriptType.DynamicTrend, msName)
+                    Dim fullName As String = AppPath & "\VBA" & CIDE.GetScriptDirectory(enumVBAScriptType.enuDynamicTrendFunc, msName)
                     moFunctionInstance = New CVBAFuncFloat(fullName & "\" & CDynamicTrend.GetFunctionName(msName))
                 End If
 
@@ -821,7 +821,7 @@ Public Class CDynamicTrend
             Dim sTmpFile As String = sFile & "tmp"
             If System.IO.File.Exists(sTmpFile) = True Then System.IO.File.Delete(sTmpFile)
 
-            Dim loWriter As XmlTextWriter = New XmlTextWriter(sTmpFile, Text.Encoding.UTF8)
+            Dim loWriter As XmlTextWriter = New XmlTextWriter(sTmpFile, System.Text.Encoding.UTF8)
 
             Try
                 With loWriter
@@ -893,7 +893,7 @@ Public Class CDynamicTrend
             SaveScripts()
 
             ' On failure a message box shows the compiler error text and False is returned.
-            If CIDE.GetInstance.Compile(enuVBACompileProject.vbProjDynamicTrend, msName, False, False, False, False, mdLastModified, sError) = False Then
+            If CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileDynamicTrends, msName, False, False, False, False, mdLastModified, sError) = False Then
                 MsgBox("Compile error: " & vbCrLf & sError, MsgBoxStyle.Exclamation, msName + ": Setup Compile Errors")
                 Return False
             End If
@@ -925,7 +925,7 @@ Public Class CDynamicTrend
         Try
             ' Existing project scripts for this name are removed before the formula script is
             ' written.
-            CIDE.DeleteProjectScripts(enuVBACompileProject.vbProjProfitView, msName)
+            CIDE.DeleteProjectScripts(enuVBACompileProject.enuCompileDynamicTrends, msName)
 
             SaveScript(GetFunctionName(msName), msFormula)
 
@@ -943,7 +943,7 @@ Public Class CDynamicTrend
             ' InStr returns 1 only when the text starts with "Return", compared without case.
             ' "Close - Open" therefore becomes "Return Close - Open".
             If InStr(sScript, "Return", CompareMethod.Text) <> 1 Then sScript = "Return " & sScript
-            CIDE.SaveScript(enumVBAScriptType.DynamicTrend, msName, sFunction, sScript, True)
+            CIDE.SaveScript(enumVBAScriptType.enuDynamicTrendFunc, msName, sFunction, sScript, True)
 
 
         Catch e As Exception When FilterNativeException(Marshal.GetExceptionPointers, sPrevError)

@@ -147,7 +147,7 @@ Imports OTUtility2016
 
         ' The trade period is looked up at the base periodicity and compression, not the ones
         ' passed in.
-        Call CProfile.GetBasePeriodicity(nPeriodicity, nCompression, nPeriodicityOut, nCompressionOut)
+        Call CProfile.GetBasePeriodicity(nPeriodicity, nCompression, nPeriodicityOut, nCompressionOut, Nothing)
         oTP = goTradePeriodMgr.DefaultTP(nPeriodicityOut, nCompressionOut)
         dMktDT = CProcessUtils.GetMarketDateTP(oTP)
 

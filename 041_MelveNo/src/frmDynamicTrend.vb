@@ -3,7 +3,6 @@ Imports DrasaDex
 Imports DrasaDex.modLocalize
 Imports DrasaDex.modOTError
 Imports DrasaDex.CIndicatorLibBase
-Imports DrasaDex.IDynamicTrend
 Imports OTUtility2016
 Imports OTUtility2016.modUtility
 

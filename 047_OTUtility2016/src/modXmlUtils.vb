@@ -14,4 +14,9 @@ Public Module modXmlUtils
         oWriter.WriteWhitespace(vbNewLine & New String(" "c, 3 * nIndent))
     End Sub
 
+    ' A number written in the settings files' US format ("1234.5"), whatever this computer's culture.
+    Public Function StringToDecimalUS(ByVal sNumber As String) As Decimal
+        Return Decimal.Parse(sNumber, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture)
+    End Function
+
 End Module
