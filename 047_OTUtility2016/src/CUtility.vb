@@ -76,6 +76,15 @@ Public Class CUtility
         Return sURL
     End Function
 
+    ' The closes of oDP dated dStart to dEnd (both included), in date order; empty when none is.
+    Public Shared Sub GetDataSetByDateRange(ByVal oDP As DrasaDex.CNSDPBase, ByVal dStart As Date, ByVal dEnd As Date, ByRef afData() As Single)
+        Dim colData As New List(Of Single)
+        For i As Integer = 0 To oDP.NumRec - 1
+            If oDP.Date(i) >= dStart AndAlso oDP.Date(i) <= dEnd Then colData.Add(oDP.Close(i))
+        Next
+        afData = colData.ToArray()
+    End Sub
+
     ' A scale's origin and extent.
     Public Shared Sub SetScale(ByRef tScale As DrasaDex.tScale, ByVal fX As Single, ByVal fY As Single, ByVal fWidth As Single, ByVal fHeight As Single)
         tScale.fOriginX = fX : tScale.fOriginY = fY : tScale.fWidth = fWidth : tScale.fHeight = fHeight

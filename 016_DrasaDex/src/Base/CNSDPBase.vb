@@ -407,8 +407,8 @@ Public Class CNSDPBase
         Dim tRef As New tSymbol With {.sSymbol = msSymbol, .sCountry = msCountry, .sExchange = msExchange, .nSymbolType = mnSymbolType}
         Return moDPMgr.GetDPExEx(sSymbol, sCountry, sExchange, nSymbolType, tRef, nPeriodicity, nCompression, False, bKeepReference)
     End Function
-    Public Function GetDPEx(sSymbol As String, Optional sCountry As String = "", Optional sExchange As String = "", Optional nSymbolType As enuSymbolType = 0, Optional nPeriodicity As enuPeriodicity = 0, Optional nCompression As Short = 0) As INSDP
-        Return GetDPExEx(sSymbol, sCountry, sExchange, nSymbolType, nPeriodicity, nCompression, False)
+    Public Function GetDPEx(sSymbol As String, Optional sCountry As String = "", Optional sExchange As String = "", Optional nSymbolType As enuSymbolType = 0, Optional nPeriodicity As enuPeriodicity = 0, Optional nCompression As Short = 0) As CNSDPBase
+        Return TryCast(GetDPExEx(sSymbol, sCountry, sExchange, nSymbolType, nPeriodicity, nCompression, False), CNSDPBase)
     End Function
     Private Function INSDP_GetDPEx(sSymbol As String, sCountry As String, sExchange As String, nSymbolType As enuSymbolType, nPeriodicity As enuPeriodicity, nCompression As Short) As INSDP Implements INSDP.GetDPEx
         Return GetDPEx(sSymbol, sCountry, sExchange, nSymbolType, nPeriodicity, nCompression)
@@ -433,7 +433,8 @@ Public Class CNSDPBase
 
     Private ReadOnly mcolCalculations As New Dictionary(Of String, CCalculationsBase)
 
-    ' The calculation of this data kept under its type, term and parameters; an empty one is made on first request.
+    ' The calculation of that type, term and parameters over this series: made on first use, kept after,
+    ' and worked out again from the current bars on each call (one whose arrays its owner sets keeps them).
     Public Function GetDPCalculation(ByVal nType As enuDPCalculationType, ByVal nTerm As enuTerm, ByVal afParameters() As Single) As CCalculationsBase
         Dim sKey As String = CInt(nType) & "|" & CInt(nTerm) & "|" & String.Join("|", If(afParameters, New Single() {}))
         Dim oCalc As CCalculationsBase = Nothing
@@ -441,6 +442,7 @@ Public Class CNSDPBase
             oCalc = New CCalculationsBase(nType, nTerm, afParameters)
             mcolCalculations(sKey) = oCalc
         End If
+        oCalc.Calculate(Me)
         Return oCalc
     End Function
 

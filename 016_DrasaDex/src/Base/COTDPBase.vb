@@ -1,3 +1,4 @@
 Public Class COTDPBase
     Inherits CNSDPBase
+
 End Class
