@@ -126,6 +126,9 @@ Public Enum enuMode
     modeDisableBalance
     modeDisableCharts
     modeSimpleSheet
+    ' 041 CDynamicTrendManager: the program run as a library by another program (the API editions), which draws nothing
+    OTAPI
+    MKCAPI
 End Enum
 
 ''' <summary>
@@ -230,6 +233,10 @@ Public Enum enuPeriodicity
     ''' it.
     ''' </summary>
     enuPeriodAll = &HFF
+    ' 041 CDynamicTrendManager's timeframe codes S, E and X: spread bars and equivolume (aggregated or not)
+    enuPeriodSpread
+    enuPeriodEquivolumeAggregated
+    enuPeriodEquivolume
 
 End Enum
 

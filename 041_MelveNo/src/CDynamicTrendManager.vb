@@ -388,7 +388,7 @@ Public Class CDynamicTrendManager
                 Call oTrend.Compile()
             Next
             ' Delegates are refreshed only after every trend has compiled.
-            Call goIDE.UpdateDelegates(enuVBACompileProject.enuDynamicTrend)
+            Call goIDE.UpdateDelegates(enuVBACompileProject.enuCompileDynamicTrends)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeEx)
             Call LogError(ex, Err.Number, Err.Description,
@@ -536,28 +536,28 @@ Public Class CDynamicTrendManager
             Dim sTimeframe As String
 
             Select Case nPeriodicity
-                Case enuPeriodicity.DAY
+                Case enuPeriodicity.enuPeriodDaily
                     sTimeframe = "D" & nCompression.ToString()
-                Case enuPeriodicity.WEEK
+                Case enuPeriodicity.enuPeriodWeekly
                     sTimeframe = "W" & nCompression.ToString()
-                Case enuPeriodicity.MONTH
+                Case enuPeriodicity.enuPeriodMonthly
                     sTimeframe = "M" & nCompression.ToString()
-                Case enuPeriodicity.MINUTE
+                Case enuPeriodicity.enuPeriodMinutes
                     ' Minutes have no prefix: MINUTE with compression 5 gives "5".
                     sTimeframe = nCompression.ToString()
-                Case enuPeriodicity.POINT_FIGURE
+                Case enuPeriodicity.enuPeriodPointAndFigure
                     sTimeframe = "P" & nCompression.ToString()
-                Case enuPeriodicity.TICK
+                Case enuPeriodicity.enuPeriodTicks
                     sTimeframe = "T" & nCompression.ToString()
-                Case enuPeriodicity.SPREAD
+                Case enuPeriodicity.enuPeriodSpread
                     sTimeframe = "S" & nCompression.ToString()
-                Case enuPeriodicity.RENKO
+                Case enuPeriodicity.enuPeriodRenko
                     sTimeframe = "R" & nCompression.ToString()
-                Case enuPeriodicity.EQUIVOLUME_AGG
+                Case enuPeriodicity.enuPeriodEquivolumeAggregated
                     sTimeframe = "E" & nCompression.ToString()
-                Case enuPeriodicity.EQUIVOLUME_NONAGG
+                Case enuPeriodicity.enuPeriodEquivolume
                     sTimeframe = "X" & nCompression.ToString()
-                Case enuPeriodicity.HEIKEN_ASHI
+                Case enuPeriodicity.enuPeriodHeikinAshi
                     sTimeframe = "H" & nCompression.ToString()
                 Case Else
                     ' Any periodicity not listed has no code and throws.
@@ -580,43 +580,43 @@ Public Class CDynamicTrendManager
             ' makes Chars(0) throw.
             Select Case Char.ToUpper(sCode.Chars(0))
                 Case ("D"c)
-                    nPeriodicity = enuPeriodicity.DAY
+                    nPeriodicity = enuPeriodicity.enuPeriodDaily
                     ' Int16.Parse throws on a non-numeric tail or on a value above 32767, for
                     ' example "D40000".
                     nCompression = Int16.Parse(sCode.Substring(1))
                 Case ("W"c)
-                    nPeriodicity = enuPeriodicity.WEEK
+                    nPeriodicity = enuPeriodicity.enuPeriodWeekly
                     nCompression = Int16.Parse(sCode.Substring(1))
                 Case ("M"c)
-                    nPeriodicity = enuPeriodicity.MONTH
+                    nPeriodicity = enuPeriodicity.enuPeriodMonthly
                     nCompression = Int16.Parse(sCode.Substring(1))
                 Case ("P"c)
-                    nPeriodicity = enuPeriodicity.POINT_FIGURE
+                    nPeriodicity = enuPeriodicity.enuPeriodPointAndFigure
                     nCompression = Int16.Parse(sCode.Substring(1))
                 Case ("T"c)
-                    nPeriodicity = enuPeriodicity.TICK
+                    nPeriodicity = enuPeriodicity.enuPeriodTicks
                     nCompression = Int16.Parse(sCode.Substring(1))
                 Case ("S"c)
-                    nPeriodicity = enuPeriodicity.SPREAD
+                    nPeriodicity = enuPeriodicity.enuPeriodSpread
                     nCompression = Int16.Parse(sCode.Substring(1))
                 Case ("R"c)
-                    nPeriodicity = enuPeriodicity.RENKO
+                    nPeriodicity = enuPeriodicity.enuPeriodRenko
                     nCompression = Int16.Parse(sCode.Substring(1))
                 Case ("E"c)
-                    nPeriodicity = enuPeriodicity.EQUIVOLUME_AGG
+                    nPeriodicity = enuPeriodicity.enuPeriodEquivolumeAggregated
                     nCompression = Int16.Parse(sCode.Substring(1))
                 Case ("X"c)
-                    nPeriodicity = enuPeriodicity.EQUIVOLUME_NONAGG
+                    nPeriodicity = enuPeriodicity.enuPeriodEquivolume
                     nCompression = Int16.Parse(sCode.Substring(1))
                 Case ("H"c)
-                    nPeriodicity = enuPeriodicity.HEIKEN_ASHI
+                    nPeriodicity = enuPeriodicity.enuPeriodHeikinAshi
                     nCompression = Int16.Parse(sCode.Substring(1))
                 Case Else
                     ' Codes with no letter prefix are minutes, for example "15" gives MINUTE with
                     ' compression 15. IsNumeric accepts text such as "1.5" that Int16.Parse
                     ' rejects, and that case throws rather than returning False.
                     If IsNumeric(sCode) Then
-                        nPeriodicity = enuPeriodicity.MINUTE
+                        nPeriodicity = enuPeriodicity.enuPeriodMinutes
                         nCompression = Int16.Parse(sCode)
                     Else
                         Return False

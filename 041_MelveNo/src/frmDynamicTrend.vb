@@ -29,7 +29,7 @@ Public Class frmDynamicTrend
         Try
             moTempDynTrendMgr = oTempMgr
             moOrigDynTrendMgr = oOriginalMgr
-            moGridTrends = New CGrid(tdbDynamicTrends, CGrid.enuMultiSelect.flxExNone, False)
+            moGridTrends = New CGrid(tdbDynamicTrends, CGrid.enuMultiSelect.None, False)
             InitGrid()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
