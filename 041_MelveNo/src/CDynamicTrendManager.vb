@@ -388,7 +388,7 @@ Public Class CDynamicTrendManager
                 Call oTrend.Compile()
             Next
             ' Delegates are refreshed only after every trend has compiled.
-            Call goIDE.UpdateDelegates(enuVBACompileProject.enuCompileDynamicTrends)
+            Call OTVBA2016.CIDE.GetInstance.UpdateDelegates(enuVBACompileProject.enuCompileDynamicTrends)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeEx)
             Call LogError(ex, Err.Number, Err.Description,
@@ -508,7 +508,7 @@ Public Class CDynamicTrendManager
 
             ' Spaces are removed before this check, so names may contain spaces but must otherwise
             ' be valid .NET names. Checks stop at the first failure, which is shown to the user.
-            If Not goIDE.IsValidNETName(sTrendName.Replace(" ", "")) Then
+            If Not OTVBA2016.CIDE.IsValidNETName(sTrendName.Replace(" ", "")) Then
                 MsgBox(TL("Invalid ProfitView name."), MsgBoxStyle.Information, TL("Invalid ProfitView Name"))
                 Return False
             End If
