@@ -22,7 +22,7 @@ Public Module modStart
     Public Function StartProgram() As mdiMain
         Dim oSplash As frmSplash
         Dim oMain As mdiMain
-        Dim aoToolPads() As OTToolbars2016.INSToolPad = Nothing
+        Dim aoToolPads(4) As OTToolbars2016.INSToolPad
         Dim frmFL As frmFocusList
         Dim oToolbarExecute As CToolbarExecute
 
@@ -33,12 +33,16 @@ Public Module modStart
 
         goGlobals = New CGlobals
         goGlobals.goIni = New CIni(AppPath() & INI_DB, INI_TABLE)
+        goGlobals.Mode = enuMode.en_Init
         goSecurity = New CSecurity
         goSecurity.Initialize()
         goDataServer = New CDataServer
         goAnalyzeServer = New CAnalyzeServer
         goVotingEngineLib = New OTVotingEngine2016.CVotingEngineLib
+        OTVotingEngine2016.CVotingEngineLib.LoadPlugins()
+        Call New OTLanguage2016.CLanguageLib().InitSDK(OTVotingEngine2016.modSDK.gcolAllIndicators)
         goPatternEngineLib = New OTPatternEngine2016.CPatternEngineLib
+        goPatternMgr = OTPatternEngine2016.modMain.goPatternMgr
 
         oSplash = New frmSplash
         oSplash.Initialize("", My.Application.Info.Version.ToString)
@@ -68,6 +72,7 @@ Public Module modStart
         goProcess.tmrProcessSymbolInterval = 100 : goProcess.tmrProcessSymbolEnabled = True
         goProcess.tmrPeriodicTasksInterval = 1000 : goProcess.tmrPeriodicTasksEnabled = True
         goProcess.tmrAnimationInterval = 100 : goProcess.tmrAnimationEnabled = True
+        goGlobals.Mode = enuMode.STARTUP_MODE
         oMain.MenusEnabled = True
         oMain.Display()
         oMain.Redraw()
