@@ -46,4 +46,12 @@ Friend Module CPlottableUtil
         End If
     End Sub
 
+    ' The ProgID of the indicator (or system) named sName in the libraries loaded; bIsVbProject tells whether it is one
+    ' of theirs (a compiled class), "" and False when none of that name is loaded.
+    Friend Function GetProgIDFromName(ByVal sName As String, ByVal nType As enuPlotType, ByRef bIsVbProject As Boolean) As String
+        Dim colNames As SortedList = If(nType = enuPlotType.enuPlotTypeSystem, OTVotingEngine2016.modSDK.gcolAllSystems, OTVotingEngine2016.modSDK.gcolAllIndicators)
+        bIsVbProject = colNames.ContainsKey(sName)
+        Return If(bIsVbProject, CStr(colNames(sName)), "")
+    End Function
+
 End Module

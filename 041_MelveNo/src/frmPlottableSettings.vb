@@ -15,7 +15,7 @@ Imports OTVotingEngine2016
 Public Class frmPlottableSettings
     Inherits frmBase
 
-    Private WithEvents ctlPlottableSettings As OTUtility2016.ctlPlottableSettings
+    Private WithEvents ctlPlottableSettings As New OTUtility2016.ctlPlottableSettings
     Private moPlot As IOTSystemPlotEx
     Private moPicture As IOTPicture
     Private moPlottable As CPlottableBase
@@ -49,7 +49,7 @@ Public Class frmPlottableSettings
         ' to the bare prefix.
         If moPlottable IsNot Nothing Then
             Me.Text = TL("Settings for " & moPlottable.Name)
-            If moPlottable.HeatMap Then
+            If TypeOf moPlottable Is CIndicatorBase AndAlso CType(moPlottable, CIndicatorBase).HeatMap Then
                 Me.Text = Me.Text & " Heatmap"
             End If
         Else
@@ -221,7 +221,7 @@ Public Class frmPlottableSettings
                 moCopy = CChartTemplate.ClonePlottable(moPlottable, oPlot.ProgID)
 
                 Me.Text = TL("Settings for ") & CType(oPlot.GetChild(), CPlottableBase).Name
-                If moPlottable.HeatMap Then
+                If TypeOf moPlottable Is CIndicatorBase AndAlso CType(moPlottable, CIndicatorBase).HeatMap Then
                     Me.Text = Text & " Heatmap"
                 End If
 
@@ -275,10 +275,10 @@ Public Class frmPlottableSettings
 
         For lCnt = 0 To moPlottable.NumParameters - 1
             ' Any price parameter forces a full recalc, even one whose value did not change.
-            If moPlottable.ParameterType(lCnt) = enuParamType.eptPrice Then mbRecalcAll = True
+            If moPlottable.ParameterType(lCnt) = enuParamType.enuParamTypePlot Then mbRecalcAll = True
             ' Symbol parameters are held as strings, all others as numbers, so each kind is copied
             ' through its own property.
-            If moPlottable.ParameterType(lCnt) = enuParamType.eptSymbol Then
+            If moPlottable.ParameterType(lCnt) = enuParamType.enuParamTypeString Then
                 moPlottable.ParameterValueString(lCnt) = moCopy.ParameterValueString(lCnt)
             Else
                 moPlottable.ParameterValue(lCnt) = moCopy.ParameterValue(lCnt)
@@ -303,11 +303,11 @@ Public Class frmPlottableSettings
         If mbParamSettingOnly Then Exit Sub
 
         If bRecalcAll Then
-            moPicture.RecalcChart(enuRecalcChart.ercFull, moPlot)
+            moPicture.RecalcChart(enuRecalcChart.enuRecalcChartAll, moPlot)
             moPlottable = CType(moPlot.GetChild(), CPlottableBase)
             ctlPlottableSettings.Plottable = moPlottable
         Else
-            moPicture.RecalcChart(enuRecalcChart.ercCheap, moPlot)
+            moPicture.RecalcChart(enuRecalcChart.enuRecalcChartRefresh, moPlot)
         End If
     End Sub
 
@@ -333,14 +333,14 @@ Public Class frmPlottableSettings
 
                 ' Symbol parameters send only their string and leave the numeric slot at 0; others
                 ' leave the string slot Nothing.
-                If (eParamTypes(lCnt) = enuParamType.eptSymbol) Then
+                If (eParamTypes(lCnt) = enuParamType.enuParamTypeString) Then
                     sParamValueStrings(lCnt) = moPlottable.ParameterValueString(lCnt)
                 Else
                     fValues(lCnt) = moPlottable.ParameterValue(lCnt)
                 End If
             Next
 
-            sProjectPath = GetProgIDFromName(moPlottable.Name, enuPlotType.eplIndicator, bIsVbProject)
+            sProjectPath = GetProgIDFromName(moPlottable.Name, enuPlotType.enuPlotTypeIndicator, bIsVbProject)
 
             If Not bIsVbProject Then
                 GetIndicatorInfo = False
@@ -398,7 +398,7 @@ Public Class frmPlottableSettings
         End Try
     End Sub
 
-    Private Sub frmPlottableSettings_Closing(sender As Object, e As CancelEventArgs)
+    Private Sub frmPlottableSettings_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         Dim sError As String = String.Empty
         Dim eResult As MsgBoxResult
 
@@ -449,7 +449,7 @@ Public Class frmPlottableSettings
             ' A negative index means the change is not tied to one parameter, so the recalc mode
             ' is left as it was.
             If nParam >= 0 Then
-                mbRecalcAll = (mbRecalcAll Or (moPlottable.ParameterType(nParam) = enuParamType.eptPrice Or moPlottable.ParameterType(nParam) = enuParamType.eptSymbol))
+                mbRecalcAll = (mbRecalcAll Or (moPlottable.ParameterType(nParam) = enuParamType.enuParamTypePlot Or moPlottable.ParameterType(nParam) = enuParamType.enuParamTypeString))
             End If
 
             RecalcPlot(mbRecalcAll)
