@@ -6,6 +6,15 @@ Imports Xunit
 Imports Xunit.Abstractions
 Imports Xunit.Sdk
 
+' File > Exit ends the program (Application.Exit): the start's tests run after every other class.
+<Assembly: TestCollectionOrderer("MelveNo.Tests.StartLastOrderer", "MelveNo.Tests")>
+Public Class StartLastOrderer
+    Implements ITestCollectionOrderer
+    Public Function OrderTestCollections(ByVal testCollections As IEnumerable(Of ITestCollection)) As IEnumerable(Of ITestCollection) Implements ITestCollectionOrderer.OrderTestCollections
+        Return testCollections.OrderBy(Function(c) c.DisplayName.EndsWith(".StartTests"))
+    End Function
+End Class
+
 ' Runs a class's tests by name, so the one that closes the program comes last.
 Public Class ByNameOrderer
     Implements ITestCaseOrderer
