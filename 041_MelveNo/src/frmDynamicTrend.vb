@@ -3,7 +3,6 @@ Imports DrasaDex
 Imports DrasaDex.modLocalize
 Imports DrasaDex.modOTError
 Imports DrasaDex.CIndicatorLibBase
-Imports DrasaDex.IDynamicTrend
 Imports OTUtility2016
 Imports OTUtility2016.modUtility
 
@@ -30,7 +29,7 @@ Public Class frmDynamicTrend
         Try
             moTempDynTrendMgr = oTempMgr
             moOrigDynTrendMgr = oOriginalMgr
-            moGridTrends = New CGrid(tdbDynamicTrends, CGrid.enuMultiSelect.flxExNone, False)
+            moGridTrends = New CGrid(tdbDynamicTrends, CGrid.enuMultiSelect.None, False)
             InitGrid()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
