@@ -38,6 +38,7 @@ Public Module modStart
         goSecurity.Initialize()
         goDataServer = New CDataServer
         goAnalyzeServer = New CAnalyzeServer
+        modUtilityMain.goBrokerManager = New OTBrokerageEngine2016.CBrokerManager
         goVotingEngineLib = New OTVotingEngine2016.CVotingEngineLib
         OTVotingEngine2016.CVotingEngineLib.LoadPlugins()
         Call New OTLanguage2016.CLanguageLib().InitSDK(OTVotingEngine2016.modSDK.gcolAllIndicators)
