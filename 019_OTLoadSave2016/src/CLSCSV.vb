@@ -189,6 +189,7 @@ Public Class CLSCSV
 	End Function
 
 	Private Shared Function DataFile(ByVal sDataPath As String, ByVal sSymbol As String) As String
+		If String.IsNullOrEmpty(gsPath) Then gsPath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("\"c, "/"c) ' the program's folder, as 044 keeps its data
 		If sDataPath = "" Then sDataPath = gsPath
 		Return Path.Combine(sDataPath.Replace("\"c, Path.DirectorySeparatorChar), sSymbol & FILE_EXT)
 	End Function

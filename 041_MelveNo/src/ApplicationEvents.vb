@@ -36,6 +36,11 @@ Public Module modStart
         goGlobals.Mode = enuMode.en_Init
         goSecurity = New CSecurity
         goSecurity.Initialize()
+        ' The exchanges and their trade periods (defaults as Edit > Exchange Info saves them), the data files' load/save object
+        Dim oTPMgr As New OTExchangeMgr2016.CTradePeriodMgr
+        oTPMgr.Initialize(AppPath() & OTMDB, goGlobals.goIni.LoadData(INI_SECT_OPTIONS, INI_ITEM_OPTIONS_DEFCOUNTRY, ""), goGlobals.goIni.LoadData(INI_SECT_OPTIONS, INI_ITEM_OPTIONS_DEFEXCHANGE, ""), goGlobals.goIni.LoadData(INI_SECT_OPTIONS, "CountrySymbolsDB", ""))
+        goTradePeriodMgr = oTPMgr
+        goGlobals.goLSCSVData = New OTLoadSave2016.CLSCSV
         goDataServer = New CDataServer
         goAnalyzeServer = New CAnalyzeServer
         goVotingEngineLib = New OTVotingEngine2016.CVotingEngineLib

@@ -36,8 +36,88 @@ Public Class CCoreLib
             Case enuCommandId.enuReloadAllData, enuCommandId.enuMenuReloadData
                 goChartBook.ReLoad(True, "")
             Case enuCommandId.enuCloseProfile
-                goChartBook.CloseCharts()
+                CloseProfile()
+            Case enuCommandId.enuOpenProfile, enuCommandId.enuSelectProfile
+                ' File > Open asks for the profile (no name given); a recent-profile item names it
+                Dim sProfile As String = If(TypeOf vParam Is String, CStr(vParam), AskProfileToOpen())
+                If sProfile <> "" Then OpenProfile(sProfile)
+            Case enuCommandId.enuNewProfile
+                NewProfile(If(TypeOf vParam Is String, CStr(vParam), InputBox(TL("Name of the new profile:"), TL("New Profile"))))
+            Case enuCommandId.enuFL_SetQuickChart
+                QuickChart(CStr(vParam))
         End Select
+    End Sub
+
+    Private Shared Function ProfilesFolder() As String
+        Return AppPath() & "\PROFILES"
+    End Function
+
+    ' The profiles (AppPath\PROFILES\<name>.otp) offered to File > Open
+    Private Function AskProfileToOpen() As String
+        IO.Directory.CreateDirectory(ProfilesFolder())
+        Using dlg As New OpenFileDialog
+            dlg.Title = TL("Open Profile")
+            dlg.InitialDirectory = ProfilesFolder()
+            dlg.Filter = TL("Profiles") & " (*.otp)|*.otp"
+            If dlg.ShowDialog(moMain) <> DialogResult.OK Then Return ""
+            Return IO.Path.GetFileNameWithoutExtension(dlg.FileName)
+        End Using
+    End Function
+
+    ' The current profile's charts saved and closed, its database let go
+    Private Sub CloseProfile()
+        If goProfile Is Nothing Then Exit Sub
+        goChartBook.SaveBook()
+        goChartBook.CloseCharts()
+        If goGlobals.gdbProfile IsNot Nothing Then goGlobals.gdbProfile.Close()
+        goGlobals.gdbProfile = Nothing
+        goProfile.Dispose()
+        goProfile = Nothing : goWorld = Nothing
+        moMain.Text = Application.ProductName
+        FLRefresh()
+    End Sub
+
+    ' Makes sName (AppPath\PROFILES\<name>.otp) the program's profile: its database, chart book, focus list and recent-profile menu
+    Public Function OpenProfile(ByVal sName As String) As Boolean
+        If Not IO.File.Exists(ProfilesFolder() & "\" & sName & ".otp") Then
+            MsgBox(TL("The profile '%1' does not exist.", sName), MsgBoxStyle.Exclamation)
+            Return False
+        End If
+        CloseProfile()
+        goProfile = New CProfile With {.Name = sName}
+        goWorld = goProfile
+        goGlobals.gdbProfile = goDBEngine().OpenDatabase(goProfile.ProfileDatabase)
+        moMain.AddNewProfileSelection()
+        moMain.SetProfileMenuSelections()
+        moMain.Text = Application.ProductName & " - " & sName
+        goChartBook.LoadBook(True, "")
+        FLRefresh()
+        Return True
+    End Function
+
+    ' A new stock profile of end-of-day data with an empty focus list, then opened
+    Public Function NewProfile(ByVal sName As String) As Boolean
+        If sName = "" OrElse Not CProfile.ValidateProfileName(sName) Then Return False
+        IO.Directory.CreateDirectory(ProfilesFolder())
+        Using oProfile As New CProfile With {.Name = sName}
+            oProfile.Create(enuProfileType.enuStocks, enuProfileMode.enuEOD)
+            Dim oDB As dao.Database = goDBEngine().OpenDatabase(oProfile.ProfileDatabase)
+            oDB.Execute("CREATE TABLE [FocusList] ([Symbol] TEXT(20), [Country] TEXT(50), [ExchangeName] TEXT(50), [Type] LONG)")
+            oDB.Close()
+        End Using
+        Return OpenProfile(sName)
+    End Function
+
+    ' The quick chart: the symbol's chart brought into view or opened, with country, exchange and type from the focus list
+    Private Sub QuickChart(ByVal sSymbol As String)
+        If goProfile Is Nothing OrElse sSymbol = "" Then Exit Sub
+        Dim atSymbols() As tSymbol = Nothing
+        Dim tSym As New tSymbol With {.sSymbol = sSymbol, .sCountry = "", .sExchange = "", .nSymbolType = goProfile.SymbolTypeEnum}
+        goProfile.GetProfileListSymbols("", atSymbols)
+        For Each t As tSymbol In atSymbols
+            If String.Compare(t.sSymbol, sSymbol, True) = 0 Then tSym = t
+        Next
+        goChartBook.ViewChart(tSym.sSymbol, tSym.sCountry, tSym.sExchange, tSym.nSymbolType)
     End Sub
 
     Public Sub CmdRequest(ByVal nCommand As enuCommandId, ByVal vParam As Object, ByVal nRequire As enuProcessRequire) Implements IOTProcessCallback.CmdRequest
@@ -147,6 +227,9 @@ Public Class CCoreLib
     End Sub
 
     Public Sub FLRefresh() Implements IOTProcessCallback.FLRefresh
+        For Each oForm As Form In Application.OpenForms
+            If TypeOf oForm Is frmFocusList Then CType(oForm, frmFocusList).RefreshList()
+        Next
     End Sub
 
     Public Function FLActiveListId() As String Implements IOTProcessCallback.FLActiveListId

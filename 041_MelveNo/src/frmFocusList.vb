@@ -23,6 +23,16 @@ Public Class frmFocusList
         Controls.Add(lstSymbols)
     End Sub
 
+    ' A symbol double-clicked is charted (the quick chart command)
+    Private Sub lstSymbols_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles lstSymbols.DoubleClick
+        If lstSymbols.SelectedItem IsNot Nothing Then goOTProcessCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, CStr(lstSymbols.SelectedItem), enuProcessRequire.None)
+    End Sub
+
+    Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
+        If Visible Then RefreshList()
+        MyBase.OnVisibleChanged(e)
+    End Sub
+
     ' Shows the symbols of the profile's focus list
     Public Sub RefreshList()
         lstSymbols.Items.Clear()
