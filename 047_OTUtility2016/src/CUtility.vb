@@ -113,4 +113,24 @@ Public Class CUtility
         Return Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
     End Function
 
+    ' A profile's results database (AppPath\Results\<profile>.otd): the orders and statistics the analysis and the
+    ' portfolio simulation write, handed out as goDBResults.
+    Private Shared Function ResultsPath(ByVal sProfile As String) As String
+        Return modAppUtils.AppPath & "\Results\" & sProfile & ".otd"
+    End Function
+
+    Public Sub SetDBResults(ByVal oDB As dao.Database)
+        If modUtility.moDBResults IsNot Nothing AndAlso modUtility.moDBResults IsNot oDB Then modUtility.moDBResults.Close()
+        modUtility.moDBResults = oDB
+    End Sub
+
+    Public Sub DeleteResults(ByVal sProfile As String)
+        If IO.File.Exists(ResultsPath(sProfile)) Then IO.File.Delete(ResultsPath(sProfile))
+    End Sub
+
+    Public Sub InitializeResults(ByVal sProfile As String)
+        IO.Directory.CreateDirectory(modAppUtils.AppPath & "\Results")
+        SetDBResults(goDBEngine().OpenDatabase(ResultsPath(sProfile)))
+    End Sub
+
 End Class
