@@ -9,8 +9,8 @@ Public Class TemplateTests
     End Sub
 
     ' A template saved with an indicator (Williams %R over 21 bars in the first indicator pane) and the stops,
-    ' opened again by another manager, applies to a chart's plot collection: the same plots, the indicator as a
-    ' new object with its settings, not the template's own.
+    ' opened again by another manager and applied to a chart: the chart's plots are the template's, the indicator
+    ' a new object with the saved settings, not the one the template was given.
     <Fact>
     Public Sub TemplateAppliedPutsItsPlotsOnTheChartsCollection()
         Dim sName As String = "T" & Guid.NewGuid.ToString("N")
@@ -24,17 +24,16 @@ Public Class TemplateTests
         oTemplate.SetPlots(colPlots)
         oTemplate.Save()
 
-        Dim oReopened As CChartTemplate = New CChartTemplateMgr().GetTemplate(sName, False)
-        Dim colChart As New CPlotTemplateCollectionCore
-        oReopened.GetPlots(colChart)
-        Assert.Equal(2, colChart.Count)
-        Dim oPlotted As CPlottableBase = CType(colChart.Item(0).Plottable, CPlottableBase)
+        Dim oChart As New CChart
+        oChart.Template = New CChartTemplateMgr().GetTemplate(sName, False)
+        Assert.Equal(2, oChart.Plots.Count)
+        Dim oPlotted As CPlottableBase = CType(oChart.Plots(0).GetChild(), CPlottableBase)
         Assert.IsType(Of OTIndi2016.CWILLR)(oPlotted)
         Assert.NotSame(oIndicator, oPlotted)
         Assert.Equal(21.0F, oPlotted.ParameterValue(0))
         Assert.Equal(&H123456, oPlotted.LineColor(0))
-        Assert.Equal(enuPCDChartZone.enuChartZonePlot1, colChart.Item(0).PlotArea)
-        Assert.Equal(enuPlotType.enuPlotTypeStops, colChart.Item(1).Type)
+        Assert.Equal(enuPCDChartZone.enuChartZonePlot1, oChart.Plots(0).PlotArea)
+        Assert.Equal(enuPlotType.enuPlotTypeStops, oChart.Plots(1).PlotType)
         Assert.Null(New CChartTemplateMgr().GetTemplate(sName & "x", False))
     End Sub
 
