@@ -42,6 +42,8 @@ Public Module modStart
         goTradePeriodMgr = oTPMgr
         goGlobals.goLSCSVData = New OTLoadSave2016.CLSCSV
         goDataServer = New CDataServer
+        goDataSymbolObject = New CSymbol
+        goVote = New OTVotingEngine2016.CStrategyManager
         goAnalyzeServer = New CAnalyzeServer
         goVotingEngineLib = New OTVotingEngine2016.CVotingEngineLib
         OTVotingEngine2016.CVotingEngineLib.LoadPlugins()

@@ -311,7 +311,7 @@ Partial Public Class CChart
     mtSymbolInfo = tSymbolInfo
     If goDataServer IsNot Nothing Then
       moRTData = goDataServer.GetReference(tSymbolInfo.sSymbol, tSymbolInfo.sCountry, tSymbolInfo.sExchange, tSymbolInfo.nSymbolType, Me)
-      If moRTData IsNot Nothing Then moDP = moRTData.DPObject(mnPeriodicity, mnCompression)
+      If moRTData IsNot Nothing Then moDP = CType(moRTData, OTProcess2016.CRTData).DP(mnPeriodicity, mnCompression) ' loaded from the data files when not yet
     End If
     If goAnalyzeServer IsNot Nothing Then moAnalyze = goAnalyzeServer.GetReference(tSymbolInfo.sSymbol, tSymbolInfo.sCountry, tSymbolInfo.sExchange, tSymbolInfo.nSymbolType, Me)
     ReplotAll()
@@ -464,7 +464,7 @@ Partial Public Class CChart
     Get
       If nPeriodicity = mnPeriodicity AndAlso nCompression = mnCompression Then Return moDP
       If moRTData Is Nothing Then Return Nothing
-      Return moRTData.DPObject(nPeriodicity, nCompression)
+      Return CType(moRTData, OTProcess2016.CRTData).DPObject(nPeriodicity, nCompression)
     End Get
   End Property
 
@@ -477,7 +477,7 @@ Partial Public Class CChart
     If nPeriodicity = mnPeriodicity AndAlso nCompression = mnCompression Then Exit Sub
     mnPeriodicity = nPeriodicity : mnCompression = nCompression
     If moRTData IsNot Nothing Then
-      moDP = moRTData.DPObject(nPeriodicity, nCompression)
+      moDP = CType(moRTData, OTProcess2016.CRTData).DP(nPeriodicity, nCompression)
       ReplotAll()
     End If
     SetDirty("PeriodicityCompression")

@@ -73,11 +73,11 @@ Public Class CCoreLib
         goGlobals.gdbProfile = Nothing
         goProfile.Dispose()
         goProfile = Nothing : goWorld = Nothing
-        moMain.Text = Application.ProductName
+        moMain.Redraw()
         FLRefresh()
     End Sub
 
-    ' Makes sName (AppPath\PROFILES\<name>.otp) the program's profile: its database, chart book, focus list and recent-profile menu
+    ' Makes sName (AppPath\PROFILES\<name>.otp) the program's profile: its database, strategies, chart book, focus list and recent-profile menu
     Public Function OpenProfile(ByVal sName As String) As Boolean
         If Not IO.File.Exists(ProfilesFolder() & "\" & sName & ".otp") Then
             MsgBox(TL("The profile '%1' does not exist.", sName), MsgBoxStyle.Exclamation)
@@ -87,22 +87,30 @@ Public Class CCoreLib
         goProfile = New CProfile With {.Name = sName}
         goWorld = goProfile
         goGlobals.gdbProfile = goDBEngine().OpenDatabase(goProfile.ProfileDatabase)
+        goVote.LoadStrategies(goProfile.ProfileDatabase, goProfile.ProfileMode, Nothing, False)
+        ' The profile's data period, the charts' main one: its end-of-day bars (no list of data periods is stored with a profile yet)
+        goVote.ClearPeriods()
+        goVote.AddPeriod(New CPeriod(enuPeriodicity.enuPeriodDaily, 1, enuPeriodicity.enuPeriodDaily, 1, String.Empty))
+        goGlobals.MainPeriodicity = enuPeriodicity.enuPeriodDaily : goGlobals.MainCompression = 1
         moMain.AddNewProfileSelection()
         moMain.SetProfileMenuSelections()
-        moMain.Text = Application.ProductName & " - " & sName
+        moMain.Redraw()
         goChartBook.LoadBook(True, "")
         FLRefresh()
         Return True
     End Function
 
-    ' A new stock profile of end-of-day data with an empty focus list, then opened
+    ' A new stock profile of end-of-day data with an empty focus list (and confirm list), then opened
     Public Function NewProfile(ByVal sName As String) As Boolean
         If sName = "" OrElse Not CProfile.ValidateProfileName(sName) Then Return False
         IO.Directory.CreateDirectory(ProfilesFolder())
         Using oProfile As New CProfile With {.Name = sName}
             oProfile.Create(enuProfileType.enuStocks, enuProfileMode.enuEOD)
             Dim oDB As dao.Database = goDBEngine().OpenDatabase(oProfile.ProfileDatabase)
-            oDB.Execute("CREATE TABLE [FocusList] ([Symbol] TEXT(20), [Country] TEXT(50), [ExchangeName] TEXT(50), [Type] LONG)")
+            For Each sTable As String In {"FocusList", "ConfirmList"}
+                oDB.Execute("CREATE TABLE [" & sTable & "] ([Symbol] TEXT(20), [Country] TEXT(50), [ExchangeName] TEXT(50), [Type] LONG)")
+                oDB.Execute("CREATE INDEX [" & sTable & "_SymbolKey] ON [" & sTable & "] ([Symbol])")
+            Next
             oDB.Close()
         End Using
         Return OpenProfile(sName)

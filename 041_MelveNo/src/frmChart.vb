@@ -17,6 +17,12 @@ Partial Public Class frmChart
     ''' </summary>
     Private mbRaiseActivateEvent As Boolean = True
 
+    ' A chart is a child window of the main window (as ShowVB6 shows one), tiled and listed there
+    Public Sub New()
+        InitializeComponent()
+        If gmdiMain IsNot Nothing Then MdiParent = gmdiMain
+    End Sub
+
     ' pass along to ctl
     Private Sub ctlChart_TitleChanged(ByVal sTitle As String) Handles mctlChart.TitleChanged
 
