@@ -80,6 +80,8 @@ Public Class ServerTests
         Return oServer.EndLogin(oServer.BeginLogin({1}, {2}, "trader", "MelveNo", "1", "1", ProtocolInfo.CurrentVersion.ToString(), "os", True, "", Nothing, Nothing))
     End Function
 
+    ' The stand-in hosts stay open until the test process ends: closing one lets Mono's WCF listener
+    ' thread set a disposed wait handle, which kills the process.
     <Fact>
     Public Sub PortfolioClientConnectsLogsInAndHearsTheHeartBeat()
         Dim oAddress = FreeAddress("OmniVestServer")
@@ -98,7 +100,6 @@ Public Class ServerTests
                 Assert.True(oClient.Beat.WaitOne(10000))
             Finally
                 oChannel.Abort()
-                oHost.Abort()
             End Try
         End Using
     End Sub
@@ -124,7 +125,6 @@ Public Class ServerTests
                 Assert.Equal("Trend-Daily", Login(oServer).StrategiesOwned.Single().Name)
             Finally
                 oChannel.Abort()
-                oHost.Abort()
             End Try
         End Using
     End Sub
@@ -143,7 +143,6 @@ Public Class ServerTests
                 Assert.Equal(StrategyRunnerService.NotEntitled, oSession.ErrorMessage)
             Finally
                 oChannel.Abort()
-                oHost.Abort()
             End Try
         End Using
     End Sub
