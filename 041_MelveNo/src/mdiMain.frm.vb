@@ -558,4 +558,23 @@ Partial Public Class mdiMain
 
 #End Region
 
+    '****
+    '   The Strategy Finder menu was clicked. The strategy wizard opens over the open profile's data.
+    '***
+    Private Sub mnuStrategyFinder_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuStrategyFinder.Click
+
+        Dim lsInfoPtr As String = String.Empty
+
+        Try
+
+            Dim oWizard As New OTStrategyWizard2016.CStrategyFinderLib
+            oWizard.Init()
+            oWizard.DisplayWizard(goProfile.IsEODProfile)
+
+        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), lsInfoPtr)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.CrLf & ControlChars.CrLf & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.CrLf & lsInfoPtr, True)
+        End Try
+
+    End Sub
+
 End Class

@@ -121,6 +121,29 @@ Public Class StartTests
         Assert.Equal(12.25F, CType(oChart.Chart.DP, CNSDPBase).Close(2))
     End Sub
 
+    ' The Strategy Finder item (shown through IOTProcessStatus) opens 030's wizard over the open profile; behind the
+    ' refusing licence gate its statistics lack the profit-factor columns
+    <Fact>
+    Public Sub F_StrategyFinderOpensTheWizardBehindItsLicenceGate()
+        Assert.True(WaitFor(Function() OTUtility2016.modUtilityMain.goProfile IsNot Nothing))
+        Dim asColumns As String() = Nothing
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 Dim oWizard As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().FullName = "OTStrategyWizard2016.frmStrategyFinder")
+                                 If oWizard Is Nothing OrElse Not oWizard.Visible Then Exit Sub
+                                 tmr.Stop()
+                                 Dim oExpt As Object = oWizard.GetType().GetField("moExperiment", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(oWizard)
+                                 asColumns = CType(CType(oExpt, OTStrategyWizard2016.CExperiment).mdtStatistics.Columns.Cast(Of Data.DataColumn).Select(Function(c) c.ColumnName).ToArray(), String())
+                                 oWizard.Close()
+                             End Sub
+        tmr.Start()
+        moMain.mnuStrategyFinderVisible = True
+        Click("mnuStrategyFinder")
+        tmr.Dispose()
+        Assert.Contains("BT ROI", asColumns)
+        Assert.DoesNotContain("BT Profit Factor", asColumns)
+    End Sub
+
     <Fact>
     Public Sub Z_FileExitClosesTheProgram()
         Click("mnuFileExit")
