@@ -46,6 +46,7 @@ Public Module modStart
         goVote = New OTVotingEngine2016.CStrategyManager
         goAnalyzeServer = New CAnalyzeServer
         modUtilityMain.goBrokerManager = New OTBrokerageEngine2016.CBrokerManager
+        goGlobals.goOptionsDataManager = New OTOptionsData.COptionsDataManager
         goVotingEngineLib = New OTVotingEngine2016.CVotingEngineLib
         OTVotingEngine2016.CVotingEngineLib.LoadPlugins()
         Call New OTLanguage2016.CLanguageLib().InitSDK(OTVotingEngine2016.modSDK.gcolAllIndicators)

@@ -85,19 +85,6 @@ Public Class StartTests
         Assert.EndsWith("_Help.chm", modHtmlHelp.LastHelpTarget)
     End Sub
 
-    ' Every member answers its type's default: no options data, no brokerage (neither has an implementation yet)
-    Private Class Nothing_(Of T)
-        Inherits Runtime.Remoting.Proxies.RealProxy
-        Public Sub New()
-            MyBase.New(GetType(T))
-        End Sub
-        Public Overrides Function Invoke(ByVal oMsg As Runtime.Remoting.Messaging.IMessage) As Runtime.Remoting.Messaging.IMessage
-            Dim oCall As Runtime.Remoting.Messaging.IMethodCallMessage = CType(oMsg, Runtime.Remoting.Messaging.IMethodCallMessage)
-            Dim oType As Type = CType(oCall.MethodBase, MethodInfo).ReturnType
-            Return New Runtime.Remoting.Messaging.ReturnMessage(If(oType.IsValueType AndAlso oType IsNot GetType(Void), Activator.CreateInstance(oType), Nothing), Nothing, 0, oCall.LogicalCallContext, oCall)
-        End Function
-    End Class
-
     ' File > New's command makes the profile (AppPath\PROFILES\<name>.otp) and opens it: title, recent-profile menu;
     ' a focus-list symbol's quick chart then opens a chart window over the bars of its data file
     <Fact>
@@ -112,8 +99,6 @@ Public Class StartTests
         IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQX.csv"), {"Date,Open,High,Low,Close,Volume,OpenInt",
             "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0", "01/07/2021,11.75,12.5,11,12.25,1200,0"})
         OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] VALUES ('QQX', 'US', 'NYSE', 1)")
-        OTUtility2016.modUtilityMain.goGlobals.goOptionsDataManager = CType(New Nothing_(Of IOptionsDataManager)().GetTransparentProxy(), IOptionsDataManager)
-        OTUtility2016.modUtilityMain.goBrokerManager = CType(New Nothing_(Of IBrokerManager)().GetTransparentProxy(), IBrokerManager)
         OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, "QQX", enuProcessRequire.None)
         Assert.True(WaitFor(Function() moMain.MdiChildren.OfType(Of frmChart).Any(Function(f) f.Symbol = "QQX")))
         Dim oChart As frmChart = moMain.MdiChildren.OfType(Of frmChart).First(Function(f) f.Symbol = "QQX")
