@@ -48,8 +48,10 @@ Public Class CPatternManager
         Next
     End Sub
 
-    ' The chart keeps a column for the Fibonacci levels of a term when a Fibonacci pattern is loaded.
+    ' The chart keeps a column for the Fibonacci levels of a term when a Fibonacci pattern is loaded (and
+    ' the patterns are shown: behind the licence gate of PlotPatterns).
     Public Function FibonacciEnabled(ByVal nTerm As enuTerm) As Boolean
+        If Not (goSecurity.AuthorizedPatterns Or goSecurity.AuthorizedCPRM3) Then Return False
         For Each sName As String In gcolPatterns.Keys
             If sName.IndexOf("Fibonacci", StringComparison.OrdinalIgnoreCase) >= 0 Then Return True
         Next

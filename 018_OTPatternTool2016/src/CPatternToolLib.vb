@@ -53,7 +53,7 @@ Public Class CPatternToolLib
         Try
 
             ' Raises -1 when bErrorHasBeenSolved is True, otherwise -2.
-            Call Err.Raise(CInt(IIf(bErrorHasBeenSolved, -1, -2)), "CReportingEngineLib.TestErrorHandling", "Testing error handling")
+            Call Err.Raise(CInt(IIf(bErrorHasBeenSolved, -1, -2)), "CPatternToolLib.TestErrorHandling", "Testing error handling")
 
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sFGEUnmanagedStack)
 

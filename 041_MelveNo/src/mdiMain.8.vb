@@ -69,6 +69,22 @@ Partial Public Class mdiMain
 
     End Sub
 
+    ' No COM here: a ProgId names a class (by its ProgId attribute or full name) of the libraries beside the program.
+    Private Shared Function CreateObject(ByVal sProgId As String) As Object
+        For Each sFile As String In IO.Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.dll")
+            Dim atTypes() As Type = {}
+            Try
+                atTypes = Reflection.Assembly.LoadFrom(sFile).GetExportedTypes()
+            Catch ex As Exception When TypeOf ex Is BadImageFormatException OrElse TypeOf ex Is IO.IOException OrElse TypeOf ex Is TypeLoadException
+            End Try
+            For Each t As Type In atTypes
+                Dim oProgId As ProgIdAttribute = CType(Attribute.GetCustomAttribute(t, GetType(ProgIdAttribute)), ProgIdAttribute)
+                If String.Equals(If(oProgId Is Nothing, t.FullName, oProgId.Value), sProgId, StringComparison.OrdinalIgnoreCase) Then Return Activator.CreateInstance(t)
+            Next
+        Next
+        Throw New Exception("Cannot create ActiveX component '" & sProgId & "'.")
+    End Function
+
     Private Sub mnuDebugStrategyModified_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDebugStrategyModified.Click
 
         Const cProcName As String = "mnuDebugStrategyModified_Click"
