@@ -26,12 +26,17 @@ Friend Class frmPatternTool
     End Sub
 
     Private Sub cmdFind_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdFind.Click
-        lvwFound.Items.Clear()
-        Dim oDP As COTDPBase = TryCast(moWalk.GetDP(txtSymbol.Text, "", "", enuSymbolType.enuSymbolTypeStock), COTDPBase)
-        If oDP Is Nothing Then Exit Sub
-        For Each tPattern As TypePatternInfo In goPatternMgr.FindPatterns(oDP).GetPatternCollection()
-            lvwFound.Items.Add(New ListViewItem(New String() {tPattern.sPattern, tPattern.dDate.ToShortDateString(), tPattern.nStrength.ToString(), tPattern.nDirection.ToString()}))
-        Next
+        Dim sNFE As String = String.Empty
+        Try
+            lvwFound.Items.Clear()
+            Dim oDP As COTDPBase = TryCast(moWalk.GetDP(txtSymbol.Text, "", "", enuSymbolType.enuSymbolTypeStock), COTDPBase)
+            If oDP Is Nothing Then Exit Sub
+            For Each tPattern As TypePatternInfo In goPatternMgr.FindPatterns(oDP).GetPatternCollection()
+                lvwFound.Items.Add(New ListViewItem(New String() {tPattern.sPattern, tPattern.dDate.ToShortDateString(), tPattern.nStrength.ToString(), tPattern.nDirection.ToString()}))
+            Next
+        Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNFE)
+            modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNFE, True)
+        End Try
     End Sub
 
 End Class
