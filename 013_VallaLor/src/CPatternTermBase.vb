@@ -22,20 +22,18 @@ Public MustInherit Class CPatternTermBase
     Public Overrides Function FindPatterns(ByVal oDP As CNSDPBase) As TypePatternResult()
         Dim colFound As New List(Of TypePatternResult)
         For i As Integer = 1 To oDP.NumRec - 1
-            Dim tFind As New TypePatternResult With {.nRecord = i}
-            Dim nTerms, nBest As Integer
-            nTerms = 0 : nBest = 0
+            Dim colTerms As New List(Of TypePatternResult)
             For Each n As Integer In Terms
                 If i < n Then Continue For
                 Dim nDirection As enuPatternDirection
                 Dim nStrength As Integer
                 Dim sPattern As String = FindAt(oDP, i, n, nDirection, nStrength)
-                If Len(sPattern) = 0 Then Continue For
-                nTerms += 1
-                If nStrength > nBest Then nBest = nStrength : tFind.sPattern = sPattern : tFind.nDirection = nDirection
+                If Len(sPattern) > 0 Then colTerms.Add(New TypePatternResult With {.sPattern = sPattern, .nRecord = i, .nDirection = nDirection, .nStrength = CType(nStrength, enuPatternPower)})
             Next
-            If nTerms = 0 Then Continue For
-            tFind.nStrength = CType(Math.Min(nBest + nTerms - 1, 5), enuPatternPower)
+            If colTerms.Count = 0 Then Continue For
+            ' The strongest find, one stronger for each other term that finds the same direction.
+            Dim tFind As TypePatternResult = colTerms.OrderByDescending(Function(t) t.nStrength).First()
+            tFind.nStrength = CType(Math.Min(tFind.nStrength + colTerms.FindAll(Function(t) t.nDirection = tFind.nDirection).Count - 1, 5), enuPatternPower)
             colFound.Add(tFind)
         Next
         Return colFound.ToArray()
