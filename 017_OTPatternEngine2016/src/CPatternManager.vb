@@ -88,9 +88,11 @@ Public Class CPatternManager
     End Function
 
     ' Marks, on the chart's price pane, each find from dStartDate to dEndDate that passes nPower (of
-    ' pattern sPatternName alone when one is named): a line over the bar, green long, red short.
+    ' pattern sPatternName alone when one is named): a line over the bar, green long, red short. A
+    ' template that leaves the power to the toolbar takes the pattern power toolbar's.
     Public Sub PlotPatterns(ByVal sProfile As String, ByVal oDP As COTDPBase, ByVal oIndicatorLib As OTIndi2016.CIndicatorLib, ByVal oSystemPlot As IOTSystemPlotEx, ByVal nPower As enuPatternPower, ByVal dStartDate As Date, ByVal dEndDate As Date, ByVal sPatternName As String, ByVal sPatternKey As String)
         If Not (goSecurity.AuthorizedPatterns Or goSecurity.AuthorizedCPRM3) Then Exit Sub
+        If nPower = enuPatternPower.enuPatternPowerToolbarDefined Then nPower = OTToolbars2016.modMain.goToolBars.TB.PatternPower
         Dim oPlot As CSystemPlotBase = TryCast(oSystemPlot, CSystemPlotBase)
         If oPlot Is Nothing OrElse oDP Is Nothing OrElse oDP.NumRec = 0 Then Exit Sub
         For Each tPattern As TypePatternInfo In FindPatterns(oDP).GetPatternCollection()
