@@ -199,11 +199,19 @@ Public Class CBrokerManager
 		End Get
 	End Property
 
+	' The portfolio window (040): the brokers, the default broker's accounts and positions, and its order entry
+	Public Sub ShowAccountInfo() Implements IBrokerManager.ShowAccountInfo, IBrokerManager.ShowPositionInfo, IBrokerManager.ShowOrderInfo, IBrokerManager.UpdatePortfolio
+		OTBrokerageUI2016.frmPortfolio.ShowPortfolio(Me)
+	End Sub
+
+	' The broker settings: which broker is the default one and its connection, in the same window
+	Public Function EditSettings() As Boolean Implements IBrokerManager.EditSettings
+		OTBrokerageUI2016.frmPortfolio.ShowPortfolio(Me)
+		Return True
+	End Function
+
 #Region "Not called by any job yet"
 	Public Function GenerateReport(oDPMgr As IOTDPMgr, nReportType As enuReportTypes, sAccountName As String, dBeginDate As Date, dEndDate As Date, bShortTerm As Boolean, bPrint As Boolean) As Boolean Implements IBrokerManager.GenerateReport
-		Throw New NotSupportedException()
-	End Function
-	Public Function EditSettings() As Boolean Implements IBrokerManager.EditSettings
 		Throw New NotSupportedException()
 	End Function
 	Public Sub EditEliteTraderSettings() Implements IBrokerManager.EditEliteTraderSettings
@@ -218,15 +226,6 @@ Public Class CBrokerManager
 	Public Function HasTradeKing() As Boolean Implements IBrokerManager.HasTradeKing
 		Throw New NotSupportedException()
 	End Function
-	Public Sub ShowAccountInfo() Implements IBrokerManager.ShowAccountInfo
-		Throw New NotSupportedException()
-	End Sub
-	Public Sub ShowPositionInfo() Implements IBrokerManager.ShowPositionInfo
-		Throw New NotSupportedException()
-	End Sub
-	Public Sub ShowOrderInfo() Implements IBrokerManager.ShowOrderInfo
-		Throw New NotSupportedException()
-	End Sub
 	Public Sub SynchOpenPositions() Implements IBrokerManager.SynchOpenPositions
 		Throw New NotSupportedException()
 	End Sub
@@ -234,9 +233,6 @@ Public Class CBrokerManager
 		Throw New NotSupportedException()
 	End Sub
 	Public Sub ImportPortfolio(sPortfolioDBPath As String, sOTDBPath As String) Implements IBrokerManager.ImportPortfolio
-		Throw New NotSupportedException()
-	End Sub
-	Public Sub UpdatePortfolio() Implements IBrokerManager.UpdatePortfolio
 		Throw New NotSupportedException()
 	End Sub
 	Public Sub ShowNotifications() Implements IBrokerManager.ShowNotifications

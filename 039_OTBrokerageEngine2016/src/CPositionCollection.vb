@@ -88,6 +88,10 @@ Public Class CPositionCollection
 		Throw New NotSupportedException()
 	End Function
 	Public ReadOnly Property SubPositions As List(Of IPosition) Implements IPositionCollection.SubPositions
+		Get
+			Return moManagers.SelectMany(Function(m) m.Positions).ToList()
+		End Get
+	End Property
 	Public ReadOnly Property SubPositionsVB6 As IPosition() Implements IPositionCollection.SubPositionsVB6
 	Public ReadOnly Property SubPositionsByAccountVB6(ByVal sAccountName As String) As IPosition() Implements IPositionCollection.SubPositionsByAccountVB6
 		Get

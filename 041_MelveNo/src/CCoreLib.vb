@@ -45,6 +45,10 @@ Public Class CCoreLib
                 NewProfile(If(TypeOf vParam Is String, CStr(vParam), InputBox(TL("Name of the new profile:"), TL("New Profile"))))
             Case enuCommandId.enuFL_SetQuickChart
                 QuickChart(CStr(vParam))
+            Case enuCommandId.enuUpdatePortfolio
+                goBrokerManager.UpdatePortfolio()
+            Case enuCommandId.enuMDI_ViewBrokerageSettings
+                goBrokerManager.EditSettings()
         End Select
     End Sub
 

@@ -6,7 +6,7 @@ Imports OTUtility2016
 
 ' The toolbars' side of the main window: what 028's toolbar buttons execute (INSToolbarExecute) and what they
 ' read of the window (INSToolbarsInfo), over mdiMain, the command processor and the chart book.
-' Buttons whose job belongs to a part not in the build yet (brokerage, chart date, drawing) do nothing.
+' Buttons whose job belongs to a part not in the build yet (chart date, drawing) do nothing.
 Public Class CToolbarExecute
     Implements INSToolbarExecute, INSToolbarsInfo
 
@@ -27,8 +27,10 @@ Public Class CToolbarExecute
     Public Sub AdvanceDate() Implements INSToolbarExecute.AdvanceDate
     End Sub
     Public Sub BrokerageEnterLong() Implements INSToolbarExecute.BrokerageEnterLong
+        goBrokerManager.ShowOrderInfo()
     End Sub
     Public Sub BrokerageEnterShort() Implements INSToolbarExecute.BrokerageEnterShort
+        goBrokerManager.ShowOrderInfo()
     End Sub
     Public Sub BrokerageClosePosition() Implements INSToolbarExecute.BrokerageClosePosition
     End Sub
@@ -43,6 +45,7 @@ Public Class CToolbarExecute
         Cmd(enuCommandId.enuEditEliteTraderSettings)
     End Sub
     Public Sub BrokerageSelectBroker(ByVal sBroker As String) Implements INSToolbarExecute.BrokerageSelectBroker
+        goBrokerManager.SetDefaultBroker(sBroker, True, "")
     End Sub
 
     Public Sub ChartBookNewTab(ByVal sCaption As String) Implements INSToolbarExecute.ChartBookNewTab

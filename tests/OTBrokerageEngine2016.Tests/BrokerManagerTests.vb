@@ -1,5 +1,6 @@
 Imports DrasaDex
 Imports OTBrokerageEngine2016
+Imports OTBrokerageUI2016
 Imports Xunit
 
 Public Class BrokerManagerTests
@@ -27,6 +28,25 @@ Public Class BrokerManagerTests
         Finally
             oManager.Dispose()
         End Try
+    End Sub
+
+    ' View > Portfolio / the toolbar's order buttons: the manager's order window connects the paper broker, adds an account and places an order that shows as its position.
+    <Fact>
+    Public Sub OrderFromTheOrderWindow_ShowsAsPosition()
+        Dim oManager As IBrokerManager = New CBrokerManager
+        oManager.ShowOrderInfo()
+        Using frm As frmPortfolio = frmPortfolio.ShowPortfolio(oManager)
+            frm.cmdConnect.PerformClick()
+            frm.txtAccount.Text = "Main"
+            frm.cmdAddAccount.PerformClick()
+            frm.txtSymbol.Text = "dell"
+            frm.cmbAction.SelectedItem = IOrder.enuOrderAction.enuSellShort
+            frm.txtQuantity.Text = "30"
+            frm.cmdPlace.PerformClick()
+            Assert.Equal(30.0F, oManager.DefaultBroker.OpenPositionCollection.Position("Main", "DELL", "", "", enuSymbolType.enuSymbolTypeStock)("DELL", enuSymbolType.enuSymbolTypeStock).PendingSellQuantity)
+            Assert.Equal({"Main", "DELL", "0", "0", "30"}, frm.lvPositions.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(o) o.Text))
+        End Using
+        oManager.Dispose()
     End Sub
 
 End Class
