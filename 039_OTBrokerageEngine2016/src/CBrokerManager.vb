@@ -210,6 +210,20 @@ Public Class CBrokerManager
 		Return True
 	End Function
 
+	' TradeView, the strategy-runner server's trader community (046): a session for the default account, opened at the
+	' address of the program's StrategyRunnerServerAddress setting; a message tells whether it started or the server's refusal.
+	Public Sub ShowTradeViewUI(oParent As System.Windows.Forms.IWin32Window) Implements IBrokerManager.ShowTradeViewUI
+		Dim oChannel As New StrategyRunner.StrategyRunnerServerChannel(New ServiceModel.InstanceContext(New CTradeViewCallback), New ServiceModel.NetTcpBinding(ServiceModel.SecurityMode.None), New ServiceModel.EndpointAddress(Configuration.ConfigurationManager.AppSettings("StrategyRunnerServerAddress")))
+		Try
+			Dim sAccount As String = If(moDefaultClient?.DefaultAccount Is Nothing, "", moDefaultClient.DefaultAccount.AccountName)
+			Dim oResult As OmniVest.OmniVestResult = oChannel.Server.EndStartTradeViewSession(oChannel.Server.BeginStartTradeViewSession(sAccount, False, Nothing, Nothing))
+			If oResult.Success Then oResult = oChannel.Server.EndGetTradeViewTradersData(oChannel.Server.BeginGetTradeViewTradersData(Nothing, Nothing))
+			System.Windows.Forms.MessageBox.Show(oParent, If(oResult.Success, TL("TradeView session started."), TL("The TradeView server refused: %1", oResult.ErrorMessage)), TL("TradeView"))
+		Finally
+			oChannel.Abort()
+		End Try
+	End Sub
+
 #Region "Not called by any job yet"
 	Public Function GenerateReport(oDPMgr As IOTDPMgr, nReportType As enuReportTypes, sAccountName As String, dBeginDate As Date, dEndDate As Date, bShortTerm As Boolean, bPrint As Boolean) As Boolean Implements IBrokerManager.GenerateReport
 		Throw New NotSupportedException()
@@ -274,9 +288,6 @@ Public Class CBrokerManager
 	Public Function AccountTradedIntoElite(sAccount As String) As Boolean Implements IBrokerManager.AccountTradedIntoElite
 		Throw New NotSupportedException()
 	End Function
-	Public Sub ShowTradeViewUI(oParent As System.Windows.Forms.IWin32Window) Implements IBrokerManager.ShowTradeViewUI
-		Throw New NotSupportedException()
-	End Sub
 	Public ReadOnly Property GlobalFulcrumManager As IFulcrumManager Implements IBrokerManager.GlobalFulcrumManager
 		Get
 			Throw New NotSupportedException()
