@@ -8,6 +8,8 @@ Public Class CAlertManager
 	Private ReadOnly moAnalyzeManager As IAnalyzeManager
 	Private ReadOnly moOTUtility As IOTUtility
 	Private ReadOnly msDBPath As String
+	Private ReadOnly moAlerts As New List(Of IAlert)
+	Private mfrmAlerts As OTBrokerageUI2016.frmAlerts
 
 	Public Sub New(oDataManager As IDataManager, oAnalyzeManager As IAnalyzeManager, oOTUtility As IOTUtility, sDBPath As String)
 		moDataManager = oDataManager : moAnalyzeManager = oAnalyzeManager : moOTUtility = oOTUtility : msDBPath = sDBPath
@@ -40,11 +42,13 @@ Public Class CAlertManager
 	Public Sub RemoveAlert(nAlertID As Integer, bRemoveChart As Boolean) Implements IAlertManager.RemoveAlert
 		Throw New NotSupportedException()
 	End Sub
+	' The alerts window (040) over the alerts this manager holds
 	Public Sub ViewAlerts() Implements IAlertManager.ViewAlerts
-		Throw New NotSupportedException()
+		If mfrmAlerts Is Nothing OrElse mfrmAlerts.IsDisposed Then mfrmAlerts = New OTBrokerageUI2016.frmAlerts
+		mfrmAlerts.ShowAlerts(moAlerts)
 	End Sub
 	Public Sub HideAlerts() Implements IAlertManager.HideAlerts
-		Throw New NotSupportedException()
+		If mfrmAlerts IsNot Nothing Then mfrmAlerts.Close()
 	End Sub
 	Public Sub ImportAlerts(sPortfolioDBPath As String, sOTDBPath As String) Implements IAlertManager.ImportAlerts
 		Throw New NotSupportedException()

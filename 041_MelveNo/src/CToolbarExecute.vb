@@ -40,6 +40,7 @@ Public Class CToolbarExecute
         Cmd(enuCommandId.enuUpdatePortfolio)
     End Sub
     Public Sub BrokerageViewAlerts() Implements INSToolbarExecute.BrokerageViewAlerts
+        goBrokerManager.AlertManager.ViewAlerts()
     End Sub
     Public Sub BrokerageViewEliteTraderSettings() Implements INSToolbarExecute.BrokerageViewEliteTraderSettings
         Cmd(enuCommandId.enuEditEliteTraderSettings)
