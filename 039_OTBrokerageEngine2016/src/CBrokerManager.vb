@@ -12,6 +12,9 @@ Public Class CBrokerManager
 	Private Const PAPER_BROKER As String = "Paper"
 	Private Const LAB_PAPER_BROKER As String = "Paper-LabMode"
 	Private Const GAME_PAPER_BROKER As String = "Paper-GameMode"
+	' the personal paper broker's account while it has none (the brokerage toolbar shows the default account)
+	Private Const PAPER_ACCOUNT As String = "Paper Account"
+	Private Const PAPER_ACCOUNT_CASH As Double = 100000
 	' the chart's broker (chevron) column, in pixels, while a broker is connected
 	Private Const CHEVRON_AREA_WIDTH As Integer = 60
 
@@ -48,6 +51,8 @@ Public Class CBrokerManager
 		mcolBrokers.AddClient(LAB_PAPER_BROKER, New OTNirvanaBroker2016.CPaperClient(moDataManager, moAnalyzeManager, moOTUtility, moTradePlanMgr, moNotifyManager, moBrokerageDB, frmSynch, LAB_PAPER_BROKER, enuMode.LAB_MODE, False))
 		mcolBrokers.AddClient(GAME_PAPER_BROKER, New OTNirvanaBroker2016.CPaperClient(moDataManager, moAnalyzeManager, moOTUtility, moTradePlanMgr, moNotifyManager, moBrokerageDB, frmSynch, GAME_PAPER_BROKER, enuMode.GAME_MODE, False))
 		moLabControl = New CLabControl(moDataManager, moAnalyzeManager, mcolBrokers.Client(LAB_PAPER_BROKER), moOTUtility, moNotifyManager, moAlertManager, moBrokerageDB)
+		Dim sError As String = ""
+		If mcolBrokers.Client(PAPER_BROKER).DefaultAccount Is Nothing Then mcolBrokers.Client(PAPER_BROKER).AddAccount(PAPER_ACCOUNT, PAPER_ACCOUNT, PAPER_ACCOUNT_CASH, Nothing, 1, True, Now, sError)
 		moGameControl = New CGameControl(moDataManager, moAnalyzeManager, mcolBrokers.Client(GAME_PAPER_BROKER), moOTUtility, moNotifyManager, moBrokerageDB)
 		If oOTBrokerNotify IsNot Nothing Then
 			For Each oClient In mcolBrokers.Clients

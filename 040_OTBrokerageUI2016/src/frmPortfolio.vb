@@ -2,8 +2,8 @@ Imports System.Windows.Forms
 Imports DrasaDex
 
 ' The portfolio window of the brokerage UI in its plainest form (the library's own forms are not in the files):
-' the broker manager's brokers (select and connect), the default broker's accounts and open positions, and a
-' market order for a symbol placed on the default account. Shown by the broker manager's Show*Info and EditSettings.
+' the broker manager's brokers (select and connect), the default broker's accounts (an account added becomes the
+' default one) and open positions, and a market order for a symbol placed on the default account. Shown by the broker manager's Show*Info and EditSettings.
 Public Class frmPortfolio
     Inherits Form
 
@@ -86,7 +86,7 @@ Public Class frmPortfolio
 
     Private Sub cmdAddAccount_Click(sender As Object, e As EventArgs)
         Dim sError As String = ""
-        If Not moManager.DefaultBroker.AddAccount(txtAccount.Text, txtAccount.Text, Val(txtCash.Text), Nothing, 1, False, Now, sError) Then lblStatus.Text = sError
+        If Not moManager.DefaultBroker.AddAccount(txtAccount.Text, txtAccount.Text, Val(txtCash.Text), Nothing, 1, True, Now, sError) Then lblStatus.Text = sError
         RefreshPortfolio()
     End Sub
 

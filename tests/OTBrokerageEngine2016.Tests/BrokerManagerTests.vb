@@ -30,10 +30,11 @@ Public Class BrokerManagerTests
         End Try
     End Sub
 
-    ' View > Portfolio / the toolbar's order buttons: the manager's order window connects the paper broker, adds an account and places an order that shows as its position.
+    ' View > Portfolio / the toolbar's order buttons: the manager's order window connects the paper broker, adds an account (the new default one) and places an order on it that shows as its position.
     <Fact>
     Public Sub OrderFromTheOrderWindow_ShowsAsPosition()
         Dim oManager As IBrokerManager = New CBrokerManager
+        Assert.NotNull(oManager.DefaultBroker.DefaultAccount) ' the brokerage toolbar shows its name when it loads
         oManager.ShowOrderInfo()
         Using frm As frmPortfolio = frmPortfolio.ShowPortfolio(oManager)
             frm.cmdConnect.PerformClick()
