@@ -218,6 +218,7 @@ Public Class CCoreLib
     End Sub
 
     Public Sub EditTradeplans() Implements IOTProcessCallback.EditTradeplans
+        goBrokerManager.TradePlanManager.ManageTemplates(False, "")
     End Sub
 
     Public Sub ManageTemplates() Implements IOTProcessCallback.ManageTemplates

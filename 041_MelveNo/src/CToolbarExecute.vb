@@ -27,10 +27,17 @@ Public Class CToolbarExecute
     Public Sub AdvanceDate() Implements INSToolbarExecute.AdvanceDate
     End Sub
     Public Sub BrokerageEnterLong() Implements INSToolbarExecute.BrokerageEnterLong
-        goBrokerManager.ShowOrderInfo()
+        EnterTradePlan(DrasaDex.IOrder.enuOrderAction.enuBuy)
     End Sub
     Public Sub BrokerageEnterShort() Implements INSToolbarExecute.BrokerageEnterShort
-        goBrokerManager.ShowOrderInfo()
+        EnterTradePlan(DrasaDex.IOrder.enuOrderAction.enuSellShort)
+    End Sub
+    ' With a chart active, a trade plan for its symbol entered at its last bar (default template and account); else the order window.
+    Private Sub EnterTradePlan(ByVal nAction As DrasaDex.IOrder.enuOrderAction)
+        Dim frm As frmChart = TryCast(moMain.ActiveMdiChild, frmChart), sError As String = ""
+        If frm Is Nothing OrElse frm.Chart.DP Is Nothing OrElse frm.Chart.DP.NumRec = 0 Then goBrokerManager.ShowOrderInfo() : Return
+        Dim oDP As CNSDPBase = CType(frm.Chart.DP, CNSDPBase)
+        If Not goBrokerManager.TradePlanManager.CreateTradePlan(oDP, oDP.NumRec - 1, oDP.Close(oDP.NumRec - 1), nAction, "", False, False, sError) Then MsgBox(sError, MsgBoxStyle.Exclamation)
     End Sub
     Public Sub BrokerageClosePosition() Implements INSToolbarExecute.BrokerageClosePosition
     End Sub

@@ -50,4 +50,36 @@ Public Class BrokerManagerTests
         oManager.Dispose()
     End Sub
 
+    ' Edit > Trade Plans: a template saved in the brokerage database is listed back by the next start's manager.
+    <Fact>
+    Public Sub TradePlanTemplate_IsSavedAndListedBack()
+        Dim oManager As IBrokerManager = New CBrokerManager, sError As String = ""
+        Assert.True(oManager.TradePlanManager.SaveTemplate(New OTTradePlanEngine2016.CTradePlanTemplate With {.TemplateName = "Swing", .Quantity = 50}, sError), sError)
+        oManager.Dispose()
+        oManager = New CBrokerManager
+        Assert.Contains("Swing", oManager.TradePlanManager.TemplateNames())
+        Assert.Equal(50.0F, CType(oManager.TradePlanManager.TradePlanTemplate("Swing"), OTTradePlanEngine2016.CTradePlanTemplate).Quantity)
+        oManager.Dispose()
+    End Sub
+
+    ' The brokerage toolbar's long button over a chart: a trade plan from the default template places its entry order in the paper broker's default account.
+    <Fact>
+    Public Sub TradePlanFromAChart_PlacesItsEntryOrderAtThePaperBroker()
+        Dim oManager As IBrokerManager = New CBrokerManager, sError As String = ""
+        OTUtility2016.modUtilityMain.goBrokerManager = oManager
+        oManager.TradePlanManager.SaveTemplate(New OTTradePlanEngine2016.CTradePlanTemplate With {.TemplateName = "Swing", .Quantity = 50}, sError)
+        Dim oDP As New CNSDPBase
+        oDP.Initialize("QQX", "", "", enuSymbolType.enuSymbolTypeStock, 0.01, Nothing, Nothing, Nothing, Nothing, Nothing)
+        Dim oTPM As ITradePlanManager = oManager.TradePlanManager, sAccount As String = oManager.DefaultBroker.DefaultAccount.AccountName
+        Assert.False(oTPM.CreateTradePlan(oDP, 0, 12.5, IOrder.enuOrderAction.enuBuy, "", False, False, sError)) ' the paper broker is not connected yet
+        oManager.DefaultBroker.Connect("u", "p", "Paper", "", 0, 0, "", "", 60, 0, "", "", "", "", False, "")
+        Assert.True(oTPM.CreateTradePlan(oDP, 0, 12.5, IOrder.enuOrderAction.enuBuy, "", False, False, sError), sError)
+        Dim fQuantity As Single = CType(oTPM.TradePlanTemplate(oTPM.DefaultTemplate), OTTradePlanEngine2016.CTradePlanTemplate).Quantity
+        Assert.Equal(fQuantity, oManager.DefaultBroker.OpenPositionCollection.Position(sAccount, "QQX", "", "", enuSymbolType.enuSymbolTypeStock)("QQX", enuSymbolType.enuSymbolTypeStock).PendingBuyQuantity)
+        Assert.Equal(1, oTPM.NumActiveTradeplans(sAccount))
+        Assert.True(oTPM.CloseTradePlan(sAccount, "QQX", "", "", enuSymbolType.enuSymbolTypeStock, False, sError))
+        Assert.Equal(0, oTPM.NumActiveTradeplans(sAccount))
+        oManager.Dispose()
+    End Sub
+
 End Class
