@@ -19,13 +19,14 @@ Namespace Global.OTTradePlanEngine2016
 			For Each sColumn In {"Account", "Symbol", "Action", "Quantity", "Entry", "Template", "Order"}
 				lvPlans.Columns.Add(TL(sColumn), 85)
 			Next
-			Dim oSplit As New SplitContainer With {.Dock = DockStyle.Fill, .SplitterDistance = 180}
+			Dim oSplit As New SplitContainer With {.Dock = DockStyle.Fill}
 			oSplit.Panel1.Controls.Add(lstTemplates)
 			oSplit.Panel1.Controls.Add(Bar(TL("Templates"), Button(TL("New..."), Sub() RunTemplate(Function(s) moManager.CreateTemplate(ITradePlanTemplate.enuTemplateTarget.enuStocksFutures, s))),
 				Button(TL("Edit..."), Sub() If lstTemplates.SelectedItem IsNot Nothing Then RunTemplate(Function(s) moManager.EditTemplate(CStr(lstTemplates.SelectedItem), False, s)))))
 			oSplit.Panel2.Controls.Add(lvPlans)
 			oSplit.Panel2.Controls.Add(Bar(TL("Active trade plans"), Button(TL("Close Plan"), AddressOf ClosePlan)))
 			Controls.Add(oSplit)
+			AddHandler Load, Sub() oSplit.SplitterDistance = 180 ' once the window has its size
 		End Sub
 
 		Private Shared Function Button(sText As String, delClick As Action) As Button
