@@ -129,6 +129,8 @@ Public Enum enuMode
     ' 041 CDynamicTrendManager: the program run as a library by another program (the API editions), which draws nothing
     OTAPI
     MKCAPI
+    ' 041 frmChartOptions: the dialog opened to add a template (not to edit one)
+    Add
 End Enum
 
 ''' <summary>

@@ -83,7 +83,7 @@ Imports OTIndi2016
          goProcess.ProcessMajor = "Testing: Edit plot properties: " & sKey
 
          Dim oPlottable As CPlottableBase = CVotingEngineLib.CreatePlottableObject(sClass)
-         Dim oPlot As New frmPlottable
+         Dim oPlot As New ctlPlottableSettings
          Try
             ' bEditParameters is passed for both of the first two flags.
             oPlot.Initialize(oPlottable, bEditParameters, bEditParameters, bEditLineStyles, gcolAllIndicatorObjects)
@@ -157,7 +157,7 @@ Imports OTIndi2016
 
          ' The scheme is fixed to Light before the labels are recoloured, as
          ' SetValueFuncColorLabel also does for each value.
-         oFrm.cmbColorScheme.Text = oFrm.enuChartColorSchemeToString(enuChartColorScheme.Light)
+         oFrm.cmbColorScheme.Text = oFrm.enuChartColorSchemeToString(enuChartColorScheme.enuChartColorSchemeNormal)
 
          For lIndex = 0 To lCount - 1
             ' TestChartOptionsControl disposes oFrm and replaces it for every value it tests, so
@@ -214,12 +214,12 @@ Imports OTIndi2016
                ' here for the grid's row count does not change how many controls the outer loop
                ' visits.
                lCount = CType(CType(oControl, C1.Win.C1TrueDBGrid.C1TrueDBGrid).DataSource, DataTable).Rows.Count
-               TestChartOptionsControl(bErrorOnFailure, lNumTests, lNumFailed, sTemplate, sControls(lIndex), sTabs, True, lCount, AddressOf SetValueFuncGrid, AddressOf CompareValueFuncGrid, enuPlotType.Indicator, oFrm, oControl)
+               TestChartOptionsControl(bErrorOnFailure, lNumTests, lNumFailed, sTemplate, sControls(lIndex), sTabs, True, lCount, AddressOf SetValueFuncGrid, AddressOf CompareValueFuncGrid, enuPlotType.enuPlotTypeIndicator, oFrm, oControl)
 
             ElseIf TypeOf oControl Is C1.Win.C1TrueDBGrid.C1TrueDBGrid AndAlso oControl Is oFrm.tdbSystems Then
 
                lCount = CType(CType(oControl, C1.Win.C1TrueDBGrid.C1TrueDBGrid).DataSource, DataTable).Rows.Count
-               TestChartOptionsControl(bErrorOnFailure, lNumTests, lNumFailed, sTemplate, sControls(lIndex), sTabs, True, lCount, AddressOf SetValueFuncGrid, AddressOf CompareValueFuncGrid, enuPlotType.System, oFrm, oControl)
+               TestChartOptionsControl(bErrorOnFailure, lNumTests, lNumFailed, sTemplate, sControls(lIndex), sTabs, True, lCount, AddressOf SetValueFuncGrid, AddressOf CompareValueFuncGrid, enuPlotType.enuPlotTypeSystem, oFrm, oControl)
 
             Else
                ' Control types not handled here are only logged and do not count as failures,
@@ -598,20 +598,20 @@ Imports OTIndi2016
 
       pConfig.Dispose()
 
-      oParams.nTradeSource = enuSymbolSource.cscsSource_AllSymbols
+      oParams.nTradeSource = enuSymbolSource.enuPortfolio
       oParams.sAccount = "Default"
 
       TestPortfolioSimulationRunAnalysis(oSignalWatch, oWalkForward, sProfileName, sProfileType, aoChart, anSettings, oParams, oDT, False, bErrorOnFailure, lNumTests, lNumFailed)
 
-      oParams.nTradeSource = enuSymbolSource.cscsSource_One
+      oParams.nTradeSource = enuSymbolSource.enuSymbol
       oParams.sSymbol = "non-existing symbol"
       TestPortfolioSimulationRunAnalysis(oSignalWatch, oWalkForward, sProfileName, sProfileType, aoChart, anSettings, oParams, oDT, False, bErrorOnFailure, lNumTests, lNumFailed)
 
-      oParams.nTradeSource = enuSymbolSource.cscsSource_One
+      oParams.nTradeSource = enuSymbolSource.enuSymbol
       oParams.sSymbol = "GE"
       TestPortfolioSimulationRunAnalysis(oSignalWatch, oWalkForward, sProfileName, sProfileType, aoChart, anSettings, oParams, oDT, False, bErrorOnFailure, lNumTests, lNumFailed)
 
-      oParams.nTradeSource = enuSymbolSource.cscsSource_List
+      oParams.nTradeSource = enuSymbolSource.enuSymbolList
       oParams.sList = "All Analyzed Symbols"
       TestPortfolioSimulationRunAnalysis(oSignalWatch, oWalkForward, sProfileName, sProfileType, aoChart, anSettings, oParams, oDT, False, bErrorOnFailure, lNumTests, lNumFailed)
 
@@ -619,16 +619,16 @@ Imports OTIndi2016
       oWalkForward.RunToDo(False, False, False, False, False, False, True, True, True, False, False, True, True)
 
 
-      oParams.nTradeSource = enuSymbolSource.cscsSource_One
+      oParams.nTradeSource = enuSymbolSource.enuSymbol
       oParams.sSymbol = "non-existing symbol"
       TestPortfolioSimulationRunAnalysis(oSignalWatch, oWalkForward, sProfileName, sProfileType, aoChart, anSettings, oParams, oDT, False, bErrorOnFailure, lNumTests, lNumFailed)
 
-      oParams.nTradeSource = enuSymbolSource.cscsSource_One
+      oParams.nTradeSource = enuSymbolSource.enuSymbol
       oParams.sSymbol = sValidSymbol
       ' bENABLE_CODE_FOR_TESTING is always True, so this reduces to bSymbols.
       TestPortfolioSimulationRunAnalysis(oSignalWatch, oWalkForward, sProfileName, sProfileType, aoChart, anSettings, oParams, oDT, bENABLE_CODE_FOR_TESTING And bSymbols, bErrorOnFailure, lNumTests, lNumFailed)
 
-      oParams.nTradeSource = enuSymbolSource.cscsSource_List
+      oParams.nTradeSource = enuSymbolSource.enuSymbolList
       oParams.sList = "All Analyzed Symbols"
       TestPortfolioSimulationRunAnalysis(oSignalWatch, oWalkForward, sProfileName, sProfileType, aoChart, anSettings, oParams, oDT, bENABLE_CODE_FOR_TESTING And bSymbols, bErrorOnFailure, lNumTests, lNumFailed)
 
@@ -679,8 +679,8 @@ Imports OTIndi2016
       oResolver.SaveEquityParameters(pConfig, "EquityParameters", oParameters, Nothing)
       pConfig.Dispose()
 
-      oPeriods(0) = New OTUtility2016.CPeriod(enuPeriodicity.Bars, 1)
-      oPeriods(1) = New OTUtility2016.CPeriod(enuPeriodicity.Day, 1)
+      oPeriods(0) = New OTUtility2016.CPeriod(enuPeriodicity.enuPeriodMinutes, 1)
+      oPeriods(1) = New OTUtility2016.CPeriod(enuPeriodicity.enuPeriodDaily, 1)
 
       lNumTests += 1
 
@@ -800,8 +800,8 @@ Imports OTIndi2016
       pConfig = New CIni(sFile, "Ini")
       oParams = oResolver.LoadEquityParameters(pConfig, "EquityParameters", oDT)
 
-      oParams.oCommissions.CommissionReferenceStocks = enuCommissionReference.cmrefRule
-      oParams.oCommissions.CommissionReferenceFutures = enuCommissionReference.cmrefRule
+      oParams.oCommissions.CommissionReferenceStocks = enuCommissionReference.enuShareContract
+      oParams.oCommissions.CommissionReferenceFutures = enuCommissionReference.enuShareContract
 
       pConfig.Dispose()
 
@@ -1149,15 +1149,15 @@ Imports OTIndi2016
       symbol1.sSymbol = "DELL"
       symbol1.sCountry = "US"
       symbol1.sExchange = "NASDAQ"
-      symbol1.nSymbolType = enuSymbolType.Stock
+      symbol1.nSymbolType = enuSymbolType.enuSymbolTypeStock
       symbol2.sSymbol = "IBM"
       symbol2.sCountry = "US"
       symbol2.sExchange = "NYSE"
-      symbol2.nSymbolType = enuSymbolType.Stock
+      symbol2.nSymbolType = enuSymbolType.enuSymbolTypeStock
 
       nForm2 = New frmPortfolioSimulationSettings
 
-      nForm2.Initialize(oParameters, 0, New tSymbol() {symbol1, symbol2}, New String() {"Default"}, New String() {"All Strategies", "Default"}, New String() {"My Symbols", "All Analyzed Symbols"}, New OTUtility2016.CPeriod() {New OTUtility2016.CPeriod(enuPeriodicity.Bars, 1), New OTUtility2016.CPeriod(enuPeriodicity.Day, 1)})
+      nForm2.Initialize(oParameters, 0, New tSymbol() {symbol1, symbol2}, New String() {"Default"}, New String() {"All Strategies", "Default"}, New String() {"My Symbols", "All Analyzed Symbols"}, New OTUtility2016.CPeriod() {New OTUtility2016.CPeriod(enuPeriodicity.enuPeriodMinutes, 1), New OTUtility2016.CPeriod(enuPeriodicity.enuPeriodDaily, 1)})
       nForm2.Show()
       CreatefrmPortfolioSimulationSettings = nForm2
 
@@ -1655,7 +1655,7 @@ Imports OTIndi2016
 
       With CType(oFrm, frmChartOptions)
          'Disable schemes for testing
-         .cmbColorScheme.Text = .enuChartColorSchemeToString(enuChartColorScheme.Light)
+         .cmbColorScheme.Text = .enuChartColorSchemeToString(enuChartColorScheme.enuChartColorSchemeNormal)
 
          'notify every time the color changes
          CType(oControl, Label).BackColor = Color.FromArgb(CInt(&HFF000000 + (nIndex * &H100) + (nIndex * &H10000)))
@@ -1708,9 +1708,9 @@ Imports OTIndi2016
       Dim sColumn As String
 
       Select Case nType
-         Case enuPlotType.Indicator
+         Case enuPlotType.enuPlotTypeIndicator
             sColumn = "Indicator"
-         Case enuPlotType.System
+         Case enuPlotType.enuPlotTypeSystem
             sColumn = "System"
          Case Else
             Exit Sub
@@ -1748,9 +1748,9 @@ Imports OTIndi2016
       tdb.SelectedRows.Add(lPlot)
 
       Select Case nType
-         Case enuPlotType.Indicator
+         Case enuPlotType.enuPlotTypeIndicator
             CType(oFrm, frmChartOptions).UpdateIndicatorsTab()
-         Case enuPlotType.System
+         Case enuPlotType.enuPlotTypeSystem
             CType(oFrm, frmChartOptions).UpdateSystemsTab()
       End Select
 
@@ -1777,9 +1777,9 @@ Imports OTIndi2016
       Dim sColumn As String
 
       Select Case nType
-         Case enuPlotType.Indicator
+         Case enuPlotType.enuPlotTypeIndicator
             sColumn = "Indicator"
-         Case enuPlotType.System
+         Case enuPlotType.enuPlotTypeSystem
             sColumn = "System"
          Case Else
             Return False
@@ -1908,7 +1908,7 @@ Imports OTIndi2016
       '  - several options buys with different days to expiration, one symbol, one strike
       '************************************************************************************
       Dim sErrDesc As String = String.Empty
-      Dim oPlot As CCalc_OptionP_LCurves = Nothing
+      Dim oPlot As CCalc_OptionPLCurves = Nothing
       Dim nLoop As Integer
       Dim aoDP() As IOTDP = Nothing
       Dim nNumDP As Integer
@@ -1920,7 +1920,7 @@ Imports OTIndi2016
          lNumTests += 1
 
          'LOOK FOR DP
-         oTestOT.GetFocusListData(enuPeriodicity.Day, 1, aoDP, nNumDP)
+         oTestOT.GetFocusListData(enuPeriodicity.enuPeriodDaily, 1, aoDP, nNumDP)
          If nNumDP = 0 Then
             lNumFailed += 1
             Log("TestOptionCurves: No DP found")
@@ -1946,7 +1946,7 @@ Imports OTIndi2016
          End If
 
          'LOOK FOR PLOT
-         oPlot = CType(oDP.GetDPCalculation(enuDPCalculationType.OptionPL, CType(-1, enuTerm), arrZeros), CCalc_OptionP_LCurves)
+         oPlot = CType(oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationOptionPLCurve, CType(-1, enuTerm), arrZeros), CCalc_OptionPLCurves)
          If oPlot Is Nothing Then
             lNumFailed += 1
             Log("TestOptionCurves: No Calc Obj Created ")
@@ -1989,7 +1989,7 @@ Imports OTIndi2016
    ''' exactly one curve carries the entry value, or when that curve's first point is away from the
    ''' stock price.
    ''' </summary>
-   Private Shared Sub TestOptionCurvesValues(oCalc As CCalc_OptionP_LCurves, fEntryPrice As Single, fStockPrice As Single, bErrorOnFailure As Boolean, ByRef lNumTests As Integer, ByRef lNumFailed As Integer)
+   Private Shared Sub TestOptionCurvesValues(oCalc As CCalc_OptionPLCurves, fEntryPrice As Single, fStockPrice As Single, bErrorOnFailure As Boolean, ByRef lNumTests As Integer, ByRef lNumFailed As Integer)
 
       Dim arrData() As Single
       Dim nBreakEvenSeeds As ArrayList
@@ -1998,7 +1998,7 @@ Imports OTIndi2016
       Dim tInfo As TypeOptionCurvesInfo
       tInfo = oCalc.OptionCurveSettings
       For nCount As Integer = 0 To tInfo.colPositions.Count - 1
-         bOptions = bOptions Or tInfo.colPositions(nCount).SymbolType = enuSymbolType.Option
+         bOptions = bOptions Or tInfo.colPositions(nCount).SymbolType = enuSymbolType.enuSymbolTypeOption
       Next nCount
       If Not bOptions Then
          Exit Sub
@@ -2041,7 +2041,7 @@ Imports OTIndi2016
 
    End Sub
 
-   Private Shared Function FindSeeds(nType As enuOptionCurves, oCalc As CCalc_OptionP_LCurves, fEntryPrice As Single) As ArrayList
+   Private Shared Function FindSeeds(nType As enuOptionCurves, oCalc As CCalc_OptionPLCurves, fEntryPrice As Single) As ArrayList
 
       Dim nCount As Integer
       Dim lSeeds As New ArrayList
@@ -2088,8 +2088,8 @@ Imports OTIndi2016
 
          Dim sSymbol As String = "DELL"
          Dim sExchange As String = "NASDAQ"
-         Dim oResult As CRTData = goDataServer.GetReference(sSymbol, "US", sExchange, enuSymbolType.Stock, Nothing)
-         If oResult Is Nothing OrElse oResult.DPObject(enuPeriodicity.Day, 1).NumRec = 0 Then
+         Dim oResult As CRTData = goDataServer.GetReference(sSymbol, "US", sExchange, enuSymbolType.enuSymbolTypeStock, Nothing)
+         If oResult Is Nothing OrElse oResult.DPObject(enuPeriodicity.enuPeriodDaily, 1).NumRec = 0 Then
             lNumFailed += 1
             Log("TestOptionCurves No DP Created or No Data for '" & sSymbol & "'")
 
@@ -2102,7 +2102,7 @@ Imports OTIndi2016
          lNumTests += 1
 
          'LOOK FOR DP
-         Dim oDP As CDP = CType(oResult.DPObject(enuPeriodicity.Day, 1), CDP)
+         Dim oDP As CDP = CType(oResult.DPObject(enuPeriodicity.enuPeriodDaily, 1), CDP)
 
          ' Uses the bar 50 records before the end. Its date is the pricing date, expiry is 21 days
          ' later, and the strike is the whole part of the close plus 1.8, so a close of 23.45

@@ -6,7 +6,7 @@ Imports DrasaDex
 ' and (when asked for) the number of bars. End-of-day data offers no intraday periods; a period already in
 ' the list handed to Initialize is refused.
 Public Class frmDataPeriodsAdd
-    Inherits Form
+    Inherits frmBase
 
     Private ReadOnly cmbPeriodicity As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Left = 110, .Top = 12, .Width = 150}
     Private ReadOnly nudCompression As New NumericUpDown With {.Left = 110, .Top = 42, .Width = 80, .Minimum = 1, .Maximum = 9999, .Value = 1}

@@ -439,7 +439,9 @@ Public Class CNSDPBase
         Dim sKey As String = CInt(nType) & "|" & CInt(nTerm) & "|" & String.Join("|", If(afParameters, New Single() {}))
         Dim oCalc As CCalculationsBase = Nothing
         If Not mcolCalculations.TryGetValue(sKey, oCalc) Then
-            oCalc = New CCalculationsBase(nType, nTerm, afParameters)
+            ' The option P/L curves are 035's class, found by name among the loaded libraries as a ProgId is.
+            Dim t As Type = If(nType <> enuDPCalculationType.enuDPCalculationOptionPLCurve, Nothing, AppDomain.CurrentDomain.GetAssemblies().Select(Function(a) a.GetType("OTIndi2016.CCalc_OptionPLCurves", False)).FirstOrDefault(Function(x) x IsNot Nothing))
+            oCalc = If(t Is Nothing, New CCalculationsBase(nType, nTerm, afParameters), CType(Activator.CreateInstance(t, nType, nTerm, afParameters), CCalculationsBase))
             mcolCalculations(sKey) = oCalc
         End If
         oCalc.Calculate(Me)
