@@ -73,6 +73,9 @@ Public Module modStart
         Call New OTToolbars2016.CToolBars().Initialize(AppPath() & INI_DB, oToolbarExecute, oToolbarExecute, frmFL, aoToolPads, oMain.Handle.ToInt32)
 
         goOTProcessCallback = New CCoreLib(oMain)
+        ' The walk-forward and signal-watch engines the control objects (OT2016.CCtrlWalkforward/CCtrlSignalWatch) drive
+        DrasaDex.modMain.goOTWalkForward = New OTControl2016.CWalkForward
+        DrasaDex.modMain.goOTSignalWatch = New OTControl2016.CSignalWatch
 
         oMain.FormSizeAndPositionRestore()
         oMain.ChartControlsRestore()
