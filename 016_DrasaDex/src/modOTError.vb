@@ -175,4 +175,9 @@ Public Module modOTError
         frm.Show()
     End Sub
 
+    ' An exception caught where no error number applies (041 frmAddQuickIndicator).
+    Public Sub LogException(ByVal ex As Exception, ByVal bShowMessage As Boolean)
+        LogError(ex, 0, ex.Message, bShowMessage)
+    End Sub
+
 End Module

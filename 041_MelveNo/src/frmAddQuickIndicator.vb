@@ -117,7 +117,7 @@ Public Class frmAddQuickIndicator
 
             ' Reads the same file that Compile saves as the indicator name plus ".txt". If the
             ' file is missing, the exception is logged and the function returns False.
-            Using oReader As New StreamReader(AppPath() & "\VBA" & OTVBA2016.CIDE.GetScriptDirectory(DrasaDex.enumVBAScriptType.scrIndicatorScript, String.Empty) & "\" & sIndicatorName & ".txt")
+            Using oReader As New StreamReader(AppPath() & "\VBA" & OTVBA2016.CIDE.GetScriptDirectory(DrasaDex.enumVBAScriptType.enuQuickIndicator, String.Empty) & "\" & sIndicatorName & ".txt")
                 orig = oReader.ReadToEnd
             End Using
 
@@ -153,11 +153,11 @@ Public Class frmAddQuickIndicator
             If(optCreateNewPane.Checked, "Plot", "PlotPrice") & "(""Value"", fValue)" & vbNewLine & vbNewLine & _
             "Return fValue"
 
-        OTVBA2016.CIDE.SaveScript(DrasaDex.enumVBAScriptType.scrIndicatorScript, String.Empty, _
+        OTVBA2016.CIDE.SaveScript(DrasaDex.enumVBAScriptType.enuQuickIndicator, String.Empty, _
             msIndicatorName + ".txt", sQuickIndicator, True)
 
         Dim sErrorString As String = String.Empty
-        OTVBA2016.CIDE.GetInstance.Compile(DrasaDex.enuVBACompileProject.prjOptionTradingIndicator, _
+        OTVBA2016.CIDE.GetInstance.Compile(DrasaDex.enuVBACompileProject.enuCompileQuickIndicators, _
             String.Empty, False, False, False, True, Nothing, sErrorString)
 
         ' Compile reports failure only through the error string. Nothing or blank means success.
@@ -181,7 +181,7 @@ Public Class frmAddQuickIndicator
 
             ' A script that fails to compile is deleted, so it is not left in the indicator
             ' folder.
-            OTVBA2016.modGlobals.goIDE.DeleteScript(msIndicatorName, DrasaDex.enumVBAScriptType.scrIndicatorScript, String.Empty, True)
+            OTVBA2016.modGlobals.goIDE.DeleteScript(msIndicatorName, DrasaDex.enumVBAScriptType.enuQuickIndicator, String.Empty, True)
             Return False
         End If
         Return True ' seems everything worked out
@@ -314,7 +314,7 @@ Public Class frmAddQuickIndicator
     ''' <returns>A unique name to be used for Quick Indicator</returns>
     ''' <remarks></remarks>
     Private Function GetQuickIndicatorUniqueName() As String
-        Dim sScriptFiles() As String = OTVBA2016.CIDE.GetScriptFiles(DrasaDex.enumVBAScriptType.scrIndicatorScript)
+        Dim sScriptFiles() As String = OTVBA2016.CIDE.GetScriptFiles(DrasaDex.enumVBAScriptType.enuQuickIndicator)
         ' The comparison ignores case, so names that differ only in case count as taken.
         Dim nameHash As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
 

@@ -363,7 +363,7 @@ Public Class frmTempOptionValidation
                 oPosition = colPosition.Values(nPositionIndex)
 
                 If oPosition.oSymbolX IsNot Nothing Then
-                    If oPosition.oSymbolX.nSymbolType = enuSymbolType.stOption Then
+                    If oPosition.oSymbolX.nSymbolType = enuSymbolType.enuSymbolTypeOption Then
                         oContract = colOptionData(oPosition.nLegID)
                         afdata = moLoadoption.LoadOptionDataEX(moDp.Symbol, oContract, moDp.Date(nRec), bCopyLocal, dtstartdate)
                         afReal(0)(nRec) = afReal(0)(nRec) + afdata(0)
@@ -384,7 +384,7 @@ Public Class frmTempOptionValidation
     Private Sub InitPlanPositions(ByVal oOrder As ITradePlanOrder, ByVal nRec As Integer, ByRef oOption As IOptionContract, ByRef colOptionData As SortedList(Of Integer, IOptionContract), ByRef colPositions As SortedList(Of Integer, CPosition), ByRef oPosition As CPosition)
         ' Stock orders get no contract. Option contracts are cached by LegID until ProcessPlan
         ' removes them.
-        If oOrder.OrderClass <> IOrder.enuOrderClass.ocStock Then
+        If oOrder.OrderClass <> IOrder.enuOrderClass.enuStockFuture Then
             If colOptionData.ContainsKey(oOrder.LegID) Then
                 oOption = colOptionData(oOrder.LegID)
             Else
@@ -401,13 +401,13 @@ Public Class frmTempOptionValidation
             oPosition = colPositions(oOrder.LegID)
         Else
             oPosition = New CPosition
-            If oOrder.OrderClass = IOrder.enuOrderClass.ocStock Then
+            If oOrder.OrderClass = IOrder.enuOrderClass.enuStockFuture Then
                 oPosition.oSymbolX = New CSymbolX
-                oPosition.oSymbolX.Initialize("", moDp.Symbol, moDp.Country, moDp.Exchange, enuSymbolType.stStock, 1, 0, 1, enuGlobalCurrencyIndicator.gciSaveAll)
+                oPosition.oSymbolX.Initialize("", moDp.Symbol, moDp.Country, moDp.Exchange, enuSymbolType.enuSymbolTypeStock, 1, 0, 1, enuGlobalCurrencyIndicator.enuGlobalCurrencyNotPresent)
             Else
                 oPosition.oSymbolX = New CSymbolX
                 If oOption IsNot Nothing Then
-                    oPosition.oSymbolX.Initialize(oOption.Contract.Symbol, moDp.Symbol, moDp.Country, moDp.Exchange, enuSymbolType.stOption, 1, 0, 1, enuGlobalCurrencyIndicator.gciSaveAll)
+                    oPosition.oSymbolX.Initialize(oOption.Contract.Symbol, moDp.Symbol, moDp.Country, moDp.Exchange, enuSymbolType.enuSymbolTypeOption, 1, 0, 1, enuGlobalCurrencyIndicator.enuGlobalCurrencyNotPresent)
                 End If
             End If
 

@@ -99,6 +99,7 @@ Public Class CIDE
         Select Case nProject
             Case enuVBACompileProject.enuCompileDSSSignalRanks : Return enumVBAScriptType.enuDSSSignalRankFunc
             Case enuVBACompileProject.enuCompileDSSMarketFilters : Return enumVBAScriptType.enuDSSMarketFilterFunc
+            Case enuVBACompileProject.enuCompileQuickIndicators : Return enumVBAScriptType.enuQuickIndicator
         End Select
         Return enumVBAScriptType.enuInvalid
     End Function
@@ -150,5 +151,22 @@ Public Class CIDE
     Public Shared Function IsValidNETName(ByVal sName As String) As Boolean
         Return SyntaxFacts.IsValidIdentifier(sName) AndAlso SyntaxFacts.GetKeywordKind(sName) = SyntaxKind.None
     End Function
+
+    ' The messages of a failed Compile's log, one per line "<script>: <error>" (041 frmAddQuickIndicator).
+    Public Shared Function GetFailedFileVBAErrorMsg(ByVal sErrorLog As String) As VBAErrorMsg()
+        Return sErrorLog.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(s) New VBAErrorMsg With {
+            .sFileName = s.Substring(0, Math.Max(0, s.IndexOf(": "))), .sError = s.Substring(s.IndexOf(": ") + 1).Trim()}).ToArray()
+    End Function
+
+    ' The messages as the user reads them: one a line, with the script's file name and line number when asked.
+    Public Shared Function ConvertErrorMsgIntoString(ByVal aErrors() As VBAErrorMsg, ByVal bLine As Boolean, ByVal bFileName As Boolean, ByVal sSource As String) As String
+        Return String.Join(vbNewLine, aErrors.Select(Function(e) If(bFileName, If(e.sFileName = "", sSource, e.sFileName) & ".txt: ", "") & If(bLine AndAlso e.nLine > 0, "Line " & e.nLine & ": ", "") & e.sError))
+    End Function
+
+    ' Deletes one script (AppPath\VBA\<kind>[\sProject]\sName.txt); function scripts have no delegates to rebind (bUpdate).
+    Public Sub DeleteScript(ByVal sName As String, ByVal nType As enumVBAScriptType, ByVal sProject As String, ByVal bUpdate As Boolean)
+        Dim sFile As String = AppPath() & "\VBA" & GetScriptDirectory(nType, sProject) & "\" & sName & ".txt"
+        If File.Exists(sFile) Then File.Delete(sFile)
+    End Sub
 
 End Class

@@ -22,4 +22,12 @@ Public Class ctlBase
         BringToFront()
     End Sub
 
+    ' The same for a control that is no ctlBase (041 frmAddQuickIndicator's editor).
+    Public Shared Sub SetControlSize(ByVal oControl As System.Windows.Forms.Control, ByVal oPlaceholder As System.Windows.Forms.Control)
+        oControl.Bounds = oPlaceholder.Bounds
+        oControl.Anchor = oPlaceholder.Anchor
+        If oControl.Parent IsNot oPlaceholder.Parent AndAlso oPlaceholder.Parent IsNot Nothing Then oPlaceholder.Parent.Controls.Add(oControl)
+        oControl.BringToFront()
+    End Sub
+
 End Class
