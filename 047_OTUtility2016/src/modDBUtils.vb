@@ -113,4 +113,11 @@ Public Module modDBUtils
         Return CInt(StringToNumericUS(sValue))
     End Function
 
+    ' Compacts the database at sPath (its free pages given back).
+    Public Sub DBCompact(ByVal sPath As String)
+        Dim oDB As dao.Database = goDBEngine().OpenDatabase(sPath)
+        oDB.Execute("VACUUM")
+        oDB.Close()
+    End Sub
+
 End Module

@@ -100,6 +100,7 @@ Public Class CIDE
             Case enuVBACompileProject.enuCompileDSSSignalRanks : Return enumVBAScriptType.enuDSSSignalRankFunc
             Case enuVBACompileProject.enuCompileDSSMarketFilters : Return enumVBAScriptType.enuDSSMarketFilterFunc
             Case enuVBACompileProject.enuCompileQuickIndicators : Return enumVBAScriptType.enuQuickIndicator
+            Case enuVBACompileProject.enuCompileStrategies : Return enumVBAScriptType.enuBoolFunc
         End Select
         Return enumVBAScriptType.enuInvalid
     End Function
@@ -109,14 +110,15 @@ Public Class CIDE
         Return String.Join(vbNewLine, File.ReadAllLines(sFile).Where(Function(s) Not s.TrimStart().StartsWith("#")))
     End Function
 
-    ' Writes AppPath\VBA\<kind>[\sName]\sScriptName.txt; an existing file stays unless bOverwrite.
-    Public Shared Sub SaveScript(ByVal nType As enumVBAScriptType, ByVal sName As String, ByVal sScriptName As String, ByVal sScript As String, ByVal bOverwrite As Boolean)
+    ' Writes AppPath\VBA\<kind>[\sName]\sScriptName.txt; an existing file stays unless bOverwrite. Returns the script the file holds.
+    Public Shared Function SaveScript(ByVal nType As enumVBAScriptType, ByVal sName As String, ByVal sScriptName As String, ByVal sScript As String, ByVal bOverwrite As Boolean) As String
         Dim sDir As String = AppPath() & "\VBA" & GetScriptDirectory(nType, sName)
         Dim sFile As String = sDir & "\" & sScriptName & ".txt"
-        If Not bOverwrite AndAlso File.Exists(sFile) Then Exit Sub
+        If Not bOverwrite AndAlso File.Exists(sFile) Then Return ScriptText(sFile)
         Directory.CreateDirectory(sDir)
         File.WriteAllText(sFile, sScript)
-    End Sub
+        Return sScript
+    End Function
 
     ' Deletes the script files of a compile project (sProject: its sub folder).
     Public Shared Sub DeleteProjectScripts(ByVal nProject As enuVBACompileProject, ByVal sProject As String)
@@ -167,6 +169,13 @@ Public Class CIDE
     Public Sub DeleteScript(ByVal sName As String, ByVal nType As enumVBAScriptType, ByVal sProject As String, ByVal bUpdate As Boolean)
         Dim sFile As String = AppPath() & "\VBA" & GetScriptDirectory(nType, sProject) & "\" & sName & ".txt"
         If File.Exists(sFile) Then File.Delete(sFile)
+    End Sub
+
+    ' Deletes the scripts a failed compile named (049 frmBlockGASignals).
+    Public Shared Sub DeleteFailedScripts(ByVal aErrors() As VBAErrorMsg, ByVal nType As enumVBAScriptType, ByVal sProject As String)
+        For Each tError As VBAErrorMsg In aErrors
+            GetInstance().DeleteScript(tError.sFileName, nType, sProject, False)
+        Next
     End Sub
 
 End Class

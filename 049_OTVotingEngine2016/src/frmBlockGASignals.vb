@@ -20,6 +20,7 @@ Friend Class frmBlockGASignals
     ''' </summary>
     Private mbShort As Boolean
     Private mbSamples As Boolean
+    Private mbBlockReadOnly As Boolean
     Friend WithEvents ctlAIEditor1 As New ctlAIEditor
     Friend ctlAITarget1 As New ctlAITarget
 
@@ -655,9 +656,9 @@ Friend Class frmBlockGASignals
             ' If RunFor matches none of these cases, no direction is selected and GetSettings
             ' falls back to eRunBoth.
             Select Case moGA.RunFor
-                Case OTGeneticAlgorithmSolver2016.CGeneticAlgorithm.enuRunFor.eRunBoth : optBoth.Select()
-                Case OTGeneticAlgorithmSolver2016.CGeneticAlgorithm.enuRunFor.eRunLongs : optLongs.Select()
-                Case OTGeneticAlgorithmSolver2016.CGeneticAlgorithm.enuRunFor.eRunShorts : optShorts.Select()
+                Case OTGeneticAlgorithmSolver2016.CGeneticAlgorithm.enuRunFor.enuBoth : optBoth.Select()
+                Case OTGeneticAlgorithmSolver2016.CGeneticAlgorithm.enuRunFor.enuLongs : optLongs.Select()
+                Case OTGeneticAlgorithmSolver2016.CGeneticAlgorithm.enuRunFor.enuShorts : optShorts.Select()
             End Select
 
             optStatic.Checked = Not moGA.Dynamic
@@ -748,10 +749,10 @@ Friend Class frmBlockGASignals
 
         ' Select Case True picks the first checked option. If none is checked, the result is Both.
         Select Case bTrue
-            Case optBoth.Checked : oGA.RunFor = OTGeneticAlgorithmSolver2016.CGeneticAlgorithm.enuRunFor.eRunBoth
-            Case optLongs.Checked : oGA.RunFor = OTGeneticAlgorithmSolver2016.CGeneticAlgorithm.enuRunFor.eRunLongs
-            Case optShorts.Checked : oGA.RunFor = OTGeneticAlgorithmSolver2016.CGeneticAlgorithm.enuRunFor.eRunShorts
-            Case Else : oGA.RunFor = OTGeneticAlgorithmSolver2016.CGeneticAlgorithm.enuRunFor.eRunBoth
+            Case optBoth.Checked : oGA.RunFor = OTGeneticAlgorithmSolver2016.CGeneticAlgorithm.enuRunFor.enuBoth
+            Case optLongs.Checked : oGA.RunFor = OTGeneticAlgorithmSolver2016.CGeneticAlgorithm.enuRunFor.enuLongs
+            Case optShorts.Checked : oGA.RunFor = OTGeneticAlgorithmSolver2016.CGeneticAlgorithm.enuRunFor.enuShorts
+            Case Else : oGA.RunFor = OTGeneticAlgorithmSolver2016.CGeneticAlgorithm.enuRunFor.enuBoth
         End Select
         oGA.Dynamic = optDynamic.Checked
         oGA.DynamicStep = lstDynamicStep.SelectedIndex
@@ -909,13 +910,13 @@ Done_Error:
         ' The formula becomes the body of a single Return statement, so it must be one expression.
         ' For example, "Close > Open" compiles as "Return Close > Open" under the name
         ' msVBABaseName & "FilterLong".
-        sFunctionBody = OTVBA2016.CIDE.SaveScript(DrasaDex.enumVBAScriptType.eSimpleFunctionScript, sScriptName, msVBABaseName & "Filter" & sType, "Return " & sFormula, True)
-        OTVBA2016.CIDE.GetInstance.Compile(DrasaDex.enuVBACompileProject.eCompileStrategyBlocks, sScriptName, False, False, False, True, Date.MinValue, sIYPError)
+        sFunctionBody = OTVBA2016.CIDE.SaveScript(DrasaDex.enumVBAScriptType.enuBoolFunc, sScriptName, msVBABaseName & "Filter" & sType, "Return " & sFormula, True)
+        OTVBA2016.CIDE.GetInstance.Compile(DrasaDex.enuVBACompileProject.enuCompileStrategies, sScriptName, False, False, False, True, Date.MinValue, sIYPError)
         ' Non-empty error text from the compile means failure. The failed scripts are removed
         ' before the message is shown.
         If Not sIYPError Is Nothing AndAlso sIYPError.Trim.Length > 0 Then
             Dim errors() As OTVBA2016.CIDE.VBAErrorMsg = OTVBA2016.CIDE.GetFailedFileVBAErrorMsg(sIYPError)
-            OTVBA2016.CIDE.DeleteFailedScripts(errors, DrasaDex.enumVBAScriptType.eSimpleFunctionScript, sScriptName)
+            OTVBA2016.CIDE.DeleteFailedScripts(errors, DrasaDex.enumVBAScriptType.enuBoolFunc, sScriptName)
             sMsg = OTVBA2016.CIDE.ConvertErrorMsgIntoString(errors, False, True, "AI")
             MsgBox(DrasaDex.modLocalize.TL("The " & sType & " filter has compiling errors: %1", New [String]() {vbCrLf & sMsg & vbCrLf}), MsgBoxStyle.Exclamation, DrasaDex.modLocalize.TL("Compile error", New [String]() {}))
             Return False
