@@ -43,6 +43,9 @@ Public Class CCoreLib
                 If sProfile <> "" Then OpenProfile(sProfile)
             Case enuCommandId.enuNewProfile
                 NewProfile(If(TypeOf vParam Is String, CStr(vParam), InputBox(TL("Name of the new profile:"), TL("New Profile"))))
+            Case enuCommandId.enuProfile_EditStrategy
+                ' Edit > Trading Strategy (True: the strategies) and View > To Do List (False: the to-do page)
+                If goProfile IsNot Nothing Then Call New frmToDoList().ShowToDo(CBool(vParam))
             Case enuCommandId.enuFL_SetQuickChart
                 QuickChart(CStr(vParam))
         End Select

@@ -200,7 +200,7 @@ Public Class ctlStrategySelector
 
     End Sub
 
-    Private Sub EditSelectedStrategy()
+    Public Sub EditSelectedStrategy()
         Dim sStrategy As String
 
         sStrategy = SelectedStrategy()
@@ -367,7 +367,7 @@ Public Class ctlStrategySelector
         End Get
     End Property
 
-    Friend Sub SaveSettings()
+    Public Sub SaveSettings()
         Dim bEnabled As Boolean
         Dim bLoaded As Boolean
         Dim sStrategy As String
