@@ -4,9 +4,9 @@ Imports DrasaDex
 
 ' The profit/loss curves of an option position (a series' enuDPCalculationOptionPLCurve calculation): for each level
 ' of the position's value - break-even (its value at entry) and, when drawn, the fixed profit and loss - the price of
-' the underlying at which the position is worth that much, a price a day from the start date to the end date (the
-' first expiration when none is set). Array n is curve n and OptionCurveValue(n) its level. Options are valued by the
-' series' option data, at their intrinsic value when it has none.
+' the underlying at which the position is worth that much, a price a day from the start date to the end date (when
+' none is set, the first expiration, or 30 days for stock alone). Array n is curve n and OptionCurveValue(n) its
+' level. Options are valued by the series' option data, at their intrinsic value when it has none.
 <System.Runtime.InteropServices.Guid(CCalc_OptionPLCurvesClassId)>
 Public Class CCalc_OptionPLCurves
     Inherits CCalculationsBase
@@ -45,10 +45,11 @@ Public Class CCalc_OptionPLCurves
         Dim dStart As Date = If(mtSettings.dStartDate = Date.MinValue, oDP.Date(nStartRec), mtSettings.dStartDate)
         Dim dEnd As Date = mtSettings.dEndDate
         If dEnd <= dStart Then
-            dEnd = dStart.AddDays(30)
+            dEnd = Date.MaxValue
             For Each oPos As CPositionInfo In mtSettings.colPositions
                 If oPos.SymbolType = enuSymbolType.enuSymbolTypeOption AndAlso oPos.ExpirationDate > dStart AndAlso oPos.ExpirationDate < dEnd Then dEnd = oPos.ExpirationDate
             Next
+            If dEnd = Date.MaxValue Then dEnd = dStart.AddDays(30)
         End If
         mtSettings.fPositionValueAtEntry = CSng(PositionValue(oDP, dStart, mtSettings.fStockPrice))
         Dim colLevels As New List(Of Single) From {mtSettings.fPositionValueAtEntry}
