@@ -40,6 +40,9 @@ Public Module modStart
         Dim oTPMgr As New OTExchangeMgr2016.CTradePeriodMgr
         oTPMgr.Initialize(AppPath() & OTMDB, goGlobals.goIni.LoadData(INI_SECT_OPTIONS, INI_ITEM_OPTIONS_DEFCOUNTRY, ""), goGlobals.goIni.LoadData(INI_SECT_OPTIONS, INI_ITEM_OPTIONS_DEFEXCHANGE, ""), goGlobals.goIni.LoadData(INI_SECT_OPTIONS, "CountrySymbolsDB", ""))
         goTradePeriodMgr = oTPMgr
+        ' The symbols database of the country the exchanges name (AppPath\SymbolsDB\<country>\Symbols32.mdb, as frmSelectDefaultCountryExchange finds them)
+        IO.Directory.CreateDirectory(AppPath() & "\SymbolsDB\" & oTPMgr.SymbolsDBCountry)
+        goGlobals.gdbSymbols = goDBEngine().OpenDatabase(AppPath() & "\SymbolsDB\" & oTPMgr.SymbolsDBCountry & "\Symbols32.mdb")
         goGlobals.goLSCSVData = New OTLoadSave2016.CLSCSV
         goDataServer = New CDataServer
         goDataSymbolObject = New CSymbol
@@ -52,6 +55,10 @@ Public Module modStart
         Call New OTLanguage2016.CLanguageLib().InitSDK(OTVotingEngine2016.modSDK.gcolAllIndicators)
         goPatternEngineLib = New OTPatternEngine2016.CPatternEngineLib
         goPatternMgr = OTPatternEngine2016.modMain.goPatternMgr
+        ' The ProfitViews (dynamic trends) the analysis and the charts read, compiled
+        goDynamicTrendManager = New CDynamicTrendManager
+        goDynamicTrendManager.Load(AppPath() & "\ProfitViews")
+        goDynamicTrendManager.Compile()
 
         oSplash = New frmSplash
         oSplash.Initialize("", My.Application.Info.Version.ToString)

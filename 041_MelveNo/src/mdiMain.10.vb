@@ -74,6 +74,8 @@ Partial Public Class mdiMain
 			' auto-tile on and layout 1, which is MdiLayout.TileHorizontal.
 			TileLock = goGlobals.goIni.LoadData(INI_SECT_MDIFORMS, INI_ITEM_TILE_AUTO, True)
 			Me.Tile(CType(goGlobals.goIni.LoadData(INI_SECT_MDIFORMS, INI_ITEM_TILE_MODE, 1), System.Windows.Forms.MdiLayout), True, False)
+			' The mode bar as View > Mode Bar left it
+			goToolBars.ModeBarVis = goGlobals.goIni.LoadData(INI_SECT_OPTIONS, "ModeBar", True)
 
 			goOTProcessCallback.SetupChartControls()
 

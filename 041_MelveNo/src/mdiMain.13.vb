@@ -89,6 +89,13 @@ Partial Public Class mdiMain
 		goOTProcessCallback.CloseAllCharts()
 	End Sub
 
+	' Tools > Options: the charts reloaded when the options are applied
+	Private Sub mnuToolsOptions_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuToolsOptions.Click
+		Dim bApply As Boolean
+		Call New CForms().DisplayOptions(bApply)
+		If bApply Then goOTProcessCallback.ChartBookReload(True, "")
+	End Sub
+
 	' The deferred chart reload that ProcessIsDone posts
 	Protected Overrides Sub WndProc(ByRef m As Message)
 		If m.Msg = WM_RELOADCHARTS Then

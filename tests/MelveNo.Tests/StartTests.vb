@@ -6,12 +6,12 @@ Imports Xunit
 Imports Xunit.Abstractions
 Imports Xunit.Sdk
 
-' File > Exit ends the program (Application.Exit): the start's tests run after every other class.
+' File > Exit ends the program (Application.Exit): the start's tests run after every other class, the menu tests on its program just before them.
 <Assembly: TestCollectionOrderer("MelveNo.Tests.StartLastOrderer", "MelveNo.Tests")>
 Public Class StartLastOrderer
     Implements ITestCollectionOrderer
     Public Function OrderTestCollections(ByVal testCollections As IEnumerable(Of ITestCollection)) As IEnumerable(Of ITestCollection) Implements ITestCollectionOrderer.OrderTestCollections
-        Return testCollections.OrderBy(Function(c) c.DisplayName.EndsWith(".StartTests"))
+        Return testCollections.OrderBy(Function(c) c.DisplayName.EndsWith(".StartTests")).ThenBy(Function(c) c.DisplayName.EndsWith(".MenuTests"))
     End Function
 End Class
 
@@ -27,7 +27,7 @@ End Class
 <TestCaseOrderer("MelveNo.Tests.ByNameOrderer", "MelveNo.Tests")>
 Public Class StartTests
 
-    Private Shared moMain As mdiMain
+    Friend Shared moMain As mdiMain
 
     Public Sub New()
         If moMain Is Nothing Then moMain = modStart.StartProgram()

@@ -1,0 +1,112 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DrasaDex
+Imports MelveNo
+Imports Xunit
+
+' The running program's other menu groups, status-bar panel menu, tool pads, timers and toolbars, used as a user
+' does (on the program StartTests starts; these run before it closes the program)
+Public Class MenuTests
+
+    Public Sub New()
+        If StartTests.moMain Is Nothing Then StartTests.moMain = modStart.StartProgram()
+    End Sub
+
+    Private Shared Function Member(Of T)(ByVal sName As String) As T
+        Return CType(GetType(mdiMain).GetProperty(sName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(StartTests.moMain), T)
+    End Function
+
+    Private Shared Sub Raise(ByVal oSource As Object, ByVal sOnEvent As String, ByVal oArgs As EventArgs)
+        oSource.GetType().GetMethod(sOnEvent, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oSource, {oArgs})
+    End Sub
+
+    Private Shared Function OpenForm(ByVal sName As String) As Form
+        Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = sName AndAlso f.Visible)
+    End Function
+
+    ' A command queued (here a mode change) runs when the command timer ticks
+    Private Shared Sub SwitchMode(ByVal nMode As enuMode)
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuModeChange, nMode, enuProcessRequire.None)
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        Assert.Equal(nMode, OTUtility2016.modUtilityMain.goGlobals.Mode)
+    End Sub
+
+    <Fact>
+    Public Sub ToolsOptionsOpensTheOptionsDialog()
+        Dim bShown As Boolean
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 If OpenForm("frmOptions") Is Nothing Then Exit Sub
+                                 bShown = True
+                                 OpenForm("frmOptions").Close()
+                             End Sub
+        tmr.Start()
+        Member(Of ToolStripMenuItem)("mnuToolsOptions").PerformClick()
+        tmr.Dispose()
+        Assert.True(bShown)
+    End Sub
+
+    ' Insert Panel adds an empty panel right after the one clicked
+    <Fact>
+    Public Sub StatusBarPanelMenuInsertsAPanelAfterTheClickedOne()
+        Dim sbStatus As StatusStrip = Member(Of StatusStrip)("sbStatus")
+        If sbStatus.Items.Count < 2 Then sbStatus.Items.Add(New ToolStripStatusLabel With {.Tag = mdiMain.enumStatusBarType.OTSB_LocalTime})
+        Dim oClicked As ToolStripItem = sbStatus.Items(1), nCount As Integer = sbStatus.Items.Count
+        Raise(sbStatus, "OnItemClicked", New ToolStripItemClickedEventArgs(oClicked))
+        Member(Of ToolStripMenuItem)("mnuSB_InsertPanel").PerformClick()
+        Member(Of ContextMenuStrip)("mnuStatusbar").Hide()
+        Assert.Equal(nCount + 1, sbStatus.Items.Count)
+        Assert.Same(oClicked, sbStatus.Items(1))
+        Assert.Equal(mdiMain.enumStatusBarType.OTSB_None, CType(sbStatus.Items(2).Tag, mdiMain.enumStatusBarType))
+    End Sub
+
+    ' A right click on a tool pad opens the Toolbars dialog
+    <Fact>
+    Public Sub ToolPadRightClickOpensTheToolbarsDialog()
+        Raise(Member(Of PictureBox)("picToolpadLeft"), "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 2, 2, 0))
+        Assert.NotNull(OpenForm("frmToolBars"))
+        OpenForm("frmToolBars").Close()
+    End Sub
+
+    ' Exchange Info is offered at the start only, not while trading in Real mode
+    <Fact>
+    Public Sub EditMenuOffersExchangeInfoOnlyOutsideTheTradingModes()
+        OTUtility2016.modUtilityMain.goGlobals.Mode = enuMode.STARTUP_MODE
+        Member(Of ToolStripMenuItem)("mnuEdit").PerformClick()
+        Assert.True(Member(Of ToolStripMenuItem)("mnuEditExchangeInfo").Enabled)
+        SwitchMode(enuMode.REAL_MODE)
+        Member(Of ToolStripMenuItem)("mnuEdit").PerformClick()
+        Assert.False(Member(Of ToolStripMenuItem)("mnuEditExchangeInfo").Enabled)
+    End Sub
+
+    ' View > Mode Bar hides the mode bar and keeps the choice for the next start
+    <Fact>
+    Public Sub ViewModeBarTogglesTheModeBarAndKeepsTheChoice()
+        Dim bVisible As Boolean = OTToolbars2016.modMain.goToolBars.ModeBarVis
+        Member(Of ToolStripMenuItem)("mnuViewModeBar").PerformClick()
+        Assert.Equal(Not bVisible, OTToolbars2016.modMain.goToolBars.ModeBarVis)
+        Assert.Equal(Not bVisible, CBool(OTUtility2016.modUtilityMain.goGlobals.goIni.LoadData("Options", "ModeBar", bVisible)))
+        Member(Of ToolStripMenuItem)("mnuViewModeBar").PerformClick()
+    End Sub
+
+    ' In Real mode the Windows toolbar's Cascade button reaches the main window through the program's CToolbarExecute
+    <Fact>
+    Public Sub WindowsToolbarCascadesTheChartsInRealMode()
+        SwitchMode(enuMode.REAL_MODE)
+        OTToolbars2016.modMain.goToolBars.Activate("Windows", 400)
+        Dim oCascade As RadioButton = CType(OpenForm("frmTBWindows").Controls.Find("optCascade", True)(0), RadioButton)
+        oCascade.Checked = False
+        oCascade.Checked = True
+        Assert.Equal(MdiLayout.Cascade, StartTests.moMain.TileMode)
+    End Sub
+
+    ' The mode bar's Game button switches the program's mode through its command queue
+    <Fact>
+    Public Sub ModeBarGameButtonSwitchesTheProgramsMode()
+        OTToolbars2016.modMain.goToolBars.ModeBarVis = True
+        Raise(OpenForm("frmTBModeBar").Controls.Find("chkGameMode", True)(0), "OnClick", EventArgs.Empty)
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        Assert.Equal(enuMode.GAME_MODE, OTUtility2016.modUtilityMain.goGlobals.Mode)
+    End Sub
+
+End Class
