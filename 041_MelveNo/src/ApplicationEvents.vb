@@ -43,6 +43,16 @@ Public Module modStart
         ' The symbols database of the country the exchanges name (AppPath\SymbolsDB\<country>\Symbols32.mdb, as frmSelectDefaultCountryExchange finds them)
         IO.Directory.CreateDirectory(AppPath() & "\SymbolsDB\" & oTPMgr.SymbolsDBCountry)
         goGlobals.gdbSymbols = goDBEngine().OpenDatabase(AppPath() & "\SymbolsDB\" & oTPMgr.SymbolsDBCountry & "\Symbols32.mdb")
+        ' A new one holds, empty, the tables CSymbol's lookups seek: one a symbol type, the futures' commodities, the data paths
+        If goGlobals.gdbSymbols.TableDefs.Count = 0 Then
+            For Each sTable As String In {"Stocks", "Industries", "CustomGroups", "Indexes", "AllSpreads", "Commodities", "Futures", "Funds", "Options"}
+                goGlobals.gdbSymbols.Execute("CREATE TABLE [" & sTable & "] ([Symbol] TEXT(20), [Name] TEXT(50), [Country] TEXT(50), [Exchange] TEXT(50), [Commodity] TEXT(20), [source] LONG)")
+                goGlobals.gdbSymbols.Execute("CREATE INDEX [" & sTable & "_SymbolKey] ON [" & sTable & "] ([Symbol])")
+            Next
+            goGlobals.gdbSymbols.Execute("CREATE INDEX [Commodities_CommodityKey] ON [Commodities] ([Commodity])")
+            goGlobals.gdbSymbols.Execute("CREATE TABLE [RPaths] ([source] LONG, [Path] TEXT(255))")
+            goGlobals.gdbSymbols.Execute("CREATE INDEX [RPaths_SourceKey] ON [RPaths] ([source])")
+        End If
         goGlobals.goLSCSVData = New OTLoadSave2016.CLSCSV
         goDataServer = New CDataServer
         goDataSymbolObject = New CSymbol
