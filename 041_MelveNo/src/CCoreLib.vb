@@ -33,6 +33,16 @@ Public Class CCoreLib
                 goGlobals.Mode = CType(vParam, enuMode)
                 moMain.SetMenuCheckBoxes(goGlobals.Mode)
                 goToolBars.Mode = goGlobals.Mode
+                ' Simulation mode: the portfolio simulation over the client area, on the open profile's symbols, strategies and data periods
+                If goSimulation IsNot Nothing Then goSimulation.Hide() : goSimulation = Nothing
+                If goGlobals.Mode = enuMode.SIMULATION_MODE AndAlso goProfile IsNot Nothing Then
+                    Dim atSymbols() As tSymbol = Nothing
+                    goProfile.GetProfileListSymbols("", atSymbols)
+                    goSimulation = New CPortfolioSimulation
+                    goSimulation.Initialize(goProfile.ProfileDatabase, goProfile.Name, New String() {}, Enumerable.Range(0, goVote.NumStrategies).Select(Function(i) goVote.Strategy(i)).ToArray(), New String() {}, atSymbols,
+                        Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i)).ToArray(), Nothing, Nothing, Nothing, Nothing, Nothing, moMain.Handle, 0, 0, 0, 0, False)
+                    moMain.tmrSimulationModeInterval = 250 : moMain.tmrSimulationModeEnabled = True
+                End If
             Case enuCommandId.enuReloadAllData, enuCommandId.enuMenuReloadData
                 goChartBook.ReLoad(True, "")
             Case enuCommandId.enuCloseProfile

@@ -109,4 +109,19 @@ Public Class MenuTests
         Assert.Equal(enuMode.GAME_MODE, OTUtility2016.modUtilityMain.goGlobals.Mode)
     End Sub
 
+    ' Mode > Simulation shows the portfolio simulation of the open profile, which the simulation timer fits to the
+    ' client area; another mode closes it
+    <Fact>
+    Public Sub ModeSimulationShowsThePortfolioSimulationOfTheProfile()
+        Dim fSimulation As Func(Of Form) = Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "frmPortfolioSimulation" AndAlso f.Visible)
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, "M" & Guid.NewGuid.ToString("N").Substring(0, 8), enuProcessRequire.None)
+        Member(Of ToolStripMenuItem)("mnuModeSimulation").Enabled = True
+        Member(Of ToolStripMenuItem)("mnuModeSimulation").PerformClick()
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        Raise(Member(Of Timer)("tmrSimulationMode"), "OnTick", EventArgs.Empty)
+        Assert.Equal(CInt(OTToolbars2016.modMain.goToolBars.ClientAreaRight), fSimulation().Right)
+        SwitchMode(enuMode.REAL_MODE)
+        Assert.Null(fSimulation())
+    End Sub
+
 End Class
