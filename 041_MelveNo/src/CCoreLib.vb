@@ -40,7 +40,8 @@ Public Class CCoreLib
                     goProfile.GetProfileListSymbols("", atSymbols)
                     goSimulation = New CPortfolioSimulation
                     goSimulation.Initialize(goProfile.ProfileDatabase, goProfile.Name, New String() {}, Enumerable.Range(0, goVote.NumStrategies).Select(Function(i) goVote.Strategy(i)).ToArray(), New String() {}, atSymbols,
-                        Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i)).ToArray(), Nothing, Nothing, Nothing, Nothing, Nothing, moMain.Handle, 0, 0, 0, 0, False)
+                        Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i)).ToArray(), Nothing, Nothing, Nothing, Nothing, Nothing, moMain.Handle,
+                        CInt(goToolBars.ClientAreaLeft), CInt(goToolBars.ClientAreaTop), CInt(goToolBars.ClientAreaRight - goToolBars.ClientAreaLeft), CInt(goToolBars.ClientAreaBottom - goToolBars.ClientAreaTop), False)
                     moMain.tmrSimulationModeInterval = 250 : moMain.tmrSimulationModeEnabled = True
                 End If
             Case enuCommandId.enuReloadAllData, enuCommandId.enuMenuReloadData
@@ -87,7 +88,7 @@ Public Class CCoreLib
         FLRefresh()
     End Sub
 
-    ' Makes sName (AppPath\PROFILES\<name>.otp) the program's profile: its database, strategies, chart book, focus list and recent-profile menu
+    ' Makes sName (AppPath\PROFILES\<name>.otp) the program's profile: its database and results, strategies, chart book, focus list and recent-profile menu
     Public Function OpenProfile(ByVal sName As String) As Boolean
         If Not IO.File.Exists(ProfilesFolder() & "\" & sName & ".otp") Then
             MsgBox(TL("The profile '%1' does not exist.", sName), MsgBoxStyle.Exclamation)
@@ -97,6 +98,7 @@ Public Class CCoreLib
         goProfile = New CProfile With {.Name = sName}
         goWorld = goProfile
         goGlobals.gdbProfile = goDBEngine().OpenDatabase(goProfile.ProfileDatabase)
+        Call New CUtility().InitializeResults(sName)
         goVote.LoadStrategies(goProfile.ProfileDatabase, goProfile.ProfileMode, Nothing, False)
         ' The profile's data period, the charts' main one: its end-of-day bars (no list of data periods is stored with a profile yet)
         goVote.ClearPeriods()
