@@ -54,6 +54,8 @@ Public Class CCoreLib
                 If sProfile <> "" Then OpenProfile(sProfile)
             Case enuCommandId.enuNewProfile
                 NewProfile(If(TypeOf vParam Is String, CStr(vParam), InputBox(TL("Name of the new profile:"), TL("New Profile"))))
+            Case enuCommandId.enuCopyProfile
+                CopyProfile(InputBox(TL("Name of the copy:"), TL("Copy Profile")))
             Case enuCommandId.enuFL_SetQuickChart
                 QuickChart(CStr(vParam))
         End Select
@@ -63,11 +65,11 @@ Public Class CCoreLib
         Return AppPath() & "\PROFILES"
     End Function
 
-    ' The profiles (AppPath\PROFILES\<name>.otp) offered to File > Open
-    Private Function AskProfileToOpen() As String
+    ' The profiles (AppPath\PROFILES\<name>.otp) offered to File > Open (and Delete)
+    Private Function AskProfileToOpen(Optional ByVal sTitle As String = "Open Profile") As String
         IO.Directory.CreateDirectory(ProfilesFolder())
         Using dlg As New OpenFileDialog
-            dlg.Title = TL("Open Profile")
+            dlg.Title = TL(sTitle)
             dlg.InitialDirectory = ProfilesFolder()
             dlg.Filter = TL("Profiles") & " (*.otp)|*.otp"
             If dlg.ShowDialog(moMain) <> DialogResult.OK Then Return ""
@@ -127,6 +129,26 @@ Public Class CCoreLib
         End Using
         Return OpenProfile(sName)
     End Function
+
+    ' File > Copy: the open profile (its chart book saved) copied under sName, which is then opened
+    Public Function CopyProfile(ByVal sName As String) As Boolean
+        If goProfile Is Nothing OrElse sName = "" OrElse Not CProfile.ValidateProfileName(sName) Then Return False
+        If IO.File.Exists(ProfilesFolder() & "\" & sName & ".otp") Then
+            MsgBox(TL("The profile '%1' already exists.", sName), MsgBoxStyle.Exclamation)
+            Return False
+        End If
+        goChartBook.SaveBook()
+        IO.File.Copy(goProfile.ProfileDatabase, ProfilesFolder() & "\" & sName & ".otp")
+        Return OpenProfile(sName)
+    End Function
+
+    ' File > Delete: the profile chosen, once confirmed, closed if open and deleted
+    Public Sub ShowDeleteProfile() Implements IOTProcessCallback.ShowDeleteProfile
+        Dim sProfile As String = AskProfileToOpen("Delete Profile")
+        If sProfile = "" OrElse MsgBox(TL("Delete the profile '%1'?", sProfile), MsgBoxStyle.YesNo Or MsgBoxStyle.Question) <> MsgBoxResult.Yes Then Exit Sub
+        If goProfile IsNot Nothing AndAlso String.Compare(goProfile.Name, sProfile, True) = 0 Then CloseProfile()
+        IO.File.Delete(ProfilesFolder() & "\" & sProfile & ".otp")
+    End Sub
 
     ' The quick chart: the symbol's chart brought into view or opened, with country, exchange and type from the focus list
     Private Sub QuickChart(ByVal sSymbol As String)
@@ -314,9 +336,6 @@ Public Class CCoreLib
     End Sub
 
     Public Sub ShowRepairForm() Implements IOTProcessCallback.ShowRepairForm
-    End Sub
-
-    Public Sub ShowDeleteProfile() Implements IOTProcessCallback.ShowDeleteProfile
     End Sub
 
     Public Sub SubmitLogs() Implements IOTProcessCallback.SubmitLogs

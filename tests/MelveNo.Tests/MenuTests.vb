@@ -124,4 +124,27 @@ Public Class MenuTests
         Assert.Null(fSimulation())
     End Sub
 
+    ' File > Copy copies the open profile under the name typed and opens the copy
+    <Fact>
+    Public Sub FileCopyCopiesTheOpenProfileAndOpensTheCopy()
+        Dim sCopy As String = "C" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, "O" & Guid.NewGuid.ToString("N").Substring(0, 8), enuProcessRequire.None)
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 Dim oAsk As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.Text = "Copy Profile")
+                                 If oAsk Is Nothing Then Exit Sub
+                                 tmr.Stop()
+                                 oAsk.Controls.OfType(Of TextBox).First().Text = sCopy
+                                 CType(oAsk.AcceptButton, Button).PerformClick()
+                             End Sub
+        tmr.Start()
+        Member(Of ToolStripMenuItem)("mnuFileCopy").Enabled = True
+        Member(Of ToolStripMenuItem)("mnuFileCopy").PerformClick()
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        tmr.Dispose()
+        Assert.Equal(sCopy, OTUtility2016.modUtilityMain.goProfile.Name)
+        Assert.True(IO.File.Exists(OTUtility2016.modAppUtils.AppPath() & "\PROFILES\" & sCopy & ".otp"))
+    End Sub
+
 End Class
