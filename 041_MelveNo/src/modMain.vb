@@ -106,18 +106,28 @@ Module modMain
     End Structure
 
     '-------------------- Public API declarations ------------------------
-    Friend Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" _
-		(ByVal hWnd As Integer, _
-		ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, _
-		ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
+    ' The shell's "open" of a document or web link (shell32's ShellExecute has no counterpart here): handed on to
+    ' the system's program for it; above 32 when handed on, the failure logged otherwise
+    Friend Function ShellExecute(ByVal hWnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
+        Try
+            Process.Start(lpFile)
+            Return 33
+        Catch ex As Exception
+            Log("ShellExecute: " & lpFile & ": " & ex.Message)
+            Return 2
+        End Try
+    End Function
 
     ''' <summary>
     ''' Returns as soon as the message is queued, without waiting for the window to process it.
     ''' </summary>
-    Friend Declare Function PostMessage Lib "user32" Alias "PostMessageA" _
-		(ByVal hWnd As Integer, _
-		ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) _
-		As Integer
+    ' (user32's PostMessage has no counterpart here: the message is queued to the program's window hWnd, whose WndProc gets it)
+    Friend Function PostMessage(ByVal hWnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+        Dim oWnd As Control = Control.FromHandle(New IntPtr(hWnd))
+        If oWnd Is Nothing Then Return 0
+        oWnd.BeginInvoke(New Action(Sub() oWnd.WindowTarget.OnMessage(Message.Create(New IntPtr(hWnd), wMsg, New IntPtr(wParam), New IntPtr(lParam)))))
+        Return 1
+    End Function
 
     '-------------------- End Public API declarations ------------------------
 

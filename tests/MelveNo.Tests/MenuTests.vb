@@ -147,4 +147,25 @@ Public Class MenuTests
         Assert.True(IO.File.Exists(OTUtility2016.modAppUtils.AppPath() & "\PROFILES\" & sCopy & ".otp"))
     End Sub
 
+    ' Charts to reload while a process runs are reloaded (their data files read again) once it ends, through the
+    ' message the main window posts itself
+    <Fact>
+    Public Sub ChartsReloadDeferredDuringAProcessAreReloadedWhenItEnds()
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, "R" & Guid.NewGuid.ToString("N").Substring(0, 8), enuProcessRequire.None)
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        Dim sData As String = IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQR.csv")
+        IO.File.WriteAllLines(sData, {"Date,Open,High,Low,Close,Volume,OpenInt", "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0"})
+        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] VALUES ('QQR', 'US', 'NYSE', 1)")
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, "QQR", enuProcessRequire.None)
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        Application.DoEvents()
+        IO.File.AppendAllLines(sData, {"01/07/2021,11.75,12.5,11,12.25,1200,0"})
+        Dim oStatus As IOTProcessStatus = StartTests.moMain
+        oStatus.ProcessIsDone = False
+        StartTests.moMain.ProcessChartsWhenDone()
+        oStatus.ProcessIsDone = True
+        Application.DoEvents()
+        Assert.Equal(3, StartTests.moMain.MdiChildren.OfType(Of frmChart).First(Function(f) f.Symbol = "QQR").Chart.DP.NumRec)
+    End Sub
+
 End Class
