@@ -69,11 +69,17 @@ Public Class CToolbarExecute
 
     Public Sub ChartDateSetTBO(ByVal nTBO As Integer, ByVal bLastBar As Boolean) Implements INSToolbarExecute.ChartDateSetTBO
     End Sub
+    ' The chart toolbars act on the active chart: the date of its last bar, its bars of the last months (-1: all), its number of bars
     Public Sub ChartDateSetDate(ByVal dDate As Date, ByVal nCurrentTBO As Integer, ByVal nMinTBO As Integer, ByVal nMaxTBO As Integer) Implements INSToolbarExecute.ChartDateSetDate
+        If gfrmActiveChart IsNot Nothing Then gfrmActiveChart.ChartDate = dDate
     End Sub
     Public Sub ChartMonths(ByVal nMonths As Integer) Implements INSToolbarExecute.ChartMonths
+        If gfrmActiveChart Is Nothing OrElse gfrmActiveChart.Chart.DP Is Nothing OrElse gfrmActiveChart.Chart.DP.NumRec = 0 Then Exit Sub
+        Dim oDP As IOTDP = gfrmActiveChart.Chart.DP, dFrom As Date = oDP.Date(oDP.NumRec - 1).AddMonths(-nMonths)
+        gfrmActiveChart.ChartDays = If(nMonths < 0, oDP.NumRec, Enumerable.Range(0, oDP.NumRec).Count(Function(i) oDP.Date(i) > dFrom))
     End Sub
     Public Sub ChartPeriodsSetPeriods(ByVal nPeriods As Integer) Implements INSToolbarExecute.ChartPeriodsSetPeriods
+        If gfrmActiveChart IsNot Nothing Then gfrmActiveChart.ChartDays = nPeriods
     End Sub
     Public Sub DrawCommand(ByVal nCommand As enuDrawCommand) Implements INSToolbarExecute.DrawCommand
     End Sub

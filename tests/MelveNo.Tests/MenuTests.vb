@@ -168,4 +168,20 @@ Public Class MenuTests
         Assert.Equal(3, StartTests.moMain.MdiChildren.OfType(Of frmChart).First(Function(f) f.Symbol = "QQR").Chart.DP.NumRec)
     End Sub
 
+    ' The Chart Months toolbar's 3-month button shows the active chart's bars of its last three months
+    <Fact>
+    Public Sub ChartMonthsToolbarShowsTheActiveChartsLastMonths()
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, "H" & Guid.NewGuid.ToString("N").Substring(0, 8), enuProcessRequire.None)
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQM.csv"), {"Date,Open,High,Low,Close,Volume,OpenInt",
+            "01/04/2021,10,11,9,10,100,0", "02/01/2021,10,11,9,10,100,0", "03/01/2021,10,11,9,10,100,0", "04/01/2021,10,11,9,10,100,0", "05/03/2021,10,11,9,10,100,0", "06/01/2021,10,11,9,10,100,0"})
+        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] VALUES ('QQM', 'US', 'NYSE', 1)")
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, "QQM", enuProcessRequire.None)
+        SwitchMode(enuMode.REAL_MODE)
+        Application.DoEvents()
+        OTToolbars2016.modMain.goToolBars.Activate("Chart Months", 400)
+        CType(OpenForm("frmTBChartMonths").Controls.Find("opt3", True)(0), RadioButton).Checked = True
+        Assert.Equal(3, StartTests.moMain.MdiChildren.OfType(Of frmChart).First(Function(f) f.Symbol = "QQM").ChartDays)
+    End Sub
+
 End Class
