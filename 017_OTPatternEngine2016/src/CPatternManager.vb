@@ -48,8 +48,10 @@ Public Class CPatternManager
         Next
     End Sub
 
-    ' The chart keeps a column for the Fibonacci levels of a term when a Fibonacci pattern is loaded.
+    ' The chart keeps a column for the Fibonacci levels of a term when a Fibonacci pattern is loaded (and
+    ' the patterns are shown: behind the licence gate of PlotPatterns).
     Public Function FibonacciEnabled(ByVal nTerm As enuTerm) As Boolean
+        If Not (goSecurity.AuthorizedPatterns Or goSecurity.AuthorizedCPRM3) Then Return False
         For Each sName As String In gcolPatterns.Keys
             If sName.IndexOf("Fibonacci", StringComparison.OrdinalIgnoreCase) >= 0 Then Return True
         Next
@@ -86,9 +88,11 @@ Public Class CPatternManager
     End Function
 
     ' Marks, on the chart's price pane, each find from dStartDate to dEndDate that passes nPower (of
-    ' pattern sPatternName alone when one is named): a line over the bar, green long, red short.
+    ' pattern sPatternName alone when one is named): a line over the bar, green long, red short. A
+    ' template that leaves the power to the toolbar takes the pattern power toolbar's.
     Public Sub PlotPatterns(ByVal sProfile As String, ByVal oDP As COTDPBase, ByVal oIndicatorLib As OTIndi2016.CIndicatorLib, ByVal oSystemPlot As IOTSystemPlotEx, ByVal nPower As enuPatternPower, ByVal dStartDate As Date, ByVal dEndDate As Date, ByVal sPatternName As String, ByVal sPatternKey As String)
         If Not (goSecurity.AuthorizedPatterns Or goSecurity.AuthorizedCPRM3) Then Exit Sub
+        If nPower = enuPatternPower.enuPatternPowerToolbarDefined Then nPower = OTToolbars2016.modMain.goToolBars.TB.PatternPower
         Dim oPlot As CSystemPlotBase = TryCast(oSystemPlot, CSystemPlotBase)
         If oPlot Is Nothing OrElse oDP Is Nothing OrElse oDP.NumRec = 0 Then Exit Sub
         For Each tPattern As TypePatternInfo In FindPatterns(oDP).GetPatternCollection()

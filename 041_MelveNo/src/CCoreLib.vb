@@ -58,6 +58,10 @@ Public Class CCoreLib
                 CopyProfile(InputBox(TL("Name of the copy:"), TL("Copy Profile")))
             Case enuCommandId.enuFL_SetQuickChart
                 QuickChart(CStr(vParam))
+            Case enuCommandId.enuUpdatePortfolio
+                goBrokerManager.UpdatePortfolio()
+            Case enuCommandId.enuMDI_ViewBrokerageSettings
+                goBrokerManager.EditSettings()
         End Select
     End Sub
 
