@@ -86,6 +86,7 @@ Public Class CToolbarExecute
         If gfrmActiveChart IsNot Nothing Then gfrmActiveChart.ChartDays = nPeriods
     End Sub
     Public Sub DrawCommand(ByVal nCommand As enuDrawCommand) Implements INSToolbarExecute.DrawCommand
+        If gfrmActiveChart IsNot Nothing Then modMain.DrawCommand(gfrmActiveChart.ctlChart, gfrmActiveChart.Chart, nCommand)
     End Sub
     Public Sub DrawDynamicTarget(ByVal nMode As enuTargetMode) Implements INSToolbarExecute.DrawDynamicTarget
     End Sub

@@ -134,8 +134,37 @@ Module modMain
     Public goChartBook As New CBook
 
     '------------------------------ Copied from modDrawingRoutines --------------------
+    ' The drawing toolbar's command on a chart: a new drawing tool of that kind, which the next mouse press on the chart
+    ' places (a line's kind set on the trend line); Delete makes the next press delete the drawing it hits
     Public Sub DrawCommand(ByVal oChartCtl As ctlChart, ByVal oChart As CChart, ByVal nCommand As DrasaDex.enuDrawCommand)
-
+        Dim oGraph As IOTGraph = Nothing
+        Select Case nCommand
+            Case enuDrawCommand.enuDrawDelete : oChart.DeleteGraphMode()
+            Case enuDrawCommand.enuDrawSupport, enuDrawCommand.enuDrawRay, enuDrawCommand.enuDrawLine, enuDrawCommand.enuDrawSegment
+                oGraph = New OTGraphs2016.CDrawTrendline
+                oGraph.SetProperties(-9996, {enuGraphType.enuGraphTypeSupport, enuGraphType.enuGraphTypeRay, enuGraphType.enuGraphTypeLine, enuGraphType.enuGraphTypeSegment}(nCommand - enuDrawCommand.enuDrawSupport))
+            Case enuDrawCommand.enuDrawAlert : oGraph = New OTGraphs2016.CDrawAlert
+            Case enuDrawCommand.enuDrawEights : oGraph = New OTGraphs2016.CDrawEights
+            Case enuDrawCommand.enuDrawFibonacciRetracement : oGraph = New OTGraphs2016.CDrawFibonacciRetracements
+            Case enuDrawCommand.enuDrawRewardRisk : oGraph = New OTGraphs2016.CDrawRewardRisk
+            Case enuDrawCommand.enuDrawFulcrum : oGraph = New OTGraphs2016.CDrawFulcrum
+            Case enuDrawCommand.enuRegressionChannel : oGraph = New OTGraphs2016.CDrawRegressionChannel
+            Case enuDrawCommand.enuPitchfork : oGraph = New OTGraphs2016.CDrawPitchfork
+            Case enuDrawCommand.enuFibonacciArc : oGraph = New OTGraphs2016.CDrawFibonacciArc
+            Case enuDrawCommand.enuGannFan : oGraph = New OTGraphs2016.CDrawGannFan
+            Case enuDrawCommand.enuTironeLevels : oGraph = New OTGraphs2016.CDrawTironeLevels
+            Case enuDrawCommand.enuDrawCycleLines : oGraph = New OTGraphs2016.CDrawCycleLines
+            Case enuDrawCommand.enuDrawFibonacciExt : oGraph = New OTGraphs2016.CDrawFibonacciExt
+            Case enuDrawCommand.enuDrawEllipse : oGraph = New OTGraphs2016.CDrawEllipse
+            Case enuDrawCommand.enuDrawRectangle : oGraph = New OTGraphs2016.CDrawRectangle
+            Case enuDrawCommand.enuDrawParallelLines : oGraph = New OTGraphs2016.CDrawParallelLines
+            Case enuDrawCommand.enuDrawVLine : oGraph = New OTGraphs2016.CDrawVLine
+            Case enuDrawCommand.enuDrawArrow : oGraph = New OTGraphs2016.CDrawArrow
+            Case enuDrawCommand.enuDrawTarget : oGraph = New OTGraphs2016.CDrawTarget
+            Case enuDrawCommand.enuDrawOutRange : oGraph = New OTGraphs2016.CDrawOutsideRange
+            Case enuDrawCommand.enuDrawSineWave : oGraph = New OTGraphs2016.CDrawSineWave
+        End Select
+        oChart.AddGraph(oGraph)
     End Sub
 
     '-----------------------------------------------------------------------------------

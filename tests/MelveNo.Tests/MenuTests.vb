@@ -184,4 +184,19 @@ Public Class MenuTests
         Assert.Equal(3, StartTests.moMain.MdiChildren.OfType(Of frmChart).First(Function(f) f.Symbol = "QQM").ChartDays)
     End Sub
 
+    ' The Drawing toolbar's Support button hands the active chart a support line to place
+    <Fact>
+    Public Sub DrawingToolbarSupportButtonGivesTheActiveChartASupportLine()
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, "D" & Guid.NewGuid.ToString("N").Substring(0, 8), enuProcessRequire.None)
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQD.csv"), {"Date,Open,High,Low,Close,Volume,OpenInt", "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0"})
+        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] VALUES ('QQD', 'US', 'NYSE', 1)")
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, "QQD", enuProcessRequire.None)
+        SwitchMode(enuMode.REAL_MODE)
+        OTToolbars2016.modMain.goToolBars.Activate("Drawing", 400)
+        Raise(OpenForm("frmTBDrawings").Controls.Find("optSupport", True)(0), "OnClick", EventArgs.Empty)
+        Dim oGraph As IOTGraph = StartTests.moMain.MdiChildren.OfType(Of frmChart).First(Function(f) f.Symbol = "QQD").Chart.SelectedGraph
+        Assert.Equal(enuGraphType.enuGraphTypeSupport, CType(oGraph.GetProperties(-9996), enuGraphType))
+    End Sub
+
 End Class
