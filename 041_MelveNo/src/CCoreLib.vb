@@ -33,6 +33,17 @@ Public Class CCoreLib
                 goGlobals.Mode = CType(vParam, enuMode)
                 moMain.SetMenuCheckBoxes(goGlobals.Mode)
                 goToolBars.Mode = goGlobals.Mode
+                ' Simulation mode: the portfolio simulation over the client area, on the open profile's symbols, strategies and data periods
+                If goSimulation IsNot Nothing Then goSimulation.Hide() : goSimulation = Nothing
+                If goGlobals.Mode = enuMode.SIMULATION_MODE AndAlso goProfile IsNot Nothing Then
+                    Dim atSymbols() As tSymbol = Nothing
+                    goProfile.GetProfileListSymbols("", atSymbols)
+                    goSimulation = New CPortfolioSimulation
+                    goSimulation.Initialize(goProfile.ProfileDatabase, goProfile.Name, New String() {}, Enumerable.Range(0, goVote.NumStrategies).Select(Function(i) goVote.Strategy(i)).ToArray(), New String() {}, atSymbols,
+                        Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i)).ToArray(), Nothing, Nothing, Nothing, Nothing, Nothing, moMain.Handle,
+                        CInt(goToolBars.ClientAreaLeft), CInt(goToolBars.ClientAreaTop), CInt(goToolBars.ClientAreaRight - goToolBars.ClientAreaLeft), CInt(goToolBars.ClientAreaBottom - goToolBars.ClientAreaTop), False)
+                    moMain.tmrSimulationModeInterval = 250 : moMain.tmrSimulationModeEnabled = True
+                End If
             Case enuCommandId.enuReloadAllData, enuCommandId.enuMenuReloadData
                 goChartBook.ReLoad(True, "")
             Case enuCommandId.enuCloseProfile
@@ -46,6 +57,8 @@ Public Class CCoreLib
             Case enuCommandId.enuProfile_EditStrategy
                 ' Edit > Trading Strategy (True: the strategies) and View > To Do List (False: the to-do page)
                 If goProfile IsNot Nothing Then Call New frmToDoList().ShowToDo(CBool(vParam))
+            Case enuCommandId.enuCopyProfile
+                CopyProfile(InputBox(TL("Name of the copy:"), TL("Copy Profile")))
             Case enuCommandId.enuFL_SetQuickChart
                 QuickChart(CStr(vParam))
             Case enuCommandId.enuUpdatePortfolio
@@ -59,11 +72,11 @@ Public Class CCoreLib
         Return AppPath() & "\PROFILES"
     End Function
 
-    ' The profiles (AppPath\PROFILES\<name>.otp) offered to File > Open
-    Private Function AskProfileToOpen() As String
+    ' The profiles (AppPath\PROFILES\<name>.otp) offered to File > Open (and Delete)
+    Private Function AskProfileToOpen(Optional ByVal sTitle As String = "Open Profile") As String
         IO.Directory.CreateDirectory(ProfilesFolder())
         Using dlg As New OpenFileDialog
-            dlg.Title = TL("Open Profile")
+            dlg.Title = TL(sTitle)
             dlg.InitialDirectory = ProfilesFolder()
             dlg.Filter = TL("Profiles") & " (*.otp)|*.otp"
             If dlg.ShowDialog(moMain) <> DialogResult.OK Then Return ""
@@ -84,7 +97,7 @@ Public Class CCoreLib
         FLRefresh()
     End Sub
 
-    ' Makes sName (AppPath\PROFILES\<name>.otp) the program's profile: its database, strategies, chart book, focus list and recent-profile menu
+    ' Makes sName (AppPath\PROFILES\<name>.otp) the program's profile: its database and results, strategies, chart book, focus list and recent-profile menu
     Public Function OpenProfile(ByVal sName As String) As Boolean
         If Not IO.File.Exists(ProfilesFolder() & "\" & sName & ".otp") Then
             MsgBox(TL("The profile '%1' does not exist.", sName), MsgBoxStyle.Exclamation)
@@ -94,6 +107,7 @@ Public Class CCoreLib
         goProfile = New CProfile With {.Name = sName}
         goWorld = goProfile
         goGlobals.gdbProfile = goDBEngine().OpenDatabase(goProfile.ProfileDatabase)
+        Call New CUtility().InitializeResults(sName)
         goVote.LoadStrategies(goProfile.ProfileDatabase, goProfile.ProfileMode, Nothing, False)
         ' The profile's data period, the charts' main one: its end-of-day bars (no list of data periods is stored with a profile yet)
         goVote.ClearPeriods()
@@ -122,6 +136,26 @@ Public Class CCoreLib
         End Using
         Return OpenProfile(sName)
     End Function
+
+    ' File > Copy: the open profile (its chart book saved) copied under sName, which is then opened
+    Public Function CopyProfile(ByVal sName As String) As Boolean
+        If goProfile Is Nothing OrElse sName = "" OrElse Not CProfile.ValidateProfileName(sName) Then Return False
+        If IO.File.Exists(ProfilesFolder() & "\" & sName & ".otp") Then
+            MsgBox(TL("The profile '%1' already exists.", sName), MsgBoxStyle.Exclamation)
+            Return False
+        End If
+        goChartBook.SaveBook()
+        IO.File.Copy(goProfile.ProfileDatabase, ProfilesFolder() & "\" & sName & ".otp")
+        Return OpenProfile(sName)
+    End Function
+
+    ' File > Delete: the profile chosen, once confirmed, closed if open and deleted
+    Public Sub ShowDeleteProfile() Implements IOTProcessCallback.ShowDeleteProfile
+        Dim sProfile As String = AskProfileToOpen("Delete Profile")
+        If sProfile = "" OrElse MsgBox(TL("Delete the profile '%1'?", sProfile), MsgBoxStyle.YesNo Or MsgBoxStyle.Question) <> MsgBoxResult.Yes Then Exit Sub
+        If goProfile IsNot Nothing AndAlso String.Compare(goProfile.Name, sProfile, True) = 0 Then CloseProfile()
+        IO.File.Delete(ProfilesFolder() & "\" & sProfile & ".otp")
+    End Sub
 
     ' The quick chart: the symbol's chart brought into view or opened, with country, exchange and type from the focus list
     Private Sub QuickChart(ByVal sSymbol As String)
@@ -310,9 +344,6 @@ Public Class CCoreLib
     End Sub
 
     Public Sub ShowRepairForm() Implements IOTProcessCallback.ShowRepairForm
-    End Sub
-
-    Public Sub ShowDeleteProfile() Implements IOTProcessCallback.ShowDeleteProfile
     End Sub
 
     Public Sub SubmitLogs() Implements IOTProcessCallback.SubmitLogs
