@@ -1091,6 +1091,7 @@ Imports OTToolbars2016
             ' Only sSymbol is passed on. sCountry, sExchange and nType serve the searches above
             ' only.
             oFrmChart = New frmChart
+            oFrmChart.Chart.Template = goChartTemplateMgr.DefaultTemplateObj
 
             Call SetChartSymbol(oFrmChart, sSymbol)
 

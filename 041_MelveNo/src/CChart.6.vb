@@ -810,6 +810,8 @@ Partial Public Class CChart
       bHandled = True
     ElseIf mbMouseDown AndAlso nButton = enuMouseButtons.enuLeftButton Then
       bHandled = ProcessCrosshairsMouseUp(fX, fY)
+    ElseIf mbMouseDown AndAlso nButton = enuMouseButtons.enuRightButton AndAlso moMenuEvent IsNot Nothing Then
+      moMenuEvent.RightClick(INSChartMenuEvents.enuChartRightClick.enuChartRightClickMain, fX, fY)
     End If
     ResetFlagsMouseDown()
     If bHandled Then Draw()

@@ -19,6 +19,7 @@ Partial Public Class ctlChart
       If moChart Is Nothing Then
         moChart = New CChart
         moChart.Initialize(Me, Nothing, Nothing)
+        moChart.SetMenuEvent(Me)
       End If
       Return moChart
     End Get

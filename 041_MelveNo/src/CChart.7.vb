@@ -1,0 +1,78 @@
+Option Explicit On
+
+Imports DrasaDex
+Imports OTGraphs2016
+Imports OTVotingEngine2016
+
+' What the items of the chart's right-click menu (CreateChartMenus) do: the chart's host opens the menu on a
+' right-click (INSChartMenuEvents.RightClick) and hands each item clicked on here as (parent id, id).
+Partial Public Class CChart
+
+  Public Sub ChartMenuClick(ByVal sParentId As String, ByVal sId As String)
+    Select Case sParentId
+      Case "mnuAddIndicator", "mnuAddHeatmap"
+        AddPlottable(CStr(gcolAllIndicators(sId)), enuPlotType.enuPlotTypeIndicator, sParentId = "mnuAddHeatmap")
+        Exit Sub
+      Case "mnuAddSystem"
+        For Each sName As String In gcolAllSystemObjects.Keys
+          If gcolAllSystemObjects(sName).ShortName = sId Then AddPlottable(CStr(gcolAllSystems(sName)), enuPlotType.enuPlotTypeSystem, False)
+        Next
+        Exit Sub
+    End Select
+    If sParentId.StartsWith("mnuTemplateApply") Then
+      Template = goChartTemplateMgr.GetTemplate(sId, False)
+      Exit Sub
+    End If
+    Select Case sId
+      Case "mnuOptionContract" : PlotOPtionContract()
+      Case "mnuOptionTradePlan" : PlotOptionTradePlan()
+      Case "mnuTradeScope" : EditTradeScope()
+      Case "mnuPrint" : moPicture.PrintChart(True)
+      Case "mnuReloadData" : moPicture.ReLoad()
+      Case "mnuDeleteGraph" : DeleteGraph()
+      Case "mnuDeleteAllAnnotations" : DeleteAllGraphs()
+      Case "mnuAlert" : AddGraph(New CDrawAlert)
+      Case "mnuSupport" : AddTrendline(enuGraphType.enuGraphTypeSupport)
+      Case "mnuSegment" : AddTrendline(enuGraphType.enuGraphTypeSegment)
+      Case "mnuRay" : AddTrendline(enuGraphType.enuGraphTypeRay)
+      Case "mnuLine" : AddTrendline(enuGraphType.enuGraphTypeLine)
+      Case "mnuEights" : AddGraph(New CDrawEights)
+      Case "mnuRewardRisk" : AddGraph(New CDrawRewardRisk)
+      Case "mnuFibonacciRetracement" : AddGraph(New CDrawFibonacciRetracements)
+      Case "mnuPitchfork" : AddGraph(New CDrawPitchfork)
+      Case "mnuCyclelines" : AddGraph(New CDrawCycleLines)
+      Case "mnuGannFan" : AddGraph(New CDrawGannFan)
+      Case "mnuRegressionChannel" : AddGraph(New CDrawRegressionChannel)
+      Case "mnuTironeLevels" : AddGraph(New CDrawTironeLevels)
+      Case "mnuDrawArrow" : AddGraph(New CDrawArrow)
+      Case "mnuDrawEllipse" : AddGraph(New CDrawEllipse)
+      Case "mnuDrawParallellines" : AddGraph(New CDrawParallelLines)
+      Case "mnuDrawRectangle" : AddGraph(New CDrawRectangle)
+      Case "mnuDrawVline" : AddGraph(New CDrawVLine)
+    End Select
+  End Sub
+
+  ' A new plot of the plottable sProgID names: an indicator in a new pane of its own, a system on the prices;
+  ' kept in the chart's template.
+  Private Sub AddPlottable(ByVal sProgID As String, ByVal nType As enuPlotType, ByVal bHeatmap As Boolean)
+    Dim oPlottable As CPlottableBase = CVotingEngineLib.CreatePlottableObject(sProgID)
+    If oPlottable Is Nothing Then Exit Sub
+    Dim nZone As Integer = enuPCDChartZone.enuChartZonePricePlot
+    If nType = enuPlotType.enuPlotTypeIndicator Then
+      CType(oPlottable, CIndicatorBase).HeatMap = bHeatmap
+      nZone = Array.FindIndex(matPlotInfo, 17, 16, Function(t) Not t.bVisible)
+      If nZone < 0 Then nZone = enuPCDChartZone.enuChartZonePricePlot
+    End If
+    SwitchToCustomIfApplicable()
+    SetupSystemPlot(oPlottable, sProgID, oPlottable.Name, nType, oPlottable.Name, CType(nZone, enuPCDChartZone))
+    If moTemplate IsNot Nothing Then SavePlotsToTemplate()
+    Draw()
+  End Sub
+
+  Private Sub AddTrendline(ByVal nType As enuGraphType)
+    Dim oGraph As IOTGraph = New CDrawTrendline
+    oGraph.SetProperties(enuGraphProp.enuGraphType, nType)
+    AddGraph(oGraph)
+  End Sub
+
+End Class
