@@ -64,4 +64,19 @@ Public Class ChartMenuTests
         Assert.Equal(enuPCDChartZone.enuChartZonePlot1, CType(oPlot.PlotArea, enuPCDChartZone))
     End Sub
 
+    ' The TradeScope dialog hands its panel's values to the chart's template: a colour threshold outside 0-100 is
+    ' refused (the template keeps its value), one inside is taken.
+    <Fact>
+    Public Sub TradeScopeDialogRefusesAThresholdOutOfRange()
+        Dim oTemplate As CChartTemplate = New CChartTemplateMgr().DefaultTemplateObj
+        oTemplate.TradeScopeLowColorValue = 20
+        Dim oDlg As New frmTradeScopeSettings
+        oDlg.Initialize(oTemplate)
+        oDlg.Controls.Find("txtLowColorValue", True)(0).Text = "150"
+        oDlg.Controls.Find("txtHighColorValue", True)(0).Text = "90"
+        oDlg.GetValues(oTemplate)
+        Assert.Equal(20.0F, oTemplate.TradeScopeLowColorValue)
+        Assert.Equal(90.0F, oTemplate.TradeScopeHighColorValue)
+    End Sub
+
 End Class
