@@ -12,6 +12,9 @@ Public Class CBrokerManager
 	Private Const PAPER_BROKER As String = "Paper"
 	Private Const LAB_PAPER_BROKER As String = "Paper-LabMode"
 	Private Const GAME_PAPER_BROKER As String = "Paper-GameMode"
+	' the personal paper broker's account while it has none (the brokerage toolbar shows the default account)
+	Private Const PAPER_ACCOUNT As String = "Paper Account"
+	Private Const PAPER_ACCOUNT_CASH As Double = 100000
 	' the chart's broker (chevron) column, in pixels, while a broker is connected
 	Private Const CHEVRON_AREA_WIDTH As Integer = 60
 
@@ -48,6 +51,8 @@ Public Class CBrokerManager
 		mcolBrokers.AddClient(LAB_PAPER_BROKER, New OTNirvanaBroker2016.CPaperClient(moDataManager, moAnalyzeManager, moOTUtility, moTradePlanMgr, moNotifyManager, moBrokerageDB, frmSynch, LAB_PAPER_BROKER, enuMode.LAB_MODE, False))
 		mcolBrokers.AddClient(GAME_PAPER_BROKER, New OTNirvanaBroker2016.CPaperClient(moDataManager, moAnalyzeManager, moOTUtility, moTradePlanMgr, moNotifyManager, moBrokerageDB, frmSynch, GAME_PAPER_BROKER, enuMode.GAME_MODE, False))
 		moLabControl = New CLabControl(moDataManager, moAnalyzeManager, mcolBrokers.Client(LAB_PAPER_BROKER), moOTUtility, moNotifyManager, moAlertManager, moBrokerageDB)
+		Dim sError As String = ""
+		If mcolBrokers.Client(PAPER_BROKER).DefaultAccount Is Nothing Then mcolBrokers.Client(PAPER_BROKER).AddAccount(PAPER_ACCOUNT, PAPER_ACCOUNT, PAPER_ACCOUNT_CASH, Nothing, 1, True, Now, sError)
 		moGameControl = New CGameControl(moDataManager, moAnalyzeManager, mcolBrokers.Client(GAME_PAPER_BROKER), moOTUtility, moNotifyManager, moBrokerageDB)
 		If oOTBrokerNotify IsNot Nothing Then
 			For Each oClient In mcolBrokers.Clients
@@ -199,11 +204,33 @@ Public Class CBrokerManager
 		End Get
 	End Property
 
+	' The portfolio window (040): the brokers, the default broker's accounts and positions, and its order entry
+	Public Sub ShowAccountInfo() Implements IBrokerManager.ShowAccountInfo, IBrokerManager.ShowPositionInfo, IBrokerManager.ShowOrderInfo, IBrokerManager.UpdatePortfolio
+		OTBrokerageUI2016.frmPortfolio.ShowPortfolio(Me)
+	End Sub
+
+	' The broker settings: which broker is the default one and its connection, in the same window
+	Public Function EditSettings() As Boolean Implements IBrokerManager.EditSettings
+		OTBrokerageUI2016.frmPortfolio.ShowPortfolio(Me)
+		Return True
+	End Function
+
+	' TradeView, the strategy-runner server's trader community (046): a session for the default account, opened at the
+	' address of the program's StrategyRunnerServerAddress setting; a message tells whether it started or the server's refusal.
+	Public Sub ShowTradeViewUI(oParent As System.Windows.Forms.IWin32Window) Implements IBrokerManager.ShowTradeViewUI
+		Dim oChannel As New StrategyRunner.StrategyRunnerServerChannel(New ServiceModel.InstanceContext(New CTradeViewCallback), New ServiceModel.NetTcpBinding(ServiceModel.SecurityMode.None), New ServiceModel.EndpointAddress(Configuration.ConfigurationManager.AppSettings("StrategyRunnerServerAddress")))
+		Try
+			Dim sAccount As String = If(moDefaultClient?.DefaultAccount Is Nothing, "", moDefaultClient.DefaultAccount.AccountName)
+			Dim oResult As OmniVest.OmniVestResult = oChannel.Server.EndStartTradeViewSession(oChannel.Server.BeginStartTradeViewSession(sAccount, False, Nothing, Nothing))
+			If oResult.Success Then oResult = oChannel.Server.EndGetTradeViewTradersData(oChannel.Server.BeginGetTradeViewTradersData(Nothing, Nothing))
+			System.Windows.Forms.MessageBox.Show(oParent, If(oResult.Success, TL("TradeView session started."), TL("The TradeView server refused: %1", oResult.ErrorMessage)), TL("TradeView"))
+		Finally
+			oChannel.Abort()
+		End Try
+	End Sub
+
 #Region "Not called by any job yet"
 	Public Function GenerateReport(oDPMgr As IOTDPMgr, nReportType As enuReportTypes, sAccountName As String, dBeginDate As Date, dEndDate As Date, bShortTerm As Boolean, bPrint As Boolean) As Boolean Implements IBrokerManager.GenerateReport
-		Throw New NotSupportedException()
-	End Function
-	Public Function EditSettings() As Boolean Implements IBrokerManager.EditSettings
 		Throw New NotSupportedException()
 	End Function
 	Public Sub EditEliteTraderSettings() Implements IBrokerManager.EditEliteTraderSettings
@@ -218,15 +245,6 @@ Public Class CBrokerManager
 	Public Function HasTradeKing() As Boolean Implements IBrokerManager.HasTradeKing
 		Throw New NotSupportedException()
 	End Function
-	Public Sub ShowAccountInfo() Implements IBrokerManager.ShowAccountInfo
-		Throw New NotSupportedException()
-	End Sub
-	Public Sub ShowPositionInfo() Implements IBrokerManager.ShowPositionInfo
-		Throw New NotSupportedException()
-	End Sub
-	Public Sub ShowOrderInfo() Implements IBrokerManager.ShowOrderInfo
-		Throw New NotSupportedException()
-	End Sub
 	Public Sub SynchOpenPositions() Implements IBrokerManager.SynchOpenPositions
 		Throw New NotSupportedException()
 	End Sub
@@ -234,9 +252,6 @@ Public Class CBrokerManager
 		Throw New NotSupportedException()
 	End Sub
 	Public Sub ImportPortfolio(sPortfolioDBPath As String, sOTDBPath As String) Implements IBrokerManager.ImportPortfolio
-		Throw New NotSupportedException()
-	End Sub
-	Public Sub UpdatePortfolio() Implements IBrokerManager.UpdatePortfolio
 		Throw New NotSupportedException()
 	End Sub
 	Public Sub ShowNotifications() Implements IBrokerManager.ShowNotifications
@@ -278,9 +293,6 @@ Public Class CBrokerManager
 	Public Function AccountTradedIntoElite(sAccount As String) As Boolean Implements IBrokerManager.AccountTradedIntoElite
 		Throw New NotSupportedException()
 	End Function
-	Public Sub ShowTradeViewUI(oParent As System.Windows.Forms.IWin32Window) Implements IBrokerManager.ShowTradeViewUI
-		Throw New NotSupportedException()
-	End Sub
 	Public ReadOnly Property GlobalFulcrumManager As IFulcrumManager Implements IBrokerManager.GlobalFulcrumManager
 		Get
 			Throw New NotSupportedException()
