@@ -31,6 +31,8 @@ Partial Public Class CChart
       Case "mnuReloadData" : moPicture.ReLoad()
       Case "mnuDeleteGraph" : DeleteGraph()
       Case "mnuDeleteAllAnnotations" : DeleteAllGraphs()
+      Case "mnuGraphProperties" : If moActiveGraph IsNot Nothing AndAlso moActiveGraph.DoSettings(moPicture) Then SetDirty("GraphProperties") : Draw()
+      Case "mnuSetAsAlertLine" : moActiveGraph.SetProperties(enuOTGraphPropertyTypes.enuAlertLine, Not CBool(moActiveGraph.GetProperties(enuOTGraphPropertyTypes.enuAlertLine)))
       Case "mnuAlert" : AddGraph(New CDrawAlert)
       Case "mnuSupport" : AddTrendline(enuGraphType.enuGraphTypeSupport)
       Case "mnuSegment" : AddTrendline(enuGraphType.enuGraphTypeSegment)
