@@ -51,6 +51,11 @@ Partial Public Class CChart
       Case "mnuDrawParallellines" : AddGraph(New CDrawParallelLines)
       Case "mnuDrawRectangle" : AddGraph(New CDrawRectangle)
       Case "mnuDrawVline" : AddGraph(New CDrawVLine)
+      Case "mnuLongSignal" : AddSignal(enuSignals.enuSignalsLong)
+      Case "mnuShortSignal" : AddSignal(enuSignals.enuSignalsShort)
+      Case "mnuReinforcingLongSignal" : AddSignal(enuSignals.enuSignalsReinforcingLong)
+      Case "mnuReinforcingShortSignal" : AddSignal(enuSignals.enuSignalsReinforcingShort)
+      Case "mnuPaneInsert", "mnuPaneRemove", "mnuPaneSizeEqual" : EditPanes(sId)
     End Select
   End Sub
 
@@ -68,6 +73,41 @@ Partial Public Class CChart
     SwitchToCustomIfApplicable()
     SetupSystemPlot(oPlottable, sProgID, oPlottable.Name, nType, oPlottable.Name, CType(nZone, enuPCDChartZone))
     If moTemplate IsNot Nothing Then SavePlotsToTemplate()
+    Draw()
+  End Sub
+
+  Private Sub AddSignal(ByVal nSignal As enuSignals)
+    Dim oGraph As IOTGraph = New CDrawSignal
+    oGraph.SetProperties(CDrawSignal.enuSignalProp.enuSignalPropSignal, nSignal)
+    AddGraph(oGraph)
+  End Sub
+
+  ' Insert opens an empty pane below the others, Remove closes the pane right-clicked with its plots, Size Equal
+  ' gives the price pane and each other pane the same height.
+  Private Sub EditPanes(ByVal sId As String)
+    Dim nArea As Integer = mnMouseClickArea
+    Select Case sId
+      Case "mnuPaneInsert"
+        nArea = Array.FindIndex(matPlotInfo, 17, 16, Function(t) Not t.bVisible)
+        If nArea < 0 Then Exit Sub
+        matPlotInfo(nArea).bVisible = True : matPlotInfo(nArea).fHeightPercent = 0.2F
+      Case "mnuPaneRemove"
+        If nArea < 17 OrElse nArea > 32 OrElse Not matPlotInfo(nArea).bVisible Then Exit Sub
+        For Each oPlot As IOTSystemPlotEx In mcolPlots.FindAll(Function(p) p.PlotArea = nArea)
+          oPlot.Terminate(True)
+          mcolPlots.Remove(oPlot)
+        Next
+        matPlotInfo(nArea) = New TypePlotInfo
+        PanesResort()
+        If moTemplate IsNot Nothing Then SavePlotsToTemplate()
+      Case "mnuPaneSizeEqual"
+        For i As Integer = 17 To 32
+          If matPlotInfo(i).bVisible Then matPlotInfo(i).fHeightPercent = (1 - If(mbVolumeVisible, matPlotInfo(3).fHeightPercent, 0)) / (mnNumFullPlots + 1)
+        Next
+    End Select
+    CountFullPlots()
+    SetDirty(sId)
+    If moTemplate IsNot Nothing Then UpdateTemplateWithPaneHeights(True)
     Draw()
   End Sub
 
