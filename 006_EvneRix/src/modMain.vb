@@ -4,7 +4,9 @@ Option Explicit On
 Imports System
 Imports DrasaDex.modOTError
 
-Imports tagMSG = DrasaDex.modOTWin32.tagMSG
+' System.EnterpriseServices (for CStoreEngine) declares its own tagMSG in the root namespace, which this unused alias
+' clashes with (BC31403); its target exists nowhere.
+' Imports tagMSG = DrasaDex.modOTWin32.tagMSG
 
 Module modMain
 
