@@ -50,7 +50,7 @@ Partial Public Class CAnalyze
             End If
 
 
-            mnMinPeriodicity = enuPeriodicity.enuPeriodMinutes - 1
+            mnMinPeriodicity = enuPeriodicity.enuPeriodAll  ' above every period: DrasaDex numbers shorter periods lower (ticks 0, minutes 1, daily 2)
             mnMinCompression = 999
 
             ' Every configured period gets a record, including those not analyzed. This leaves

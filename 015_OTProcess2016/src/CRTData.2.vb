@@ -111,6 +111,8 @@ Partial Public Class CRTData
 	' The trade period of the period/compression.
 	Public ReadOnly Property TP(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As INSTradePeriodPC
 		Get
+			' a period the profile doesn't hold (the market date's minute period) gets no record, only its trade period
+			If PCRecordIndex(nPeriodicity, nCompression) < 0 AndAlso CProfile.GetPeriod(nPeriodicity, nCompression) Is Nothing Then Return goTradePeriodMgr.GetReference(msSymbol, msCountry, msExchange, nPeriodicity, nCompression, enuNSTimeZone.enuTZInvalid, Nothing)
 			Return maryPCS(PCRecord(nPeriodicity, nCompression)).oTradePeriodPC
 		End Get
 	End Property

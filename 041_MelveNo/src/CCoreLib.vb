@@ -165,7 +165,23 @@ Public Class CCoreLib
     Public Sub CalculateGroupStatisticsPC(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal nSymbolClass As enuSymbolClass, ByVal sRelativeSymbol As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal sStrategy As String, ByVal bAllSymbols As Boolean, ByRef tSettings As TypeGroupTraderSettings, ByRef tStats As TSTATS) Implements IOTProcessCallback.CalculateGroupStatisticsPC
     End Sub
 
+    ' The analysis run: each focus-list symbol's analysis (goAnalyzeServer) runs its strategies' signals over its bars and fills its focus-list row
     Public Sub RunTestsAndSignals(ByVal bTests As Boolean, ByVal bSignals As Boolean, ByVal dStartDate As Date, ByVal dEndDate As Date, ByVal nRunType As Short, ByVal bDSSOnly As Boolean, ByVal nNNPass As enuNeuralNetworkPass, ByVal bFocusListOnly As Boolean, ByVal bQuiet As Boolean, ByVal bHistorical As Boolean) Implements IOTProcessCallback.RunTestsAndSignals
+        Dim atSymbols() As tSymbol = Nothing
+        If goProfile Is Nothing Then Exit Sub
+        goProfile.GetProfileListSymbols("", atSymbols)
+        For Each t As tSymbol In atSymbols
+            ' the symbol's bars of each period loaded (its data file), then its analysis run over them
+            Dim oData As CRTData = goDataServer.GetReference(t.sSymbol, t.sCountry, t.sExchange, CType(t.nSymbolType, enuSymbolType), Nothing)
+            For i As Integer = 0 To goVote.NumPeriods - 1
+                Dim oDP As IOTDP = oData.DP(goVote.Period(i).Periodicity, goVote.Period(i).Compression)
+            Next
+            Dim oAnalyze As IAnalyze = goAnalyzeServer.GetReference(t.sSymbol, t.sCountry, t.sExchange, CType(t.nSymbolType, enuSymbolType), Nothing)
+            oAnalyze.GetDataObject()
+            oAnalyze.RunAnalysis(True, bTests, nNNPass, False)
+            goDataServer.FreeReference(oData, Nothing)
+        Next
+        FLRefresh()
     End Sub
 
     Public Sub UpdateAllStrategyTables() Implements IOTProcessCallback.UpdateAllStrategyTables
@@ -244,9 +260,25 @@ Public Class CCoreLib
         Return Nothing
     End Function
 
+    ' Whether sSymbol is on the profile's list sList ("": the focus list); bAdd puts it on the focus list (default country and exchange)
     Public Function frmFocusListSymbolExists(ByVal sSymbol As String, ByVal bAdd As Boolean, ByVal sList As String) As Boolean Implements IOTProcessCallback.frmFocusListSymbolExists
-        Return Nothing
+        Dim atSymbols() As tSymbol = Nothing
+        If goProfile Is Nothing Then Return False
+        goProfile.GetProfileListSymbols(sList, atSymbols)
+        If atSymbols.Any(Function(t) String.Compare(t.sSymbol, sSymbol, True) = 0) Then Return True
+        If Not bAdd Then Return False
+        AddFocusListSymbol(goGlobals.gdbProfile, sSymbol, goTradePeriodMgr.DefaultCountry, goTradePeriodMgr.DefaultExchange, goProfile.SymbolTypeEnum)
+        FLRefresh()
+        Return True
     End Function
+
+    Private Shared Sub AddFocusListSymbol(ByVal oDB As dao.Database, ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nType As Integer)
+        Dim qd As dao.QueryDef = oDB.CreateQueryDef("", "PARAMETERS [pSymbol] TEXT(20), [pCountry] TEXT(50), [pExchange] TEXT(50), [pType] LONG; " &
+            "INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ([pSymbol], [pCountry], [pExchange], [pType])")
+        qd.Parameters("pSymbol").Value = sSymbol : qd.Parameters("pCountry").Value = sCountry
+        qd.Parameters("pExchange").Value = sExchange : qd.Parameters("pType").Value = nType
+        qd.Execute()
+    End Sub
 
     Public Sub frmFocusListRefreshRow(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType) Implements IOTProcessCallback.frmFocusListRefreshRow
     End Sub
@@ -313,11 +345,29 @@ Public Class CCoreLib
     Public Sub ImportPriorSettings(ByVal bQuiet As Boolean) Implements IOTProcessCallback.ImportPriorSettings
     End Sub
 
+    ' A profile or symbol list file (.otp) that holds a focus list, with a profile open to take its symbols
     Public Function ValidProfileToImport(ByVal sPath As String, ByVal bShowError As Boolean) As Boolean Implements IOTProcessCallback.ValidProfileToImport
-        Return Nothing
+        Dim bValid As Boolean = goProfile IsNot Nothing AndAlso IO.File.Exists(sPath)
+        If bValid Then
+            Dim oDB As dao.Database = goDBEngine().OpenDatabase(sPath)
+            bValid = oDB.TableDefs.Cast(Of dao.TableDef).Any(Function(td) String.Compare(td.Name, "FocusList", True) = 0)
+            oDB.Close()
+        End If
+        If Not bValid And bShowError Then MsgBox(TL("'%1' is no profile whose symbols can be imported.", sPath), MsgBoxStyle.Exclamation)
+        Return bValid
     End Function
 
+    ' The focus-list symbols of the profile sPath that this profile's focus list lacks, added to it
     Public Sub ImportSymbols(ByVal sPath As String, ByVal nList As enuScanList, ByVal sListName As String) Implements IOTProcessCallback.ImportSymbols
+        Dim oDB As dao.Database = goDBEngine().OpenDatabase(sPath)
+        Dim rs As dao.Recordset = oDB.OpenRecordset("SELECT [Symbol], [Country], [ExchangeName], [Type] FROM [FocusList]")
+        Do While Not rs.EOF
+            If Not frmFocusListSymbolExists(CStr(rs.Fields("Symbol").Value), False, "") Then AddFocusListSymbol(goGlobals.gdbProfile, CStr(rs.Fields("Symbol").Value),
+                If(IsDBNull(rs.Fields("Country").Value), "", CStr(rs.Fields("Country").Value)), If(IsDBNull(rs.Fields("ExchangeName").Value), "", CStr(rs.Fields("ExchangeName").Value)), CInt(rs.Fields("Type").Value))
+            rs.MoveNext()
+        Loop
+        rs.Close() : oDB.Close()
+        FLRefresh()
     End Sub
 
 End Class
