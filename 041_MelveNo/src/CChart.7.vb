@@ -56,6 +56,10 @@ Partial Public Class CChart
       Case "mnuReinforcingLongSignal" : AddSignal(enuSignals.enuSignalsReinforcingLong)
       Case "mnuReinforcingShortSignal" : AddSignal(enuSignals.enuSignalsReinforcingShort)
       Case "mnuPaneInsert", "mnuPaneRemove", "mnuPaneSizeEqual" : EditPanes(sId)
+      Case "mnuTemplateSaveAs"
+        Dim oSaved As CChartTemplate = goChartTemplateMgr.SaveTemplateAs(moTemplate, InputBox(TL("Name of the template:"), TL("Save Template As"), moTemplate.Name))
+        If oSaved IsNot Nothing Then Template = oSaved
+      Case "mnuTemplateManage" : OTUtility2016.modUtilityMain.goOTProcessCallback.ManageTemplates()
     End Select
   End Sub
 

@@ -77,6 +77,18 @@ Public Class CChartTemplateMgr
     CreateCustomTemplate.Custom = True
   End Function
 
+  ' A copy of oTemplate saved as the template sName (a template of that name replaced once confirmed); Nothing when not.
+  Public Function SaveTemplateAs(ByVal oTemplate As CChartTemplate, ByVal sName As String) As CChartTemplate
+    If String.IsNullOrEmpty(sName) Then Return Nothing
+    If TemplateFile(sName) IsNot Nothing AndAlso New frmConfirmReplace().ShowDialog() = DialogResult.No Then Return Nothing
+    Dim oNew As CChartTemplate = oTemplate.Clone
+    oNew.Name = sName : oNew.Custom = False : oNew.StrategyTemplate = False
+    IO.Directory.CreateDirectory(TemplateFolder)
+    oNew.SaveAs(If(TemplateFile(sName), TemplateFolder & "\" & sName & msTEMPLATE_EXT), msTEMPLATE_TABLE)
+    mcolTemplates(sName) = oNew
+    Return oNew
+  End Function
+
   Public ReadOnly Property DefaultTemplateObj() As CChartTemplate
     Get
       Return GetTemplate(GetDefaultTemplate(), True)

@@ -258,10 +258,21 @@ Public Class CCoreLib
         goBrokerManager.TradePlanManager.ManageTemplates(False, "")
     End Sub
 
+    ' Edit > Templates and the chart menu's Template > Manage: the chart templates listed, one deleted
     Public Sub ManageTemplates() Implements IOTProcessCallback.ManageTemplates
+        Using frm As New frmManageTemplates
+            frm.ShowDialog(moMain)
+        End Using
     End Sub
 
+    ' Edit > Data Periods: a data period added to the profile's periods (one already listed is refused)
     Public Sub ViewDataPeriod() Implements IOTProcessCallback.ViewDataPeriod
+        Dim oPeriod As New CPeriod, nBars As Integer, bSuccess As Boolean
+        Dim bEOD As Boolean = goProfile IsNot Nothing AndAlso goProfile.ProfileMode = enuProfileMode.enuEOD
+        Using frm As New frmDataPeriodsAdd
+            frm.Initialize(bEOD, True, Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i)).ToArray())
+            If frm.GetPeriod(oPeriod, bEOD, nBars, bSuccess) Then goVote.AddPeriod(oPeriod)
+        End Using
     End Sub
 
     Public Property FLVisible() As Boolean Implements IOTProcessCallback.FLVisible
@@ -340,10 +351,18 @@ Public Class CCoreLib
         Return ""
     End Function
 
+    ' Help > Registration: who the copy is licensed to, as the licence object tells (it registers nothing)
     Public Sub ShowRegistration() Implements IOTProcessCallback.ShowRegistration
+        MsgBox(If(goSecurity.CustomerNumber = 0, TL("This copy is not registered."), TL("This product is licensed to:") & " " & goSecurity.UserName & " (" & goSecurity.CustomerNumber & ")") &
+            vbCrLf & TL("Edition: %1", Edition(True)), MsgBoxStyle.Information, TL("Registration"))
     End Sub
 
+    ' Tools > Repair Database: the open profile's database compacted, once confirmed
     Public Sub ShowRepairForm() Implements IOTProcessCallback.ShowRepairForm
+        If goProfile Is Nothing Then MsgBox(TL("Open a profile first."), MsgBoxStyle.Exclamation, TL("Repair Database")) : Exit Sub
+        If MsgBox(TL("Repair the database of the profile '%1'?", goProfile.Name), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, TL("Repair Database")) <> MsgBoxResult.Yes Then Exit Sub
+        goChartBook.SaveBook()
+        DBCompact(goProfile.ProfileDatabase)
     End Sub
 
     Public Sub SubmitLogs() Implements IOTProcessCallback.SubmitLogs
