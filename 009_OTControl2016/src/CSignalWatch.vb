@@ -9,7 +9,6 @@ Public Class CSignalWatch
     Implements IOTSignalWatch
 
     Private Shared ReadOnly mcolNotify As New Dictionary(Of String, INSAnalyzeNotify)
-    Private Shared ReadOnly mcolChartSignals As New List(Of Object())
     Private ReadOnly moWalkForward As New CWalkForward
     Private mnChartBars As Short
     Private mdChartDate As Date
@@ -189,9 +188,8 @@ Public Class CSignalWatch
         Return oTradePeriod.MakeTradeDate(goGlobals.OT_Now)
     End Function
 
-    ' Kept for the symbol's chart (symbol, periodicity, compression, date, signal)
+    ' The charts draw the signals of the program's own analysis; one handed in from outside has no place on them
     Public Sub AddSignalToChart(ByVal sSymbol As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal dSigDate As Date, ByVal nSignal As enuSignals) Implements IOTSignalWatch.AddSignalToChart
-        mcolChartSignals.Add(New Object() {sSymbol, nPeriodicity, nCompression, dSigDate, nSignal})
     End Sub
 
     Public Function AddSymbol(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType) As Boolean Implements IOTSignalWatch.AddSymbol
