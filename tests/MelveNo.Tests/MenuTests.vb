@@ -1,0 +1,202 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DrasaDex
+Imports MelveNo
+Imports Xunit
+
+' The running program's other menu groups, status-bar panel menu, tool pads, timers and toolbars, used as a user
+' does (on the program StartTests starts; these run before it closes the program)
+Public Class MenuTests
+
+    Public Sub New()
+        If StartTests.moMain Is Nothing Then StartTests.moMain = modStart.StartProgram()
+    End Sub
+
+    Private Shared Function Member(Of T)(ByVal sName As String) As T
+        Return CType(GetType(mdiMain).GetProperty(sName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(StartTests.moMain), T)
+    End Function
+
+    Private Shared Sub Raise(ByVal oSource As Object, ByVal sOnEvent As String, ByVal oArgs As EventArgs)
+        oSource.GetType().GetMethod(sOnEvent, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oSource, {oArgs})
+    End Sub
+
+    Private Shared Function OpenForm(ByVal sName As String) As Form
+        Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = sName AndAlso f.Visible)
+    End Function
+
+    ' A command queued (here a mode change) runs when the command timer ticks
+    Private Shared Sub SwitchMode(ByVal nMode As enuMode)
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuModeChange, nMode, enuProcessRequire.None)
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        Assert.Equal(nMode, OTUtility2016.modUtilityMain.goGlobals.Mode)
+    End Sub
+
+    <Fact>
+    Public Sub ToolsOptionsOpensTheOptionsDialog()
+        Dim bShown As Boolean
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 If OpenForm("frmOptions") Is Nothing Then Exit Sub
+                                 bShown = True
+                                 OpenForm("frmOptions").Close()
+                             End Sub
+        tmr.Start()
+        Member(Of ToolStripMenuItem)("mnuToolsOptions").PerformClick()
+        tmr.Dispose()
+        Assert.True(bShown)
+    End Sub
+
+    ' Insert Panel adds an empty panel right after the one clicked
+    <Fact>
+    Public Sub StatusBarPanelMenuInsertsAPanelAfterTheClickedOne()
+        Dim sbStatus As StatusStrip = Member(Of StatusStrip)("sbStatus")
+        If sbStatus.Items.Count < 2 Then sbStatus.Items.Add(New ToolStripStatusLabel With {.Tag = mdiMain.enumStatusBarType.OTSB_LocalTime})
+        Dim oClicked As ToolStripItem = sbStatus.Items(1), nCount As Integer = sbStatus.Items.Count
+        Raise(sbStatus, "OnItemClicked", New ToolStripItemClickedEventArgs(oClicked))
+        Member(Of ToolStripMenuItem)("mnuSB_InsertPanel").PerformClick()
+        Member(Of ContextMenuStrip)("mnuStatusbar").Hide()
+        Assert.Equal(nCount + 1, sbStatus.Items.Count)
+        Assert.Same(oClicked, sbStatus.Items(1))
+        Assert.Equal(mdiMain.enumStatusBarType.OTSB_None, CType(sbStatus.Items(2).Tag, mdiMain.enumStatusBarType))
+    End Sub
+
+    ' A right click on a tool pad opens the Toolbars dialog
+    <Fact>
+    Public Sub ToolPadRightClickOpensTheToolbarsDialog()
+        Raise(Member(Of PictureBox)("picToolpadLeft"), "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 2, 2, 0))
+        Assert.NotNull(OpenForm("frmToolBars"))
+        OpenForm("frmToolBars").Close()
+    End Sub
+
+    ' Exchange Info is offered at the start only, not while trading in Real mode
+    <Fact>
+    Public Sub EditMenuOffersExchangeInfoOnlyOutsideTheTradingModes()
+        OTUtility2016.modUtilityMain.goGlobals.Mode = enuMode.STARTUP_MODE
+        Member(Of ToolStripMenuItem)("mnuEdit").PerformClick()
+        Assert.True(Member(Of ToolStripMenuItem)("mnuEditExchangeInfo").Enabled)
+        SwitchMode(enuMode.REAL_MODE)
+        Member(Of ToolStripMenuItem)("mnuEdit").PerformClick()
+        Assert.False(Member(Of ToolStripMenuItem)("mnuEditExchangeInfo").Enabled)
+    End Sub
+
+    ' View > Mode Bar hides the mode bar and keeps the choice for the next start
+    <Fact>
+    Public Sub ViewModeBarTogglesTheModeBarAndKeepsTheChoice()
+        Dim bVisible As Boolean = OTToolbars2016.modMain.goToolBars.ModeBarVis
+        Member(Of ToolStripMenuItem)("mnuViewModeBar").PerformClick()
+        Assert.Equal(Not bVisible, OTToolbars2016.modMain.goToolBars.ModeBarVis)
+        Assert.Equal(Not bVisible, CBool(OTUtility2016.modUtilityMain.goGlobals.goIni.LoadData("Options", "ModeBar", bVisible)))
+        Member(Of ToolStripMenuItem)("mnuViewModeBar").PerformClick()
+    End Sub
+
+    ' In Real mode the Windows toolbar's Cascade button reaches the main window through the program's CToolbarExecute
+    <Fact>
+    Public Sub WindowsToolbarCascadesTheChartsInRealMode()
+        SwitchMode(enuMode.REAL_MODE)
+        OTToolbars2016.modMain.goToolBars.Activate("Windows", 400)
+        Dim oCascade As RadioButton = CType(OpenForm("frmTBWindows").Controls.Find("optCascade", True)(0), RadioButton)
+        oCascade.Checked = False
+        oCascade.Checked = True
+        Assert.Equal(MdiLayout.Cascade, StartTests.moMain.TileMode)
+    End Sub
+
+    ' The mode bar's Game button switches the program's mode through its command queue
+    <Fact>
+    Public Sub ModeBarGameButtonSwitchesTheProgramsMode()
+        OTToolbars2016.modMain.goToolBars.ModeBarVis = True
+        Raise(OpenForm("frmTBModeBar").Controls.Find("chkGameMode", True)(0), "OnClick", EventArgs.Empty)
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        Assert.Equal(enuMode.GAME_MODE, OTUtility2016.modUtilityMain.goGlobals.Mode)
+    End Sub
+
+    ' Mode > Simulation shows the portfolio simulation of the open profile, which the simulation timer fits to the
+    ' client area; another mode closes it
+    <Fact>
+    Public Sub ModeSimulationShowsThePortfolioSimulationOfTheProfile()
+        Dim fSimulation As Func(Of Form) = Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "frmPortfolioSimulation" AndAlso f.Visible)
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, "M" & Guid.NewGuid.ToString("N").Substring(0, 8), enuProcessRequire.None)
+        Member(Of ToolStripMenuItem)("mnuModeSimulation").Enabled = True
+        Member(Of ToolStripMenuItem)("mnuModeSimulation").PerformClick()
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        Raise(Member(Of Timer)("tmrSimulationMode"), "OnTick", EventArgs.Empty)
+        Assert.Equal(CInt(OTToolbars2016.modMain.goToolBars.ClientAreaRight), fSimulation().Right)
+        SwitchMode(enuMode.REAL_MODE)
+        Assert.Null(fSimulation())
+    End Sub
+
+    ' File > Copy copies the open profile under the name typed and opens the copy
+    <Fact>
+    Public Sub FileCopyCopiesTheOpenProfileAndOpensTheCopy()
+        Dim sCopy As String = "C" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, "O" & Guid.NewGuid.ToString("N").Substring(0, 8), enuProcessRequire.None)
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 Dim oAsk As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.Text = "Copy Profile")
+                                 If oAsk Is Nothing Then Exit Sub
+                                 tmr.Stop()
+                                 oAsk.Controls.OfType(Of TextBox).First().Text = sCopy
+                                 CType(oAsk.AcceptButton, Button).PerformClick()
+                             End Sub
+        tmr.Start()
+        Member(Of ToolStripMenuItem)("mnuFileCopy").Enabled = True
+        Member(Of ToolStripMenuItem)("mnuFileCopy").PerformClick()
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        tmr.Dispose()
+        Assert.Equal(sCopy, OTUtility2016.modUtilityMain.goProfile.Name)
+        Assert.True(IO.File.Exists(OTUtility2016.modAppUtils.AppPath() & "\PROFILES\" & sCopy & ".otp"))
+    End Sub
+
+    ' Charts to reload while a process runs are reloaded (their data files read again) once it ends, through the
+    ' message the main window posts itself
+    <Fact>
+    Public Sub ChartsReloadDeferredDuringAProcessAreReloadedWhenItEnds()
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, "R" & Guid.NewGuid.ToString("N").Substring(0, 8), enuProcessRequire.None)
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        Dim sData As String = IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQR.csv")
+        IO.File.WriteAllLines(sData, {"Date,Open,High,Low,Close,Volume,OpenInt", "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0"})
+        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] VALUES ('QQR', 'US', 'NYSE', 1)")
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, "QQR", enuProcessRequire.None)
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        Application.DoEvents()
+        IO.File.AppendAllLines(sData, {"01/07/2021,11.75,12.5,11,12.25,1200,0"})
+        Dim oStatus As IOTProcessStatus = StartTests.moMain
+        oStatus.ProcessIsDone = False
+        StartTests.moMain.ProcessChartsWhenDone()
+        oStatus.ProcessIsDone = True
+        Application.DoEvents()
+        Assert.Equal(3, StartTests.moMain.MdiChildren.OfType(Of frmChart).First(Function(f) f.Symbol = "QQR").Chart.DP.NumRec)
+    End Sub
+
+    ' The Chart Months toolbar's 3-month button shows the active chart's bars of its last three months
+    <Fact>
+    Public Sub ChartMonthsToolbarShowsTheActiveChartsLastMonths()
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, "H" & Guid.NewGuid.ToString("N").Substring(0, 8), enuProcessRequire.None)
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQM.csv"), {"Date,Open,High,Low,Close,Volume,OpenInt",
+            "01/04/2021,10,11,9,10,100,0", "02/01/2021,10,11,9,10,100,0", "03/01/2021,10,11,9,10,100,0", "04/01/2021,10,11,9,10,100,0", "05/03/2021,10,11,9,10,100,0", "06/01/2021,10,11,9,10,100,0"})
+        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] VALUES ('QQM', 'US', 'NYSE', 1)")
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, "QQM", enuProcessRequire.None)
+        SwitchMode(enuMode.REAL_MODE)
+        Application.DoEvents()
+        OTToolbars2016.modMain.goToolBars.Activate("Chart Months", 400)
+        CType(OpenForm("frmTBChartMonths").Controls.Find("opt3", True)(0), RadioButton).Checked = True
+        Assert.Equal(3, StartTests.moMain.MdiChildren.OfType(Of frmChart).First(Function(f) f.Symbol = "QQM").ChartDays)
+    End Sub
+
+    ' The Drawing toolbar's Support button hands the active chart a support line to place
+    <Fact>
+    Public Sub DrawingToolbarSupportButtonGivesTheActiveChartASupportLine()
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, "D" & Guid.NewGuid.ToString("N").Substring(0, 8), enuProcessRequire.None)
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQD.csv"), {"Date,Open,High,Low,Close,Volume,OpenInt", "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0"})
+        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] VALUES ('QQD', 'US', 'NYSE', 1)")
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, "QQD", enuProcessRequire.None)
+        SwitchMode(enuMode.REAL_MODE)
+        OTToolbars2016.modMain.goToolBars.Activate("Drawing", 400)
+        Raise(OpenForm("frmTBDrawings").Controls.Find("optSupport", True)(0), "OnClick", EventArgs.Empty)
+        Dim oGraph As IOTGraph = StartTests.moMain.MdiChildren.OfType(Of frmChart).First(Function(f) f.Symbol = "QQD").Chart.SelectedGraph
+        Assert.Equal(enuGraphType.enuGraphTypeSupport, CType(oGraph.GetProperties(-9996), enuGraphType))
+    End Sub
+
+End Class
