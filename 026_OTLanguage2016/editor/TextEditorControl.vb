@@ -83,6 +83,7 @@ Public Class TextEditorControl
     ' Shows the completion list for the word before the caret.
     Public Sub Intellisense()
         If Not mbIntellisense AndAlso mcolFunctions.Count = 0 Then Exit Sub
+        If Not moBox.Focused Then Exit Sub
         Dim sWord As String = CurrentWord()
         moList.BeginUpdate()
         moList.Items.Clear()

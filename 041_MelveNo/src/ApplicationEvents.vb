@@ -63,6 +63,7 @@ Public Module modStart
         goVotingEngineLib = New OTVotingEngine2016.CVotingEngineLib
         OTVotingEngine2016.CVotingEngineLib.LoadPlugins()
         Call New OTLanguage2016.CLanguageLib().InitSDK(OTVotingEngine2016.modSDK.gcolAllIndicators)
+        goIDE = OTVBA2016.CIDE.GetInstance()
         goPatternEngineLib = New OTPatternEngine2016.CPatternEngineLib
         goPatternMgr = OTPatternEngine2016.modMain.goPatternMgr
         ' The ProfitViews (dynamic trends) the analysis and the charts read, compiled

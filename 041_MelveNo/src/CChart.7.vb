@@ -56,7 +56,18 @@ Partial Public Class CChart
       Case "mnuReinforcingLongSignal" : AddSignal(enuSignals.enuSignalsReinforcingLong)
       Case "mnuReinforcingShortSignal" : AddSignal(enuSignals.enuSignalsReinforcingShort)
       Case "mnuPaneInsert", "mnuPaneRemove", "mnuPaneSizeEqual" : EditPanes(sId)
+      Case "mnuAddQuickIndicator" : AddQuickIndicator(New frmAddQuickIndicator)
     End Select
+  End Sub
+
+  ' The quick indicator the dialog compiled (AppPath\VBA\QuickIndicator\<name>.txt), in a new pane or over the prices;
+  ' not kept in the template (no ProgID names its script).
+  Friend Sub AddQuickIndicator(ByVal frm As frmAddQuickIndicator)
+    Dim sName As String = ""
+    If Not frm.AddIndicator(sName) Then Exit Sub
+    Dim nZone As Integer = If(frm.optCreateNewPane.Checked, Array.FindIndex(matPlotInfo, 17, 16, Function(t) Not t.bVisible), enuPCDChartZone.enuChartZonePricePlot)
+    SetupSystemPlot(New OTVBA2016.CVBAIndicator(OTUtility2016.AppPath() & VBA_DIR & OTVBA2016.CIDE.GetScriptDirectory(enumVBAScriptType.enuQuickIndicator, "") & "\" & sName, False), "", sName, enuPlotType.enuPlotTypeIndicator, sName, CType(Math.Max(nZone, 0), enuPCDChartZone))
+    Draw()
   End Sub
 
   ' A new plot of the plottable sProgID names: an indicator in a new pane of its own, a system on the prices;

@@ -12,6 +12,12 @@ Public Class frmAddQuickIndicator
     Private msIndicatorName As String
     Private mbEditMode As Boolean
 
+    Public Sub New()
+        InitializeComponent()
+        moTextEditorControl = New Editor.TextEditorControl(True, AppPath, msLanguageDll, False, False)
+        InitializeEditorControl(moTextEditorControl, lblEditorSize)
+    End Sub
+
     Private Sub frmAddQuickIndicator_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Const sPROCEDURE As String = "frmAddQuickIndicator_Load"
         Dim sNative As String = String.Empty
@@ -154,7 +160,7 @@ Public Class frmAddQuickIndicator
             "Return fValue"
 
         OTVBA2016.CIDE.SaveScript(DrasaDex.enumVBAScriptType.enuQuickIndicator, String.Empty, _
-            msIndicatorName + ".txt", sQuickIndicator, True)
+            msIndicatorName, sQuickIndicator, True)
 
         Dim sErrorString As String = String.Empty
         OTVBA2016.CIDE.GetInstance.Compile(DrasaDex.enuVBACompileProject.enuCompileQuickIndicators, _

@@ -193,7 +193,7 @@ Module modMain
 
     '-------------------- Public Code Objects -----------------
     Public goSimulation As CPortfolioSimulation         'Encapsulation the simulation object. This module declares it and makes it publicly availabl
-    ' the main window, the chart window that has the focus, and the IDE behind Edit > Language (no class implements ICIDE yet)
+    ' the main window, the chart window that has the focus, and the IDE behind Edit > OmniLanguage (048 CIDE)
     Friend gmdiMain As mdiMain
     Friend gfrmActiveChart As frmChart
     Friend goIDE As ICIDE

@@ -8,6 +8,9 @@ Imports OTUtility2016.modAppUtils
 ' The script side of the VBA environment: where each kind of script lives (AppPath\VBA\<folder>), its directive
 ' line, valid script names, and compiling script files into one assembly with the VB compiler (errors by file and line).
 Public Class CIDE
+    Implements ICIDE
+
+    Private mfrmIDE As frmIDE
 
     ' One compiler message of a script: file name, line in that file (1-based) and text.
     Public Structure VBAErrorMsg
@@ -131,19 +134,33 @@ Public Class CIDE
 
     ' Compiles each function script of the project; False with the errors by script in sErrorLog.
     Public Function Compile(ByVal nCompileType As enuVBACompileProject, ByVal sProject As String, ByVal bDebug As Boolean, ByVal bStrict As Boolean,
-            ByVal bAllowPartialCompile As Boolean, ByVal bForce As Boolean, ByVal dKnownModified As Date, ByRef sErrorLog As String) As Boolean
+            ByVal bAllowPartialCompile As Boolean, ByVal bForce As Boolean, ByVal dKnownModified As Date, ByRef sErrorLog As String) As Boolean Implements ICIDE.Compile
         Dim nType As enumVBAScriptType = ProjectScriptType(nCompileType)
         If nType = enumVBAScriptType.enuInvalid Then sErrorLog = "No scripts make up the project " & nCompileType.ToString() : Return False
         Dim sDir As String = AppPath() & "\VBA" & GetScriptDirectory(nType, sProject)
         Dim sb As New System.Text.StringBuilder
         For Each sFile As String In If(Directory.Exists(sDir), Directory.GetFiles(sDir, "*.txt"), New String() {})
             Dim sError As String = ""
-            CVBAIndicator.Compile(ScriptText(sFile), sError)
-            If sError <> "" Then sb.AppendLine(Path.GetFileNameWithoutExtension(sFile) & ": " & sError)
+            CVBAIndicator.Compile(File.ReadAllText(sFile), sError)
+            For Each sLine As String In sError.Split({vbNewLine}, StringSplitOptions.RemoveEmptyEntries)
+                sb.AppendLine(Path.GetFileNameWithoutExtension(sFile) & ": " & sLine)
+            Next
         Next
         sErrorLog = sb.ToString()
         Return sErrorLog = ""
     End Function
+
+    ' The script window (Edit > OmniLanguage): without the PRO edition the scripts are only shown, not saved or compiled.
+    Public Sub ShowIDE(ByVal bAuthorizedPro As Boolean) Implements ICIDE.ShowIDE
+        If mfrmIDE Is Nothing OrElse mfrmIDE.IsDisposed Then mfrmIDE = New frmIDE
+        mfrmIDE.Initialize(bAuthorizedPro)
+        mfrmIDE.Show()
+        mfrmIDE.Activate()
+    End Sub
+
+    Public Sub HideIDE() Implements ICIDE.HideIDE
+        If mfrmIDE IsNot Nothing AndAlso Not mfrmIDE.IsDisposed Then mfrmIDE.Hide()
+    End Sub
 
     ' Function scripts are compiled by their instances (CVBAIndicator) when first used, so there are no delegates to rebind.
     Public Sub UpdateDelegates(ByVal nCompileType As enuVBACompileProject)

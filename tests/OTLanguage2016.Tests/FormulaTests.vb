@@ -42,4 +42,18 @@ Public Class FormulaTests
         Assert.Equal("", oFormula.CompileError)
         Assert.False(oFormula.GetEntryFilterData(MakeDP(), New OTIndi2016.CIndicatorLib, afLong, afShort, False))
     End Sub
+
+    ' A project's compile (041's quick indicators) names the script and the line of its error.
+    <Fact>
+    Public Sub ProjectCompile_ReportsTheScriptAndLineOfAnError()
+        CIDE.SaveScript(enumVBAScriptType.enuQuickIndicator, "", "BadQI", "#Indicator" & vbNewLine & vbNewLine & "Dim fValue As Single" & vbNewLine & vbNewLine & "fValue = Close * NoSuchValue" & vbNewLine & "Return fValue", True)
+        Dim sLog As String = ""
+        Try
+            Assert.False(CIDE.GetInstance().Compile(enuVBACompileProject.enuCompileQuickIndicators, "", False, False, False, True, Nothing, sLog))
+        Finally
+            CIDE.GetInstance().DeleteScript("BadQI", enumVBAScriptType.enuQuickIndicator, "", False)
+        End Try
+        Assert.StartsWith("BadQI: Line 5: ", sLog)
+        Assert.Contains("NoSuchValue", sLog)
+    End Sub
 End Class
