@@ -24,7 +24,7 @@ Public Class CIDE
 
     ' "\OmniPilot" for enuOmniPilot, "\Indicator" for enuIndicator ...; sName (a sub folder) is appended when given.
     Public Shared Function GetScriptDirectory(ByVal nType As enumVBAScriptType, ByVal sName As String) As String
-        Dim sDir As String = "\" & [Enum].GetName(GetType(enumVBAScriptType), nType).Substring(3)
+        Dim sDir As String = "\" & KindName(nType)
         If Not String.IsNullOrEmpty(sName) Then sDir &= "\" & sName
         Return sDir
     End Function
@@ -39,7 +39,12 @@ Public Class CIDE
 
     ' The first line of a new script of that kind; directive lines (#...) are not compiled.
     Public Shared Function GetScriptDirective(ByVal nType As enumVBAScriptType) As String
-        Return "#" & [Enum].GetName(GetType(enumVBAScriptType), nType).Substring(3)
+        Return "#" & KindName(nType)
+    End Function
+
+    ' The kind's name without "enu"; StartEnum and EndEnum share their values with Indicator and QuickIndicator.
+    Private Shared Function KindName(ByVal nType As enumVBAScriptType) As String
+        Return [Enum].GetNames(GetType(enumVBAScriptType)).First(Function(s) s <> "enuStartEnum" AndAlso s <> "enuEndEnum" AndAlso CInt([Enum].Parse(GetType(enumVBAScriptType), s)) = nType).Substring(3)
     End Function
 
     ' A valid VB name from a script name: other characters become "_"; with bPrefix a name starting with a digit gets "_".

@@ -38,11 +38,13 @@ Public Class ScriptTests
                                  CType(frm.Controls.Find("cmdAdd", True)(0), Button).PerformClick()
                              End Sub
         tmr.Start()
+        Dim sFile As String = OTUtility2016.AppPath() & "\VBA\QuickIndicator\MidPlusClose.txt"
         Try
             oCtl.Chart.ChartMenuClick("", "mnuAddQuickIndicator")
+            Assert.True(IO.File.Exists(sFile))
         Finally
             tmr.Dispose()
-            IO.File.Delete(OTUtility2016.AppPath() & "\VBA\QuickIndicator\MidPlusClose.txt")
+            IO.File.Delete(sFile)
         End Try
         Dim oPlot As IOTSystemPlotEx = oCtl.Chart.Plots.Single()
         Assert.Equal(enuPCDChartZone.enuChartZonePricePlot, CType(oPlot.PlotArea, enuPCDChartZone))
