@@ -54,6 +54,10 @@ Public Module modStart
             goGlobals.gdbSymbols.Execute("CREATE INDEX [RPaths_SourceKey] ON [RPaths] ([source])")
         End If
         goGlobals.goLSCSVData = New OTLoadSave2016.CLSCSV
+        ' The scan library (symbol lists, scans, fundamentals) under 015's and 047's names; its technical scans read bars through the data manager
+        OTProcess2016.modMain.goOmniScans = New ZalneVo.COmniScans
+        goGlobals.goOmniScans = OTProcess2016.modMain.goOmniScans
+        ZalneVo.modNSDataMain.goDPMgr = New CDPMgr
         goDataServer = New CDataServer
         goDataSymbolObject = New CSymbol
         goVote = New OTVotingEngine2016.CStrategyManager

@@ -39,8 +39,8 @@ Public Class CCoreLib
                     Dim atSymbols() As tSymbol = Nothing
                     goProfile.GetProfileListSymbols("", atSymbols)
                     goSimulation = New CPortfolioSimulation
-                    goSimulation.Initialize(goProfile.ProfileDatabase, goProfile.Name, New String() {}, Enumerable.Range(0, goVote.NumStrategies).Select(Function(i) goVote.Strategy(i)).ToArray(), New String() {}, atSymbols,
-                        Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i)).ToArray(), Nothing, Nothing, Nothing, Nothing, Nothing, moMain.Handle,
+                    goSimulation.Initialize(goProfile.ProfileDatabase, goProfile.Name, New String() {}, Enumerable.Range(0, goVote.NumStrategies).Select(Function(i) goVote.Strategy(i)).ToArray(), goGlobals.goOmniScans.GetOmniScansLists(False).Select(Function(o) o.Name).ToArray(), atSymbols,
+                        Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i)).ToArray(), ZalneVo.modNSDataMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, moMain.Handle,
                         CInt(goToolBars.ClientAreaLeft), CInt(goToolBars.ClientAreaTop), CInt(goToolBars.ClientAreaRight - goToolBars.ClientAreaLeft), CInt(goToolBars.ClientAreaBottom - goToolBars.ClientAreaTop), False)
                     moMain.tmrSimulationModeInterval = 250 : moMain.tmrSimulationModeEnabled = True
                 End If
@@ -63,6 +63,8 @@ Public Class CCoreLib
                 QuickChart(CStr(vParam))
             Case enuCommandId.enuUpdatePortfolio
                 goBrokerManager.UpdatePortfolio()
+            Case enuCommandId.enuRunDynamicScansAnalysis
+                OTProcess2016.modMain.goOmniScans.UpdateLists(enuSymbolType.enuSymbolTypeStock, True, True, Not CBool(vParam))
             Case enuCommandId.enuMDI_ViewBrokerageSettings
                 goBrokerManager.EditSettings()
         End Select
@@ -107,6 +109,7 @@ Public Class CCoreLib
         goProfile = New CProfile With {.Name = sName}
         goWorld = goProfile
         goGlobals.gdbProfile = goDBEngine().OpenDatabase(goProfile.ProfileDatabase)
+        goGlobals.goOmniScans.Initialize(goProfile.ProfileDatabase, enuSymbolType.enuSymbolTypeStock, False)
         Call New CUtility().InitializeResults(sName)
         goVote.LoadStrategies(goProfile.ProfileDatabase, goProfile.ProfileMode, Nothing, False)
         ' The profile's data period, the charts' main one: its end-of-day bars (no list of data periods is stored with a profile yet)

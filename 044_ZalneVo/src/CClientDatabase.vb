@@ -14,6 +14,19 @@ Public Class CFileDatabase
         Return sRootPath & "\" & sCountry & "\" & SymbolTypeToList(nSymbolType) & ".otd"
     End Function
 
+    ' A symbols database with no symbols yet, for a machine none was installed on: the tables the lists, scans
+    ' and fundamentals read, and the version of the scans it is made for. Not entitled to the scans.
+    Public Shared Sub Create(ByVal sPath As String)
+        Directory.CreateDirectory(System.IO.Path.GetDirectoryName(sPath))
+        Using oDB As New CADOConnection("Data Source=" & sPath)
+            oDB.ExecuteNonQuery("CREATE TABLE [Symbols] ([Symbol] TEXT(20), [Name] TEXT(50), [Country] TEXT(10), [Exchange] TEXT(20), [Type] SHORT, [Class] TEXT(10), [Sector] TEXT(50), [Group] TEXT(50), [SubGroup] TEXT(50), [Status] TEXT(1))")
+            oDB.ExecuteNonQuery("CREATE TABLE [FundamentalsHistory] ([Symbol] TEXT(20), [Date] DATETIME, [EPS] DOUBLE, [NETINC] DOUBLE, [OPINC] DOUBLE, [CASHEQ] DOUBLE, [CASHFLW] DOUBLE, [CASHOP] DOUBLE, [DEBTEQ] DOUBLE, [EBIT] DOUBLE, [EBITDA] DOUBLE, [GMRG] DOUBLE, [LTMPMRG] DOUBLE, [EarningsDate] DATETIME, [EarningsEstimate] DOUBLE)")
+        End Using
+        Using oIni As New CIni(sPath, "Ini")
+            oIni.SaveData("OmniScan", "Version", OMNISCAN_VERSION.ToString)
+        End Using
+    End Sub
+
     Public Shared Function IsDatabaseInstalled(ByVal sRootPath As String, ByVal sCountry As String, ByVal nSymbolType As enuSymbolType, ByVal bCheckSymbols As Boolean) As Boolean
         Dim sPath As String = DatabaseName(sRootPath, sCountry, nSymbolType)
         If Not File.Exists(sPath) Then Return False

@@ -26,6 +26,7 @@ Public Module modNSDataGlobals
         If String.IsNullOrEmpty(gsNirvanaINI) Then gsNirvanaINI = AppPath() & "\Database\Nirvana.ini"
         If goSecurity Is Nothing Then goSecurity = New CSecurity
         If goDBCD Is Nothing OrElse bForce Then goDBCD = New CClientDatabaseDirectory(gsRootPath)
+        If Not goDBCD.IsDatabaseInstalled(gsCountry, gnSymbolType, False) Then CFileDatabase.Create(goDBCD.GetSymbolsDatabaseName(gsCountry, gnSymbolType))
     End Sub
 
     ' Opens the lists of the symbol type (gsRootPath\<Country>\_<Type>.osd) and the scan engines over its database.
