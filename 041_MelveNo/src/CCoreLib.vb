@@ -39,7 +39,7 @@ Public Class CCoreLib
                     Dim atSymbols() As tSymbol = Nothing
                     goProfile.GetProfileListSymbols("", atSymbols)
                     goSimulation = New CPortfolioSimulation
-                    goSimulation.Initialize(goProfile.ProfileDatabase, goProfile.Name, New String() {}, Enumerable.Range(0, goVote.NumStrategies).Select(Function(i) goVote.Strategy(i)).ToArray(), goGlobals.goOmniScans.GetOmniScansLists(False).Select(Function(o) o.Name).ToArray(), atSymbols,
+                    goSimulation.Initialize(goProfile.ProfileDatabase, goProfile.Name, New String() {}, Enumerable.Range(0, goVote.NumStrategies).Select(Function(i) goVote.Strategy(i)).ToArray(), If(goGlobals.goOmniScans.GetOmniScansLists(False), New List(Of IOmniScansList)).Select(Function(o) o.Name).ToArray(), atSymbols,
                         Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i)).ToArray(), ZalneVo.modNSDataMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, moMain.Handle,
                         CInt(goToolBars.ClientAreaLeft), CInt(goToolBars.ClientAreaTop), CInt(goToolBars.ClientAreaRight - goToolBars.ClientAreaLeft), CInt(goToolBars.ClientAreaBottom - goToolBars.ClientAreaTop), False)
                     moMain.tmrSimulationModeInterval = 250 : moMain.tmrSimulationModeEnabled = True
