@@ -29,4 +29,18 @@ Public Class ScanTests
         Assert.False(oScans.UpdateLists(enuSymbolType.enuSymbolTypeStock, True, True, False))
     End Sub
 
+    ' A symbol's fundamentals history in the symbols database, read by the data manager for the dates asked
+    <Fact>
+    Public Sub TheDataManagerReadsFundamentalsFromTheSymbolsDatabase()
+        Dim sSymbol As String = "F" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Assert.True(CType(OTUtility2016.modUtilityMain.goOTProcessCallback, CCoreLib).NewProfile(sSymbol))
+        Dim oDB As CClientDatabase = goDBCD.GetSymbolsDatabase("US", enuSymbolType.enuSymbolTypeStock)
+        Using oConn As New OTUtility2016.CADOConnection("Data Source=" & oDB.Path)
+            oConn.Execute("PARAMETERS pSymbol Text, pDate DateTime, pEPS Double; INSERT INTO [FundamentalsHistory] ([Symbol], [Date], [EPS]) VALUES (pSymbol, pDate, pEPS)", sSymbol, #1/2/2020#, 1.5)
+        End Using
+        oDB.FundamentalsHistoryLastUpdated = Now
+        Assert.Equal(New Single() {0, 1.5F, 1.5F}, ZalneVo.modNSDataMain.goDPMgr.GetFundamentalsSingle(sSymbol, "US", "", enuSymbolType.enuSymbolTypeStock,
+            enuFundamentalHistoricalField.enuBasicEPS, {#1/1/2020#, #1/2/2020#, #1/3/2020#}, 3))
+    End Sub
+
 End Class
