@@ -124,6 +124,8 @@ Public Class CWalkForward
         If bRunPortfolioSimulation Then goOTProcessCallback.CmdRequest(enuCommandId.enuRunPortfolioSimulation, Nothing, enuProcessRequire.None)
         If bWaitForCompletion Then goOTProcessCallback.ProcessCommands(True, True)
         If bAnalyze Then Analyze()
+        ' the program's analysis run: each focus-list symbol's analysis writes its strategies' signals into the focus lists
+        If bAnalyze Then goOTProcessCallback.RunTestsAndSignals(False, True, Date.MinValue, Date.MinValue, 0, False, enuNeuralNetworkPass.enuAnalyze, bAnalyzeCurrentListOnly, True, False)
     End Sub
 
     ' The usual to-do: the data brought up to date, then the focus list analysed

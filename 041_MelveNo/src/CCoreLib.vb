@@ -121,6 +121,14 @@ Public Class CCoreLib
         Return True
     End Function
 
+    ' A focus list's columns: the symbol's key, then what the analysis writes into its row (CAnalyze.SetFieldsForSignals: the statistics
+    ' CProfile.GetUpdateStatsSQL updates, typed as its CreateDefaultParameters declares them; Tag, Setup and ProfitView)
+    Private Const FL_COLUMNS As String = "[Symbol] TEXT(20), [Country] TEXT(50), [ExchangeName] TEXT(50), [Type] LONG, [Tag] LONG, [Setup] MEMO, [ProfitView] MEMO, " &
+        "[SIG] LONG, [ADV] LONG, [BARS] LONG, [ATR] FLOAT, [BPY] LONG, [SIGTYPE] LONG, [ADVISORCUTOFF] LONG, [STRATEGY] TEXT(255), [SigRunDate] DATETIME, " &
+        "[BTHR] LONG, [BTAPR] LONG, [BTPROFPCT] LONG, [BTTDAYS] LONG, [BTNL] LONG, [BTNS] LONG, [BTNT] LONG, [BTPL] LONG, [BTPS] LONG, [BTPT] LONG, [BTZS] LONG, " &
+        "[FTHR] LONG, [FTAPR] LONG, [FTPROFPCT] LONG, [FTTDAYS] LONG, [FTNL] LONG, [FTNS] LONG, [FTNT] LONG, [FTPL] LONG, [FTPS] LONG, [FTPT] LONG, [FTZS] LONG, " &
+        "[PAT] TEXT(255), [PNAME] TEXT(255), [PD] LONG, [STR] LONG, [PBARS] LONG, [GSIG] LONG, [GSIGCOUNT] FLOAT, [FULCRUM] LONG"
+
     ' A new stock profile of end-of-day data with an empty focus list (and confirm list), then opened
     Public Function NewProfile(ByVal sName As String) As Boolean
         If sName = "" OrElse Not CProfile.ValidateProfileName(sName) Then Return False
@@ -129,7 +137,7 @@ Public Class CCoreLib
             oProfile.Create(enuProfileType.enuStocks, enuProfileMode.enuEOD)
             Dim oDB As dao.Database = goDBEngine().OpenDatabase(oProfile.ProfileDatabase)
             For Each sTable As String In {"FocusList", "ConfirmList"}
-                oDB.Execute("CREATE TABLE [" & sTable & "] ([Symbol] TEXT(20), [Country] TEXT(50), [ExchangeName] TEXT(50), [Type] LONG)")
+                oDB.Execute("CREATE TABLE [" & sTable & "] (" & FL_COLUMNS & ")")
                 oDB.Execute("CREATE INDEX [" & sTable & "_SymbolKey] ON [" & sTable & "] ([Symbol])")
             Next
             oDB.Close()
@@ -211,6 +219,13 @@ Public Class CCoreLib
         Dim atSymbols() As tSymbol = Nothing
         If goProfile Is Nothing Then Exit Sub
         goProfile.GetProfileListSymbols("", atSymbols)
+        ' the focus list of each strategy (and of all strategies) and period that the analysis writes its rows into
+        For Each sStrategy As String In Enumerable.Range(0, goVote.NumStrategies).Select(Function(i) goVote.Strategy(i)).Concat({"All Strategies"})
+            For i As Integer = 0 To goVote.NumPeriods - 1
+                Dim sTable As String = "FocusList_" & sStrategy & "_" & CInt(goVote.Period(i).Periodicity) & "_" & goVote.Period(i).Compression
+                If Not DAOTableExists(goGlobals.gdbProfile, sTable) Then goGlobals.gdbProfile.Execute("CREATE TABLE [" & sTable & "] (" & FL_COLUMNS & ")")
+            Next
+        Next
         For Each t As tSymbol In atSymbols
             ' the symbol's bars of each period loaded (its data file), then its analysis run over them
             Dim oData As CRTData = goDataServer.GetReference(t.sSymbol, t.sCountry, t.sExchange, CType(t.nSymbolType, enuSymbolType), Nothing)

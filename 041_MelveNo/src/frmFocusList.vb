@@ -25,7 +25,7 @@ Public Class frmFocusList
 
     ' A symbol double-clicked is charted (the quick chart command)
     Private Sub lstSymbols_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles lstSymbols.DoubleClick
-        If lstSymbols.SelectedItem IsNot Nothing Then goOTProcessCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, CStr(lstSymbols.SelectedItem), enuProcessRequire.None)
+        If lstSymbols.SelectedItem IsNot Nothing Then goOTProcessCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, Split(CStr(lstSymbols.SelectedItem), vbTab)(0), enuProcessRequire.None)
     End Sub
 
     Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
@@ -33,14 +33,22 @@ Public Class frmFocusList
         MyBase.OnVisibleChanged(e)
     End Sub
 
-    ' Shows the symbols of the profile's focus list
+    ' Shows the symbols of the profile's focus list, each with the signal the analysis left in its row (the Sig field)
     Public Sub RefreshList()
         lstSymbols.Items.Clear()
         Dim atSymbols() As tSymbol = Nothing
         If goProfile Is Nothing Then Exit Sub
         goProfile.GetProfileListSymbols("", atSymbols)
+        Dim colSig As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
+        If DAOFieldExists(goGlobals.gdbProfile.TableDefs("FocusList"), "Sig") Then
+            Dim rs As dao.Recordset = goGlobals.gdbProfile.OpenRecordset("SELECT [Symbol], [Sig] FROM [FocusList] WHERE [Sig] IS NOT NULL")
+            Do While Not rs.EOF
+                colSig(CStr(rs.Fields("Symbol").Value)) = CInt(rs.Fields("Sig").Value) : rs.MoveNext()
+            Loop
+            rs.Close()
+        End If
         For Each tSym As tSymbol In atSymbols
-            lstSymbols.Items.Add(tSym.sDisplaySymbol)
+            lstSymbols.Items.Add(tSym.sDisplaySymbol & If(colSig.ContainsKey(tSym.sSymbol), vbTab & CType(colSig(tSym.sSymbol), enuSignal).ToString().Substring(2), ""))
         Next
     End Sub
 

@@ -5,7 +5,8 @@ Imports Xunit
 
 ' The analysis run in the running program (part of the start's tests): a data file's symbol put on a new profile's
 ' focus list as File > Import Data File does, a strategy voting with the Turtle plug-in's dual SMA (2/4), and
-' RunTestsAndSignals running the symbol's analysis (goAnalyzeServer's CAnalyze) over the file's bars.
+' the To Do list's analysis (RunTestsAndSignals) running the symbol's analysis (goAnalyzeServer's CAnalyze) over the file's bars
+' and writing its signal into the focus lists.
 Partial Public Class StartTests
 
     <Fact>
@@ -28,7 +29,8 @@ Partial Public Class StartTests
         oStrategy.GetVotingTree().AddChild(New CVotingTree(oBlock))
         CType(modUtilityMain.goVote, CStrategyManager).AddStrategy(oStrategy)
         modUtilityMain.goVote.BestStrategy = oStrategy.Name
-        modUtilityMain.goOTProcessCallback.RunTestsAndSignals(False, True, Date.MinValue, Date.MinValue, 0, False, enuNeuralNetworkPass.enuAnalyze, True, True, False)
+        ' View > To Do List's Run with "Analyze the focus list" ticked
+        DrasaDex.modMain.goOTWalkForward.RunToDo(False, False, False, False, False, False, True, False, False, False, False, False, True)
 
         Dim atFL() As tSymbol = Nothing
         modUtilityMain.goProfile.GetProfileListSymbols("", atFL)
@@ -37,6 +39,11 @@ Partial Public Class StartTests
         Assert.Equal(1, oAnalyze.SignalsPC(oStrategy.Name, enuPeriodicity.enuPeriodDaily, 1).VotedSignals(enuPeriodicity.enuPeriodDaily, 1, anSignal, anIndex))
         Assert.Equal(CInt(enuSignals.enuSignalsLong), anSignal(0))
         Assert.Equal(7, anIndex(0))
+        ' the signal written into the focus list's row and the strategy's focus list of the daily period
+        For Each sTable As String In {"FocusList", "FocusList_" & oStrategy.Name & "_2_1"}
+            Dim rs As dao.Recordset = modUtilityMain.goGlobals.gdbProfile.OpenRecordset("SELECT [Sig] FROM [" & sTable & "] WHERE [Symbol] = 'AZX'")
+            Assert.Equal(CInt(enuSignal.OTLong), CInt(rs.Fields("Sig").Value))
+        Next
     End Sub
 
 End Class
