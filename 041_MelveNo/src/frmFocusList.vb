@@ -40,7 +40,7 @@ Public Class frmFocusList
         If goProfile Is Nothing Then Exit Sub
         goProfile.GetProfileListSymbols("", atSymbols)
         Dim colSig As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
-        If DAOFieldExists(goGlobals.gdbProfile.TableDefs("FocusList"), "Sig") Then
+        If goGlobals.gdbProfile IsNot Nothing AndAlso DAOFieldExists(goGlobals.gdbProfile.TableDefs("FocusList"), "Sig") Then
             Dim rs As dao.Recordset = goGlobals.gdbProfile.OpenRecordset("SELECT [Symbol], [Sig] FROM [FocusList] WHERE [Sig] IS NOT NULL")
             Do While Not rs.EOF
                 colSig(CStr(rs.Fields("Symbol").Value)) = CInt(rs.Fields("Sig").Value) : rs.MoveNext()

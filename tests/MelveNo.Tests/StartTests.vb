@@ -98,7 +98,7 @@ Public Class StartTests
 
         IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQX.csv"), {"Date,Open,High,Low,Close,Volume,OpenInt",
             "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0", "01/07/2021,11.75,12.5,11,12.25,1200,0"})
-        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] VALUES ('QQX', 'US', 'NYSE', 1)")
+        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('QQX', 'US', 'NYSE', 1)")
         OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, "QQX", enuProcessRequire.None)
         Assert.True(WaitFor(Function() moMain.MdiChildren.OfType(Of frmChart).Any(Function(f) f.Symbol = "QQX")))
         Dim oChart As frmChart = moMain.MdiChildren.OfType(Of frmChart).First(Function(f) f.Symbol = "QQX")

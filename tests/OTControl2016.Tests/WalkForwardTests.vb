@@ -16,7 +16,7 @@ Public Class WalkForwardTests
         Dim sName As String = "W" & Guid.NewGuid.ToString("N").Substring(0, 8)
         goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, sName, enuProcessRequire.None)
         goOTProcessCallback.ProcessCommands(True, True)
-        goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] VALUES ('" & sSymbol & "', 'US', 'NYSE', 1)")
+        goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('" & sSymbol & "', 'US', 'NYSE', 1)")
         Return sName
     End Function
 
