@@ -190,6 +190,13 @@ Partial Public Class CRTData
 	Private Sub InitializeDP(ByVal oDP As CDP, ByVal oPeriod As IPeriod)
 		Dim i As Integer = PCRecordIndex(oPeriod.Periodicity, oPeriod.Compression)
 		oDP.Initialize(msSymbol, msCountry, msExchange, mnSymbolType, 0, oPeriod, If(i >= 0, maryPCS(i).oTradePeriodPC, Nothing), New CDPMgr, Nothing, Nothing, True)
+		' Futures and cash carry their commodity's COT reports, as CDPMgr.CreateDP hands them on.
+		If goCOTData IsNot Nothing AndAlso (mnSymbolType = enuSymbolType.enuSymbolTypeFuture OrElse mnSymbolType = enuSymbolType.enuSymbolTypeCash) Then
+			Dim oSymbol As INSSymbol = New CSymbol()
+			oSymbol.Initialize(msSymbol, msCountry, msExchange, mnSymbolType, "CRTData.InitializeDP")
+			oDP.SetCOTCmdtyData(goCOTData.Item(oSymbol.Commodity, True))
+			oSymbol.Dispose()
+		End If
 		oDP.Name = msName
 		oDP.Group = msGroup
 	End Sub

@@ -4,4 +4,6 @@ Option Explicit On
 <System.Runtime.InteropServices.Guid(IOTCOTCommodityDataGUID)>
 Public Interface IOTCOTCommodityData
     ReadOnly Property Commodity() As String
+    ' The commercials' net long position at each of the first nNumRec dates, from the commodity's reports.
+    Function NetLongs(ByVal adDate() As Date, ByVal nNumRec As Integer) As Single()
 End Interface

@@ -41,6 +41,7 @@ Public Module modStart
         oTPMgr.Initialize(AppPath() & OTMDB, goGlobals.goIni.LoadData(INI_SECT_OPTIONS, INI_ITEM_OPTIONS_DEFCOUNTRY, ""), goGlobals.goIni.LoadData(INI_SECT_OPTIONS, INI_ITEM_OPTIONS_DEFEXCHANGE, ""), goGlobals.goIni.LoadData(INI_SECT_OPTIONS, "CountrySymbolsDB", ""))
         goTradePeriodMgr = oTPMgr
         goGlobals.goLSCSVData = New OTLoadSave2016.CLSCSV
+        Call New OTProcess2016.CProcessLib().Init()
         goDataServer = New CDataServer
         goDataSymbolObject = New CSymbol
         goVote = New OTVotingEngine2016.CStrategyManager

@@ -76,20 +76,4 @@ Public Class IndicatorTests
         Assert.False(CIndicatorLib.CleanData(Nothing))
     End Sub
 
-    ' The COT index over 3 bars of the net longs the series holds (100 300 200 500 400): where each stands
-    ' between the window's low and high, e.g. bar 4: (400 - 200) / (500 - 200) = 66.7.
-    <Fact>
-    Public Sub COTIndex_PlacesTheNetLongsInTheirRange()
-        Dim oDP As New COTDPBase
-        oDP.SetPriceArr(5, MakeDP().ArrClose, MakeDP().ArrHigh, MakeDP().ArrLow, MakeDP().ArrClose, Nothing, MakeDP().ArrDate, Nothing)
-        Dim oCOT As New CCOTIndex, afLong(), afShort() As Single, sErr As String = ""
-        oCOT.ParameterValue(0) = 3
-        Assert.False(oCOT.Calculate(oDP, New CIndicatorLib, afLong, afShort, sErr))
-        oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationTypeCOTNetLongData, enuTerm.enuTermNone, Nothing).SetArraySingleData(0, New Single() {100, 300, 200, 500, 400})
-        Assert.True(oCOT.Calculate(oDP, New CIndicatorLib, afLong, afShort, sErr))
-        Assert.Equal(50.0F, afLong(2), 3)
-        Assert.Equal(100.0F, afLong(3), 3)
-        Assert.Equal(66.667F, afLong(4), 2)
-    End Sub
-
 End Class

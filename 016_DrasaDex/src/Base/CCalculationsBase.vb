@@ -61,6 +61,12 @@ Public Class CCalculationsBase
     ' Works the result out from the bars of oDP; a calculation whose arrays are set by its owner (the
     ' equity curve) keeps them.
     Public Overridable Sub Calculate(oDP As CNSDPBase)
+        If mnType = enuDPCalculationType.enuDPCalculationTypeCOTNetLongData Then
+            ' From the commodity's COT reports the series carries (015 CCOTData.Item).
+            Dim oCOT As IOTCOTCommodityData = TryCast(oDP.COTCmdtyData, IOTCOTCommodityData)
+            If oCOT IsNot Nothing Then mcolArrays(0) = oCOT.NetLongs(oDP.ArrDate, oDP.NumRec)
+            Exit Sub
+        End If
         If mnType <> enuDPCalculationType.enuDPCalculationTypeSimpleMovAvg OrElse mafParams.Length < 2 Then Exit Sub
         ' Parameters: the periods and the bar field (enuDPField) averaged; bars before a full window stay 0.
         Dim nPeriods As Integer = CInt(mafParams(0))
