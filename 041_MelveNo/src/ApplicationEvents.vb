@@ -49,6 +49,8 @@ Public Module modStart
         modUtilityMain.goBrokerManager = New OTBrokerageEngine2016.CBrokerManager
         goGlobals.goOptionsDataManager = New OTOptionsData.COptionsDataManager
         goVotingEngineLib = New OTVotingEngine2016.CVotingEngineLib
+        ' The built-in indicator library (035, LibraryID 0) is listed beside the plug-ins
+        OTVotingEngine2016.CVotingEngineLib.RegisterAssembly(GetType(OTIndi2016.CIndicatorLib).Assembly)
         OTVotingEngine2016.CVotingEngineLib.LoadPlugins()
         Call New OTLanguage2016.CLanguageLib().InitSDK(OTVotingEngine2016.modSDK.gcolAllIndicators)
         goPatternEngineLib = New OTPatternEngine2016.CPatternEngineLib
