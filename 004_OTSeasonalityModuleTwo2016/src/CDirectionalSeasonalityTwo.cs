@@ -6,6 +6,16 @@ namespace OTSeasonalityModuleTwo2016
     {
         private CGraphText moTextGraph;
         private string msNoDataText;
+        // The language hands the parameters in this order, the reference symbol as the string of the last (026 PluginDataSeasonalityTwo).
+        public CDirectionalSeasonalityTwo()
+        {
+            Name = "Seasonality Direction 2"; ShortName = "SEAD2";
+            AddParameter("Seasonality", DrasaDex.enuParamType.enuParamTypeEnum, (float)DrasaDex.enuSeasonalityPeriodicity.enuSeasonalityMonthly);
+            AddParameter("Lookback Years", DrasaDex.enuParamType.enuParamTypeInteger, 10);
+            AddParameter("Market Relative", DrasaDex.enuParamType.enuParamTypeBoolean, 0);
+            AddParameter("Reference Symbol", DrasaDex.enuParamType.enuParamTypeString, 0);
+            AddLine("Seasonality", 0x0000FF, DrasaDex.enuLineStyle.enuLineStyleSolid, 1);
+        }
         /// <summary>
         /// Used inside exception filters: it records the error for the VB Err object before the
         /// filter decides, and always returns true so the decision is left to the native filter.
@@ -21,7 +31,7 @@ namespace OTSeasonalityModuleTwo2016
             string neStackTrace = "";
             try 
             {
-                if (mafParamValue[2] != 0f && masParamValueString[0].Trim().Length == 0) {
+                if (mafParamValue[2] != 0f && masParamValueString[3].Trim().Length == 0) {
                     sErrorDescription = "Please enter a valid reference symbol from the focus list.";
                     ValidParametersRet = false;
                     return ValidParametersRet;
@@ -92,14 +102,14 @@ namespace OTSeasonalityModuleTwo2016
             
             // A nonzero third parameter turns on reference comparison, which needs a symbol. This
             // repeats the ValidParameters check because this path can run without it.
-            if (mafParamValue[2] != 0f && masParamValueString[0].Trim().Length == 0) {
+            if (mafParamValue[2] != 0f && masParamValueString[3].Trim().Length == 0) {
                 return false;
             }
             
             // Periodicity and period count come in as floats and are rounded before the cast, so
             // 2.6 selects 3, not 2.
             PlotIndicatorRet = MelveNo.CSeasonalityModule.indMonthlySeasonality2(oDP, MelveNo.CSeasonalityModule.enuSeasonalityStats.enuObservations, oDP.get_Date(0), oDP.get_Date((int)(oDP.NumRec - 1)), 
-            mafParamValue[2] != 0f, masParamValueString[0], (DrasaDex.enuSeasonalityPeriodicity)System.Math.Round((double)mafParamValue[0]), (int)System.Math.Round((double)mafParamValue[1]), ref afSeasonality);
+            mafParamValue[2] != 0f, masParamValueString[3], (DrasaDex.enuSeasonalityPeriodicity)System.Math.Round((double)mafParamValue[0]), (int)System.Math.Round((double)mafParamValue[1]), ref afSeasonality);
             
             if (PlotIndicatorRet) {
                 // Start as "no data" and turn true at the first nonzero value, so an all-zero
@@ -134,7 +144,7 @@ namespace OTSeasonalityModuleTwo2016
                     // A plot area of -1 means none has been assigned yet, so one is requested
                     // under this indicator's short name.
                     if (oPlotLoc.PlotArea == -1) {
-                        oPlotLoc.PlotArea = oPlotLoc.GraphManager.OTPicture.GetPlotArea(this.ShortName, DrasaDex.enuPlotType.enuPlotTechnical);
+                        oPlotLoc.PlotArea = oPlotLoc.GraphManager.OTPicture.GetPlotArea(this.ShortName, DrasaDex.enuPlotType.enuPlotTypeIndicator);
                     }
                     moTextGraph = new CGraphText(oPlotLoc.PlotArea, manLineColor[0], sNoData);
                     oPlotLoc.AddGraph(moTextGraph, oPlotLoc.PlotArea);
@@ -148,8 +158,8 @@ namespace OTSeasonalityModuleTwo2016
             if (bPlot) {
                 // The same array is passed for all three series arguments, and the scale is set
                 // from its range alone.
-                oPlot.PlotFullIndicator(0, (int)(oDP.NumRec - 1), ref afSeasonality, manLineColor[0], manLineStyle[0], manLineWidth[0], ref afSeasonality, ref afSeasonality);
-                oPlot.PlotFullScaleAuto(ref afSeasonality, ref afSeasonality);
+                oPlot.PlotFullIndicator(0, (int)(oDP.NumRec - 1), afSeasonality, manLineColor[0], manLineStyle[0], manLineWidth[0], afSeasonality, afSeasonality);
+                oPlot.PlotFullScaleAuto(afSeasonality, afSeasonality);
             }
             return PlotIndicatorRet;
         }

@@ -12,7 +12,6 @@ Public Class CSystemPlot
 
   Private msName As String = ""
   Private msProgID As String = ""
-  Private mnPlotArea As enuPCDChartZone
   Private mnPlotType As enuPlotType
   Private mbSelected As Boolean
   Private moChild As Object
@@ -21,7 +20,7 @@ Public Class CSystemPlot
   Private ReadOnly mcolPaths As New List(Of Drawing.PointF())
 
   Public Sub Initialize(ByVal sName As String, ByVal sProgID As String, ByVal nPlotType As enuPlotType, ByVal nPlotArea As enuPCDChartZone, ByVal oChild As Object)
-    msName = If(sName, "") : msProgID = If(sProgID, "") : mnPlotType = nPlotType : mnPlotArea = nPlotArea : moChild = oChild
+    msName = If(sName, "") : msProgID = If(sProgID, "") : mnPlotType = nPlotType : MyBase.PlotArea = nPlotArea : moChild = oChild
   End Sub
 
   Public ReadOnly Property Name() As String Implements IOTSystemPlotEx.Name
@@ -36,12 +35,12 @@ Public Class CSystemPlot
     End Get
   End Property
 
-  Public Property PlotArea() As enuPCDChartZone Implements IOTSystemPlotEx.PlotArea
+  Public Shadows Property PlotArea() As enuPCDChartZone Implements IOTSystemPlotEx.PlotArea
     Get
-      Return mnPlotArea
+      Return CType(MyBase.PlotArea, enuPCDChartZone)
     End Get
     Set(ByVal value As enuPCDChartZone)
-      mnPlotArea = value
+      MyBase.PlotArea = value
     End Set
   End Property
 
@@ -69,6 +68,10 @@ Public Class CSystemPlot
       Return mcolGraphs
     End Get
   End Property
+
+  Public Overrides Sub AddGraph(ByVal oGraph As IOTGraph, ByVal nPlotArea As Integer)
+    mcolGraphs.Add(oGraph)
+  End Sub
 
   Public Function ContainsGraph(ByVal oGraph As IOTGraph) As Boolean Implements IOTSystemPlotEx.ContainsGraph
     Return mcolGraphs.Contains(oGraph)

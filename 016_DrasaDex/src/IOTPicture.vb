@@ -54,4 +54,6 @@ Public Interface IOTPicture
     Sub GraphChange(ByVal oGraph As IOTGraph)
     Sub RecalcChart(ByVal nRecalc As enuRecalcChart, ByVal oPlot As Object)
     Sub Refresh()
+    ' A plot pane for the plot sName of type nPlotType (enuPCDChartZone); -1 when the picture has none to give.
+    Function GetPlotArea(ByVal sName As String, ByVal nPlotType As enuPlotType) As Integer
 End Interface

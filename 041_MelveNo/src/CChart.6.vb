@@ -1262,6 +1262,14 @@ Partial Public Class CChart
             Next
         End Select
       Next
+      ' The graphs the plottable added (a note in its pane), over the plot's area.
+      If oSys IsNot Nothing Then
+        Dim rArea As System.Drawing.RectangleF = AreaRect(CType(oPlot.PlotArea, enuChartArea))
+        For Each oGraph As IOTGraph In oSys.Graphs
+          If oGraph.PictureObject Is Nothing Then oGraph.Initialize(Me, Me, moDP)
+          oGraph.Draw(rArea.Left, rArea.Top, rArea.Width, rArea.Height, lStartRec, lEndRec)
+        Next
+      End If
       moPicture.LineWidth = 1 : moPicture.LineStyle = enuLineStyle.enuLineStyleSolid
     Next
   End Sub
@@ -1570,5 +1578,19 @@ Partial Public Class CChart
   Private Sub IOTPicture_Refresh() Implements IOTPicture.Refresh
     Draw()
   End Sub
+
+  ' A new plot pane (the first one not shown) for a plot that has none.
+  Private Function IOTPicture_GetPlotArea(ByVal sName As String, ByVal nPlotType As enuPlotType) As Integer Implements IOTPicture.GetPlotArea
+    For nZone As Integer = enuPCDChartZone.enuChartZonePlot1 To 32
+      If Not matPlotInfo(nZone).bVisible Then matPlotInfo(nZone).bVisible = True : matPlotInfo(nZone).fHeightPercent = 0.2F : matPlotInfo(nZone).nNumPlots = 1 : Return nZone
+    Next
+    Return -1
+  End Function
+
+  Private ReadOnly Property IOTGraphManager_OTPicture() As IOTPicture Implements IOTGraphManager.OTPicture
+    Get
+      Return Me
+    End Get
+  End Property
 
 End Class

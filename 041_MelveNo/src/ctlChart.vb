@@ -568,4 +568,9 @@ Partial Public Class ctlChart
     Refresh()
   End Sub
 
+  ' The canvas has no panes of its own: its chart (CChart) gives them.
+  Private Function IOTPicture_GetPlotArea(ByVal sName As String, ByVal nPlotType As enuPlotType) As Integer Implements IOTPicture.GetPlotArea
+    Return -1
+  End Function
+
 End Class

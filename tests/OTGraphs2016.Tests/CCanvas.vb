@@ -142,4 +142,7 @@ Public Class CCanvas
     End Sub
     Public Sub Refresh() Implements IOTPicture.Refresh
     End Sub
+    Public Function GetPlotArea(sName As String, nPlotType As enuPlotType) As Integer Implements IOTPicture.GetPlotArea
+        Return -1
+    End Function
 End Class

@@ -94,4 +94,23 @@ Public Class PluginTests
         Assert.False(bStalled)
     End Sub
 
+    ' 004: monthly bars from 1/2019 rising every month but the first (open 105, close 100): in 1/2021 one
+    ' of the two Januaries before rose (50%), in 2/2021 both Februaries (100%), in 1/2020 none of one (0).
+    <Fact>
+    Public Sub SeasonalityTwo_IsTheShareOfEarlierRisesOfTheBarsMonth()
+        OTUtility2016.modUtilityMain.goGlobals = New OTUtility2016.CGlobals
+        Dim afClose(35) As Single, afOpen(35) As Single, adDate(35) As Date
+        For i As Integer = 0 To 35 : afClose(i) = 100 + i : afOpen(i) = 100 + i : adDate(i) = #1/31/2019#.AddMonths(i) : Next
+        afOpen(0) = 105
+        Dim oDP As New CNSDPBase
+        oDP.Initialize("ABC", "US", "", enuSymbolType.enuSymbolTypeStock, 0.01, New OTUtility2016.CPeriod(enuPeriodicity.enuPeriodMonthly, 1), Nothing, Nothing, Nothing, Nothing)
+        oDP.SetPriceArr(36, afOpen, afClose, afClose, afClose, Nothing, adDate, Nothing)
+        Dim oSeason As New OTSeasonalityModuleTwo2016.CDirectionalSeasonalityTwo, af(), afShort() As Single, bSeparate As Boolean
+        oSeason.ParameterValue(0) = enuSeasonalityPeriodicity.enuSeasonalityMonthly : oSeason.ParameterValue(1) = 10
+        Assert.True(oSeason.GetEntryFilterData(oDP, New OTIndi2016.CIndicatorLib, af, afShort, bSeparate))
+        Assert.Equal(50.0F, af(24))
+        Assert.Equal(100.0F, af(25))
+        Assert.Equal(0.0F, af(12))
+    End Sub
+
 End Class

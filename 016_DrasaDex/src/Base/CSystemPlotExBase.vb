@@ -4,7 +4,14 @@ Public Class CSystemPlotExBase
 
     Protected manPalette() As Integer = New Integer(30) {}
 
-    Public Property GraphManager As IOTPicture
+    ' The chart the plot is drawn on, as its graph manager (and picture).
+    Public Property GraphManager As IOTGraphManager
+    ' The chart zone (enuPCDChartZone) the plot draws in; -1 until it has one.
+    Public Property PlotArea As Integer = -1
+
+    ' A graph a plottable adds to its plot in zone nPlotArea (004's no-data note); the chart draws it with the plot.
+    Public Overridable Sub AddGraph(oGraph As IOTGraph, nPlotArea As Integer)
+    End Sub
 
     Public Overridable Property Palette(nIndex As enuPCDPalette) As Integer
         Get
