@@ -58,6 +58,7 @@ Public Module modStart
         OTProcess2016.modMain.goOmniScans = New ZalneVo.COmniScans
         goGlobals.goOmniScans = OTProcess2016.modMain.goOmniScans
         ZalneVo.modNSDataMain.goDPMgr = New CDPMgr
+        Call New OTProcess2016.CProcessLib().Init()
         goDataServer = New CDataServer
         goDataSymbolObject = New CSymbol
         goVote = New OTVotingEngine2016.CStrategyManager
@@ -65,6 +66,8 @@ Public Module modStart
         modUtilityMain.goBrokerManager = New OTBrokerageEngine2016.CBrokerManager
         goGlobals.goOptionsDataManager = New OTOptionsData.COptionsDataManager
         goVotingEngineLib = New OTVotingEngine2016.CVotingEngineLib
+        ' The built-in indicator library (035, LibraryID 0) is listed beside the plug-ins
+        OTVotingEngine2016.CVotingEngineLib.RegisterAssembly(GetType(OTIndi2016.CIndicatorLib).Assembly)
         OTVotingEngine2016.CVotingEngineLib.LoadPlugins()
         Call New OTLanguage2016.CLanguageLib().InitSDK(OTVotingEngine2016.modSDK.gcolAllIndicators)
         goIDE = OTVBA2016.CIDE.GetInstance()
