@@ -5,7 +5,7 @@ Imports MelveNo
 Imports Xunit
 
 ' The formula language's scripts in the running program (on the program StartTests starts): a quick indicator typed
-' in the chart's Add Quick Indicator dialog, and Edit > OmniLanguage's licence check.
+' in the chart's Add Quick Indicator dialog, and Edit > OmniLanguage, the script window.
 Public Class ScriptTests
 
     Public Sub New()
@@ -53,11 +53,17 @@ Public Class ScriptTests
         Assert.Equal({20.0F, 24, 28, 24, 20, 24, 28}, oItem.afValues)
     End Sub
 
-    ' Edit > OmniLanguage (the script window) stays behind its licence check: without the PRO edition it can't be clicked.
+    ' Edit > OmniLanguage opens the script window; without the PRO edition its scripts cannot be saved or compiled.
     <Fact>
-    Public Sub EditOmniLanguageStaysDisabledWithoutPro()
+    Public Sub EditOmniLanguageOpensTheScriptWindowReadOnlyWithoutPro()
         Dim oItem As ToolStripMenuItem = CType(GetType(mdiMain).GetProperty("mnuEditOmniLanguage", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(StartTests.moMain), ToolStripMenuItem)
         Assert.False(oItem.Enabled)
+        oItem.Enabled = True
+        oItem.PerformClick()
+        Dim frm As OTVBA2016.frmIDE = Application.OpenForms.OfType(Of OTVBA2016.frmIDE).Single()
+        Assert.True(frm.Visible)
+        Assert.False(frm.Controls.OfType(Of FlowLayoutPanel).Single().Controls.Cast(Of Control).Single(Function(c) c.Text = "Compile").Enabled)
+        frm.Close()
     End Sub
 
 End Class
