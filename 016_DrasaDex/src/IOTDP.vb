@@ -21,4 +21,6 @@ Public Interface IOTDP
     Sub ProcessDP(ByVal bRecalc As Boolean, ByVal bNotify As Boolean, ByVal nStartRec As Integer, ByVal bRealTime As Boolean)
     Function GetSymbolObject() As INSSymbol
     Function Copy(Optional ByVal nNumRec As Integer = Integer.MaxValue) As CNSDPBase
+    ReadOnly Property TBO(ByVal lRec As Integer) As Integer
+    Function FindRecordByTBO(ByVal lTBO As Integer) As Integer
 End Interface

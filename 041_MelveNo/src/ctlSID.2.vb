@@ -30,12 +30,114 @@ Partial Public Class ctlSID
     Public Bottom As Integer
   End Structure
 
-  ' The signal colours of one colour scheme.
+  ' The colours of one colour scheme (InitializePallette fills four).
   Friend Structure PALLETTE
     Public crSigLong As Integer
     Public crSigShort As Integer
     Public crSigExit As Integer
+    Public price, Volume, scalePal, background, gridlines, asstlines, asstbuytag, asstselltag, overlayplot As Integer
+    Public sysplot1, sysplot2, sysplot3, sysplot4, sysplot5, BORDER, crSidTxt, crSidTxtSel, crPcdMarkBT As Integer
+    Public crGraphText, crGraphLine, crGraphAlert, crGraphEights, crSysGenEntry, crSysGenExit As Integer
+    Public crSysConfirmEntry, crSysConfirmExit, crFilterText, crFilterBackground, crSysBlue As Integer
   End Structure
+
+  Friend Enum enuItemStates
+    enuNoSign = 0
+    enuCollapsed = 1
+    enuExpanded = 2
+  End Enum
+
+  ' Where an item's sign and caption were last drawn (tree coordinates).
+  Friend Structure SIDItemBound
+    Public nLeft, nTop, nWidth, nHeight As Integer
+    Public nCaptionLeft, nCaptionWidth, nCaptionHeight As Integer
+    Public tSignRect As System.Drawing.Rectangle
+  End Structure
+
+  ' A strategy's, block's or system's signals by bar (TBO), and its orders.
+  Friend Structure SIDSystemData
+    Public lNumSignals As Integer
+    Public anSignals() As Integer
+    Public alTBO() As Integer
+    Public bHaveOrders As Boolean
+    Public lNumOrders As Integer
+    Public atOrderRecs() As TypeOrderRec
+    Public nSystemPeriodicity As DrasaDex.enuPeriodicity
+    Public nSystemCompression As Short
+  End Structure
+
+  ' A filter's state by bar: bit 1 long allowed, bit 2 short allowed.
+  Friend Structure SIDFilterData
+    Public nNumRecs As Integer
+    Public anFilter() As Integer
+    Public alTBO() As Integer
+    Public nSystemPeriodicity As DrasaDex.enuPeriodicity
+    Public nSystemCompression As Short
+  End Structure
+
+  ' One row of the tree, kept in its node's Tag.
+  Partial Friend Structure SIDItem
+    Public nType As enuSIDItemType
+    Public sKey, sPKey, sName, sCaption, sUniqueID As String
+    Public BackColor As System.Drawing.Color
+    Public bPermanentHide, bPlotted, bCapHighLight, bNodeHighLight As Boolean
+    Public nState As enuItemStates
+    Public nBuffer As Integer
+    Public tBound As SIDItemBound
+    Public tSystemData As SIDSystemData
+    Public tFilterData As SIDFilterData
+  End Structure
+
+  Private Const ROOT_KEY As String = "RSID"
+  ' The vote strip above the tree, in pixels.
+  Private Const VOTELINEHEIGHT As Integer = 20
+  Private Const SHORTSIGCOLOR As Integer = 255
+  ' A signal arrow is this many times as tall as wide, and as wide as this part of a bar.
+  Private Const SIG_ASPECT_RATIO As Single = 1.5F
+  Private Const SIG_WIDTH_INC As Single = 0.8F
+
+  Private moDP As DrasaDex.IOTDP
+  Private mtPalleteTable(3) As PALLETTE
+  Private mnCurIdx As Short
+  Private matSIDScale() As TypeUserScale
+  Private mlSIDScale, mlTreeViewScale, mlVoteLineBuffer As Integer
+  Private mlFont, mlOldFont As Integer
+  Private mnTreeWidth, mnMinTreeWidth, mnMinVoteWidth, mnScrollBarWidth, mnChevronWidth, mnPixelOffset, mnSignalStartX As Integer
+  Private mnItemHeight, mnTreeIndentation, mnDigitWidth, mnDigitHeight As Short
+  Private mlLeftMargin, mlRightMargin As Integer
+  Private mbLeftScale, mbTreeVisible, mbAutoAdjustMargin, mbScaleDirty, mbRender, mbPrinting, mbHighLightPrint As Boolean
+  Private mbShowEntryDelays, mbShowExitDelays, mbShowExitCodes, mbShowReinforcedSig As Boolean
+  ' The vote line: its signals and orders by bar, and the bars shown (mfNumDays + 1 ending at mlRightTBO).
+  Private mlNumSignals, mlNumOrders As Integer
+  Private malSignals(), malTBO() As Integer
+  Private matOrderRecs() As TypeOrderRec
+  Private mbHaveOrders As Boolean
+  Private mlRightTBO, mnStartTBO, mnEndTBO As Integer
+  Private mfNumDays As Single
+  Private mtRect As RECT
+  Private mlCrosshairsX, mlCrosshairsPrevX As Integer
+  Private mbCrosshairsVisible, mbCrosshairsPrevVisible As Boolean
+  Private mnNumStrategies As Integer
+  Private msOldStrategy As String = ""
+  ' Rows counted by a highlighted print (every other one banded).
+  Private ag As Integer
+
+  Private Shared Function SignalEnum(ByVal lSig As Integer) As DrasaDex.enuSignals
+    Return OTUtility2016.modSignals.ConvertSignalToSignalEnum(lSig, True)
+  End Function
+
+  ' The control is put into its parent window (a control of this program).
+  Private Shared Sub SetParentAPI(ByVal hWnd As Integer, ByVal hWndParent As Integer)
+    Dim oParent As Control = Control.FromHandle(New IntPtr(hWndParent))
+    Dim oChild As Control = Control.FromHandle(New IntPtr(hWnd))
+    If oParent IsNot Nothing AndAlso oChild IsNot Nothing AndAlso oChild.Parent IsNot oParent Then oParent.Controls.Add(oChild)
+  End Sub
+
+  ' An OLE colour (a system colour when its high byte is &H80) as an RGB colour; 0 on success.
+  Private Shared Function OleTranslateColor(ByVal lOleColor As Long, ByVal lPalette As Long, ByRef lColor As Long) As Integer
+    lColor = System.Drawing.ColorTranslator.ToWin32(System.Drawing.ColorTranslator.FromOle(CInt(lOleColor)))
+    Return 0
+  End Function
 
   ' How signals are drawn: sizes, alignment, pens and brushes (colours here).
   Friend Structure DSS

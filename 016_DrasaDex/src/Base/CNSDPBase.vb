@@ -446,4 +446,14 @@ Public Class CNSDPBase
         Return oCalc
     End Function
 
+    Private ReadOnly Property IOTDP_TBO(ByVal lRec As Integer) As Integer Implements IOTDP.TBO
+        Get
+            Return TBO(lRec)
+        End Get
+    End Property
+
+    Private Function IOTDP_FindRecordByTBO(ByVal lTBO As Integer) As Integer Implements IOTDP.FindRecordByTBO
+        Return FindRecordByTBO(lTBO)
+    End Function
+
 End Class
