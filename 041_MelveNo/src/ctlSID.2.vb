@@ -195,6 +195,13 @@ Partial Public Class ctlSID
     Return Nothing
   End Function
 
+  ' A handle in the table for a font (a GDI handle does not fit the Integer the control keeps on 64 bits).
+  Private Shared Function FontHandle(ByVal oFont As System.Drawing.Font) As Integer
+    mnNextFont += 1
+    moFonts(mnNextFont) = CType(oFont.Clone, System.Drawing.Font)
+    Return mnNextFont
+  End Function
+
   Private Shared Function GetSystemMetrics(ByVal nIndex As Integer) As Integer
     Select Case nIndex
       Case 2 : Return System.Windows.Forms.SystemInformation.VerticalScrollBarWidth
@@ -257,5 +264,37 @@ Partial Public Class ctlSID
     moFonts(mnNextFont) = oFont
     Return mnNextFont
   End Function
+
+  ' The area the host gives the control is the SID's: the vote strip on top, the tree below.
+  Protected Overrides Sub OnResize(ByVal e As EventArgs)
+    MyBase.OnResize(e)
+    If matSIDScale IsNot Nothing Then SetSIDSize(0, 0, Width, Height)
+  End Sub
+
+  ' The profile's strategies over the chart's bars (oDP): one row each with the signals it votes, the
+  ' vote line showing the best strategy's; the last nNumDays + 1 bars are shown.
+  Public Sub ListStrategies(ByVal oDP As DrasaDex.IOTDP, ByVal nNumDays As Integer)
+    Dim oVote As OTUtility2016.IStrategyManager = OTUtility2016.modUtilityMain.goVote
+    Clear()
+    mnNumStrategies = 0
+    DP = oDP
+    If oDP Is Nothing OrElse oVote Is Nothing OrElse TypeOf oDP IsNot DrasaDex.CNSDPBase Then Exit Sub
+    RightTBO = oDP.TBO(oDP.NumRec - 1)
+    NumDays = Math.Max(0, Math.Min(nNumDays, oDP.NumRec - 1))
+    For n As Integer = 0 To oVote.NumStrategies - 1
+      Dim sStrategy As String = oVote.Strategy(n)
+      Dim oSignals As DrasaDex.CSignalsBase = oVote.GetSignals(sStrategy, CType(oDP, DrasaDex.CNSDPBase), New OTIndi2016.CIndicatorLib)
+      If oSignals Is Nothing Then Continue For
+      Dim alSig(Math.Max(0, oSignals.NumSignals - 1)) As Integer, alTBO(Math.Max(0, oSignals.NumSignals - 1)) As Integer
+      For i As Integer = 0 To oSignals.NumSignals - 1
+        alSig(i) = oSignals.Signal(i).nSignal
+        alTBO(i) = oDP.TBO(oSignals.Signal(i).nRec)
+      Next
+      AddStrategy(sStrategy, sStrategy, "", sStrategy, oSignals.NumSignals, alSig, alTBO, oDP.Periodicity, oDP.Compression, System.Drawing.Color.White, 0, Nothing)
+      If StrComp(sStrategy, oVote.BestStrategy, CompareMethod.Text) = 0 Then SetSignals(oSignals.NumSignals, alSig, alTBO, 0, Nothing)
+    Next
+    MaxLenOfTextInTree()
+    RefreshSID()
+  End Sub
 
 End Class

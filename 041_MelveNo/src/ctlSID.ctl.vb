@@ -141,7 +141,7 @@ Partial Public Class ctlSID
             mbLeftScale = False
             ' mlFont stays 0 until this line runs. TextWidth, DrawSigInit and SIDPrint all
             ' depend on this handle.
-            mlFont = CType(Me.Font.ToHfont, Integer)
+            mlFont = FontHandle(Me.Font)
             mnItemHeight = CShort(TreeView.ItemHeight)
 
             Me.BackColor = System.Drawing.Color.White
@@ -1106,7 +1106,7 @@ Partial Public Class ctlSID
             ' one font and drawn with the other.
             MyBase.Font = CType(Value, System.Drawing.Font)
             TreeView.Font = CType(Value, System.Drawing.Font)
-            Call GetDigitExtent(CType(Value.ToHfont, Integer), mnDigitHeight, mnDigitWidth)
+            Call GetDigitExtent(FontHandle(Value), mnDigitHeight, mnDigitWidth)
 
         End Set
     End Property
@@ -2734,7 +2734,7 @@ BlocksSignal_exit:
         If mlFont <> 0 Then 'make sure that we have an initialized font
             ' Builds a Font from the stored handle, so the printer font is used while
             ' printing.
-            TextWidth = CInt(GetTextMetrics(sText, System.Drawing.Font.FromHfont(CType(mlFont, System.IntPtr))).Width)
+            TextWidth = CInt(GetTextMetrics(sText, FontOf(mlFont)).Width)
         End If
 
     End Function
@@ -3555,7 +3555,7 @@ BlocksSignal_exit:
         End Select
 
         Dim lCenterX As Integer
-        oFont = System.Drawing.Font.FromHfont(CType(mlFont, System.IntPtr))
+        oFont = FontOf(mlFont)
 
         If lSig Then
 
@@ -3724,7 +3724,7 @@ BlocksSignal_exit:
 
         Dim ofont As System.Drawing.Font
 
-        ofont = System.Drawing.Font.FromHfont(CType(lhFont, System.IntPtr))
+        ofont = FontOf(lhFont)
 
         ' Height is the font Size converted to Short; width is the width of W.
         nDigitH = CShort(ofont.Size)

@@ -118,6 +118,9 @@ Partial Public Class frmChart
             If goGlobals.Mode = DrasaDex.enuMode.en_Optimize Then
                 WindowState = FormWindowState.Minimized
             End If
+            ' The signals and indicators tree below the chart, over the chart's bars
+            oSID.Initialize(Handle, Nothing) : oSID.AddSIDToGraph() : oSID.Dock = DockStyle.Bottom : oSID.Height = 100
+            mctlChart.Dock = DockStyle.Fill : mctlChart.BringToFront() : oSID.ListStrategies(mctlChart.Chart.DP, mctlChart.NumBarsDisplayed)
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, True)
         End Try
@@ -503,6 +506,7 @@ Partial Public Class frmChart
             ' UpdateChartDate runs only after the symbol is in place. Unlike the getter, this
             ' setter has no Try, so failures reach the caller instead of being logged.
             mctlChart.SymbolObject = oSymbol
+            If oSID.Parent IsNot Nothing Then oSID.ListStrategies(mctlChart.Chart.DP, mctlChart.NumBarsDisplayed)
             goOTProcessCallback.UpdateChartDate()
         End Set
     End Property
