@@ -21,6 +21,21 @@ Public Class CDrawSettingsStrategyFinderCurve
     Private manLineWidth() As Int16
     Private manLineStyle() As enuLineStyle
     Private mnNumStrategies As Int32
+
+    Public Sub New()
+        Me.New(0)
+    End Sub
+
+    ' Settings for nNumStrategies curves, each in its default colour, solid and one pixel wide.
+    Public Sub New(ByVal nNumStrategies As Integer)
+        MyBase.mnGraphType = enuGraphType.enuGraphTypeStrategyFinderCurve
+        MyBase.mnVersion = CURRENT_VERSION
+        mnNumStrategies = nNumStrategies
+        ReDim manColor(Math.Max(0, nNumStrategies - 1)), manLineWidth(Math.Max(0, nNumStrategies - 1)), manLineStyle(Math.Max(0, nNumStrategies - 1))
+        For n As Integer = 0 To nNumStrategies - 1
+            manColor(n) = DefaultColor(n) : manLineWidth(n) = 1 : manLineStyle(n) = enuLineStyle.enuLineStyleSolid
+        Next
+    End Sub
     '---------------------------------------------------------------------------------------
     ' Procedure : DefaultColor
     ' DateTime  : 7/18/2011-10:40 AM

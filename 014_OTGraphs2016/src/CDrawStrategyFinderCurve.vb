@@ -25,6 +25,14 @@ Public Class CDrawStrategyFinderCurve
 
     Private moSettings As New CDrawSettingsStrategyFinderCurve
 
+    ' The curves of a finder run's strategies (their bin statistics by bin), drawn with oSettings.
+    Public Sub New(ByVal nNumStrategies As Integer, ByVal tRunResults As TypeHotStrategyFinderRunResults, ByVal oSettings As CDrawSettingsStrategyFinderCurve)
+        mnNumStrategies = nNumStrategies
+        mtRunResults = tRunResults
+        moSettings = oSettings
+        mnSelectedStrategy = -1
+    End Sub
+
     Public Overrides ReadOnly Property Name() As String
 
         Get
@@ -50,7 +58,7 @@ Public Class CDrawStrategyFinderCurve
             Dim sTmp As String = String.Empty
 
             Try
-                [Type] = enuGraphType.DrawStrategyFinderCurve
+                [Type] = enuGraphType.enuGraphTypeStrategyFinderCurve
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sTmp)
                 Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTmp, False)
             End Try
@@ -139,7 +147,7 @@ Public Class CDrawStrategyFinderCurve
             If mtRunResults.atResults Is Nothing Then Exit Function
 
             ' Any button other than the left one clears the selection.
-            If nButton <> enuMouseButtons.MouseLeftButton Then
+            If nButton <> enuMouseButtons.enuLeftButton Then
                 Selected = False
                 mnSelectedStrategy = -1
                 Exit Function
@@ -178,7 +186,7 @@ Public Class CDrawStrategyFinderCurve
         Dim afBinValues() As Single
         Dim lScale As Integer
 
-        lScale = moPicture.GetScale(enuPCDChartZone.PCD_MAIN)
+        lScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
 
         fX_User = moPicture.XDevToUser(fX, lScale)
         fY_User = moPicture.YDevToUser(fY, lScale)
@@ -235,27 +243,27 @@ Public Class CDrawStrategyFinderCurve
 
         Try
             Select Case nPropId
-                Case enuGraphProps.grLineIndex
+                Case enuGraphProp.enuGraphPropLineIndex
                     ' Per-line properties are indexed by the selected strategy, so grLineIndex
                     ' must be set to a valid strategy first. An index of -1 fails and is only
                     ' logged.
                     GetProperties = mnSelectedStrategy
-                Case enuGraphProps.grLineStyle
+                Case enuTrendlineProp.enuLinePropStyle
                     GetProperties = moSettings.LineStyle(mnSelectedStrategy)
-                Case enuGraphProps.grLineWidth
+                Case enuTrendlineProp.enuLinePropWidth
                     GetProperties = moSettings.LineWidth(mnSelectedStrategy)
-                Case enuGraphProps.grLineColor
-                    GetProperties = moSettings.lColor(mnSelectedStrategy)
-                Case enuPCDProps.pcChartZone
+                Case enuTrendlineProp.enuLinePropColor
+                    GetProperties = moSettings.Color(mnSelectedStrategy)
+                Case enuGraphProp.enuGraphPropChartZone
                     GetProperties = moSettings.nChartZone
-                Case enuPCDProps.pcPeriodicity
+                Case enuGraphProp.enuGraphPropDataPeriod
                     GetProperties = moSettings.nPeriodicity
-                Case enuPCDProps.pcCompression
+                Case enuGraphProp.enuGraphPropDataCompression
                     GetProperties = moSettings.nCompression
-                Case enuConfigProps.cfTPExchange
+                Case enuGraphProp.enuGraphTPExchange
                     GetProperties = moSettings.sTPExchange
                 ' Always reports False. Setting it is ignored in SetProperties.
-                Case enuConfigProps.cfTPAvailable
+                Case enuGraphProp.enuGraphPropTPAvailable
                     GetProperties = False
                 ' Unknown property ids read as 0.
                 Case Else
@@ -272,23 +280,23 @@ Public Class CDrawStrategyFinderCurve
 
         Try
             Select Case nPropId
-                Case enuGraphProps.grLineIndex
+                Case enuGraphProp.enuGraphPropLineIndex
                     mnSelectedStrategy = oValue
-                Case enuGraphProps.grLineStyle
+                Case enuTrendlineProp.enuLinePropStyle
                     moSettings.LineStyle(mnSelectedStrategy) = oValue
-                Case enuGraphProps.grLineWidth
+                Case enuTrendlineProp.enuLinePropWidth
                     moSettings.LineWidth(mnSelectedStrategy) = oValue
-                Case enuGraphProps.grLineColor
-                    moSettings.lColor(mnSelectedStrategy) = oValue
-                Case enuPCDProps.pcChartZone
+                Case enuTrendlineProp.enuLinePropColor
+                    moSettings.Color(mnSelectedStrategy) = oValue
+                Case enuGraphProp.enuGraphPropChartZone
                     moSettings.nChartZone = oValue
-                Case enuPCDProps.pcPeriodicity
+                Case enuGraphProp.enuGraphPropDataPeriod
                     moSettings.nPeriodicity = oValue
-                Case enuPCDProps.pcCompression
+                Case enuGraphProp.enuGraphPropDataCompression
                     moSettings.nCompression = oValue
-                Case enuConfigProps.cfTPExchange
+                Case enuGraphProp.enuGraphTPExchange
                     moSettings.sTPExchange = oValue
-                Case enuConfigProps.cfTPAvailable
+                Case enuGraphProp.enuGraphPropTPAvailable
                 ' Unknown ids and cfTPAvailable are accepted and ignored.
                 Case Else
             End Select
@@ -335,7 +343,7 @@ Public Class CDrawStrategyFinderCurve
             If moPicture Is Nothing Or moDP Is Nothing Then Exit Sub
             If mtRunResults.atResults Is Nothing Then Exit Sub
 
-            moPicture.DrawMode = enuPCDDrawMode.PCD_Normal
+            moPicture.DrawMode = enuPCDDrawMode.enuDrawCopyPen
 
             For lStrategy = 0 To mnNumStrategies - 1
                 If mtRunResults.abPlot(lStrategy) Then
@@ -369,17 +377,17 @@ Public Class CDrawStrategyFinderCurve
 
         If mtRunResults.atResults Is Nothing Then Exit Sub
 
-        lColor = moSettings.lColor(nStrategy)
+        lColor = moSettings.Color(nStrategy)
 
         moPicture.ForeColor = lColor
         moPicture.LineStyle = moSettings.LineStyle(nStrategy)
         moPicture.LineWidth = moSettings.LineWidth(nStrategy)
 
-        moPicture.GetScaleInfo(enuPCDChartZone.PCD_MAIN, False, fMinUserX, fMinUserY, fMinUserX, fMaxUserY)
+        moPicture.GetScaleInfo(enuPCDChartZone.enuChartZonePricePlot, False, fMinUserX, fMinUserY, fMinUserX, fMaxUserY)
 
         lNumPoints = GetPolyValues(nStrategy, nEndRec, afTBO, afBinValues)
 
-        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.PCD_MAIN)
+        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
         moPicture.PolyLine(afTBO, afBinValues, lNumPoints, lColor)
 
         ' Boxes are drawn only for the selected strategy, and only while the overlay itself is
@@ -415,10 +423,10 @@ Public Class CDrawStrategyFinderCurve
         End If
 
         moPicture.ForeColor = lColor
-        moPicture.LineStyle = enuLineStyle.PCD_SOLID
+        moPicture.LineStyle = enuLineStyle.enuLineStyleSolid
         moPicture.LineWidth = 1
 
-        moPicture.GetScaleInfo(enuPCDChartZone.PCD_MAIN, False, fMinUserX, fMinUserY, fMinUserX, fMaxUserY)
+        moPicture.GetScaleInfo(enuPCDChartZone.enuChartZonePricePlot, False, fMinUserX, fMinUserY, fMinUserX, fMaxUserY)
 
         lStartRec = moDP.FindRecordByDate(mtRunResults.atBins(nBin).dDateEnd)
         lEndRec = moDP.FindRecordByDate(mtRunResults.atBins(nBin).dDateBegin)
@@ -428,12 +436,12 @@ Public Class CDrawStrategyFinderCurve
 
         ' The first period gets no boundary line. Every later period gets one at its end record.
         If nBin > 0 Then
-            moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.PCD_MAIN)
+            moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
             moPicture.VerticalMarker(0, fEndTBO, fMinUserY + fMaxUserY, fEndTBO, fMinUserY, lColor)
         End If
 
         ' The number is drawn in the X-axis zone, not the main chart.
-        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.PCD_X_AXIS)
+        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.enuChartZoneXAxis)
 
         fFont = moPicture.GetGraphFont()
 
@@ -441,7 +449,7 @@ Public Class CDrawStrategyFinderCurve
         fCenterTBO = fEndTBO - (fEndTBO - fStartTBO) / 2.0!
         ' Numbers are 1-based. The extra 15 units pad the text box.
         fWidth = moPicture.TextWidthEx((nBin + 1).ToString(), fFont) + 15
-        moPicture.Text((nBin + 1).ToString(), fCenterTBO, 0.75, fWidth, 0, lColor, fFont, enuTextFormat.PCD_CENTER)
+        moPicture.Text((nBin + 1).ToString(), fCenterTBO, 0.75, fWidth, 0, lColor, fFont, enuTextFormat.enuTextFormatCenter)
     End Sub
 
     Private Function DrawSingleCaption(ByVal nStrategy As Integer, ByVal bSummary As Boolean, _
@@ -454,7 +462,7 @@ Public Class CDrawStrategyFinderCurve
         Dim fTextWidth As Single
         Dim fFont As System.Drawing.Font
 
-        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.PCD_MAIN)
+        moPicture.DrawScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
 
         sText = mtRunResults.atResults(nStrategy).sStrategy
 
@@ -464,7 +472,7 @@ Public Class CDrawStrategyFinderCurve
         fTextUserY = moPicture.YDevToUser(fOri_Y + 5, moPicture.DrawScale)
         fTextWidth = moPicture.TextWidthEx(sText, fFont) + 15
 
-        moPicture.Text(sText, fTextUserX, fTextUserY, fTextWidth, 0, moSettings.lColor(nStrategy), fFont, enuTextFormat.PCD_CENTER)
+        moPicture.Text(sText, fTextUserX, fTextUserY, fTextWidth, 0, moSettings.Color(nStrategy), fFont, enuTextFormat.enuTextFormatCenter)
 
         DrawSingleCaption = fTextWidth
 
@@ -505,12 +513,12 @@ Public Class CDrawStrategyFinderCurve
         nOldLineStyle = moPicture.LineStyle
         nOldLineWidth = moPicture.LineWidth
 
-        moPicture.LineStyle = enuLineStyle.PCD_SOLID
+        moPicture.LineStyle = enuLineStyle.enuLineStyleSolid
         moPicture.LineWidth = 1
 
-        moPicture.DrawScale = enuPCDChartZone.PCD_LEGENDS
+        moPicture.DrawScale = enuPCDChartZone.enuChartZoneLegends
 
-        lScale = moPicture.GetScale(enuPCDChartZone.PCD_MAIN)
+        lScale = moPicture.GetScale(enuPCDChartZone.enuChartZonePricePlot)
 
         fX = moPicture.XUserToDev(fUserX, lScale)
         fY = moPicture.YUserToDev(fUserY, lScale)

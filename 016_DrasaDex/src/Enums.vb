@@ -327,6 +327,9 @@ Public Enum enuGraphProp
     enuGraphPropPaintable = -9989
     enuGraphPropTextUseBaseFont = -9988
     enuGraphPropTextFontSize = -9987
+    ' The strategy finder's curve (014): the curve whose line the style/width/colour ids address, and the trade periods' availability.
+    enuGraphPropLineIndex = -9986
+    enuGraphPropTPAvailable = -9985
 End Enum
 
 ''' <summary>
@@ -982,6 +985,9 @@ Public Enum enuPCDChartZone
     enuChartZoneFibLT
 
     enuChartZoneChevron
+    ' The strategy finder's curve (014): the x axis (bin numbers) and the legends below it.
+    enuChartZoneXAxis
+    enuChartZoneLegends
 
 End Enum
 

@@ -22,6 +22,13 @@ Public Interface INSChartMenuEvents
         enuChartRightClickAutoScale
         enuChevronRightClick
         enuStopsRightClick
+        ' The chart's zones 1-4, status line and legend (041 frmHotStrategyFinder).
+        enuChartRightClickZone1
+        enuChartRightClickZone2
+        enuChartRightClickZone3
+        enuChartRightClickZone4
+        enuChartRightClickStatusline
+        enuChartRightClickLegend
     End Enum
 
     'UICOMPLETED

@@ -7,4 +7,8 @@ Public Interface IOTGraphManager
     Function MouseDown(ByVal nButton As enuMouseButtons, ByVal nShift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single) As Boolean
     Function MouseMove(ByVal nButton As enuMouseButtons, ByVal nShift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single) As Boolean
     Function MouseUp(ByVal nButton As enuMouseButtons, ByVal nShift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single) As Boolean
+    ' A graph drawn at once in a chart zone (-1: the whole picture), its removal, and a double click handed to the graphs.
+    Sub AddGraph(ByVal oGraph As IOTGraph, ByVal nZone As enuPCDChartZone)
+    Sub DeleteGraph(ByVal oGraph As Object)
+    Function DoubleClick(ByVal fX As Single, ByVal fY As Single) As Boolean
 End Interface

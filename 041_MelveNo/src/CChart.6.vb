@@ -1571,4 +1571,22 @@ Partial Public Class CChart
     Draw()
   End Sub
 
+  ' A graph drawn at once in a zone (the strategy finder's curve): kept with the drawing tools, on the price scale.
+  Private Sub IOTGraphManager_AddGraph(ByVal oGraph As IOTGraph, ByVal nZone As enuPCDChartZone) Implements IOTGraphManager.AddGraph
+    If oGraph Is Nothing Then Exit Sub
+    oGraph.GraphScale = enuChartArea.enuChartAreaPrice
+    oGraph.Initialize(Me, Me, moDP)
+    If Not mcolGraphs.Contains(oGraph) Then mcolGraphs.Add(oGraph)
+    SetDirty("AddGraph")
+  End Sub
+
+  Private Sub IOTGraphManager_DeleteGraph(ByVal oGraph As Object) Implements IOTGraphManager.DeleteGraph
+    If moActiveGraph Is oGraph Then GraphDeActivate()
+    If TypeOf oGraph Is IOTGraph AndAlso mcolGraphs.Remove(CType(oGraph, IOTGraph)) Then CType(oGraph, IOTGraph).Terminate() : SetDirty("DeleteGraph")
+  End Sub
+
+  Private Function IOTGraphManager_DoubleClick(ByVal fX As Single, ByVal fY As Single) As Boolean Implements IOTGraphManager.DoubleClick
+    Return moPicture IsNot Nothing AndAlso CType(Me, IOTGraph).DblClick(fX, fY, 0, 0, moPicture.Width, moPicture.Height)
+  End Function
+
 End Class

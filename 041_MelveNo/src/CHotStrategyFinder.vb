@@ -432,7 +432,7 @@ Public Class CHotStrategyFinder
             mnLoadProgress = 30
             Call UpdateProgress()
 
-            goProfileIni.SaveData(INI_SECT_TASK_LIST, INI_ITEM_ANALYZE_ALL_LISTS, mtSettings.nList = enuListRunOptions.optALLLISTS)
+            goProfileIni.SaveData(INI_SECT_TASK_LIST, INI_ITEM_ANALYZE_ALL_LISTS, mtSettings.nList = enuListRunOptions.enuAllListsInProfile)
 
             ' Every strategy is switched off in the finder profile first, so the loop below leaves
             ' only the selected strategies enabled before the strategies are reloaded.
@@ -481,7 +481,7 @@ Public Class CHotStrategyFinder
             mnLoadProgress = 100
             Call UpdateProgress()
 
-            goOTProcessCallback.RunTestsAndSignals(True, True, datePeriodEndDate, datePeriodEndDate, FULL_RUN, False, enuNeuralNetworkPass.NONE, False, False, False)
+            goOTProcessCallback.RunTestsAndSignals(True, True, datePeriodEndDate, datePeriodEndDate, FULL_RUN, False, enuNeuralNetworkPass.enuAnalyze, False, False, False)
 
             ' Stats are calculated and stored before the display, so the UI shows what SaveResults
             ' wrote.
@@ -537,17 +537,17 @@ Public Class CHotStrategyFinder
 
         oIni = New CIni(msBaseProfileINI, "INI")
 
-        tSettings.nList = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_RUN_LISTS, CInt(enuListRunOptions.optCURRENTLIST))
-        tSettings.nTestPeriod = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_TEST_PERIOD, CInt(enuSimulationPeriod.BT_FT))
-        tSettings.nTradeType = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_TRADES_TO_EVALUATE, CInt(enuTradeTypes.ALL))
+        tSettings.nList = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_RUN_LISTS, CInt(enuListRunOptions.enuCurrentList))
+        tSettings.nTestPeriod = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_TEST_PERIOD, CInt(enuSimulationPeriod.enuBoth))
+        tSettings.nTradeType = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_TRADES_TO_EVALUATE, CInt(enuTradeTypes.enuBoth))
         tSettings.nNumBins = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_TEST_BINS, CInt(5))
         tSettings.nPeriodicity = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_PERIODICITY, CInt(maoPeriods(0).Periodicity))
         tSettings.nCompression = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_COMPRESSION, maoPeriods(0).Compression)
         tSettings.sRankBy = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_RANK_BY, "PPT*NT")
         tSettings.nPlotTop = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_PLOT_TOP, CInt(4))
 
-        tSettings.nStrategyExitType = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_STRATEGY_EXIT, CInt(enuStrategyExitType.HOLD_SIGNALS))
-        tSettings.nStrategyOptimizationType = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_STRATEGY_OPTIMIZATION, CInt(enuStrategyOptimizationType.DISABLED))
+        tSettings.nStrategyExitType = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_STRATEGY_EXIT, CInt(enuStrategyExitType.enuNextPivotPoint))
+        tSettings.nStrategyOptimizationType = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_STRATEGY_OPTIMIZATION, CInt(enuStrategyOptimizationType.enuNonOptimized))
 
         tSettings.nNumStrategiesToTest = oIni.LoadData(INI_SECTION_FINDER_STRATEGIES, INI_ITEM_STRATEGIES_COUNT, CInt(0))
         ' A saved finder list takes priority. Without one, the strategies enabled in the base
@@ -643,7 +643,7 @@ Public Class CHotStrategyFinder
             nCompression = mtSettings.nCompression
         End If
 
-        obINSDP = moStrategyFinderChart.DPEx(nPeriodicity, nCompression)
+        obINSDP = CType(moStrategyFinderChart, INSChart).DPEx(nPeriodicity, nCompression)
 
         Call GetTestPeriodDates(obINSDP, tRunResults)
         Call CreateDates(obINSDP, tRunResults)
@@ -687,13 +687,13 @@ Public Class CHotStrategyFinder
                 For nBin = 0 To tRunResults.atBins.Length - 1
                     oFilteredData = oOrders.FilterOrderData(tRunResults.atBins(nBin).dDateBegin, tRunResults.atBins(nBin).dDateEnd, mtSettings.nTradeType)
                     oOrders.OrderData = oFilteredData
-                    tRunResults.atResults(nStrategy).atBinStats(nBin).nNT = oOrders.NumberofTrades(Nothing, False, enuTradeTypes.ALL)
-                    tRunResults.atResults(nStrategy).atBinStats(nBin).nNL = oOrders.NumberofTrades(Nothing, False, enuTradeTypes.LTRADES)
-                    tRunResults.atResults(nStrategy).atBinStats(nBin).nNS = oOrders.NumberofTrades(Nothing, False, enuTradeTypes.STRADES)
-                    tRunResults.atResults(nStrategy).atBinStats(nBin).fHR = Math.Round(oOrders.AverageHitRate(Nothing, False, enuTradeTypes.ALL), 2)
-                    tRunResults.atResults(nStrategy).atBinStats(nBin).fAPR = Math.Round(oOrders.AverageAPROffProfitPct(Nothing, False, enuTradeTypes.ALL), 2)
-                    tRunResults.atResults(nStrategy).atBinStats(nBin).fPPT = Math.Round(oOrders.AverageNetProfit(Nothing, False, enuTradeTypes.ALL), 2)
-                    tRunResults.atResults(nStrategy).atBinStats(nBin).fPPercent = Math.Round(oOrders.AverageNetProfitPct(Nothing, False, enuTradeTypes.ALL), 2)
+                    tRunResults.atResults(nStrategy).atBinStats(nBin).nNT = oOrders.NumberofTrades(Nothing, False, enuTradeTypes.enuBoth)
+                    tRunResults.atResults(nStrategy).atBinStats(nBin).nNL = oOrders.NumberofTrades(Nothing, False, enuTradeTypes.enuLongs)
+                    tRunResults.atResults(nStrategy).atBinStats(nBin).nNS = oOrders.NumberofTrades(Nothing, False, enuTradeTypes.enuShorts)
+                    tRunResults.atResults(nStrategy).atBinStats(nBin).fHR = Math.Round(oOrders.AverageHitRate(Nothing, False, enuTradeTypes.enuBoth), 2)
+                    tRunResults.atResults(nStrategy).atBinStats(nBin).fAPR = Math.Round(oOrders.AverageAPROffProfitPct(Nothing, False, enuTradeTypes.enuBoth), 2)
+                    tRunResults.atResults(nStrategy).atBinStats(nBin).fPPT = Math.Round(oOrders.AverageNetProfit(Nothing, False, enuTradeTypes.enuBoth), 2)
+                    tRunResults.atResults(nStrategy).atBinStats(nBin).fPPercent = Math.Round(oOrders.AverageNetProfitPct(Nothing, False, enuTradeTypes.enuBoth), 2)
                     ' PPT*NT is the average profit per trade times the trade count. For example,
                     ' 12.5 per trade over 8 trades gives 100.
                     tRunResults.atResults(nStrategy).atBinStats(nBin).fPPTNT = Math.Round(tRunResults.atResults(nStrategy).atBinStats(nBin).fPPT * tRunResults.atResults(nStrategy).atBinStats(nBin).nNT, 2)
@@ -707,13 +707,13 @@ Public Class CHotStrategyFinder
             oRestoreData = oOrders.FilterOrderData(tRunResults.atBins(tRunResults.atBins.Length - 1).dDateBegin, tRunResults.atBins(0).dDateEnd, mtSettings.nTradeType)
 
             oOrders.OrderData = oRestoreData
-            tRunResults.atResults(nStrategy).tCumulativeStats.nNT = oOrders.NumberofTrades(Nothing, False, enuTradeTypes.ALL)
-            tRunResults.atResults(nStrategy).tCumulativeStats.nNL = oOrders.NumberofTrades(Nothing, False, enuTradeTypes.LTRADES)
-            tRunResults.atResults(nStrategy).tCumulativeStats.nNS = oOrders.NumberofTrades(Nothing, False, enuTradeTypes.STRADES)
-            tRunResults.atResults(nStrategy).tCumulativeStats.fHR = Math.Round(oOrders.AverageHitRate(Nothing, False, enuTradeTypes.ALL), 2)
-            tRunResults.atResults(nStrategy).tCumulativeStats.fAPR = Math.Round(oOrders.AverageAPROffProfitPct(Nothing, False, enuTradeTypes.ALL), 2)
-            tRunResults.atResults(nStrategy).tCumulativeStats.fPPT = Math.Round(oOrders.AverageNetProfit(Nothing, False, enuTradeTypes.ALL), 2)
-            tRunResults.atResults(nStrategy).tCumulativeStats.fPPercent = Math.Round(oOrders.AverageNetProfitPct(Nothing, False, enuTradeTypes.ALL), 2)
+            tRunResults.atResults(nStrategy).tCumulativeStats.nNT = oOrders.NumberofTrades(Nothing, False, enuTradeTypes.enuBoth)
+            tRunResults.atResults(nStrategy).tCumulativeStats.nNL = oOrders.NumberofTrades(Nothing, False, enuTradeTypes.enuLongs)
+            tRunResults.atResults(nStrategy).tCumulativeStats.nNS = oOrders.NumberofTrades(Nothing, False, enuTradeTypes.enuShorts)
+            tRunResults.atResults(nStrategy).tCumulativeStats.fHR = Math.Round(oOrders.AverageHitRate(Nothing, False, enuTradeTypes.enuBoth), 2)
+            tRunResults.atResults(nStrategy).tCumulativeStats.fAPR = Math.Round(oOrders.AverageAPROffProfitPct(Nothing, False, enuTradeTypes.enuBoth), 2)
+            tRunResults.atResults(nStrategy).tCumulativeStats.fPPT = Math.Round(oOrders.AverageNetProfit(Nothing, False, enuTradeTypes.enuBoth), 2)
+            tRunResults.atResults(nStrategy).tCumulativeStats.fPPercent = Math.Round(oOrders.AverageNetProfitPct(Nothing, False, enuTradeTypes.enuBoth), 2)
             tRunResults.atResults(nStrategy).tCumulativeStats.fPPTNT = Math.Round(tRunResults.atResults(nStrategy).tCumulativeStats.fPPT * tRunResults.atResults(nStrategy).tCumulativeStats.nNT, 2)
 
             ' Shows per-strategy progress on a 0 to 100 scale. For example, 3 of 12 strategies
@@ -947,16 +947,16 @@ Public Class CHotStrategyFinder
 
         Select Case mtSettings.nTestPeriod
 
-            Case enuSimulationPeriod.BT
+            Case enuSimulationPeriod.enuBackTest
                 dStartDate = tRunResults.dBTStartDate
                 dEndDate = tRunResults.dBTEndDate
 
-            Case enuSimulationPeriod.FT
+            Case enuSimulationPeriod.enuForwardTest
                 ' The forward-test range starts at the backtest end date.
                 dStartDate = tRunResults.dBTEndDate
                 dEndDate = tRunResults.dFTEndDate
 
-            Case enuSimulationPeriod.BT_FT
+            Case enuSimulationPeriod.enuBoth
                 dStartDate = tRunResults.dBTStartDate
                 dEndDate = tRunResults.dFTEndDate
         End Select
@@ -1014,18 +1014,20 @@ Public Class CHotStrategyFinder
         Dim nDatesPerBin As Integer
         Dim nDatesCurrBin As Integer
         Dim dCurrEndDate As DateTime
+        Dim atBins() As TypeHotStrategyFinderBin
 
         nDatesPerBin = (adDate.Length \ mtSettings.nNumBins)
 
         If (nDatesPerBin <= 0) Then Exit Function
 
-        ReDim CreateBins(mtSettings.nNumBins - 1)
+        ReDim atBins(mtSettings.nNumBins - 1)
+        CreateBins = atBins
 
         dCurrEndDate = adDate(adDate.Length - 1)
         For nDate = adDate.Length To 0 Step -1
             If (nDatesCurrBin >= nDatesPerBin) Or (nDate = 0) Then
-                CreateBins(nBin).dDateBegin = adDate(nDate)
-                CreateBins(nBin).dDateEnd = dCurrEndDate
+                atBins(nBin).dDateBegin = adDate(nDate)
+                atBins(nBin).dDateEnd = dCurrEndDate
 
                 dCurrEndDate = adDate(nDate)
 
@@ -1169,7 +1171,7 @@ Public Class CHotStrategyFinder
         End If
 
         tRunResults = New TypeHotStrategyFinderRunResults
-        oDP = moStrategyFinderChart.DPEx(nPeriodicity, nCompression)
+        oDP = CType(moStrategyFinderChart, INSChart).DPEx(nPeriodicity, nCompression)
         Call GetTestPeriodDates(oDP, tRunResults)
     End Sub
 

@@ -91,7 +91,7 @@ Partial Friend Class frmHotStrategyFinder
                     oNewTemplate.ColorBackground = RGB(255, 255, 255)
                 Else
                     ' Print this profile in BW.
-                    oNewTemplate.SetColorScheme(enuChartColorScheme.ctDefault)
+                    oNewTemplate.SetColorScheme(enuChartColorScheme.enuChartColorSchemeNormal)
                     oNewTemplate.ColorGrid = RGB(192, 192, 192)
                     oNewTemplate.ColorDivider = RGB(128, 128, 128)
                 End If
@@ -440,9 +440,9 @@ Partial Friend Class frmHotStrategyFinder
             Select Case mtSettings.nTradeType
                 Case DrasaDex.enuTradeTypes.enuBoth
                     e.Graphics.DrawString("Both", oFont, Brushes.Black, nX2, e.MarginBounds.Top - 15)
-                Case DrasaDex.enuTradeTypes.enuLongsOnly
+                Case DrasaDex.enuTradeTypes.enuLongs
                     e.Graphics.DrawString("Longs", oFont, Brushes.Black, nX2, e.MarginBounds.Top - 15)
-                Case DrasaDex.enuTradeTypes.enuShortsOnly
+                Case DrasaDex.enuTradeTypes.enuShorts
                     e.Graphics.DrawString("Shorts", oFont, Brushes.Black, nX2, e.MarginBounds.Top - 15)
             End Select
 
@@ -456,7 +456,7 @@ Partial Friend Class frmHotStrategyFinder
                     ' A forward test starts where the back test ends, so its start is dBTEndDate.
                     sStart = mtRunResults.dBTEndDate.ToShortDateString
                     sEnd = mtRunResults.dFTEndDate.ToShortDateString
-                Case DrasaDex.enuSimulationPeriod.enuBackTestForwardTest
+                Case DrasaDex.enuSimulationPeriod.enuBoth
                     sTestPeriod = modLocalize.TL("BackTest+ForwardTest")
                     sStart = mtRunResults.dBTStartDate.ToShortDateString
                     sEnd = mtRunResults.dFTEndDate.ToShortDateString
@@ -563,11 +563,11 @@ Partial Friend Class frmHotStrategyFinder
 
             Select Case e.Button
                 Case MouseButtons.Left
-                    nButton = DrasaDex.enuMouseButtons.enuMouseLeft
+                    nButton = DrasaDex.enuMouseButtons.enuLeftButton
                 Case MouseButtons.Middle
-                    nButton = DrasaDex.enuMouseButtons.enuMouseMiddle
+                    nButton = DrasaDex.enuMouseButtons.enuMiddleButton
                 Case MouseButtons.Right
-                    nButton = DrasaDex.enuMouseButtons.enuMouseRight
+                    nButton = DrasaDex.enuMouseButtons.enuRightButton
             End Select
 
             oPicCtl = CType(sender, PictureBox)
@@ -575,11 +575,11 @@ Partial Friend Class frmHotStrategyFinder
             ' is passed, in the priority Shift, then Control, then Alt.
             Select Case True
                 Case (ModifierKeys And Keys.Shift) = Keys.Shift
-                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuShift
+                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuShiftMask
                 Case (ModifierKeys And Keys.Control) = Keys.Control
-                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuControl
+                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuCtrlMask
                 Case (ModifierKeys And Keys.Alt) = Keys.Alt
-                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuAlt
+                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuAltMask
             End Select
             CType(moGDI, DrasaDex.IOTGraphManager).MouseDown(nButton, nCtrlShift, e.X, e.Y)
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sCallStackInfo)
@@ -603,21 +603,21 @@ Partial Friend Class frmHotStrategyFinder
             ' During a move with no button pressed, nButton keeps its default value.
             Select Case e.Button
                 Case MouseButtons.Left
-                    nButton = DrasaDex.enuMouseButtons.enuMouseLeft
+                    nButton = DrasaDex.enuMouseButtons.enuLeftButton
                 Case MouseButtons.Middle
-                    nButton = DrasaDex.enuMouseButtons.enuMouseMiddle
+                    nButton = DrasaDex.enuMouseButtons.enuMiddleButton
                 Case MouseButtons.Right
-                    nButton = DrasaDex.enuMouseButtons.enuMouseRight
+                    nButton = DrasaDex.enuMouseButtons.enuRightButton
             End Select
 
             oPicCtl = CType(sender, PictureBox)
             Select Case True
                 Case (ModifierKeys And Keys.Shift) = Keys.Shift
-                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuShift
+                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuShiftMask
                 Case (ModifierKeys And Keys.Control) = Keys.Control
-                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuControl
+                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuCtrlMask
                 Case (ModifierKeys And Keys.Alt) = Keys.Alt
-                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuAlt
+                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuAltMask
             End Select
             CType(moGDI, DrasaDex.IOTGraphManager).MouseMove(nButton, nCtrlShift, e.X, e.Y)
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sCallStackInfo)
@@ -641,22 +641,22 @@ Partial Friend Class frmHotStrategyFinder
 
             Select Case e.Button
                 Case MouseButtons.Left
-                    nButton = DrasaDex.enuMouseButtons.enuMouseLeft
+                    nButton = DrasaDex.enuMouseButtons.enuLeftButton
                 Case MouseButtons.Middle
-                    nButton = DrasaDex.enuMouseButtons.enuMouseMiddle
+                    nButton = DrasaDex.enuMouseButtons.enuMiddleButton
                 Case MouseButtons.Right
-                    nButton = DrasaDex.enuMouseButtons.enuMouseRight
+                    nButton = DrasaDex.enuMouseButtons.enuRightButton
             End Select
 
             oPicCtl = CType(sender, PictureBox)
             'Is Control down
             Select Case True
                 Case (ModifierKeys And Keys.Shift) = Keys.Shift
-                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuShift
+                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuShiftMask
                 Case (ModifierKeys And Keys.Control) = Keys.Control
-                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuControl
+                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuCtrlMask
                 Case (ModifierKeys And Keys.Alt) = Keys.Alt
-                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuAlt
+                    nCtrlShift = nCtrlShift Or DrasaDex.enuKeyMasks.enuAltMask
             End Select
             CType(moGDI, DrasaDex.IOTGraphManager).MouseUp(nButton, nCtrlShift, e.X, e.Y)
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sCallStackInfo)
@@ -1041,7 +1041,7 @@ Partial Friend Class frmHotStrategyFinder
         moGraph.SetSettings(anSettings)
         moGraph.SetProperties(-9998, nPeriodicity)
         moGraph.SetProperties(-9997, nCompression)
-        CType(moChart, DrasaDex.IOTGraphManager).AddGraph(moGraph, DrasaDex.enuPCDChartZone.enuUpperZone)
+        CType(moChart, DrasaDex.IOTGraphManager).AddGraph(moGraph, DrasaDex.enuPCDChartZone.enuChartZonePricePlot)
 
     End Sub
 
@@ -1214,20 +1214,20 @@ Partial Friend Class frmHotStrategyFinder
         Dim nPoint As Point
         nPoint = New Point(CInt(fX) - 2, CInt(fY) - 3)
         Select Case nMenu
-            Case INSChartMenuEvents.enuChartRightClick.enuScale
+            Case INSChartMenuEvents.enuChartRightClick.enuChartRightClickAutoScale
                 ' The two scale entries are checked from the chart's current autoscale state each
                 ' time the menu opens.
                 mnuAutoScale.Checked = CType(moChart, INSChart).AutoScale
                 mnuCustomScale.Checked = Not CType(moChart, INSChart).AutoScale
                 ContextMenuScale.Show(picSummary, nPoint)
-            Case INSChartMenuEvents.enuChartRightClick.enuMain
+            Case INSChartMenuEvents.enuChartRightClick.enuChartRightClickMain
                 ContextMenuChartMain.Show(picSummary, nPoint)
-            Case INSChartMenuEvents.enuChartRightClick.enuZone1
-            Case INSChartMenuEvents.enuChartRightClick.enuZone2
-            Case INSChartMenuEvents.enuChartRightClick.enuZone3
-            Case INSChartMenuEvents.enuChartRightClick.enuZone4
-            Case INSChartMenuEvents.enuChartRightClick.enuStatusline
-            Case INSChartMenuEvents.enuChartRightClick.enuLegend
+            Case INSChartMenuEvents.enuChartRightClick.enuChartRightClickZone1
+            Case INSChartMenuEvents.enuChartRightClick.enuChartRightClickZone2
+            Case INSChartMenuEvents.enuChartRightClick.enuChartRightClickZone3
+            Case INSChartMenuEvents.enuChartRightClick.enuChartRightClickZone4
+            Case INSChartMenuEvents.enuChartRightClick.enuChartRightClickStatusline
+            Case INSChartMenuEvents.enuChartRightClick.enuChartRightClickLegend
         End Select
 
     End Sub

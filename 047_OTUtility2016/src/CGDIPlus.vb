@@ -23,7 +23,7 @@ Public Class CGDIPlus
     Private ReadOnly moBuffers As New Dictionary(Of Integer, Bitmap)
     Private mnNextBuffer As Integer
     Private ReadOnly moGraphs As New List(Of IOTGraph)
-    Private ReadOnly moZones As New Dictionary(Of IOTGraph, Integer)
+    Private ReadOnly moZones As New Dictionary(Of IOTGraph, enuPCDChartZone)
     Private moSelected As IOTGraph
     Private ReadOnly moDefaultSettings As New Dictionary(Of enuGraphType, Object)
     Private mnForeColor, mnBackColor As Integer
@@ -63,7 +63,11 @@ Public Class CGDIPlus
             g.Clear(ColorTranslator.FromWin32(mnBackColor))
         End Using
         For Each oGraph As IOTGraph In moGraphs.ToArray
+            ' A graph on a canvas control of its own (a chart) draws there over this picture's size and is copied here.
+            Dim oCanvas As Control = TryCast(oGraph.PictureObject, Control)
+            If oCanvas IsNot Nothing AndAlso oCanvas IsNot moControl Then oCanvas.Bounds = New Rectangle(0, 0, moPicture.Width, moPicture.Height)
             oGraph.Draw(0, 0, moPicture.Width, moPicture.Height, -1, -1)
+            If oCanvas IsNot Nothing AndAlso oCanvas IsNot moControl Then oCanvas.DrawToBitmap(moPicture, New Rectangle(0, 0, moPicture.Width, moPicture.Height))
         Next
         Show()
     End Sub
@@ -489,15 +493,16 @@ Public Class CGDIPlus
         AddGraph(oGraph, enuPCDChartZone.enuChartZoneNone)
     End Sub
 
-    ' A graph drawn over the whole picture (zone -1) or in a zone; it draws on this picture, managed here.
-    Public Sub AddGraph(ByVal oGraph As IOTGraph, ByVal nZone As Integer)
+    ' A graph drawn over the whole picture (zone -1) or in a zone, managed here; it draws on this picture unless it
+    ' has a canvas of its own.
+    Public Sub AddGraph(ByVal oGraph As IOTGraph, ByVal nZone As enuPCDChartZone) Implements IOTGraphManager.AddGraph
         If oGraph Is Nothing OrElse moGraphs.Contains(oGraph) Then Exit Sub
-        oGraph.Initialize(Me, Me, Nothing)
+        If oGraph.PictureObject Is Nothing OrElse oGraph.PictureObject Is Me Then oGraph.Initialize(Me, Me, Nothing)
         moGraphs.Add(oGraph)
         moZones(oGraph) = nZone
     End Sub
 
-    Public Sub DeleteGraph(ByVal oGraph As Object)
+    Public Sub DeleteGraph(ByVal oGraph As Object) Implements IOTGraphManager.DeleteGraph
         Dim o As IOTGraph = TryCast(oGraph, IOTGraph)
         If o Is Nothing OrElse Not moGraphs.Remove(o) Then Exit Sub
         moZones.Remove(o)
@@ -531,7 +536,7 @@ Public Class CGDIPlus
         Return False
     End Function
 
-    Public Function DoubleClick(ByVal fX As Single, ByVal fY As Single) As Boolean
+    Public Function DoubleClick(ByVal fX As Single, ByVal fY As Single) As Boolean Implements IOTGraphManager.DoubleClick
         For i As Integer = moGraphs.Count - 1 To 0 Step -1
             If moGraphs(i).DblClick(fX, fY, 0, 0, moPicture.Width, moPicture.Height) Then Return True
         Next

@@ -73,6 +73,29 @@ Public Class CGrid
         Next
     End Sub
 
+    ' The column widths of every split, as SaveGridEx writes them, or else the defaults: anWidths for the first
+    ' split's leading columns, anDefWidths for the columns of all splits in order; 0 keeps the column's own.
+    Public Shared Sub LoadGrid(ByVal oIni As CIni, ByVal oGrid As C1TrueDBGrid, ByVal anWidths() As Integer, ByVal anDefWidths() As Integer)
+        Dim n As Integer
+        For s As Integer = 0 To oGrid.Splits.Count - 1
+            For i As Integer = 0 To oGrid.Splits(s).DisplayColumns.Count - 1
+                Dim nWidth As Integer = If(s = 0 AndAlso i < anWidths.Length, anWidths(i), If(n < anDefWidths.Length, anDefWidths(n), 0))
+                n += 1
+                If oIni IsNot Nothing Then nWidth = CInt(oIni.LoadData("Grid_" & oGrid.Name, "Split" & s & "Col" & i, nWidth))
+                If nWidth > 0 Then oGrid.Splits(s).DisplayColumns(i).Width = nWidth
+            Next
+        Next
+    End Sub
+
+    ' The column widths of every split to the grid's INI section, as the four-argument LoadGrid reads them.
+    Public Shared Sub SaveGridEx(ByVal oIni As CIni, ByVal oGrid As C1TrueDBGrid)
+        For s As Integer = 0 To oGrid.Splits.Count - 1
+            For i As Integer = 0 To oGrid.Splits(s).DisplayColumns.Count - 1
+                oIni.SaveData("Grid_" & oGrid.Name, "Split" & s & "Col" & i, oGrid.Splits(s).DisplayColumns(i).Width)
+            Next
+        Next
+    End Sub
+
     Private Sub moGrid_SelChange(ByVal sender As Object, ByVal e As CancelEventArgs) Handles moGrid.SelChange
         RaiseEvent SelectionChanged()
     End Sub

@@ -311,4 +311,13 @@ Public Class CPeriod
         Return Compression.CompareTo(oOther.Compression)
     End Function
 
+    ' Whether the period's strategies and patterns are analysed (the strategy finder analyses one period's strategies alone).
+    Public Property AnalyzeStrategies As Boolean = True
+    Public Property AnalyzePatterns As Boolean = True
+
+    ' A copy of the period with its analysis settings.
+    Public Function Clone() As CPeriod
+        Return New CPeriod(Me) With {.Analyze = Analyze, .AnalyzeStrategies = AnalyzeStrategies, .AnalyzePatterns = AnalyzePatterns, .MinRecs = MinRecs}
+    End Function
+
 End Class

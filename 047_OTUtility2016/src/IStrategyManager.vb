@@ -26,4 +26,5 @@ Public Interface IStrategyManager
     Function GetSignals(ByVal oReader As System.IO.BinaryReader, ByVal adDates() As Date, ByVal oConditions As CConditionManager) As CVotingSignalsBase
     Function EditSettingsEx(ByVal sProfileName As String, ByVal sPath As String, ByVal delAddParam As CStrategyBlockBase.DelegateAddStrategyFinderParameter, ByVal oParent As Object) As Boolean
     Sub DeleteSymbolOrders(ByVal sProfile As String, ByVal sSymbol As String, ByVal sCountry As String, ByVal nSymbolType As enuSymbolType, ByVal bDSS As Boolean, ByVal bAllStrategies As Boolean)
+    Function GetStrategiesInfo(ByRef atStrategies() As TypeStrategyRecord, ByVal bLoadedOnly As Boolean) As Integer
 End Interface

@@ -33,7 +33,7 @@ Partial Public Class CStrategyManager
     End Sub
 
     ' A record per strategy file of the strategy folder (bLoadedOnly: per loaded strategy); returns their number.
-    Public Function GetStrategiesInfo(ByRef atStrategies() As TypeStrategyRecord, ByVal bLoadedOnly As Boolean) As Integer
+    Public Function GetStrategiesInfo(ByRef atStrategies() As TypeStrategyRecord, ByVal bLoadedOnly As Boolean) As Integer Implements IStrategyManager.GetStrategiesInfo
         Dim colRecords As New List(Of TypeStrategyRecord)
         Dim asPaths As New List(Of String)
         If bLoadedOnly Then
