@@ -9,6 +9,7 @@ Imports OTToolbars2016
 ' Members whose part is not in the build yet do nothing until it lands.
 Public Class CCoreLib
     Implements IOTProcessCallback
+    Implements INSGenericCallback
 
     Private ReadOnly moMain As mdiMain
     Private ReadOnly moQueue As New Queue(Of Object())
@@ -33,6 +34,7 @@ Public Class CCoreLib
                 goGlobals.Mode = CType(vParam, enuMode)
                 moMain.SetMenuCheckBoxes(goGlobals.Mode)
                 goToolBars.Mode = goGlobals.Mode
+                If goGlobals.Mode = enuMode.HOT_STRATEGY_FINDER_MODE Then ShowHotStrategyFinder()
             Case enuCommandId.enuReloadAllData, enuCommandId.enuMenuReloadData
                 goChartBook.ReLoad(True, "")
             Case enuCommandId.enuCloseProfile
@@ -46,6 +48,24 @@ Public Class CCoreLib
             Case enuCommandId.enuFL_SetQuickChart
                 QuickChart(CStr(vParam))
         End Select
+    End Sub
+
+    ' Strategy Finder mode: the hot strategy finder over the open profile, its curves on a chart of their own (over the
+    ' trade days of the profile's first period) in the main window
+    Private moHotStrategyFinder As CHotStrategyFinder
+    Private Sub ShowHotStrategyFinder()
+        If goProfile Is Nothing OrElse goVote.NumPeriods = 0 Then Exit Sub
+        Dim oChart As IOTGraph = New ctlChart().Chart, anSettings() As Byte = Nothing, hWnd As IntPtr
+        Dim oDP As New OTVotingEngine2016.CDP, oPeriod As CPeriod = goVote.Period(0)
+        oDP.Initialize(goProfile.Name, "", "", goProfile.SymbolTypeEnum, 0.01, oPeriod, goTradePeriodMgr.DefaultTP(oPeriod.BasePeriodicity, oPeriod.BaseCompression), Nothing, Nothing, Nothing)
+        CType(oChart, CChart).SetData(oDP)
+        moHotStrategyFinder = New CHotStrategyFinder
+        moHotStrategyFinder.Initialize(ProfilesFolder(), goProfile.Name, New OTControl2016.CCTRLSignalWatch, New CUtility, oChart, anSettings, Me, moMain.Handle, 0, 0, moMain.ClientSize.Width, moMain.ClientSize.Height, hWnd)
+    End Sub
+
+    ' The finder's results changed: its summary picture is drawn again
+    Public Sub MyCallback(ByVal nID As Integer) Implements INSGenericCallback.MyCallback
+        If moHotStrategyFinder IsNot Nothing Then moHotStrategyFinder.Invalidate()
     End Sub
 
     Private Shared Function ProfilesFolder() As String
@@ -71,6 +91,8 @@ Public Class CCoreLib
         goChartBook.CloseCharts()
         If goGlobals.gdbProfile IsNot Nothing Then goGlobals.gdbProfile.Close()
         goGlobals.gdbProfile = Nothing
+        If goProfileIni IsNot Nothing Then goProfileIni.Dispose()
+        goProfileIni = Nothing
         goProfile.Dispose()
         goProfile = Nothing : goWorld = Nothing
         moMain.Redraw()
@@ -86,6 +108,7 @@ Public Class CCoreLib
         CloseProfile()
         goProfile = New CProfile With {.Name = sName}
         goWorld = goProfile
+        goProfileIni = New CIni(goProfile.ProfileDatabase, "INI")
         goGlobals.gdbProfile = goDBEngine().OpenDatabase(goProfile.ProfileDatabase)
         goVote.LoadStrategies(goProfile.ProfileDatabase, goProfile.ProfileMode, Nothing, False)
         ' The profile's data period, the charts' main one: its end-of-day bars (no list of data periods is stored with a profile yet)

@@ -505,7 +505,7 @@ Public Class CHotStrategyFinder
     Private Function CreateNewStrategyFinderProfile(ByVal sProfileToCopy As String) As Boolean
         Dim sProfilePath As String
 
-        sProfilePath = AppPath() & "\Profiles\"
+        sProfilePath = AppPath() & "\PROFILES\"
 
         If (sProfileToCopy IsNot Nothing AndAlso sProfileToCopy.Length > 0) Then
             If (Len(Dir(sProfilePath & STRATEGY_FINDER_PROFILE_NAME & ".ldb")) > 0) Then

@@ -131,6 +131,8 @@ Public Class CUtility
     Public Sub InitializeResults(ByVal sProfile As String)
         IO.Directory.CreateDirectory(modAppUtils.AppPath & "\Results")
         SetDBResults(goDBEngine().OpenDatabase(ResultsPath(sProfile)))
+        ' The hot strategy finder's results (041 CHotStrategyFinder: one row, its run results as binary data)
+        If Not DAOTableExists(goDBResults, "StrategyFinderResults") Then goDBResults.Execute("CREATE TABLE [StrategyFinderResults] ([ResultsData] LONGBINARY)")
     End Sub
 
 End Class

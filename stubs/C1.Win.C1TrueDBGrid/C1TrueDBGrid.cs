@@ -179,6 +179,10 @@ namespace C1.Win.C1TrueDBGrid
                 Columns.Clear();
                 foreach (PropertyDescriptor p in props) Columns.Add(new C1DataColumn(this, p.Name, p.Name));
             }
+            // Columns named before binding stand for a layout that held the list's other columns too.
+            if (Columns.Any(c => c.ByName))
+                foreach (PropertyDescriptor p in props)
+                    if (!Columns.Any(c => string.Equals(c.DataField, p.Name, StringComparison.OrdinalIgnoreCase))) Columns.Add(new C1DataColumn(this, p.Name, p.Name));
             View.DataSource = null;
             View.Columns.Clear();
             foreach (var c in Columns)
@@ -307,6 +311,7 @@ namespace C1.Win.C1TrueDBGrid
         internal DataGridViewColumn GridColumn;
         string dataField;
         internal C1DataColumn(C1TrueDBGrid grid, string caption, string field) { this.grid = grid; Caption = caption; dataField = field; }
+        internal bool ByName;
         public string Caption { get; set; }
         public string DataField
         {
@@ -363,9 +368,11 @@ namespace C1.Win.C1TrueDBGrid
         {
             get
             {
-                return list.FirstOrDefault(c => string.Equals(c.Caption, name, StringComparison.OrdinalIgnoreCase))
-                    ?? list.FirstOrDefault(c => string.Equals(c.DataField, name, StringComparison.OrdinalIgnoreCase))
-                    ?? throw new ArgumentException("No such column: " + name);
+                var found = list.FirstOrDefault(c => string.Equals(c.Caption, name, StringComparison.OrdinalIgnoreCase))
+                    ?? list.FirstOrDefault(c => string.Equals(c.DataField, name, StringComparison.OrdinalIgnoreCase));
+                // ... and so is one asked for by name, on the data field of that name.
+                if (found == null && grid.DataSource == null) { found = new C1DataColumn(grid, name, name) { ByName = true }; list.Add(found); }
+                return found ?? throw new ArgumentException("No such column: " + name);
             }
         }
         public void RemoveAt(int index)
@@ -396,11 +403,18 @@ namespace C1.Win.C1TrueDBGrid
     public class C1DisplayColumnCollection : IEnumerable<C1DisplayColumn>
     {
         internal readonly List<C1DisplayColumn> List = new List<C1DisplayColumn>();
+        internal C1TrueDBGrid Grid;
         public int Count { get { return List.Count; } }
         public C1DisplayColumn this[int index] { get { return List[index]; } }
         public C1DisplayColumn this[string name]
         {
-            get { return List.FirstOrDefault(c => string.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase)) ?? throw new ArgumentException("No such column: " + name); }
+            get
+            {
+                Func<C1DisplayColumn> find = () => List.FirstOrDefault(c => string.Equals(c.Name, name, StringComparison.OrdinalIgnoreCase));
+                // Before binding, a column of the missing layout is made as the data columns are.
+                if (find() == null && Grid != null && Grid.DataSource == null) { var c = Grid.Columns[name]; Grid.Splits.Rebuild(); }
+                return find() ?? throw new ArgumentException("No such column: " + name);
+            }
         }
         public IEnumerator<C1DisplayColumn> GetEnumerator() { return List.GetEnumerator(); }
         IEnumerator IEnumerable.GetEnumerator() { return List.GetEnumerator(); }
@@ -428,8 +442,8 @@ namespace C1.Win.C1TrueDBGrid
     {
         readonly C1TrueDBGrid grid;
         readonly List<Split> list = new List<Split>();
-        C1DisplayColumnCollection shared = new C1DisplayColumnCollection();
-        internal SplitCollection(C1TrueDBGrid grid) { this.grid = grid; list.Add(new Split(grid, "Split0") { DisplayColumns = shared }); }
+        C1DisplayColumnCollection shared;
+        internal SplitCollection(C1TrueDBGrid grid) { this.grid = grid; shared = new C1DisplayColumnCollection { Grid = grid }; list.Add(new Split(grid, "Split0") { DisplayColumns = shared }); }
 
         internal void Rebuild()
         {
