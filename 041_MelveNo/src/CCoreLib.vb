@@ -35,6 +35,17 @@ Public Class CCoreLib
                 moMain.SetMenuCheckBoxes(goGlobals.Mode)
                 goToolBars.Mode = goGlobals.Mode
                 If goGlobals.Mode = enuMode.HOT_STRATEGY_FINDER_MODE Then ShowHotStrategyFinder()
+                ' Simulation mode: the portfolio simulation over the client area, on the open profile's symbols, strategies and data periods
+                If goSimulation IsNot Nothing Then goSimulation.Hide() : goSimulation = Nothing
+                If goGlobals.Mode = enuMode.SIMULATION_MODE AndAlso goProfile IsNot Nothing Then
+                    Dim atSymbols() As tSymbol = Nothing
+                    goProfile.GetProfileListSymbols("", atSymbols)
+                    goSimulation = New CPortfolioSimulation
+                    goSimulation.Initialize(goProfile.ProfileDatabase, goProfile.Name, New String() {}, Enumerable.Range(0, goVote.NumStrategies).Select(Function(i) goVote.Strategy(i)).ToArray(), If(goGlobals.goOmniScans.GetOmniScansLists(False), New List(Of IOmniScansList)).Select(Function(o) o.Name).ToArray(), atSymbols,
+                        Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i)).ToArray(), ZalneVo.modNSDataMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, moMain.Handle,
+                        CInt(goToolBars.ClientAreaLeft), CInt(goToolBars.ClientAreaTop), CInt(goToolBars.ClientAreaRight - goToolBars.ClientAreaLeft), CInt(goToolBars.ClientAreaBottom - goToolBars.ClientAreaTop), False)
+                    moMain.tmrSimulationModeInterval = 250 : moMain.tmrSimulationModeEnabled = True
+                End If
             Case enuCommandId.enuReloadAllData, enuCommandId.enuMenuReloadData
                 goChartBook.ReLoad(True, "")
             Case enuCommandId.enuCloseProfile
@@ -45,8 +56,19 @@ Public Class CCoreLib
                 If sProfile <> "" Then OpenProfile(sProfile)
             Case enuCommandId.enuNewProfile
                 NewProfile(If(TypeOf vParam Is String, CStr(vParam), InputBox(TL("Name of the new profile:"), TL("New Profile"))))
+            Case enuCommandId.enuProfile_EditStrategy
+                ' Edit > Trading Strategy (True: the strategies) and View > To Do List (False: the to-do page)
+                If goProfile IsNot Nothing Then Call New frmToDoList().ShowToDo(CBool(vParam))
+            Case enuCommandId.enuCopyProfile
+                CopyProfile(InputBox(TL("Name of the copy:"), TL("Copy Profile")))
             Case enuCommandId.enuFL_SetQuickChart
                 QuickChart(CStr(vParam))
+            Case enuCommandId.enuUpdatePortfolio
+                goBrokerManager.UpdatePortfolio()
+            Case enuCommandId.enuRunDynamicScansAnalysis
+                OTProcess2016.modMain.goOmniScans.UpdateLists(enuSymbolType.enuSymbolTypeStock, True, True, Not CBool(vParam))
+            Case enuCommandId.enuMDI_ViewBrokerageSettings
+                goBrokerManager.EditSettings()
         End Select
     End Sub
 
@@ -72,11 +94,11 @@ Public Class CCoreLib
         Return AppPath() & "\PROFILES"
     End Function
 
-    ' The profiles (AppPath\PROFILES\<name>.otp) offered to File > Open
-    Private Function AskProfileToOpen() As String
+    ' The profiles (AppPath\PROFILES\<name>.otp) offered to File > Open (and Delete)
+    Private Function AskProfileToOpen(Optional ByVal sTitle As String = "Open Profile") As String
         IO.Directory.CreateDirectory(ProfilesFolder())
         Using dlg As New OpenFileDialog
-            dlg.Title = TL("Open Profile")
+            dlg.Title = TL(sTitle)
             dlg.InitialDirectory = ProfilesFolder()
             dlg.Filter = TL("Profiles") & " (*.otp)|*.otp"
             If dlg.ShowDialog(moMain) <> DialogResult.OK Then Return ""
@@ -99,7 +121,7 @@ Public Class CCoreLib
         FLRefresh()
     End Sub
 
-    ' Makes sName (AppPath\PROFILES\<name>.otp) the program's profile: its database, strategies, chart book, focus list and recent-profile menu
+    ' Makes sName (AppPath\PROFILES\<name>.otp) the program's profile: its database and results, strategies, chart book, focus list and recent-profile menu
     Public Function OpenProfile(ByVal sName As String) As Boolean
         If Not IO.File.Exists(ProfilesFolder() & "\" & sName & ".otp") Then
             MsgBox(TL("The profile '%1' does not exist.", sName), MsgBoxStyle.Exclamation)
@@ -110,6 +132,8 @@ Public Class CCoreLib
         goWorld = goProfile
         goProfileIni = New CIni(goProfile.ProfileDatabase, "INI")
         goGlobals.gdbProfile = goDBEngine().OpenDatabase(goProfile.ProfileDatabase)
+        goGlobals.goOmniScans.Initialize(goProfile.ProfileDatabase, enuSymbolType.enuSymbolTypeStock, False)
+        Call New CUtility().InitializeResults(sName)
         goVote.LoadStrategies(goProfile.ProfileDatabase, goProfile.ProfileMode, Nothing, False)
         ' The profile's data period, the charts' main one: its end-of-day bars (no list of data periods is stored with a profile yet)
         goVote.ClearPeriods()
@@ -123,6 +147,14 @@ Public Class CCoreLib
         Return True
     End Function
 
+    ' A focus list's columns: the symbol's key, then what the analysis writes into its row (CAnalyze.SetFieldsForSignals: the statistics
+    ' CProfile.GetUpdateStatsSQL updates, typed as its CreateDefaultParameters declares them; Tag, Setup and ProfitView)
+    Private Const FL_COLUMNS As String = "[Symbol] TEXT(20), [Country] TEXT(50), [ExchangeName] TEXT(50), [Type] LONG, [Tag] LONG, [Setup] MEMO, [ProfitView] MEMO, " &
+        "[SIG] LONG, [ADV] LONG, [BARS] LONG, [ATR] FLOAT, [BPY] LONG, [SIGTYPE] LONG, [ADVISORCUTOFF] LONG, [STRATEGY] TEXT(255), [SigRunDate] DATETIME, " &
+        "[BTHR] LONG, [BTAPR] LONG, [BTPROFPCT] LONG, [BTTDAYS] LONG, [BTNL] LONG, [BTNS] LONG, [BTNT] LONG, [BTPL] LONG, [BTPS] LONG, [BTPT] LONG, [BTZS] LONG, " &
+        "[FTHR] LONG, [FTAPR] LONG, [FTPROFPCT] LONG, [FTTDAYS] LONG, [FTNL] LONG, [FTNS] LONG, [FTNT] LONG, [FTPL] LONG, [FTPS] LONG, [FTPT] LONG, [FTZS] LONG, " &
+        "[PAT] TEXT(255), [PNAME] TEXT(255), [PD] LONG, [STR] LONG, [PBARS] LONG, [GSIG] LONG, [GSIGCOUNT] FLOAT, [FULCRUM] LONG"
+
     ' A new stock profile of end-of-day data with an empty focus list (and confirm list), then opened
     Public Function NewProfile(ByVal sName As String) As Boolean
         If sName = "" OrElse Not CProfile.ValidateProfileName(sName) Then Return False
@@ -131,13 +163,33 @@ Public Class CCoreLib
             oProfile.Create(enuProfileType.enuStocks, enuProfileMode.enuEOD)
             Dim oDB As dao.Database = goDBEngine().OpenDatabase(oProfile.ProfileDatabase)
             For Each sTable As String In {"FocusList", "ConfirmList"}
-                oDB.Execute("CREATE TABLE [" & sTable & "] ([Symbol] TEXT(20), [Country] TEXT(50), [ExchangeName] TEXT(50), [Type] LONG)")
+                oDB.Execute("CREATE TABLE [" & sTable & "] (" & FL_COLUMNS & ")")
                 oDB.Execute("CREATE INDEX [" & sTable & "_SymbolKey] ON [" & sTable & "] ([Symbol])")
             Next
             oDB.Close()
         End Using
         Return OpenProfile(sName)
     End Function
+
+    ' File > Copy: the open profile (its chart book saved) copied under sName, which is then opened
+    Public Function CopyProfile(ByVal sName As String) As Boolean
+        If goProfile Is Nothing OrElse sName = "" OrElse Not CProfile.ValidateProfileName(sName) Then Return False
+        If IO.File.Exists(ProfilesFolder() & "\" & sName & ".otp") Then
+            MsgBox(TL("The profile '%1' already exists.", sName), MsgBoxStyle.Exclamation)
+            Return False
+        End If
+        goChartBook.SaveBook()
+        IO.File.Copy(goProfile.ProfileDatabase, ProfilesFolder() & "\" & sName & ".otp")
+        Return OpenProfile(sName)
+    End Function
+
+    ' File > Delete: the profile chosen, once confirmed, closed if open and deleted
+    Public Sub ShowDeleteProfile() Implements IOTProcessCallback.ShowDeleteProfile
+        Dim sProfile As String = AskProfileToOpen("Delete Profile")
+        If sProfile = "" OrElse MsgBox(TL("Delete the profile '%1'?", sProfile), MsgBoxStyle.YesNo Or MsgBoxStyle.Question) <> MsgBoxResult.Yes Then Exit Sub
+        If goProfile IsNot Nothing AndAlso String.Compare(goProfile.Name, sProfile, True) = 0 Then CloseProfile()
+        IO.File.Delete(ProfilesFolder() & "\" & sProfile & ".otp")
+    End Sub
 
     ' The quick chart: the symbol's chart brought into view or opened, with country, exchange and type from the focus list
     Private Sub QuickChart(ByVal sSymbol As String)
@@ -188,7 +240,30 @@ Public Class CCoreLib
     Public Sub CalculateGroupStatisticsPC(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal nSymbolClass As enuSymbolClass, ByVal sRelativeSymbol As String, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short, ByVal sStrategy As String, ByVal bAllSymbols As Boolean, ByRef tSettings As TypeGroupTraderSettings, ByRef tStats As TSTATS) Implements IOTProcessCallback.CalculateGroupStatisticsPC
     End Sub
 
+    ' The analysis run: each focus-list symbol's analysis (goAnalyzeServer) runs its strategies' signals over its bars and fills its focus-list row
     Public Sub RunTestsAndSignals(ByVal bTests As Boolean, ByVal bSignals As Boolean, ByVal dStartDate As Date, ByVal dEndDate As Date, ByVal nRunType As Short, ByVal bDSSOnly As Boolean, ByVal nNNPass As enuNeuralNetworkPass, ByVal bFocusListOnly As Boolean, ByVal bQuiet As Boolean, ByVal bHistorical As Boolean) Implements IOTProcessCallback.RunTestsAndSignals
+        Dim atSymbols() As tSymbol = Nothing
+        If goProfile Is Nothing Then Exit Sub
+        goProfile.GetProfileListSymbols("", atSymbols)
+        ' the focus list of each strategy (and of all strategies) and period that the analysis writes its rows into
+        For Each sStrategy As String In Enumerable.Range(0, goVote.NumStrategies).Select(Function(i) goVote.Strategy(i)).Concat({"All Strategies"})
+            For i As Integer = 0 To goVote.NumPeriods - 1
+                Dim sTable As String = "FocusList_" & sStrategy & "_" & CInt(goVote.Period(i).Periodicity) & "_" & goVote.Period(i).Compression
+                If Not DAOTableExists(goGlobals.gdbProfile, sTable) Then goGlobals.gdbProfile.Execute("CREATE TABLE [" & sTable & "] (" & FL_COLUMNS & ")")
+            Next
+        Next
+        For Each t As tSymbol In atSymbols
+            ' the symbol's bars of each period loaded (its data file), then its analysis run over them
+            Dim oData As CRTData = goDataServer.GetReference(t.sSymbol, t.sCountry, t.sExchange, CType(t.nSymbolType, enuSymbolType), Nothing)
+            For i As Integer = 0 To goVote.NumPeriods - 1
+                Dim oDP As IOTDP = oData.DP(goVote.Period(i).Periodicity, goVote.Period(i).Compression)
+            Next
+            Dim oAnalyze As IAnalyze = goAnalyzeServer.GetReference(t.sSymbol, t.sCountry, t.sExchange, CType(t.nSymbolType, enuSymbolType), Nothing)
+            oAnalyze.GetDataObject()
+            oAnalyze.RunAnalysis(True, bTests, nNNPass, False)
+            goDataServer.FreeReference(oData, Nothing)
+        Next
+        FLRefresh()
     End Sub
 
     Public Sub UpdateAllStrategyTables() Implements IOTProcessCallback.UpdateAllStrategyTables
@@ -237,12 +312,24 @@ Public Class CCoreLib
     End Sub
 
     Public Sub EditTradeplans() Implements IOTProcessCallback.EditTradeplans
+        goBrokerManager.TradePlanManager.ManageTemplates(False, "")
     End Sub
 
+    ' Edit > Templates and the chart menu's Template > Manage: the chart templates listed, one deleted
     Public Sub ManageTemplates() Implements IOTProcessCallback.ManageTemplates
+        Using frm As New frmManageTemplates
+            frm.ShowDialog(moMain)
+        End Using
     End Sub
 
+    ' Edit > Data Periods: a data period added to the profile's periods (one already listed is refused)
     Public Sub ViewDataPeriod() Implements IOTProcessCallback.ViewDataPeriod
+        Dim oPeriod As New CPeriod, nBars As Integer, bSuccess As Boolean
+        Dim bEOD As Boolean = goProfile IsNot Nothing AndAlso goProfile.ProfileMode = enuProfileMode.enuEOD
+        Using frm As New frmDataPeriodsAdd
+            frm.Initialize(bEOD, True, Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i)).ToArray())
+            If frm.GetPeriod(oPeriod, bEOD, nBars, bSuccess) Then goVote.AddPeriod(oPeriod)
+        End Using
     End Sub
 
     Public Property FLVisible() As Boolean Implements IOTProcessCallback.FLVisible
@@ -267,9 +354,25 @@ Public Class CCoreLib
         Return Nothing
     End Function
 
+    ' Whether sSymbol is on the profile's list sList ("": the focus list); bAdd puts it on the focus list (default country and exchange)
     Public Function frmFocusListSymbolExists(ByVal sSymbol As String, ByVal bAdd As Boolean, ByVal sList As String) As Boolean Implements IOTProcessCallback.frmFocusListSymbolExists
-        Return Nothing
+        Dim atSymbols() As tSymbol = Nothing
+        If goProfile Is Nothing Then Return False
+        goProfile.GetProfileListSymbols(sList, atSymbols)
+        If atSymbols.Any(Function(t) String.Compare(t.sSymbol, sSymbol, True) = 0) Then Return True
+        If Not bAdd Then Return False
+        AddFocusListSymbol(goGlobals.gdbProfile, sSymbol, goTradePeriodMgr.DefaultCountry, goTradePeriodMgr.DefaultExchange, goProfile.SymbolTypeEnum)
+        FLRefresh()
+        Return True
     End Function
+
+    Private Shared Sub AddFocusListSymbol(ByVal oDB As dao.Database, ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nType As Integer)
+        Dim qd As dao.QueryDef = oDB.CreateQueryDef("", "PARAMETERS [pSymbol] TEXT(20), [pCountry] TEXT(50), [pExchange] TEXT(50), [pType] LONG; " &
+            "INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ([pSymbol], [pCountry], [pExchange], [pType])")
+        qd.Parameters("pSymbol").Value = sSymbol : qd.Parameters("pCountry").Value = sCountry
+        qd.Parameters("pExchange").Value = sExchange : qd.Parameters("pType").Value = nType
+        qd.Execute()
+    End Sub
 
     Public Sub frmFocusListRefreshRow(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType) Implements IOTProcessCallback.frmFocusListRefreshRow
     End Sub
@@ -321,13 +424,18 @@ Public Class CCoreLib
         Return ""
     End Function
 
+    ' Help > Registration: who the copy is licensed to, as the licence object tells (it registers nothing)
     Public Sub ShowRegistration() Implements IOTProcessCallback.ShowRegistration
+        MsgBox(If(goSecurity.CustomerNumber = 0, TL("This copy is not registered."), TL("This product is licensed to:") & " " & goSecurity.UserName & " (" & goSecurity.CustomerNumber & ")") &
+            vbCrLf & TL("Edition: %1", Edition(True)), MsgBoxStyle.Information, TL("Registration"))
     End Sub
 
+    ' Tools > Repair Database: the open profile's database compacted, once confirmed
     Public Sub ShowRepairForm() Implements IOTProcessCallback.ShowRepairForm
-    End Sub
-
-    Public Sub ShowDeleteProfile() Implements IOTProcessCallback.ShowDeleteProfile
+        If goProfile Is Nothing Then MsgBox(TL("Open a profile first."), MsgBoxStyle.Exclamation, TL("Repair Database")) : Exit Sub
+        If MsgBox(TL("Repair the database of the profile '%1'?", goProfile.Name), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, TL("Repair Database")) <> MsgBoxResult.Yes Then Exit Sub
+        goChartBook.SaveBook()
+        DBCompact(goProfile.ProfileDatabase)
     End Sub
 
     Public Sub SubmitLogs() Implements IOTProcessCallback.SubmitLogs
@@ -336,11 +444,29 @@ Public Class CCoreLib
     Public Sub ImportPriorSettings(ByVal bQuiet As Boolean) Implements IOTProcessCallback.ImportPriorSettings
     End Sub
 
+    ' A profile or symbol list file (.otp) that holds a focus list, with a profile open to take its symbols
     Public Function ValidProfileToImport(ByVal sPath As String, ByVal bShowError As Boolean) As Boolean Implements IOTProcessCallback.ValidProfileToImport
-        Return Nothing
+        Dim bValid As Boolean = goProfile IsNot Nothing AndAlso IO.File.Exists(sPath)
+        If bValid Then
+            Dim oDB As dao.Database = goDBEngine().OpenDatabase(sPath)
+            bValid = oDB.TableDefs.Cast(Of dao.TableDef).Any(Function(td) String.Compare(td.Name, "FocusList", True) = 0)
+            oDB.Close()
+        End If
+        If Not bValid And bShowError Then MsgBox(TL("'%1' is no profile whose symbols can be imported.", sPath), MsgBoxStyle.Exclamation)
+        Return bValid
     End Function
 
+    ' The focus-list symbols of the profile sPath that this profile's focus list lacks, added to it
     Public Sub ImportSymbols(ByVal sPath As String, ByVal nList As enuScanList, ByVal sListName As String) Implements IOTProcessCallback.ImportSymbols
+        Dim oDB As dao.Database = goDBEngine().OpenDatabase(sPath)
+        Dim rs As dao.Recordset = oDB.OpenRecordset("SELECT [Symbol], [Country], [ExchangeName], [Type] FROM [FocusList]")
+        Do While Not rs.EOF
+            If Not frmFocusListSymbolExists(CStr(rs.Fields("Symbol").Value), False, "") Then AddFocusListSymbol(goGlobals.gdbProfile, CStr(rs.Fields("Symbol").Value),
+                If(IsDBNull(rs.Fields("Country").Value), "", CStr(rs.Fields("Country").Value)), If(IsDBNull(rs.Fields("ExchangeName").Value), "", CStr(rs.Fields("ExchangeName").Value)), CInt(rs.Fields("Type").Value))
+            rs.MoveNext()
+        Loop
+        rs.Close() : oDB.Close()
+        FLRefresh()
     End Sub
 
 End Class

@@ -6,7 +6,7 @@ Imports OTUtility2016
 
 ' The toolbars' side of the main window: what 028's toolbar buttons execute (INSToolbarExecute) and what they
 ' read of the window (INSToolbarsInfo), over mdiMain, the command processor and the chart book.
-' Buttons whose job belongs to a part not in the build yet (brokerage, chart date, drawing) do nothing.
+' Buttons whose job belongs to a part not in the build yet (chart date, drawing) do nothing.
 Public Class CToolbarExecute
     Implements INSToolbarExecute, INSToolbarsInfo
 
@@ -27,8 +27,17 @@ Public Class CToolbarExecute
     Public Sub AdvanceDate() Implements INSToolbarExecute.AdvanceDate
     End Sub
     Public Sub BrokerageEnterLong() Implements INSToolbarExecute.BrokerageEnterLong
+        EnterTradePlan(DrasaDex.IOrder.enuOrderAction.enuBuy)
     End Sub
     Public Sub BrokerageEnterShort() Implements INSToolbarExecute.BrokerageEnterShort
+        EnterTradePlan(DrasaDex.IOrder.enuOrderAction.enuSellShort)
+    End Sub
+    ' With a chart active, a trade plan for its symbol entered at its last bar (default template and account); else the order window.
+    Private Sub EnterTradePlan(ByVal nAction As DrasaDex.IOrder.enuOrderAction)
+        Dim frm As frmChart = TryCast(moMain.ActiveMdiChild, frmChart), sError As String = ""
+        If frm Is Nothing OrElse frm.Chart.DP Is Nothing OrElse frm.Chart.DP.NumRec = 0 Then goBrokerManager.ShowOrderInfo() : Return
+        Dim oDP As CNSDPBase = CType(frm.Chart.DP, CNSDPBase)
+        If Not goBrokerManager.TradePlanManager.CreateTradePlan(oDP, oDP.NumRec - 1, oDP.Close(oDP.NumRec - 1), nAction, "", False, False, sError) Then MsgBox(sError, MsgBoxStyle.Exclamation)
     End Sub
     Public Sub BrokerageClosePosition() Implements INSToolbarExecute.BrokerageClosePosition
     End Sub
@@ -38,11 +47,13 @@ Public Class CToolbarExecute
         Cmd(enuCommandId.enuUpdatePortfolio)
     End Sub
     Public Sub BrokerageViewAlerts() Implements INSToolbarExecute.BrokerageViewAlerts
+        goBrokerManager.AlertManager.ViewAlerts()
     End Sub
     Public Sub BrokerageViewEliteTraderSettings() Implements INSToolbarExecute.BrokerageViewEliteTraderSettings
         Cmd(enuCommandId.enuEditEliteTraderSettings)
     End Sub
     Public Sub BrokerageSelectBroker(ByVal sBroker As String) Implements INSToolbarExecute.BrokerageSelectBroker
+        goBrokerManager.SetDefaultBroker(sBroker, True, "")
     End Sub
 
     Public Sub ChartBookNewTab(ByVal sCaption As String) Implements INSToolbarExecute.ChartBookNewTab
@@ -69,13 +80,20 @@ Public Class CToolbarExecute
 
     Public Sub ChartDateSetTBO(ByVal nTBO As Integer, ByVal bLastBar As Boolean) Implements INSToolbarExecute.ChartDateSetTBO
     End Sub
+    ' The chart toolbars act on the active chart: the date of its last bar, its bars of the last months (-1: all), its number of bars
     Public Sub ChartDateSetDate(ByVal dDate As Date, ByVal nCurrentTBO As Integer, ByVal nMinTBO As Integer, ByVal nMaxTBO As Integer) Implements INSToolbarExecute.ChartDateSetDate
+        If gfrmActiveChart IsNot Nothing Then gfrmActiveChart.ChartDate = dDate
     End Sub
     Public Sub ChartMonths(ByVal nMonths As Integer) Implements INSToolbarExecute.ChartMonths
+        If gfrmActiveChart Is Nothing OrElse gfrmActiveChart.Chart.DP Is Nothing OrElse gfrmActiveChart.Chart.DP.NumRec = 0 Then Exit Sub
+        Dim oDP As IOTDP = gfrmActiveChart.Chart.DP, dFrom As Date = oDP.Date(oDP.NumRec - 1).AddMonths(-nMonths)
+        gfrmActiveChart.ChartDays = If(nMonths < 0, oDP.NumRec, Enumerable.Range(0, oDP.NumRec).Count(Function(i) oDP.Date(i) > dFrom))
     End Sub
     Public Sub ChartPeriodsSetPeriods(ByVal nPeriods As Integer) Implements INSToolbarExecute.ChartPeriodsSetPeriods
+        If gfrmActiveChart IsNot Nothing Then gfrmActiveChart.ChartDays = nPeriods
     End Sub
     Public Sub DrawCommand(ByVal nCommand As enuDrawCommand) Implements INSToolbarExecute.DrawCommand
+        If gfrmActiveChart IsNot Nothing Then modMain.DrawCommand(gfrmActiveChart.ctlChart, gfrmActiveChart.Chart, nCommand)
     End Sub
     Public Sub DrawDynamicTarget(ByVal nMode As enuTargetMode) Implements INSToolbarExecute.DrawDynamicTarget
     End Sub

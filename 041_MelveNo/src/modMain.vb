@@ -106,26 +106,65 @@ Module modMain
     End Structure
 
     '-------------------- Public API declarations ------------------------
-    Friend Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" _
-		(ByVal hWnd As Integer, _
-		ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, _
-		ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
+    ' The shell's "open" of a document or web link (shell32's ShellExecute has no counterpart here): handed on to
+    ' the system's program for it; above 32 when handed on, the failure logged otherwise
+    Friend Function ShellExecute(ByVal hWnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
+        Try
+            Process.Start(lpFile)
+            Return 33
+        Catch ex As Exception
+            Log("ShellExecute: " & lpFile & ": " & ex.Message)
+            Return 2
+        End Try
+    End Function
 
     ''' <summary>
     ''' Returns as soon as the message is queued, without waiting for the window to process it.
     ''' </summary>
-    Friend Declare Function PostMessage Lib "user32" Alias "PostMessageA" _
-		(ByVal hWnd As Integer, _
-		ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) _
-		As Integer
+    ' (user32's PostMessage has no counterpart here: the message is queued to the program's window hWnd, whose WndProc gets it)
+    Friend Function PostMessage(ByVal hWnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+        Dim oWnd As Control = Control.FromHandle(New IntPtr(hWnd))
+        If oWnd Is Nothing Then Return 0
+        oWnd.BeginInvoke(New Action(Sub() oWnd.WindowTarget.OnMessage(Message.Create(New IntPtr(hWnd), wMsg, New IntPtr(wParam), New IntPtr(lParam)))))
+        Return 1
+    End Function
 
     '-------------------- End Public API declarations ------------------------
 
     Public goChartBook As New CBook
 
     '------------------------------ Copied from modDrawingRoutines --------------------
+    ' The drawing toolbar's command on a chart: a new drawing tool of that kind, which the next mouse press on the chart
+    ' places (a line's kind set on the trend line); Delete makes the next press delete the drawing it hits
     Public Sub DrawCommand(ByVal oChartCtl As ctlChart, ByVal oChart As CChart, ByVal nCommand As DrasaDex.enuDrawCommand)
-
+        Dim oGraph As IOTGraph = Nothing
+        Select Case nCommand
+            Case enuDrawCommand.enuDrawDelete : oChart.DeleteGraphMode()
+            Case enuDrawCommand.enuDrawSupport, enuDrawCommand.enuDrawRay, enuDrawCommand.enuDrawLine, enuDrawCommand.enuDrawSegment
+                oGraph = New OTGraphs2016.CDrawTrendline
+                oGraph.SetProperties(-9996, {enuGraphType.enuGraphTypeSupport, enuGraphType.enuGraphTypeRay, enuGraphType.enuGraphTypeLine, enuGraphType.enuGraphTypeSegment}(nCommand - enuDrawCommand.enuDrawSupport))
+            Case enuDrawCommand.enuDrawAlert : oGraph = New OTGraphs2016.CDrawAlert
+            Case enuDrawCommand.enuDrawEights : oGraph = New OTGraphs2016.CDrawEights
+            Case enuDrawCommand.enuDrawFibonacciRetracement : oGraph = New OTGraphs2016.CDrawFibonacciRetracements
+            Case enuDrawCommand.enuDrawRewardRisk : oGraph = New OTGraphs2016.CDrawRewardRisk
+            Case enuDrawCommand.enuDrawFulcrum : oGraph = New OTGraphs2016.CDrawFulcrum
+            Case enuDrawCommand.enuRegressionChannel : oGraph = New OTGraphs2016.CDrawRegressionChannel
+            Case enuDrawCommand.enuPitchfork : oGraph = New OTGraphs2016.CDrawPitchfork
+            Case enuDrawCommand.enuFibonacciArc : oGraph = New OTGraphs2016.CDrawFibonacciArc
+            Case enuDrawCommand.enuGannFan : oGraph = New OTGraphs2016.CDrawGannFan
+            Case enuDrawCommand.enuTironeLevels : oGraph = New OTGraphs2016.CDrawTironeLevels
+            Case enuDrawCommand.enuDrawCycleLines : oGraph = New OTGraphs2016.CDrawCycleLines
+            Case enuDrawCommand.enuDrawFibonacciExt : oGraph = New OTGraphs2016.CDrawFibonacciExt
+            Case enuDrawCommand.enuDrawEllipse : oGraph = New OTGraphs2016.CDrawEllipse
+            Case enuDrawCommand.enuDrawRectangle : oGraph = New OTGraphs2016.CDrawRectangle
+            Case enuDrawCommand.enuDrawParallelLines : oGraph = New OTGraphs2016.CDrawParallelLines
+            Case enuDrawCommand.enuDrawVLine : oGraph = New OTGraphs2016.CDrawVLine
+            Case enuDrawCommand.enuDrawArrow : oGraph = New OTGraphs2016.CDrawArrow
+            Case enuDrawCommand.enuDrawTarget : oGraph = New OTGraphs2016.CDrawTarget
+            Case enuDrawCommand.enuDrawOutRange : oGraph = New OTGraphs2016.CDrawOutsideRange
+            Case enuDrawCommand.enuDrawSineWave : oGraph = New OTGraphs2016.CDrawSineWave
+        End Select
+        oChart.AddGraph(oGraph)
     End Sub
 
     '-----------------------------------------------------------------------------------
@@ -154,7 +193,7 @@ Module modMain
 
     '-------------------- Public Code Objects -----------------
     Public goSimulation As CPortfolioSimulation         'Encapsulation the simulation object. This module declares it and makes it publicly availabl
-    ' the main window, the chart window that has the focus, and the IDE behind Edit > Language (no class implements ICIDE yet)
+    ' the main window, the chart window that has the focus, and the IDE behind Edit > OmniLanguage (048 CIDE)
     Friend gmdiMain As mdiMain
     Friend gfrmActiveChart As frmChart
     Friend goIDE As ICIDE

@@ -8,6 +8,9 @@ Imports OTUtility2016.modAppUtils
 ' The script side of the VBA environment: where each kind of script lives (AppPath\VBA\<folder>), its directive
 ' line, valid script names, and compiling script files into one assembly with the VB compiler (errors by file and line).
 Public Class CIDE
+    Implements ICIDE
+
+    Private mfrmIDE As frmIDE
 
     ' One compiler message of a script: file name, line in that file (1-based) and text.
     Public Structure VBAErrorMsg
@@ -21,7 +24,7 @@ Public Class CIDE
 
     ' "\OmniPilot" for enuOmniPilot, "\Indicator" for enuIndicator ...; sName (a sub folder) is appended when given.
     Public Shared Function GetScriptDirectory(ByVal nType As enumVBAScriptType, ByVal sName As String) As String
-        Dim sDir As String = "\" & [Enum].GetName(GetType(enumVBAScriptType), nType).Substring(3)
+        Dim sDir As String = "\" & KindName(nType)
         If Not String.IsNullOrEmpty(sName) Then sDir &= "\" & sName
         Return sDir
     End Function
@@ -36,7 +39,12 @@ Public Class CIDE
 
     ' The first line of a new script of that kind; directive lines (#...) are not compiled.
     Public Shared Function GetScriptDirective(ByVal nType As enumVBAScriptType) As String
-        Return "#" & [Enum].GetName(GetType(enumVBAScriptType), nType).Substring(3)
+        Return "#" & KindName(nType)
+    End Function
+
+    ' The kind's name without "enu"; StartEnum and EndEnum share their values with Indicator and QuickIndicator.
+    Private Shared Function KindName(ByVal nType As enumVBAScriptType) As String
+        Return [Enum].GetNames(GetType(enumVBAScriptType)).First(Function(s) s <> "enuStartEnum" AndAlso s <> "enuEndEnum" AndAlso CInt([Enum].Parse(GetType(enumVBAScriptType), s)) = nType).Substring(3)
     End Function
 
     ' A valid VB name from a script name: other characters become "_"; with bPrefix a name starting with a digit gets "_".
@@ -99,6 +107,8 @@ Public Class CIDE
         Select Case nProject
             Case enuVBACompileProject.enuCompileDSSSignalRanks : Return enumVBAScriptType.enuDSSSignalRankFunc
             Case enuVBACompileProject.enuCompileDSSMarketFilters : Return enumVBAScriptType.enuDSSMarketFilterFunc
+            Case enuVBACompileProject.enuCompileQuickIndicators : Return enumVBAScriptType.enuQuickIndicator
+            Case enuVBACompileProject.enuCompileStrategies : Return enumVBAScriptType.enuBoolFunc
         End Select
         Return enumVBAScriptType.enuInvalid
     End Function
@@ -108,14 +118,15 @@ Public Class CIDE
         Return String.Join(vbNewLine, File.ReadAllLines(sFile).Where(Function(s) Not s.TrimStart().StartsWith("#")))
     End Function
 
-    ' Writes AppPath\VBA\<kind>[\sName]\sScriptName.txt; an existing file stays unless bOverwrite.
-    Public Shared Sub SaveScript(ByVal nType As enumVBAScriptType, ByVal sName As String, ByVal sScriptName As String, ByVal sScript As String, ByVal bOverwrite As Boolean)
+    ' Writes AppPath\VBA\<kind>[\sName]\sScriptName.txt; an existing file stays unless bOverwrite. Returns the script the file holds.
+    Public Shared Function SaveScript(ByVal nType As enumVBAScriptType, ByVal sName As String, ByVal sScriptName As String, ByVal sScript As String, ByVal bOverwrite As Boolean) As String
         Dim sDir As String = AppPath() & "\VBA" & GetScriptDirectory(nType, sName)
         Dim sFile As String = sDir & "\" & sScriptName & ".txt"
-        If Not bOverwrite AndAlso File.Exists(sFile) Then Exit Sub
+        If Not bOverwrite AndAlso File.Exists(sFile) Then Return ScriptText(sFile)
         Directory.CreateDirectory(sDir)
         File.WriteAllText(sFile, sScript)
-    End Sub
+        Return sScript
+    End Function
 
     ' Deletes the script files of a compile project (sProject: its sub folder).
     Public Shared Sub DeleteProjectScripts(ByVal nProject As enuVBACompileProject, ByVal sProject As String)
@@ -128,19 +139,33 @@ Public Class CIDE
 
     ' Compiles each function script of the project; False with the errors by script in sErrorLog.
     Public Function Compile(ByVal nCompileType As enuVBACompileProject, ByVal sProject As String, ByVal bDebug As Boolean, ByVal bStrict As Boolean,
-            ByVal bAllowPartialCompile As Boolean, ByVal bForce As Boolean, ByVal dKnownModified As Date, ByRef sErrorLog As String) As Boolean
+            ByVal bAllowPartialCompile As Boolean, ByVal bForce As Boolean, ByVal dKnownModified As Date, ByRef sErrorLog As String) As Boolean Implements ICIDE.Compile
         Dim nType As enumVBAScriptType = ProjectScriptType(nCompileType)
         If nType = enumVBAScriptType.enuInvalid Then sErrorLog = "No scripts make up the project " & nCompileType.ToString() : Return False
         Dim sDir As String = AppPath() & "\VBA" & GetScriptDirectory(nType, sProject)
         Dim sb As New System.Text.StringBuilder
         For Each sFile As String In If(Directory.Exists(sDir), Directory.GetFiles(sDir, "*.txt"), New String() {})
             Dim sError As String = ""
-            CVBAIndicator.Compile(ScriptText(sFile), sError)
-            If sError <> "" Then sb.AppendLine(Path.GetFileNameWithoutExtension(sFile) & ": " & sError)
+            CVBAIndicator.Compile(File.ReadAllText(sFile), sError)
+            For Each sLine As String In sError.Split({vbNewLine}, StringSplitOptions.RemoveEmptyEntries)
+                sb.AppendLine(Path.GetFileNameWithoutExtension(sFile) & ": " & sLine)
+            Next
         Next
         sErrorLog = sb.ToString()
         Return sErrorLog = ""
     End Function
+
+    ' The script window (Edit > OmniLanguage): without the PRO edition the scripts are only shown, not saved or compiled.
+    Public Sub ShowIDE(ByVal bAuthorizedPro As Boolean) Implements ICIDE.ShowIDE
+        If mfrmIDE Is Nothing OrElse mfrmIDE.IsDisposed Then mfrmIDE = New frmIDE
+        mfrmIDE.Initialize(bAuthorizedPro)
+        mfrmIDE.Show()
+        mfrmIDE.Activate()
+    End Sub
+
+    Public Sub HideIDE() Implements ICIDE.HideIDE
+        If mfrmIDE IsNot Nothing AndAlso Not mfrmIDE.IsDisposed Then mfrmIDE.Hide()
+    End Sub
 
     ' Function scripts are compiled by their instances (CVBAIndicator) when first used, so there are no delegates to rebind.
     Public Sub UpdateDelegates(ByVal nCompileType As enuVBACompileProject)
@@ -150,5 +175,29 @@ Public Class CIDE
     Public Shared Function IsValidNETName(ByVal sName As String) As Boolean
         Return SyntaxFacts.IsValidIdentifier(sName) AndAlso SyntaxFacts.GetKeywordKind(sName) = SyntaxKind.None
     End Function
+
+    ' The messages of a failed Compile's log, one per line "<script>: <error>" (041 frmAddQuickIndicator).
+    Public Shared Function GetFailedFileVBAErrorMsg(ByVal sErrorLog As String) As VBAErrorMsg()
+        Return sErrorLog.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(s) New VBAErrorMsg With {
+            .sFileName = s.Substring(0, Math.Max(0, s.IndexOf(": "))), .sError = s.Substring(s.IndexOf(": ") + 1).Trim()}).ToArray()
+    End Function
+
+    ' The messages as the user reads them: one a line, with the script's file name and line number when asked.
+    Public Shared Function ConvertErrorMsgIntoString(ByVal aErrors() As VBAErrorMsg, ByVal bLine As Boolean, ByVal bFileName As Boolean, ByVal sSource As String) As String
+        Return String.Join(vbNewLine, aErrors.Select(Function(e) If(bFileName, If(e.sFileName = "", sSource, e.sFileName) & ".txt: ", "") & If(bLine AndAlso e.nLine > 0, "Line " & e.nLine & ": ", "") & e.sError))
+    End Function
+
+    ' Deletes one script (AppPath\VBA\<kind>[\sProject]\sName.txt); function scripts have no delegates to rebind (bUpdate).
+    Public Sub DeleteScript(ByVal sName As String, ByVal nType As enumVBAScriptType, ByVal sProject As String, ByVal bUpdate As Boolean)
+        Dim sFile As String = AppPath() & "\VBA" & GetScriptDirectory(nType, sProject) & "\" & sName & ".txt"
+        If File.Exists(sFile) Then File.Delete(sFile)
+    End Sub
+
+    ' Deletes the scripts a failed compile named (049 frmBlockGASignals).
+    Public Shared Sub DeleteFailedScripts(ByVal aErrors() As VBAErrorMsg, ByVal nType As enumVBAScriptType, ByVal sProject As String)
+        For Each tError As VBAErrorMsg In aErrors
+            GetInstance().DeleteScript(tError.sFileName, nType, sProject, False)
+        Next
+    End Sub
 
 End Class

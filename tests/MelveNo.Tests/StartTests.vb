@@ -6,12 +6,12 @@ Imports Xunit
 Imports Xunit.Abstractions
 Imports Xunit.Sdk
 
-' File > Exit ends the program (Application.Exit): the start's tests run after every other class.
+' File > Exit ends the program (Application.Exit): the start's tests run after every other class, the menu tests on its program just before them.
 <Assembly: TestCollectionOrderer("MelveNo.Tests.StartLastOrderer", "MelveNo.Tests")>
 Public Class StartLastOrderer
     Implements ITestCollectionOrderer
     Public Function OrderTestCollections(ByVal testCollections As IEnumerable(Of ITestCollection)) As IEnumerable(Of ITestCollection) Implements ITestCollectionOrderer.OrderTestCollections
-        Return testCollections.OrderBy(Function(c) c.DisplayName.EndsWith(".StartTests"))
+        Return testCollections.OrderBy(Function(c) c.DisplayName.EndsWith(".StartTests")).ThenBy(Function(c) c.DisplayName.EndsWith(".MenuTests"))
     End Function
 End Class
 
@@ -27,7 +27,7 @@ End Class
 <TestCaseOrderer("MelveNo.Tests.ByNameOrderer", "MelveNo.Tests")>
 Public Class StartTests
 
-    Private Shared moMain As mdiMain
+    Friend Shared moMain As mdiMain
 
     Public Sub New()
         If moMain Is Nothing Then moMain = modStart.StartProgram()
@@ -98,7 +98,7 @@ Public Class StartTests
 
         IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQX.csv"), {"Date,Open,High,Low,Close,Volume,OpenInt",
             "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0", "01/07/2021,11.75,12.5,11,12.25,1200,0"})
-        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] VALUES ('QQX', 'US', 'NYSE', 1)")
+        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('QQX', 'US', 'NYSE', 1)")
         OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, "QQX", enuProcessRequire.None)
         Assert.True(WaitFor(Function() moMain.MdiChildren.OfType(Of frmChart).Any(Function(f) f.Symbol = "QQX")))
         Dim oChart As frmChart = moMain.MdiChildren.OfType(Of frmChart).First(Function(f) f.Symbol = "QQX")
