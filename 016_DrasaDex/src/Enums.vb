@@ -329,6 +329,9 @@ Public Enum enuGraphProp
     enuGraphPropPaintable = -9989
     enuGraphPropTextUseBaseFont = -9988
     enuGraphPropTextFontSize = -9987
+    ' The strategy finder's curve (014): the curve whose line the style/width/colour ids address, and the trade periods' availability.
+    enuGraphPropLineIndex = -9986
+    enuGraphPropTPAvailable = -9985
 End Enum
 
 ''' <summary>
@@ -984,6 +987,9 @@ Public Enum enuPCDChartZone
     enuChartZoneFibLT
 
     enuChartZoneChevron
+    ' The strategy finder's curve (014): the x axis (bin numbers) and the legends below it.
+    enuChartZoneXAxis
+    enuChartZoneLegends
 
 End Enum
 
