@@ -18,8 +18,13 @@ Public Class CAlertManager
 	Public Sub Dispose() Implements IDisposable.Dispose
 	End Sub
 
+	' A price alert on the symbol's last trade at fPrice (the chart's Add Alert); its ID comes back in nAlertID.
 	Public Function AddRegularAlert(oSymbol As INSSymbol, fPrice As Single, bChart As Boolean, ByRef nAlertID As Integer) As Boolean Implements IAlertManager.AddRegularAlert
-		Throw New NotSupportedException()
+		nAlertID = If(moAlerts.Count = 0, 1, moAlerts.Max(Function(o) o.AlertID) + 1)
+		moAlerts.Add(New CAlert With {.AlertID = nAlertID, .Symbol = oSymbol.Symbol, .Country = oSymbol.Country, .Exchange = oSymbol.Exchange, .SymbolType = oSymbol.SymbolType,
+			.Limit = fPrice, .RTField = IAlertManager.enuAlertType.ALERT_rtLast, .ShowChart = bChart, .DateCreated = Now})
+		RefreshAlerts()
+		Return True
 	End Function
 	Public Function AddGroupAlert(sGroup As String, ByRef asSymbol() As String, ByRef asCountry() As String, ByRef asExchange() As String, ByRef anSymbolType() As enuSymbolType, ByRef nAlertID As Integer) As Boolean Implements IAlertManager.AddGroupAlert
 		Throw New NotSupportedException()
@@ -40,12 +45,16 @@ Public Class CAlertManager
 		Throw New NotSupportedException()
 	End Sub
 	Public Sub RemoveAlert(nAlertID As Integer, bRemoveChart As Boolean) Implements IAlertManager.RemoveAlert
-		Throw New NotSupportedException()
+		moAlerts.RemoveAll(Function(o) o.AlertID = nAlertID)
+		RefreshAlerts()
 	End Sub
 	' The alerts window (040) over the alerts this manager holds
 	Public Sub ViewAlerts() Implements IAlertManager.ViewAlerts
 		If mfrmAlerts Is Nothing OrElse mfrmAlerts.IsDisposed Then mfrmAlerts = New OTBrokerageUI2016.frmAlerts
-		mfrmAlerts.ShowAlerts(moAlerts)
+		mfrmAlerts.ShowAlerts(moAlerts, Me)
+	End Sub
+	Private Sub RefreshAlerts()
+		If mfrmAlerts IsNot Nothing AndAlso Not mfrmAlerts.IsDisposed AndAlso mfrmAlerts.Visible Then mfrmAlerts.ShowAlerts(moAlerts, Me)
 	End Sub
 	Public Sub HideAlerts() Implements IAlertManager.HideAlerts
 		If mfrmAlerts IsNot Nothing Then mfrmAlerts.Close()

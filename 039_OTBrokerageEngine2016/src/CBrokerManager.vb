@@ -229,6 +229,11 @@ Public Class CBrokerManager
 		End Try
 	End Sub
 
+	' The default broker's open order notifications
+	Public Sub ShowNotifications() Implements IBrokerManager.ShowNotifications
+		moDefaultClient?.ShowNotifications()
+	End Sub
+
 #Region "Not called by any job yet"
 	Public Function GenerateReport(oDPMgr As IOTDPMgr, nReportType As enuReportTypes, sAccountName As String, dBeginDate As Date, dEndDate As Date, bShortTerm As Boolean, bPrint As Boolean) As Boolean Implements IBrokerManager.GenerateReport
 		Throw New NotSupportedException()
@@ -252,9 +257,6 @@ Public Class CBrokerManager
 		Throw New NotSupportedException()
 	End Sub
 	Public Sub ImportPortfolio(sPortfolioDBPath As String, sOTDBPath As String) Implements IBrokerManager.ImportPortfolio
-		Throw New NotSupportedException()
-	End Sub
-	Public Sub ShowNotifications() Implements IBrokerManager.ShowNotifications
 		Throw New NotSupportedException()
 	End Sub
 	Public Function GetSimulationAccounts(ByRef asAccountNames() As String) As Integer Implements IBrokerManager.GetSimulationAccounts

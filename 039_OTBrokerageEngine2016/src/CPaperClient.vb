@@ -24,6 +24,8 @@ Namespace Global.OTNirvanaBroker2016
 		Private ReadOnly moOrderNotificationNotify As New Dictionary(Of String, IOrderNotificationEventsNotify)
 		Private ReadOnly moPositionNotify As New Dictionary(Of String, IPositionEventsNotify)
 		Private mnOrderNumber As Integer
+		Private ReadOnly moOrders As New Dictionary(Of String, CTypePlaceOrderDetails)
+		Private ReadOnly moNotifications As New List(Of IOrderNotification)
 
 		Public Sub New(oDataManager As IDataManager, oAnalyzeManager As IAnalyzeManager, oOTUtility As IOTUtility, oTradePlanManager As ITradePlanManager, oNotifyManager As OTBrokerageEngine2016.CNotificationManager, oBrokerageDB As dao.Database, oThreadSynch As Form, sName As String, nMode As enuMode, bOther As Boolean)
 			moDataManager = oDataManager : moAnalyzeManager = oAnalyzeManager : moOTUtility = oOTUtility : TradePlanManager = oTradePlanManager
@@ -52,6 +54,7 @@ Namespace Global.OTNirvanaBroker2016
 				If Not mbConnected OrElse Not AccountCollection.ContainsAccount(.sAccountName) OrElse .fQuantity <= 0 Then Return False
 				mnOrderNumber += 1
 				sOrderToken = Name & "-" & mnOrderNumber
+				moOrders.Add(sOrderToken, oOrderDetails)
 				Dim oManager As IPositionManager = OpenPositionCollection.Position(.sAccountName, .sSymbol, "", "", enuSymbolType.enuSymbolTypeStock)
 				If oManager Is Nothing Then
 					oManager = New OTBrokerageEngine2016.CPositionManager With {.ID = sOrderToken, .AccountName = oOrderDetails.sAccountName, .Symbol = oOrderDetails.sSymbol, .Country = "", .Exchange = "", .SymbolType = enuSymbolType.enuSymbolTypeStock}
@@ -226,11 +229,27 @@ Namespace Global.OTNirvanaBroker2016
 		Public Function ReplaceOrder(sOrderNumber As String, oOrderDetails As DrasaDex.CTypePlaceOrderDetails, ByRef sError As String) As Boolean Implements IBrokerClient.ReplaceOrder
 			Throw New NotSupportedException()
 		End Function
+		' An open order leaves its position's pending quantity; a position left with nothing goes.
 		Public Function CancelOrder(sOrderNumber As String, ByRef sError As String) As Boolean Implements IBrokerClient.CancelOrder
-			Throw New NotSupportedException()
+			Dim oOrder As CTypePlaceOrderDetails = Nothing
+			If Not moOrders.TryGetValue(sOrderNumber, oOrder) Then sError = TL("The order '%1' is not open.", sOrderNumber) : Return False
+			moOrders.Remove(sOrderNumber)
+			Dim oManager As IPositionManager = OpenPositionCollection.Position(oOrder.sAccountName, oOrder.sSymbol, "", "", enuSymbolType.enuSymbolTypeStock)
+			Dim oPosition As IPosition = oManager.Position(oOrder.sSymbol, enuSymbolType.enuSymbolTypeStock)
+			Select Case oOrder.nOrderAction
+				Case IOrder.enuOrderAction.enuBuy, IOrder.enuOrderAction.enuCover
+					oPosition.PendingBuyQuantity -= oOrder.fQuantity
+				Case Else
+					oPosition.PendingSellQuantity -= oOrder.fQuantity
+			End Select
+			If oPosition.PendingBuyQuantity = 0 AndAlso oPosition.PendingSellQuantity = 0 AndAlso oPosition.AggregateQuantity = 0 Then OpenPositionCollection.RemovePosition(oManager)
+			Return True
 		End Function
 		Public Function CancelOrders(sAccountName As String, sSymbol As String, sCountry As String, sExchange As String, nSymbolType As enuSymbolType, ByRef sError As String) As Boolean Implements IBrokerClient.CancelOrders
-			Throw New NotSupportedException()
+			For Each sToken In moOrders.Where(Function(o) String.Equals(o.Value.sAccountName, sAccountName, StringComparison.OrdinalIgnoreCase) AndAlso String.Equals(o.Value.sSymbol, sSymbol, StringComparison.OrdinalIgnoreCase)).Select(Function(o) o.Key).ToArray()
+				CancelOrder(sToken, sError)
+			Next
+			Return True
 		End Function
 		Public Function CancelOrders(sAccountName As String, sSymbol As String, sCountry As String, ByRef sError As String) As Boolean Implements IBrokerClient.CancelOrders
 			Throw New NotSupportedException()
@@ -241,8 +260,10 @@ Namespace Global.OTNirvanaBroker2016
 		Public Function CancelAllOrdersInAccount(sAccountName As String, ByRef sError As String) As Boolean Implements IBrokerClient.CancelAllOrdersInAccount
 			Throw New NotSupportedException()
 		End Function
+		' A paper position holds its open orders (none fills here): closing it cancels them.
 		Public Function CloseEntirePosition(sAccountName As String, sUnderlyer As String, sCountry As String, sExchange As String, nSymbolType As enuSymbolType, bIgnoreCancelFailure As Boolean, ByRef sError As String) As Boolean Implements IBrokerClient.CloseEntirePosition
-			Throw New NotSupportedException()
+			If Not OpenPositionCollection.ContainsPosition(sAccountName, sUnderlyer, "", "", enuSymbolType.enuSymbolTypeStock) Then sError = TL("The account '%1' holds no position in %2.", sAccountName, sUnderlyer) : Return False
+			Return CancelOrders(sAccountName, sUnderlyer, sCountry, sExchange, nSymbolType, sError)
 		End Function
 		Public Function CloseSubPosition(oSubPosition As IPosition, ByRef sError As String) As Boolean Implements IBrokerClient.CloseSubPosition
 			Throw New NotSupportedException()
@@ -271,14 +292,15 @@ Namespace Global.OTNirvanaBroker2016
 		Public Sub ImportPortfolio(sDBPath As String) Implements IBrokerClient.ImportPortfolio
 			Throw New NotSupportedException()
 		End Sub
+		' The open order notifications (a position's profit and loss stops), in the brokerage UI's window
 		Public Sub ShowNotifications() Implements IBrokerClient.ShowNotifications
-			Throw New NotSupportedException()
+			OTBrokerageUI2016.frmNotifications.ShowNotifications(Name, moNotifications)
 		End Sub
 		Public Sub AddOpenNotification(oNotification As IOrderNotification) Implements IBrokerClient.AddOpenNotification
-			Throw New NotSupportedException()
+			moNotifications.Add(oNotification)
 		End Sub
 		Public Sub ClearOpenNotifications(sAccountName As String, sSymbol As String, sCountry As String, sExchange As String, nSymbolType As enuSymbolType) Implements IBrokerClient.ClearOpenNotifications
-			Throw New NotSupportedException()
+			moNotifications.RemoveAll(Function(o) o.AccountName = sAccountName AndAlso o.Symbol = sSymbol AndAlso o.Country = sCountry AndAlso o.Exchange = sExchange AndAlso o.SymbolType = nSymbolType)
 		End Sub
 		Public Function ValidateTradePlan(oTradePlan As ITradePlan, ByRef sError As String) As Boolean Implements IBrokerClient.ValidateTradePlan
 			Throw New NotSupportedException()

@@ -165,9 +165,10 @@ Namespace Global.OTTradePlanEngine2016
 			Return True
 		End Function
 		Public Function CloseTradePlan(ByVal sAccount As String, ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByVal bUI As Boolean, ByRef sError As String) As Boolean Implements ITradePlanManager.CloseTradePlan
-			' the plan stops: it is completed (its orders stay with the broker)
+			' the plan stops: it is completed and its entry order, while open, is cancelled at the broker
 			Dim oPlan As CTradePlan = FindPlan(sAccount, sSymbol, sCountry, sExchange, nSymbolType, False)
 			If oPlan Is Nothing Then sError = TL("%1 has no active trade plan in the account '%2'.", sSymbol, sAccount) : Return False
+			BrokerOf(sAccount)?.CancelOrder(oPlan.OrderToken, "")
 			oPlan.Completed = True
 			If mfrmTradePlans IsNot Nothing AndAlso Not mfrmTradePlans.IsDisposed Then mfrmTradePlans.RefreshLists()
 			Return True

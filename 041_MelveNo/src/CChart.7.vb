@@ -34,6 +34,7 @@ Partial Public Class CChart
       Case "mnuGraphProperties" : If moActiveGraph IsNot Nothing AndAlso moActiveGraph.DoSettings(moPicture) Then SetDirty("GraphProperties") : Draw()
       Case "mnuSetAsAlertLine" : moActiveGraph.SetProperties(enuOTGraphPropertyTypes.enuAlertLine, Not CBool(moActiveGraph.GetProperties(enuOTGraphPropertyTypes.enuAlertLine)))
       Case "mnuAlert" : AddGraph(New CDrawAlert)
+      Case "mnuAddAlert" : AddAlert()
       Case "mnuSupport" : AddTrendline(enuGraphType.enuGraphTypeSupport)
       Case "mnuSegment" : AddTrendline(enuGraphType.enuGraphTypeSegment)
       Case "mnuRay" : AddTrendline(enuGraphType.enuGraphTypeRay)
@@ -78,6 +79,15 @@ Partial Public Class CChart
     SetupSystemPlot(oPlottable, sProgID, oPlottable.Name, nType, oPlottable.Name, CType(nZone, enuPCDChartZone))
     If moTemplate IsNot Nothing Then SavePlotsToTemplate()
     Draw()
+  End Sub
+
+  ' A price alert on the chart's symbol at the level asked for (its last close offered), kept by the alert manager.
+  Private Sub AddAlert()
+    Dim sPrice As String = InputBox(TL("Alert when the price reaches:"), TL("Add Alert"), CStr(moDP.Close(moDP.NumRec - 1))), nAlertID As Integer
+    If Not IsNumeric(sPrice) Then Exit Sub
+    Dim oSymbol As INSSymbol = New OTProcess2016.CSymbol
+    oSymbol.Initialize(mtSymbolInfo.sSymbol, mtSymbolInfo.sCountry, mtSymbolInfo.sExchange, mtSymbolInfo.nSymbolType, "CChart.AddAlert")
+    OTUtility2016.modUtilityMain.goBrokerManager.AlertManager.AddRegularAlert(oSymbol, CSng(sPrice), True, nAlertID)
   End Sub
 
   Private Sub AddSignal(ByVal nSignal As enuSignals)

@@ -39,9 +39,16 @@ Public Class CToolbarExecute
         Dim oDP As CNSDPBase = CType(frm.Chart.DP, CNSDPBase)
         If Not goBrokerManager.TradePlanManager.CreateTradePlan(oDP, oDP.NumRec - 1, oDP.Close(oDP.NumRec - 1), nAction, "", False, False, sError) Then MsgBox(sError, MsgBoxStyle.Exclamation)
     End Sub
+    ' The default account's position in the active chart's symbol closed at the default broker
     Public Sub BrokerageClosePosition() Implements INSToolbarExecute.BrokerageClosePosition
+        Dim frm As frmChart = TryCast(moMain.ActiveMdiChild, frmChart), sError As String = ""
+        If frm Is Nothing OrElse frm.Chart.DP Is Nothing Then Return
+        With goBrokerManager.DefaultBroker
+            If Not .CloseEntirePosition(.DefaultAccount.AccountName, frm.Chart.DP.Symbol, frm.Chart.DP.Country, frm.Chart.DP.Exchange, frm.Chart.DP.SymbolType, False, sError) Then MsgBox(sError, MsgBoxStyle.Exclamation)
+        End With
     End Sub
     Public Sub BrokerageViewNotifications() Implements INSToolbarExecute.BrokerageViewNotifications
+        goBrokerManager.ShowNotifications()
     End Sub
     Public Sub BrokerageViewPortfolio() Implements INSToolbarExecute.BrokerageViewPortfolio
         Cmd(enuCommandId.enuUpdatePortfolio)

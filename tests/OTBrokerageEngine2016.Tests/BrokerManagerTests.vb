@@ -46,6 +46,9 @@ Public Class BrokerManagerTests
             frm.cmdPlace.PerformClick()
             Assert.Equal(30.0F, oManager.DefaultBroker.OpenPositionCollection.Position("Main", "DELL", "", "", enuSymbolType.enuSymbolTypeStock)("DELL", enuSymbolType.enuSymbolTypeStock).PendingSellQuantity)
             Assert.Equal({"Main", "DELL", "0", "0", "30"}, frm.lvPositions.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(o) o.Text))
+            ' the brokerage toolbar's Exit: closing the position cancels its open order and the position goes
+            Assert.True(oManager.DefaultBroker.CloseEntirePosition("Main", "DELL", "", "", enuSymbolType.enuSymbolTypeStock, False, ""))
+            Assert.False(oManager.DefaultBroker.OpenPositionCollection.ContainsPosition("Main", "DELL", "", "", enuSymbolType.enuSymbolTypeStock))
         End Using
         oManager.Dispose()
     End Sub
@@ -79,6 +82,23 @@ Public Class BrokerManagerTests
         Assert.Equal(1, oTPM.NumActiveTradeplans(sAccount))
         Assert.True(oTPM.CloseTradePlan(sAccount, "QQX", "", "", enuSymbolType.enuSymbolTypeStock, False, sError))
         Assert.Equal(0, oTPM.NumActiveTradeplans(sAccount))
+        Assert.False(oManager.DefaultBroker.OpenPositionCollection.ContainsPosition(sAccount, "QQX", "", "", enuSymbolType.enuSymbolTypeStock)) ' its entry order cancelled
+        oManager.Dispose()
+    End Sub
+
+    ' The chart's Add Alert and View > Alerts: an alert the manager adds is listed in the alerts window until removed.
+    <Fact>
+    Public Sub AlertAdded_IsListedUntilRemoved()
+        Dim oManager As IBrokerManager = New CBrokerManager, nID1, nID2 As Integer
+        Dim oSymbol As INSSymbol = New OTProcess2016.CSymbol ' no profile open: the symbol has no name
+        Assert.True(oManager.AlertManager.AddRegularAlert(oSymbol, 12.5, True, nID1))
+        Assert.True(oManager.AlertManager.AddRegularAlert(oSymbol, 14, True, nID2))
+        oManager.AlertManager.ViewAlerts()
+        Dim frm As frmAlerts = Application.OpenForms.OfType(Of frmAlerts).Last()
+        Assert.Equal({"12.5", "14"}, frm.lvAlerts.Items.Cast(Of ListViewItem).Select(Function(o) o.SubItems(2).Text))
+        oManager.AlertManager.RemoveAlert(nID1, True)
+        Assert.Equal({"14"}, frm.lvAlerts.Items.Cast(Of ListViewItem).Select(Function(o) o.SubItems(2).Text))
+        oManager.AlertManager.HideAlerts()
         oManager.Dispose()
     End Sub
 
