@@ -1,6 +1,7 @@
 Imports DrasaDex
 
-' The engine's alert manager (CTesting.Initialize). Members no job calls yet throw.
+' The engine's alert manager (CTesting.Initialize): the alerts, kept in the brokerage database (table Alerts, made when
+' missing). Members no job calls yet throw.
 Public Class CAlertManager
 	Implements IAlertManager
 
@@ -10,9 +11,34 @@ Public Class CAlertManager
 	Private ReadOnly msDBPath As String
 	Private ReadOnly moAlerts As New List(Of IAlert)
 	Private mfrmAlerts As OTBrokerageUI2016.frmAlerts
+	Private Const ALERTS_TABLE As String = "Alerts"
 
 	Public Sub New(oDataManager As IDataManager, oAnalyzeManager As IAnalyzeManager, oOTUtility As IOTUtility, sDBPath As String)
 		moDataManager = oDataManager : moAnalyzeManager = oAnalyzeManager : moOTUtility = oOTUtility : msDBPath = sDBPath
+		Dim oDB As dao.Database = OTUtility2016.goDBEngine().OpenDatabase(msDBPath)
+		oDB.TableDefs.Refresh()
+		If Not oDB.TableDefs.Cast(Of dao.TableDef).Any(Function(td) String.Compare(td.Name, ALERTS_TABLE, True) = 0) Then
+			oDB.Execute("CREATE TABLE [" & ALERTS_TABLE & "] ([AlertID] LONG, [Symbol] TEXT(255), [Country] TEXT(255), [Exchange] TEXT(255), [SymbolType] LONG, [Limit] SINGLE, [RTField] LONG, [ShowChart] BIT, [DateCreated] DATETIME)")
+		End If
+		Dim rs As dao.Recordset = oDB.OpenRecordset("SELECT * FROM [" & ALERTS_TABLE & "]")
+		Do While Not rs.EOF
+			moAlerts.Add(New CAlert With {.AlertID = CInt(rs.Fields("AlertID").Value), .Symbol = rs.Fields("Symbol").Value & "", .Country = rs.Fields("Country").Value & "", .Exchange = rs.Fields("Exchange").Value & "",
+				.SymbolType = CType(CInt(rs.Fields("SymbolType").Value), enuSymbolType), .Limit = CSng(rs.Fields("Limit").Value), .RTField = CType(CInt(rs.Fields("RTField").Value), IAlertManager.enuAlertType),
+				.ShowChart = CBool(rs.Fields("ShowChart").Value), .DateCreated = CDate(rs.Fields("DateCreated").Value)})
+			rs.MoveNext()
+		Loop
+		rs.Close()
+		oDB.Close()
+	End Sub
+
+	Private Sub Execute(sSQL As String, ParamArray avValues() As Object)
+		Dim oDB As dao.Database = OTUtility2016.goDBEngine().OpenDatabase(msDBPath)
+		Dim qd As dao.QueryDef = oDB.CreateQueryDef("", sSQL)
+		For i As Integer = 0 To avValues.Length - 1
+			qd.Parameters(i).Value = avValues(i)
+		Next
+		qd.Execute()
+		oDB.Close()
 	End Sub
 
 	Public Sub Dispose() Implements IDisposable.Dispose
@@ -20,9 +46,13 @@ Public Class CAlertManager
 
 	' A price alert on the symbol's last trade at fPrice (the chart's Add Alert); its ID comes back in nAlertID.
 	Public Function AddRegularAlert(oSymbol As INSSymbol, fPrice As Single, bChart As Boolean, ByRef nAlertID As Integer) As Boolean Implements IAlertManager.AddRegularAlert
-		nAlertID = If(moAlerts.Count = 0, 1, moAlerts.Max(Function(o) o.AlertID) + 1)
-		moAlerts.Add(New CAlert With {.AlertID = nAlertID, .Symbol = oSymbol.Symbol, .Country = oSymbol.Country, .Exchange = oSymbol.Exchange, .SymbolType = oSymbol.SymbolType,
-			.Limit = fPrice, .RTField = IAlertManager.enuAlertType.ALERT_rtLast, .ShowChart = bChart, .DateCreated = Now})
+		nAlertID = If(moAlerts.Count = 0, 1, moAlerts.Max(Function(a) a.AlertID) + 1)
+		Dim o As New CAlert With {.AlertID = nAlertID, .Symbol = oSymbol.Symbol, .Country = oSymbol.Country, .Exchange = oSymbol.Exchange, .SymbolType = oSymbol.SymbolType,
+			.Limit = fPrice, .RTField = IAlertManager.enuAlertType.ALERT_rtLast, .ShowChart = bChart, .DateCreated = Now}
+		moAlerts.Add(o)
+		Execute("PARAMETERS [pID] LONG, [pSymbol] TEXT(255), [pCountry] TEXT(255), [pExchange] TEXT(255), [pType] LONG, [pLimit] SINGLE, [pField] LONG, [pChart] BIT, [pCreated] DATETIME; " &
+			"INSERT INTO [" & ALERTS_TABLE & "] ([AlertID], [Symbol], [Country], [Exchange], [SymbolType], [Limit], [RTField], [ShowChart], [DateCreated]) VALUES ([pID], [pSymbol], [pCountry], [pExchange], [pType], [pLimit], [pField], [pChart], [pCreated])",
+			o.AlertID, o.Symbol, o.Country, o.Exchange, o.SymbolType, o.Limit, o.RTField, o.ShowChart, o.DateCreated)
 		RefreshAlerts()
 		Return True
 	End Function
@@ -46,6 +76,7 @@ Public Class CAlertManager
 	End Sub
 	Public Sub RemoveAlert(nAlertID As Integer, bRemoveChart As Boolean) Implements IAlertManager.RemoveAlert
 		moAlerts.RemoveAll(Function(o) o.AlertID = nAlertID)
+		Execute("PARAMETERS [pID] LONG; DELETE FROM [" & ALERTS_TABLE & "] WHERE [AlertID] = [pID]", nAlertID)
 		RefreshAlerts()
 	End Sub
 	' The alerts window (040) over the alerts this manager holds

@@ -86,18 +86,20 @@ Public Class BrokerManagerTests
         oManager.Dispose()
     End Sub
 
-    ' The chart's Add Alert and View > Alerts: an alert the manager adds is listed in the alerts window until removed.
+    ' The chart's Add Alert and View > Alerts: the alerts the manager adds and keeps (in the brokerage database) are listed in the next start's alerts window.
     <Fact>
     Public Sub AlertAdded_IsListedUntilRemoved()
         Dim oManager As IBrokerManager = New CBrokerManager, nID1, nID2 As Integer
         Dim oSymbol As INSSymbol = New OTProcess2016.CSymbol ' no profile open: the symbol has no name
         Assert.True(oManager.AlertManager.AddRegularAlert(oSymbol, 12.5, True, nID1))
         Assert.True(oManager.AlertManager.AddRegularAlert(oSymbol, 14, True, nID2))
+        oManager.AlertManager.RemoveAlert(nID1, True)
+        oManager.Dispose()
+        oManager = New CBrokerManager
         oManager.AlertManager.ViewAlerts()
         Dim frm As frmAlerts = Application.OpenForms.OfType(Of frmAlerts).Last()
-        Assert.Equal({"12.5", "14"}, frm.lvAlerts.Items.Cast(Of ListViewItem).Select(Function(o) o.SubItems(2).Text))
-        oManager.AlertManager.RemoveAlert(nID1, True)
-        Assert.Equal({"14"}, frm.lvAlerts.Items.Cast(Of ListViewItem).Select(Function(o) o.SubItems(2).Text))
+        Assert.Equal({"14"}, frm.lvAlerts.Items.Cast(Of ListViewItem).Where(Function(o) {nID1, nID2}.Contains(CInt(o.Tag))).Select(Function(o) o.SubItems(2).Text))
+        oManager.AlertManager.RemoveAlert(nID2, True)
         oManager.AlertManager.HideAlerts()
         oManager.Dispose()
     End Sub
