@@ -54,6 +54,11 @@ Public Module modStart
             goGlobals.gdbSymbols.Execute("CREATE INDEX [RPaths_SourceKey] ON [RPaths] ([source])")
         End If
         goGlobals.goLSCSVData = New OTLoadSave2016.CLSCSV
+        ' The scan library (symbol lists, scans, fundamentals) under 015's and 047's names; its technical scans read bars through the data manager
+        OTProcess2016.modMain.goOmniScans = New ZalneVo.COmniScans
+        goGlobals.goOmniScans = OTProcess2016.modMain.goOmniScans
+        ZalneVo.modNSDataMain.goDPMgr = New CDPMgr
+        Call New OTProcess2016.CProcessLib().Init()
         goDataServer = New CDataServer
         goDataSymbolObject = New CSymbol
         goVote = New OTVotingEngine2016.CStrategyManager
@@ -61,8 +66,11 @@ Public Module modStart
         modUtilityMain.goBrokerManager = New OTBrokerageEngine2016.CBrokerManager
         goGlobals.goOptionsDataManager = New OTOptionsData.COptionsDataManager
         goVotingEngineLib = New OTVotingEngine2016.CVotingEngineLib
+        ' The built-in indicator library (035, LibraryID 0) is listed beside the plug-ins
+        OTVotingEngine2016.CVotingEngineLib.RegisterAssembly(GetType(OTIndi2016.CIndicatorLib).Assembly)
         OTVotingEngine2016.CVotingEngineLib.LoadPlugins()
         Call New OTLanguage2016.CLanguageLib().InitSDK(OTVotingEngine2016.modSDK.gcolAllIndicators)
+        goIDE = OTVBA2016.CIDE.GetInstance()
         goPatternEngineLib = New OTPatternEngine2016.CPatternEngineLib
         goPatternMgr = OTPatternEngine2016.modMain.goPatternMgr
         ' The ProfitViews (dynamic trends) the analysis and the charts read, compiled
