@@ -99,6 +99,7 @@ Partial Public Class CChart
     Dim oSymbol As INSSymbol = New OTProcess2016.CSymbol
     oSymbol.Initialize(mtSymbolInfo.sSymbol, mtSymbolInfo.sCountry, mtSymbolInfo.sExchange, mtSymbolInfo.nSymbolType, "CChart.AddAlert")
     OTUtility2016.modUtilityMain.goBrokerManager.AlertManager.AddRegularAlert(oSymbol, CSng(sPrice), True, nAlertID)
+    oSymbol.Dispose()
   End Sub
 
   Private Sub AddSignal(ByVal nSignal As enuSignals)
