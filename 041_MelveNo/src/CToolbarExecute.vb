@@ -24,7 +24,11 @@ Public Class CToolbarExecute
 
     ' ---- INSToolbarExecute ----
 
+    ' In a lab session the market date moves to the next bar (the walk-forward engine); the toolbar shows it, the charts reload
     Public Sub AdvanceDate() Implements INSToolbarExecute.AdvanceDate
+        If Not goGlobals.LabModeBegin Then Exit Sub
+        goToolBars.TB.AdvanceDateSetDate(Format(DrasaDex.modMain.goOTWalkForward.AdvanceBar(), "MM/dd/yyyy"))
+        goChartBook.ReLoad(True, "")
     End Sub
     Public Sub BrokerageEnterLong() Implements INSToolbarExecute.BrokerageEnterLong
         EnterTradePlan(DrasaDex.IOrder.enuOrderAction.enuBuy)
@@ -103,7 +107,9 @@ Public Class CToolbarExecute
     Public Sub PatternsEdit() Implements INSToolbarExecute.PatternsEdit
         Cmd(enuCommandId.enuViewPatternSettings)
     End Sub
+    ' The toolbar holds the power the charts read when they plot their patterns: the charts are plotted again
     Public Sub PatternsSetPower(ByVal nPower As enuPatternPower) Implements INSToolbarExecute.PatternsSetPower
+        goChartBook.ReLoad(True, "")
     End Sub
     Public Sub PeriodicitySetPeriodicityCompression(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) Implements INSToolbarExecute.PeriodicitySetPeriodicityCompression
         goGlobals.MainPeriodicity = nPeriodicity
