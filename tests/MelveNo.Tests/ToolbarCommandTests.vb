@@ -5,7 +5,8 @@ Imports MelveNo
 Imports OTUtility2016.modUtilityMain
 Imports Xunit
 
-' The Date Advance and Patterns toolbars' buttons in the running program (on the program StartTests starts)
+' The Date Advance and Patterns toolbars' buttons and Debug > Pattern Manager Tool in the running program (on the
+' program StartTests starts)
 Public Class ToolbarCommandTests
 
     Public Sub New()
@@ -19,6 +20,11 @@ Public Class ToolbarCommandTests
     Private Shared Function ToolbarControl(ByVal sForm As String, ByVal sControl As String) As Control
         Return Application.OpenForms.Cast(Of Form).First(Function(f) f.Name = sForm).Controls.Find(sControl, True)(0)
     End Function
+
+    Private Shared Sub NewProfile()
+        goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, "P" & Guid.NewGuid.ToString("N").Substring(0, 8), enuProcessRequire.None)
+        goOTProcessCallback.ProcessCommands(True, True)
+    End Sub
 
     ' In a lab session the button moves the market date to the next bar (a Friday's next is the Monday)
     <Fact>
@@ -38,8 +44,7 @@ Public Class ToolbarCommandTests
     ' A power button has the open charts plotted again over their data read again (a bar added to the file shows)
     <Fact>
     Public Sub PatternPowerButtonReloadsTheCharts()
-        goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, "P" & Guid.NewGuid.ToString("N").Substring(0, 8), enuProcessRequire.None)
-        goOTProcessCallback.ProcessCommands(True, True)
+        NewProfile()
         Dim sFile As String = IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQP.csv")
         IO.File.WriteAllLines(sFile, {"Date,Open,High,Low,Close,Volume,OpenInt", "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0"})
         goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('QQP', 'US', 'NYSE', 1)")
@@ -51,6 +56,27 @@ Public Class ToolbarCommandTests
         OTToolbars2016.modMain.goToolBars.Activate("Patterns", 400)
         CType(ToolbarControl("frmTBPatternPower", "chkPower3"), CheckBox).Checked = True
         Assert.Equal(3, frm.Chart.DP.NumRec)
+    End Sub
+
+    ' The tool (over the 009 walk-forward object the menu creates) finds the pattern libraries' patterns on a file's
+    ' bars (a symbol of the open profile): 25 bars trading 99 to 101, then 104 to 106 from the 13th (a gap up)
+    <Fact>
+    Public Sub PatternManagerToolFindsTheGapOnASymbolsBars()
+        Dim asLines As New List(Of String) From {"Date,Open,High,Low,Close,Volume,OpenInt"}
+        For i As Integer = 0 To 24
+            Dim f As Single = If(i < 12, 99, 104)
+            asLines.Add(String.Format("{0:MM/dd/yyyy},{1},{2},{3},{4},1000,0", #1/5/2015#.AddDays(i), f + 0.5, f + 2, f, f + 1.5))
+        Next
+        IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQG.csv"), asLines)
+        NewProfile()
+        CType(GetType(mdiMain).GetProperty("mnuDebugPatternManagerTool", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(StartTests.moMain), ToolStripMenuItem).PerformClick()
+        Dim frm As Form = Application.OpenForms.Cast(Of Form).Last(Function(f) f.Text = "Pattern Manager Tool")
+        Dim colControls As List(Of Control) = frm.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control).Concat({c})).ToList()
+        colControls.OfType(Of TextBox).First().Text = "QQG"
+        colControls.OfType(Of Button).First().PerformClick()
+        Dim oFound As ListViewItem = colControls.OfType(Of ListView).First().Items.Cast(Of ListViewItem).First(Function(o) o.Text = "CPatternGap")
+        frm.Close()
+        Assert.Equal(#1/17/2015#.ToShortDateString(), oFound.SubItems(1).Text)
     End Sub
 
 End Class
