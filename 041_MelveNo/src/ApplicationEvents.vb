@@ -62,6 +62,10 @@ Public Module modStart
         goDataSymbolObject = New CSymbol
         goVote = New OTVotingEngine2016.CStrategyManager
         goAnalyzeServer = New CAnalyzeServer
+        ' The strategy-runner server's client (the program's StrategyRunnerServerAddress), logged in as the licence's user
+        modUtilityMain.goStrategyRunnerManager = New CStrategyRunnerManager
+        modUtilityMain.goStrategyRunnerManager.Initialize(goSecurity.UserName, "")
+        modUtilityMain.goStrategyRunnerManager.Connect()
         modUtilityMain.goBrokerManager = New OTBrokerageEngine2016.CBrokerManager
         goGlobals.goOptionsDataManager = New OTOptionsData.COptionsDataManager
         goVotingEngineLib = New OTVotingEngine2016.CVotingEngineLib

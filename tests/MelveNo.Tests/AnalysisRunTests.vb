@@ -9,8 +9,9 @@ Imports Xunit
 ' and writing its signal into the focus lists.
 Partial Public Class StartTests
 
-    <Fact>
-    Public Sub G_AnalysisRunGivesTheFocusListSymbolItsStrategysSignals()
+    ' bBest False: right after the strategy is ticked, the new profile has no best strategy
+    <Theory, InlineData(True), InlineData(False)>
+    Public Sub G_AnalysisRunGivesTheFocusListSymbolItsStrategysSignals(ByVal bBest As Boolean)
         Dim sName As String = "A" & Guid.NewGuid.ToString("N").Substring(0, 8)
         modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, sName, enuProcessRequire.None)
         Assert.True(WaitFor(Function() modUtilityMain.goProfile IsNot Nothing AndAlso modUtilityMain.goProfile.Name = sName))
@@ -28,7 +29,7 @@ Partial Public Class StartTests
         Dim oStrategy As New CStrategyMain With {.Name = "Dual SMA " & sName, .Threshold = 1}
         oStrategy.GetVotingTree().AddChild(New CVotingTree(oBlock))
         CType(modUtilityMain.goVote, CStrategyManager).AddStrategy(oStrategy)
-        modUtilityMain.goVote.BestStrategy = oStrategy.Name
+        If bBest Then modUtilityMain.goVote.BestStrategy = oStrategy.Name
         ' View > To Do List's Run with "Analyze the focus list" ticked
         DrasaDex.modMain.goOTWalkForward.RunToDo(False, False, False, False, False, False, True, False, False, False, False, False, True)
 
@@ -40,7 +41,7 @@ Partial Public Class StartTests
         Assert.Equal(CInt(enuSignals.enuSignalsLong), anSignal(0))
         Assert.Equal(7, anIndex(0))
         ' the signal written into the focus list's row and the strategy's focus list of the daily period
-        For Each sTable As String In {"FocusList", "FocusList_" & oStrategy.Name & "_2_1"}
+        For Each sTable As String In If(bBest, {"FocusList", "FocusList_" & oStrategy.Name & "_2_1"}, {"FocusList_" & oStrategy.Name & "_2_1"})
             Dim rs As dao.Recordset = modUtilityMain.goGlobals.gdbProfile.OpenRecordset("SELECT [Sig] FROM [" & sTable & "] WHERE [Symbol] = 'AZX'")
             Assert.Equal(CInt(enuSignal.OTLong), CInt(rs.Fields("Sig").Value))
         Next
