@@ -147,4 +147,29 @@ Public Class ServerTests
         End Using
     End Sub
 
+    ' The program's client (015) at the program's address setting lists a strategy uploaded to the stand-in as a server strategy and the user's own
+    <Fact>
+    Public Sub RunnerManagerListsTheServersStrategies()
+        Dim oAddress As New Uri(System.Configuration.ConfigurationManager.AppSettings("StrategyRunnerServerAddress"))
+        Using oService As New StrategyRunnerService(TimeSpan.FromMinutes(1))
+            Dim oHost = StrategyRunnerService.Start(oService, oAddress)
+            Dim oChannel As New StrategyRunnerServerChannel(New InstanceContext(New RunnerClient), New NetTcpBinding(SecurityMode.None), New EndpointAddress(oAddress))
+            Dim oManager As New OTProcess2016.CStrategyRunnerManager
+            Try
+                Dim oServer = oChannel.Server
+                Login(oServer)
+                Dim oUpload = oServer.EndUploadStrategy(oServer.BeginUploadStrategy("<Strategy/>", "IBM", Nothing, Nothing))
+                oServer.EndFinalizeStrategyUpload(oServer.BeginFinalizeStrategyUpload(oUpload.StrategyId, "Trend-Daily", "Main", False, Nothing, Nothing))
+                oManager.Initialize("trader", "")
+                oManager.Connect()
+                Assert.True(oManager.IsServerStrategy("Trend-Daily"))
+                Assert.True(oManager.MyStrategyExists("Trend-Daily"))
+                Assert.False(oManager.IsServerStrategy("Dual SMA"))
+            Finally
+                oManager.Disconnect()
+                oChannel.Abort()
+            End Try
+        End Using
+    End Sub
+
 End Class
