@@ -30,6 +30,9 @@ Public Class CStrategyRunnerManager
         Dim sAddress As String = System.Configuration.ConfigurationManager.AppSettings("StrategyRunnerServerAddress")
         If String.IsNullOrEmpty(sAddress) Then Exit Sub
         moChannel = New StrategyRunnerServerChannel(New InstanceContext(Me), New NetTcpBinding(SecurityMode.None), New EndpointAddress(sAddress))
+        ' Mono's channel leaves a transaction of its own as the thread's ambient one, which every later database
+        ' connection of the thread would join (and lock the others out): the thread gets its own back
+        Dim oAmbient As Transactions.Transaction = Transactions.Transaction.Current
         Try
             Dim sVersion As String = OmniVest.ProtocolInfo.CurrentVersion.ToString()
             Dim oLogin As OmniVest.LoginResult = moChannel.Server.EndLogin(moChannel.Server.BeginLogin(Text.Encoding.UTF8.GetBytes(msUser), Text.Encoding.UTF8.GetBytes(msPassword), msUser, PROJECT_NAMESPACE, GetType(CStrategyRunnerManager).Assembly.GetName().Version.ToString(), sVersion, sVersion, Environment.OSVersion.ToString(), False, "", Nothing, Nothing))
@@ -43,8 +46,12 @@ Public Class CStrategyRunnerManager
                     mcolListed(o.Id) = o.Name
                 Next
             End SyncLock
-        Catch ex As Exception When TypeOf ex Is CommunicationException OrElse TypeOf ex Is TimeoutException
+        Catch ex As Exception When TypeOf ex Is CommunicationException OrElse TypeOf ex Is TimeoutException OrElse TypeOf ex Is Net.Sockets.SocketException
+            ' Mono's channel that could not be made can't be aborted either
+            If TypeOf ex Is Net.Sockets.SocketException Then moChannel = Nothing
             Disconnect()
+        Finally
+            Transactions.Transaction.Current = oAmbient
         End Try
     End Sub
 

@@ -151,16 +151,19 @@ Public Class ServerTests
     <Fact>
     Public Sub RunnerManagerListsTheServersStrategies()
         Dim oAddress As New Uri(System.Configuration.ConfigurationManager.AppSettings("StrategyRunnerServerAddress"))
+        Dim oManager As New OTProcess2016.CStrategyRunnerManager
+        oManager.Initialize("trader", "")
+        ' no server yet: no exception, and the thread keeps no transaction of the failed channel (its databases would join it)
+        oManager.Connect()
+        Assert.Null(Transactions.Transaction.Current)
         Using oService As New StrategyRunnerService(TimeSpan.FromMinutes(1))
             Dim oHost = StrategyRunnerService.Start(oService, oAddress)
             Dim oChannel As New StrategyRunnerServerChannel(New InstanceContext(New RunnerClient), New NetTcpBinding(SecurityMode.None), New EndpointAddress(oAddress))
-            Dim oManager As New OTProcess2016.CStrategyRunnerManager
             Try
                 Dim oServer = oChannel.Server
                 Login(oServer)
                 Dim oUpload = oServer.EndUploadStrategy(oServer.BeginUploadStrategy("<Strategy/>", "IBM", Nothing, Nothing))
                 oServer.EndFinalizeStrategyUpload(oServer.BeginFinalizeStrategyUpload(oUpload.StrategyId, "Trend-Daily", "Main", False, Nothing, Nothing))
-                oManager.Initialize("trader", "")
                 oManager.Connect()
                 Assert.True(oManager.IsServerStrategy("Trend-Daily"))
                 Assert.True(oManager.MyStrategyExists("Trend-Daily"))
