@@ -219,6 +219,9 @@ Public Class CBrokerManager
 	' address of the program's StrategyRunnerServerAddress setting; a message tells whether it started or the server's refusal.
 	Public Sub ShowTradeViewUI(oParent As System.Windows.Forms.IWin32Window) Implements IBrokerManager.ShowTradeViewUI
 		Dim oChannel As New StrategyRunner.StrategyRunnerServerChannel(New ServiceModel.InstanceContext(New CTradeViewCallback), New ServiceModel.NetTcpBinding(ServiceModel.SecurityMode.None), New ServiceModel.EndpointAddress(Configuration.ConfigurationManager.AppSettings("StrategyRunnerServerAddress")))
+		' Mono's channel leaves a transaction of its own as the thread's ambient one, which the program's later database
+		' connections would join (and lock each other out): the thread gets its own back
+		Dim oAmbient As Transactions.Transaction = Transactions.Transaction.Current
 		Try
 			Dim sAccount As String = If(moDefaultClient?.DefaultAccount Is Nothing, "", moDefaultClient.DefaultAccount.AccountName)
 			Dim oResult As OmniVest.OmniVestResult = oChannel.Server.EndStartTradeViewSession(oChannel.Server.BeginStartTradeViewSession(sAccount, False, Nothing, Nothing))
@@ -226,6 +229,7 @@ Public Class CBrokerManager
 			System.Windows.Forms.MessageBox.Show(oParent, If(oResult.Success, TL("TradeView session started."), TL("The TradeView server refused: %1", oResult.ErrorMessage)), TL("TradeView"))
 		Finally
 			oChannel.Abort()
+			Transactions.Transaction.Current = oAmbient
 		End Try
 	End Sub
 
