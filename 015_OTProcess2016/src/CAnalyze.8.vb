@@ -99,7 +99,7 @@ Partial Public Class CAnalyze
         If oDP Is Nothing OrElse oDP.NumRec = 0 Then Exit Sub
         goProcess.ProcessMajor = TL("%1: Running signals...", msSymbol)
 
-        Dim oSignals As New CVotingSignals With {.Name = "All Strategies", .Symbol = msSymbol, .SymbolType = mnSymbolType}
+        Dim oSignals As New CVotingSignals With {.Name = "All Strategies", .Symbol = msSymbol, .SymbolType = mnSymbolType, .Database = If(bDSS, goDBResultsDSS, goDBResults)}
         Dim tStats As TSTATS
         Dim colStats As New SortedList(Of String, TSTATS)
         For n As Integer = 0 To goVote.NumStrategies - 1
@@ -107,12 +107,14 @@ Partial Public Class CAnalyze
             If Not goVote.IsTimeFrameEnabledForStrategy(sStrategy, oPeriod.Periodicity, oPeriod.Compression) Then Continue For
             Dim oVoted As CSignalsBase = goVote.GetSignals(sStrategy, oDP, New OTIndi2016.CIndicatorLib)
             If oVoted Is Nothing Then Continue For
-            Dim oChild As New CVotingSignals With {.Name = sStrategy, .Symbol = msSymbol, .SymbolType = mnSymbolType}
+            Dim oChild As New CVotingSignals With {.Name = sStrategy, .Symbol = msSymbol, .SymbolType = mnSymbolType, .Database = If(bDSS, goDBResultsDSS, goDBResults)}
             Dim bBest As Boolean = StrComp(sStrategy, goVote.BestStrategy, CompareMethod.Text) = 0 OrElse (n = 0 AndAlso Not goVote.StrategyLoaded(goVote.BestStrategy))
             For i As Integer = 0 To oVoted.NumSignals - 1
                 oChild.AddVotedSignal(oPeriod.Periodicity, oPeriod.Compression, oVoted.Signal(i).nSignal, oVoted.Signal(i).nRec)
                 If bBest Then oSignals.AddVotedSignal(oPeriod.Periodicity, oPeriod.Compression, oVoted.Signal(i).nSignal, oVoted.Signal(i).nRec)
             Next
+            oChild.AddSignalOrders(oDP, oPeriod.Periodicity, oPeriod.Compression)
+            If bBest Then oSignals.AddSignalOrders(oDP, oPeriod.Periodicity, oPeriod.Compression)
             colStats(sStrategy) = SetLastBarStats(oChild, oDP, oPeriod, sStrategy)
             If bBest Then tStats = SetLastBarStats(oSignals, oDP, oPeriod, sStrategy)
             oSignals.AddChild(oChild)

@@ -2,7 +2,7 @@
 ''' One optimizer dimension; asParam holds the parameter path split on "\".
 ''' </summary>
 Public Class CParam
-	Public asParam() As String
+	Public asParam() As String = {}
 	Public nType As DrasaDex.enuFieldType
 	Public fMin As Single
 	Public fMax As Single

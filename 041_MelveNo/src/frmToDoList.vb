@@ -19,6 +19,7 @@ Public Class frmToDoList
     Private ReadOnly chkAnalyze As New CheckBox With {.Name = "chkAnalyze", .Left = 12, .Top = 68, .Width = 300, .Checked = True}
     Private ReadOnly chkTrain As New CheckBox With {.Name = "chkTrain", .Left = 12, .Top = 96, .Width = 300}
     Private ReadOnly chkPortfolioSimulation As New CheckBox With {.Name = "chkPortfolioSimulation", .Left = 12, .Top = 124, .Width = 300}
+    Private ReadOnly chkSaveData As New CheckBox With {.Name = "chkSaveData", .Left = 12, .Top = 196, .Width = 460}
     Private ReadOnly cmdRun As New Button With {.Name = "cmdRun", .Left = 12, .Top = 160, .Width = 90}
     Private ReadOnly ctlStrategies As New ctlStrategySelector With {.Name = "ctlStrategies", .Dock = DockStyle.Fill}
     Private ReadOnly cmdNew As New Button With {.Name = "cmdNewStrategy", .Left = 6, .Top = 4, .Width = 90}
@@ -31,7 +32,7 @@ Public Class frmToDoList
         Dim pnlButtons As New Panel With {.Dock = DockStyle.Bottom, .Height = 30}
         ClientSize = New Size(500, 380)
         StartPosition = FormStartPosition.CenterParent
-        tabToDo.Controls.AddRange(New Control() {chkDownloadData, chkUpdatePortfolio, chkAnalyze, chkTrain, chkPortfolioSimulation, cmdRun})
+        tabToDo.Controls.AddRange(New Control() {chkDownloadData, chkUpdatePortfolio, chkAnalyze, chkTrain, chkPortfolioSimulation, cmdRun, chkSaveData})
         Dim pnlStrategyButtons As New Panel With {.Dock = DockStyle.Right, .Width = 100}
         pnlStrategyButtons.Controls.AddRange(New Control() {cmdNew, cmdEdit, cmdDelete})
         tabStrategies.Controls.AddRange(New Control() {ctlStrategies, pnlStrategyButtons})
@@ -54,6 +55,7 @@ Public Class frmToDoList
         tabToDo.Text = TL("To Do") : tabStrategies.Text = TL("Strategies")
         chkDownloadData.Text = TL("Download data") : chkUpdatePortfolio.Text = TL("Update portfolio") : chkAnalyze.Text = TL("Analyze the focus list")
         chkTrain.Text = TL("Train") : chkPortfolioSimulation.Text = TL("Run the portfolio simulation") : cmdRun.Text = TL("&Run")
+        chkSaveData.Text = TL("Save Data for Reports and Portfolio Simulation")
         cmdNew.Text = TL("&New") : cmdEdit.Text = TL("&Edit") : cmdDelete.Text = TL("&Delete") : cmdOK.Text = TL("&OK") : cmdCancel.Text = TL("&Cancel")
     End Sub
 
@@ -61,6 +63,7 @@ Public Class frmToDoList
     Public Sub ShowToDo(ByVal bStrategies As Boolean)
         tabPages.SelectedTab = If(bStrategies, tabStrategies, tabToDo)
         ListStrategies()
+        chkSaveData.Checked = goProfile.EnableDataForReports
         ShowDialog(goGlobals.DotNetMainWindow)
     End Sub
 
@@ -109,6 +112,7 @@ Public Class frmToDoList
     ' The ticked strategies loaded (the others unloaded) and kept as the profile's strategies
     Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As EventArgs)
         ctlStrategies.SaveSettings()
+        goProfile.EnableDataForReports = chkSaveData.Checked
         Using oIni As New CIni(goProfile.ProfileDatabase, "INI")
             For Each sStrategy As String In ctlStrategies.GetStrategies().Keys
                 oIni.SaveData("Strategies", sStrategy, goVote.StrategyLoaded(sStrategy))

@@ -318,7 +318,7 @@ Public Class CStrategyManager
                                              If lstParams.SelectedIndex < 0 Then Exit Sub
                                              Dim asEntry() As String = colEntries(lstParams.SelectedIndex)
                                              Dim fValue As Single = CSng(asEntry(3))
-                                             delAddParam(New String() {asEntry(0), asEntry(1), asEntry(2)}, enuFieldType.enuFieldTypeSingle, True, fValue, fValue, 1)
+                                             delAddParam(New String() {asEntry(0), asEntry(1), asEntry(2)}, enuFieldType.enuFieldTypeSingle, False, fValue, fValue, 1)
                                              bAdded = True
                                          End Sub
             AddHandler cmdAdd.Click, delAdd

@@ -304,4 +304,24 @@ Public Class CVotingSignalsBase
         Next
         Return CType(o, TSTATS)
     End Function
+
+    ' The orders of the period's voted signals (stop and reverse): a long or short signal opens an order at its bar's
+    ' close and closes the one of the other side; an exit signal closes the open one. The last order may stay open.
+    Public Sub AddSignalOrders(ByVal oDP As CNSDPBase, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short)
+        Dim o As CPeriodSignals = PeriodSignals(nPeriodicity, nCompression)
+        Dim oOpen As COrderStrategy = Nothing
+        For i As Integer = 0 To o.anSignals.Length - 1
+            Dim nRec As Integer = o.anRecs(i)
+            Dim bLong As Boolean = (o.anSignals(i) And enuSignals.enuSignalsLong) <> 0
+            Dim bShort As Boolean = (o.anSignals(i) And enuSignals.enuSignalsShort) <> 0 AndAlso Not bLong
+            If oOpen IsNot Nothing AndAlso (((bLong OrElse bShort) AndAlso bLong <> oOpen.bLong) OrElse (o.anSignals(i) And enuSignals.enuSignalsExit) <> 0) Then
+                oOpen.nSigExitRec = nRec : oOpen.dSigExitDate = oDP.Date(nRec) : oOpen.dExitDate = oOpen.dSigExitDate : oOpen.fExitPrice = oDP.Close(nRec)
+                oOpen = Nothing
+            End If
+            If oOpen Is Nothing AndAlso (bLong OrElse bShort) Then
+                oOpen = New COrderStrategy With {.bLong = bLong, .nSigEntryRec = nRec, .dSigEntryDate = oDP.Date(nRec), .dEntryDate = oDP.Date(nRec), .fEntryPrice = oDP.Close(nRec)}
+                o.colOrders.Add(oOpen)
+            End If
+        Next
+    End Sub
 End Class
