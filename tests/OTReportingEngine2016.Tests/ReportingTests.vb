@@ -59,4 +59,30 @@ Public Class ReportingTests
         oIni.Dispose()
         oDB.Close()
     End Sub
+    ' The analysis's voted signals (long on bar 1, short on 3, long on 5) become stop-and-reverse orders that
+    ' SaveOrders writes and COrders reads back: two closed trades, the last one still open.
+    <Fact>
+    Public Sub VotedSignalsOrdersReachTheOrdersReport()
+        Dim oDB As dao.Database = New dao.DBEngineClass().OpenDatabase(IO.Path.Combine(IO.Path.GetTempPath(), "ore_" & Guid.NewGuid.ToString("N") & ".otr"))
+        Dim afClose() As Single = {10, 11, 12, 15, 13, 12, 14}
+        Dim adDate(afClose.Length - 1) As Date
+        For i As Integer = 0 To afClose.Length - 1 : adDate(i) = #1/5/2015#.AddDays(i) : Next
+        Dim oDP As New CNSDPBase
+        oDP.SetPriceArr(afClose.Length, afClose, afClose, afClose, afClose, Nothing, adDate, Nothing)
+        Dim oSignals As New CVotingSignalsBase With {.Name = "S", .Symbol = "AAA", .Database = oDB}
+        For Each a As Integer() In {New Integer() {enuSignals.enuSignalsLong, 1}, New Integer() {enuSignals.enuSignalsShort, 3}, New Integer() {enuSignals.enuSignalsLong, 5}}
+            oSignals.AddVotedSignal(enuPeriodicity.enuPeriodDaily, 1, a(0), a(1))
+        Next
+        oSignals.AddSignalOrders(oDP, enuPeriodicity.enuPeriodDaily, 1)
+        oSignals.SaveOrders(oDP, "P", enuPeriodicity.enuPeriodDaily, 1, New TypeAnalyzeSettings)
+
+        Dim oOrders As New COrders(oDB)
+        oOrders.Initialize("S", New TypeAnalyzeSettings With {.dBTEndDate = #12/31/2015#}, "")
+        oOrders.LoadOrders(enuPeriodicity.enuPeriodDaily, 1)
+        Assert.Equal(2, oOrders.NumberofTrades("", True, enuTradeTypes.enuBoth))
+        Assert.Equal(1, oOrders.NumberofTrades("", True, enuTradeTypes.enuShorts))
+        Assert.Equal(100.0, oOrders.AverageHitRate("", True, enuTradeTypes.enuBoth))
+        oDB.Close()
+    End Sub
+
 End Class
