@@ -653,7 +653,10 @@ Partial Public Class CChart
 
   Private Function IOTGraph_DblClick(ByVal fX As Single, ByVal fY As Single, ByVal fOriX As Single, ByVal fOriY As Single, ByVal Width As Single, ByVal Height As Single) As Boolean Implements IOTGraph.DblClick
     If moActiveGraph Is Nothing Then Return False
-    Return moActiveGraph.DblClick(fX, fY, fOriX, fOriY, Width, Height)
+    Dim tgScale As tScale = GetScaleUnderMousePointer(fX, fY)
+    If Not moActiveGraph.DblClick(fX, fY, tgScale.fOriginX, tgScale.fOriginY, tgScale.fWidth, tgScale.fHeight) Then Return False
+    SetDirty("GraphProperties") : Draw()
+    Return True
   End Function
 
   ' Delete removes the selected drawing tool.
@@ -810,7 +813,8 @@ Partial Public Class CChart
       bHandled = True
     ElseIf mbMouseDown AndAlso nButton = enuMouseButtons.enuLeftButton Then
       bHandled = ProcessCrosshairsMouseUp(fX, fY)
-    ElseIf mbMouseDown AndAlso nButton = enuMouseButtons.enuRightButton AndAlso moMenuEvent IsNot Nothing Then
+    End If
+    If mbMouseDown AndAlso nButton = enuMouseButtons.enuRightButton AndAlso moMenuEvent IsNot Nothing Then
       moMenuEvent.RightClick(INSChartMenuEvents.enuChartRightClick.enuChartRightClickMain, fX, fY)
     End If
     ResetFlagsMouseDown()
@@ -1306,6 +1310,7 @@ Partial Public Class CChart
       oGraph.Draw(r.Left, r.Top, r.Width, r.Height, lStartRec, lEndRec)
     Next
     moPicture.UseClip = False
+    moPicture.LineWidth = 1 : moPicture.LineStyle = enuLineStyle.enuLineStyleSolid
   End Sub
 
   '=== IOTPicture: the drawing tools' picture; their scale is a chart area ==================================

@@ -232,6 +232,11 @@ Partial Public Class ctlChart
     If moChart IsNot Nothing Then moChart.MouseUp(MouseButton(e.Button), KeyMask(), e.X, e.Y)
   End Sub
 
+  Protected Overrides Sub OnMouseDoubleClick(ByVal e As MouseEventArgs)
+    MyBase.OnMouseDoubleClick(e)
+    If moChart IsNot Nothing Then CType(moChart, IOTGraphManager).DoubleClick(e.X, e.Y)
+  End Sub
+
   Protected Overrides Sub OnMouseWheel(ByVal e As MouseEventArgs)
     MyBase.OnMouseWheel(e)
     If moChart IsNot Nothing Then moChart.MouseScroll(e.Delta > 0, 0, e.X, e.Y, 0, 0)
