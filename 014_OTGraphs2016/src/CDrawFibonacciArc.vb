@@ -32,11 +32,11 @@ Public Class CDrawFibonacciArc
     Private moSettings As New CDrawsettingsFibonacciArc
     Private mfX1 As Single, mfX2 As Single
     Private mfY1 As Single, mfY2 As Single
-    Private mafRatios() As Single
+    Private mafRatios() As Single = {0.382F, 0.5F, 0.618F}
     ''' <summary>
     ''' One row per ratio holding x2−r, y2+r, x2+r and y2−r in device pixels, written by Draw.
     ''' </summary>
-    Private mafDevArcs(,) As Single
+    Private mafDevArcs(2, 3) As Single
     ''' <summary>
     ''' Positions at the last MouseDown, used for change detection in MouseUp.
     ''' </summary>

@@ -75,8 +75,8 @@ Imports DrasaDex
     Private mfHeight As Single
 
     ' Plot values
-    Private mafY() As Single
-    Private mafRatios() As Single
+    Private mafY(3) As Single
+    Private mafRatios() As Single = {0.618F, 1, 1.618F, 2.618F}
 
     ' Flag indicating if we are editing this graph
     Private mbEditing As Boolean

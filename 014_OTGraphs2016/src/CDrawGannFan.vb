@@ -42,8 +42,8 @@ Public Class CDrawGannFan
     ''' Parallel arrays with one entry per fan line. CalculateGannFanLines fills mafY from
     ''' mafSlopes, and Draw and DoSelection walk mafY by the same index.
     ''' </summary>
-    Private mafSlopes() As Single
-    Private mafY() As Single
+    Private mafSlopes() As Single = {1 / 8.0F, 1 / 4.0F, 1 / 3.0F, 1 / 2.0F, 1, 2, 3, 4, 8}
+    Private mafY(8) As Single
     Private mfLastX As Single
     ''' <summary>
     ''' Anchor snapshot taken on a left press. MouseUp compares against it to decide whether to

@@ -143,6 +143,9 @@ Module modMain
             Case enuDrawCommand.enuDrawSupport, enuDrawCommand.enuDrawRay, enuDrawCommand.enuDrawLine, enuDrawCommand.enuDrawSegment
                 oGraph = New OTGraphs2016.CDrawTrendline
                 oGraph.SetProperties(-9996, {enuGraphType.enuGraphTypeSupport, enuGraphType.enuGraphTypeRay, enuGraphType.enuGraphTypeLine, enuGraphType.enuGraphTypeSegment}(nCommand - enuDrawCommand.enuDrawSupport))
+            Case enuDrawCommand.enuDrawLongSignal To enuDrawCommand.enuDrawReinforcingShortSignal
+                oGraph = New OTGraphs2016.CDrawSignal
+                oGraph.SetProperties(OTGraphs2016.CDrawSignal.enuSignalProp.enuSignalPropSignal, {enuSignals.enuSignalsLong, enuSignals.enuSignalsShort, enuSignals.enuSignalsReinforcingLong, enuSignals.enuSignalsReinforcingShort}(nCommand - enuDrawCommand.enuDrawLongSignal))
             Case enuDrawCommand.enuDrawAlert : oGraph = New OTGraphs2016.CDrawAlert
             Case enuDrawCommand.enuDrawEights : oGraph = New OTGraphs2016.CDrawEights
             Case enuDrawCommand.enuDrawFibonacciRetracement : oGraph = New OTGraphs2016.CDrawFibonacciRetracements
@@ -156,6 +159,7 @@ Module modMain
             Case enuDrawCommand.enuDrawCycleLines : oGraph = New OTGraphs2016.CDrawCycleLines
             Case enuDrawCommand.enuDrawFibonacciExt : oGraph = New OTGraphs2016.CDrawFibonacciExt
             Case enuDrawCommand.enuDrawEllipse : oGraph = New OTGraphs2016.CDrawEllipse
+            Case enuDrawCommand.enuDrawArc : oGraph = New OTGraphs2016.CDrawEllipse With {.Arc = True}
             Case enuDrawCommand.enuDrawRectangle : oGraph = New OTGraphs2016.CDrawRectangle
             Case enuDrawCommand.enuDrawParallelLines : oGraph = New OTGraphs2016.CDrawParallelLines
             Case enuDrawCommand.enuDrawVLine : oGraph = New OTGraphs2016.CDrawVLine
