@@ -1076,6 +1076,7 @@ Partial Public Class CChart
 
     CalculateAreas(fX, fY, fWidth, fHeight, fMin, fMax, moDP.Close(lEndRec), fMaxVolume, moDP.TBO(lStartRec), moDP.TBO(lEndRec), False)
     CreatePictureScales()
+    moPicture.LineWidth = 1 : moPicture.LineStyle = enuLineStyle.enuLineStyleSolid : moPicture.DrawMode = enuPCDDrawMode.enuDrawCopyPen
     DrawTitle(True)
     DrawDateScale(moDP.TBO(lStartRec), moDP.TBO(lEndRec), True, False, fWidth)
     DrawPriceScale(True, False, mfTotalUsableHeight, fMin, fMax, moDP.Close(lEndRec), True)
@@ -1310,7 +1311,6 @@ Partial Public Class CChart
       oGraph.Draw(r.Left, r.Top, r.Width, r.Height, lStartRec, lEndRec)
     Next
     moPicture.UseClip = False
-    moPicture.LineWidth = 1 : moPicture.LineStyle = enuLineStyle.enuLineStyleSolid
   End Sub
 
   '=== IOTPicture: the drawing tools' picture; their scale is a chart area ==================================
