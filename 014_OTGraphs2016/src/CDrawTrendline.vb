@@ -939,7 +939,7 @@ Public Class CDrawTrendline
         ' Sets the device-pixel box that a click must fall inside before the finer tests run. The
         ' box depends on how far each graph type extends.
         Select Case moSettings.GraphType
-            Case enuGraphType.enuGraphTypeSegment
+            Case enuGraphType.enuGraphTypeSegment, enuGraphType.enuGraphTypeRay, enuGraphType.enuGraphTypeSupport
                 Ori_XMin = Math.Min(X_1, X_2) - 3
                 Ori_YMin = Math.Min(Y_1, Y_2) - 3
                 Ori_XMax = Math.Max(X_1, X_2) + 3

@@ -653,7 +653,7 @@ Partial Public Class CChart
 
   Private Function IOTGraph_DblClick(ByVal fX As Single, ByVal fY As Single, ByVal fOriX As Single, ByVal fOriY As Single, ByVal Width As Single, ByVal Height As Single) As Boolean Implements IOTGraph.DblClick
     If moActiveGraph Is Nothing Then Return False
-    Dim tgScale As tScale = GetScaleUnderMousePointer(fX, fY)
+    Dim tgScale As tScale = TopDown(GetScaleUnderMousePointer(fX, fY))
     If Not moActiveGraph.DblClick(fX, fY, tgScale.fOriginX, tgScale.fOriginY, tgScale.fWidth, tgScale.fHeight) Then Return False
     SetDirty("GraphProperties") : Draw()
     Return True
@@ -762,7 +762,7 @@ Partial Public Class CChart
     Dim nArea As enuChartArea = AreaFromPoint(fX, fY)
     mnMouseClickArea = nArea
     mbMouseDown = True
-    Dim tgScale As tScale = matScales(nArea).tDevScale
+    Dim tgScale As tScale = TopDown(matScales(nArea).tDevScale)
     mbWasRightClicked = (nButton = enuMouseButtons.enuRightButton)
     Dim bHandled As Boolean
     If mbDeleteGraph Then
@@ -789,7 +789,7 @@ Partial Public Class CChart
     mfMouseX = fX : mfMouseY = fY
     Dim bHandled As Boolean
     If mbMouseDown AndAlso moActiveGraph IsNot Nothing Then
-      Dim tgScale As tScale = GetScaleUnderMousePointer(fX, fY)
+      Dim tgScale As tScale = TopDown(GetScaleUnderMousePointer(fX, fY))
       bHandled = moActiveGraph.MouseMove(nButton, nShift, fX, fY, tgScale.fOriginX, tgScale.fOriginY, tgScale.fWidth, tgScale.fHeight)
       If bHandled Then Draw()
     Else
@@ -803,7 +803,7 @@ Partial Public Class CChart
     If moDP Is Nothing Then Return False
     Dim bHandled As Boolean
     If moActiveGraph IsNot Nothing AndAlso (mbMouseDown OrElse mbAddNewGraphStart) Then
-      Dim tgScale As tScale = GetScaleUnderMousePointer(fX, fY)
+      Dim tgScale As tScale = TopDown(GetScaleUnderMousePointer(fX, fY))
       bHandled = moActiveGraph.MouseUp(nButton, nShift, fX, fY, tgScale.fOriginX, tgScale.fOriginY, tgScale.fWidth, tgScale.fHeight)
       If mbAddNewGraphStart Then
         mbAddNewGraphStart = False
@@ -820,6 +820,13 @@ Partial Public Class CChart
     ResetFlagsMouseDown()
     If bHandled Then Draw()
     Return bHandled
+  End Function
+
+  ' An area as the drawing tools take it in their mouse calls, as in Draw: top-left origin, positive height
+  ' (the device scales run up from the area's bottom).
+  Private Shared Function TopDown(ByVal t As tScale) As tScale
+    If t.fHeight < 0 Then t.fOriginY += t.fHeight : t.fHeight = -t.fHeight
+    Return t
   End Function
 
   ' The next press deletes the drawing tool it hits.

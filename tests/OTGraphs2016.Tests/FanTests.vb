@@ -2,7 +2,7 @@ Imports DrasaDex
 Imports OTGraphs2016
 Imports Xunit
 
-' Tools whose lines come from a table of ratios: the table must be there for anything to be drawn.
+' Tools whose lines come from a table of ratios (the table must be there for anything to be drawn), and a ray's hit.
 Public Class FanTests
 
     Private Const L As enuMouseButtons = enuMouseButtons.enuLeftButton
@@ -33,6 +33,15 @@ Public Class FanTests
         Place(New CDrawGannFan, oCanvas)
         Dim afEnds As Single() = oCanvas.Solid().FindAll(Function(l) l.fX1 = 5 AndAlso l.fY1 = 50 AndAlso l.fX2 = 25).Select(Function(l) CSng(Math.Round(l.fY2, 2))).Distinct().OrderBy(Function(f) f).ToArray()
         Assert.Equal({52.5F, 55.0F, 56.67F, 60.0F, 70.0F, 90.0F, 110.0F, 130.0F, 210.0F}, afEnds)
+    End Sub
+
+    ' A press on a ray between its two points hits it (a ray's hit region is its segment's).
+    <Fact>
+    Public Sub TrendLineRay_HitBetweenItsPoints()
+        Dim oGraph As IOTGraph = New CDrawTrendline
+        oGraph.SetProperties(enuGraphProp.enuGraphType, enuGraphType.enuGraphTypeRay)
+        Place(oGraph, New CCanvas)
+        Assert.True(oGraph.Delete(150, 80, 0, 0, 400, 200))
     End Sub
 
     ' Levels 61.8% to 261.8% of the 20-point move, projected from the third point (at first the second: price 70).

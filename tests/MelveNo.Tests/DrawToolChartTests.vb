@@ -1,0 +1,39 @@
+Imports System.Drawing
+Imports DrasaDex
+Imports MelveNo
+Imports Xunit
+
+' The drawing tools on a chart, through the chart's own mouse calls.
+Public Class DrawToolChartTests
+
+    ' The chart's surroundings as ChartCoreTests sets them up (error log, globals, no brokerage).
+    Shared Sub New()
+        Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(GetType(ChartCoreTests).TypeHandle)
+    End Sub
+
+    ' A full trend line placed from the chart menu is selected again by a press on its middle: the tools take the
+    ' area with its origin at the top, as they draw in it.
+    <Fact>
+    Public Sub TrendLinePlacedFromTheMenuIsSelectedByAPressOnIt()
+        Dim n As Integer = 30, ad(n - 1) As Date, af(n - 1) As Single
+        For i As Integer = 0 To n - 1 : ad(i) = #1/5/2015#.AddDays(i) : af(i) = 100 + i : Next
+        Dim oDP As New COTDPBase
+        oDP.Initialize("ABC", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, 0.01, New OTUtility2016.CPeriod(enuPeriodicity.enuPeriodDaily, 1), Nothing, Nothing, Nothing, Nothing)
+        oDP.SetPriceArr(n, af, af, af, af, af, ad, Nothing)
+        Dim oCtl As New ctlChart With {.Size = New Size(600, 400)}
+        oCtl.Chart.SetData(oDP)
+        oCtl.Chart.ChartMenuClick("", "mnuLine")
+        Dim oPicture As IOTPicture = oCtl.Chart, L As enuMouseButtons = enuMouseButtons.enuLeftButton
+        Dim x1 As Single = oPicture.XUserToDev(5, enuChartArea.enuChartAreaPrice), y1 As Single = oPicture.YUserToDev(105, enuChartArea.enuChartAreaPrice)
+        Dim x2 As Single = oPicture.XUserToDev(25, enuChartArea.enuChartAreaPrice), y2 As Single = oPicture.YUserToDev(125, enuChartArea.enuChartAreaPrice)
+        oCtl.Chart.MouseDown(L, 0, x1, y1)
+        oCtl.Chart.MouseMove(L, 0, x2, y2)
+        oCtl.Chart.MouseUp(L, 0, x2, y2)
+        Dim oLine As IOTGraph = oCtl.Chart.Graphs.Single()
+        oCtl.Chart.MouseDown(L, 0, x1, y2)
+        Assert.Null(oCtl.Chart.SelectedGraph)
+        oCtl.Chart.MouseDown(L, 0, (x1 + x2) / 2, (y1 + y2) / 2)
+        Assert.Same(oLine, oCtl.Chart.SelectedGraph)
+    End Sub
+
+End Class
