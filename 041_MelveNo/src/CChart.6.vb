@@ -653,7 +653,10 @@ Partial Public Class CChart
 
   Private Function IOTGraph_DblClick(ByVal fX As Single, ByVal fY As Single, ByVal fOriX As Single, ByVal fOriY As Single, ByVal Width As Single, ByVal Height As Single) As Boolean Implements IOTGraph.DblClick
     If moActiveGraph Is Nothing Then Return False
-    Return moActiveGraph.DblClick(fX, fY, fOriX, fOriY, Width, Height)
+    Dim tgScale As tScale = TopDown(GetScaleUnderMousePointer(fX, fY))
+    If Not moActiveGraph.DblClick(fX, fY, tgScale.fOriginX, tgScale.fOriginY, tgScale.fWidth, tgScale.fHeight) Then Return False
+    SetDirty("GraphProperties") : Draw()
+    Return True
   End Function
 
   ' Delete removes the selected drawing tool.
@@ -759,7 +762,7 @@ Partial Public Class CChart
     Dim nArea As enuChartArea = AreaFromPoint(fX, fY)
     mnMouseClickArea = nArea
     mbMouseDown = True
-    Dim tgScale As tScale = matScales(nArea).tDevScale
+    Dim tgScale As tScale = TopDown(matScales(nArea).tDevScale)
     mbWasRightClicked = (nButton = enuMouseButtons.enuRightButton)
     Dim bHandled As Boolean
     If mbDeleteGraph Then
@@ -786,7 +789,7 @@ Partial Public Class CChart
     mfMouseX = fX : mfMouseY = fY
     Dim bHandled As Boolean
     If mbMouseDown AndAlso moActiveGraph IsNot Nothing Then
-      Dim tgScale As tScale = GetScaleUnderMousePointer(fX, fY)
+      Dim tgScale As tScale = TopDown(GetScaleUnderMousePointer(fX, fY))
       bHandled = moActiveGraph.MouseMove(nButton, nShift, fX, fY, tgScale.fOriginX, tgScale.fOriginY, tgScale.fWidth, tgScale.fHeight)
       If bHandled Then Draw()
     Else
@@ -800,7 +803,7 @@ Partial Public Class CChart
     If moDP Is Nothing Then Return False
     Dim bHandled As Boolean
     If moActiveGraph IsNot Nothing AndAlso (mbMouseDown OrElse mbAddNewGraphStart) Then
-      Dim tgScale As tScale = GetScaleUnderMousePointer(fX, fY)
+      Dim tgScale As tScale = TopDown(GetScaleUnderMousePointer(fX, fY))
       bHandled = moActiveGraph.MouseUp(nButton, nShift, fX, fY, tgScale.fOriginX, tgScale.fOriginY, tgScale.fWidth, tgScale.fHeight)
       If mbAddNewGraphStart Then
         mbAddNewGraphStart = False
@@ -810,12 +813,20 @@ Partial Public Class CChart
       bHandled = True
     ElseIf mbMouseDown AndAlso nButton = enuMouseButtons.enuLeftButton Then
       bHandled = ProcessCrosshairsMouseUp(fX, fY)
-    ElseIf mbMouseDown AndAlso nButton = enuMouseButtons.enuRightButton AndAlso moMenuEvent IsNot Nothing Then
+    End If
+    If mbMouseDown AndAlso nButton = enuMouseButtons.enuRightButton AndAlso moMenuEvent IsNot Nothing Then
       moMenuEvent.RightClick(INSChartMenuEvents.enuChartRightClick.enuChartRightClickMain, fX, fY)
     End If
     ResetFlagsMouseDown()
     If bHandled Then Draw()
     Return bHandled
+  End Function
+
+  ' An area as the drawing tools take it in their mouse calls, as in Draw: top-left origin, positive height
+  ' (the device scales run up from the area's bottom).
+  Private Shared Function TopDown(ByVal t As tScale) As tScale
+    If t.fHeight < 0 Then t.fOriginY += t.fHeight : t.fHeight = -t.fHeight
+    Return t
   End Function
 
   ' The next press deletes the drawing tool it hits.
@@ -1072,6 +1083,7 @@ Partial Public Class CChart
 
     CalculateAreas(fX, fY, fWidth, fHeight, fMin, fMax, moDP.Close(lEndRec), fMaxVolume, moDP.TBO(lStartRec), moDP.TBO(lEndRec), False)
     CreatePictureScales()
+    moPicture.LineWidth = 1 : moPicture.LineStyle = enuLineStyle.enuLineStyleSolid : moPicture.DrawMode = enuPCDDrawMode.enuDrawCopyPen
     DrawTitle(True)
     DrawDateScale(moDP.TBO(lStartRec), moDP.TBO(lEndRec), True, False, fWidth)
     DrawPriceScale(True, False, mfTotalUsableHeight, fMin, fMax, moDP.Close(lEndRec), True)
