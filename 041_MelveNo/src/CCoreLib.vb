@@ -441,7 +441,40 @@ Public Class CCoreLib
     Public Sub SubmitLogs() Implements IOTProcessCallback.SubmitLogs
     End Sub
 
+    ' Tools > Import Prior Settings: the settings ticked in frmImportSettings copied from the newest prior installation
+    ' (found under its App Paths key, as File > Import > Symbol List finds it) into this program's folders
     Public Sub ImportPriorSettings(ByVal bQuiet As Boolean) Implements IOTProcessCallback.ImportPriorSettings
+        Dim sPrior As String = Nothing
+        For Each sProduct As String In {"OT2007", "OT2006", "OT2005", "OT2004", "OT2003", "OT2002", "OT2001", "OT2000"}
+            sPrior = CStr(My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\" & sProduct & ".exe", "Path", Nothing))
+            If sPrior IsNot Nothing AndAlso IO.File.Exists(sPrior.Trim & "\" & sProduct & ".exe") Then Exit For
+            sPrior = Nothing
+        Next
+        If sPrior Is Nothing Then
+            If Not bQuiet Then MsgBox(TL("No prior installation was found."), MsgBoxStyle.Information, TL("Import Prior Settings"))
+            Exit Sub
+        End If
+        sPrior = sPrior.Trim
+        Dim oFrm As New frmImportSettings, bAll As Boolean
+        If oFrm.ShowDialog() <> DialogResult.OK Then Exit Sub
+        Dim lstSettings As CheckedListBox = CType(oFrm.Controls("lstSettings"), CheckedListBox)
+        Dim asFolders() As String = {CHARTTEMPLATE_DIR, STRATEGY_DIR, PROFILE_DIR, ""}
+        Dim asFiles() As String = {"*" & TEMPLATEEXTENSION, "*" & STRATEGY_EXTENSION, "*" & PROFILE_EXTENSION, INI_DB.Substring(1)}
+        For Each i As Integer In lstSettings.CheckedIndices
+            If Not IO.Directory.Exists(sPrior & asFolders(i)) Then Continue For
+            For Each sFile As String In IO.Directory.GetFiles(sPrior & asFolders(i), asFiles(i), If(i < 3, IO.SearchOption.AllDirectories, IO.SearchOption.TopDirectoryOnly))
+                Dim sTo As String = AppPath() & asFolders(i) & sFile.Substring((sPrior & asFolders(i)).Length)
+                If IO.File.Exists(sTo) And Not bAll Then
+                    Select Case New frmConfirmReplace().ShowDialog()
+                        Case DialogResult.No : Continue For
+                        Case DialogResult.Retry : bAll = True
+                    End Select
+                End If
+                IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(sTo))
+                IO.File.Copy(sFile, sTo, True)
+            Next
+        Next
+        If lstSettings.GetItemChecked(3) Then goGlobals.goIni.SwitchToDB(AppPath() & INI_DB, INI_TABLE)
     End Sub
 
     ' A profile or symbol list file (.otp) that holds a focus list, with a profile open to take its symbols
