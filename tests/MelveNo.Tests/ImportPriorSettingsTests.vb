@@ -4,7 +4,9 @@ Imports Microsoft.Win32
 Imports MelveNo
 Imports Xunit
 
-' Tools > Import Prior Settings on the running program, with a prior installation registered as the program finds it
+' Tools > Import Prior Settings on the running program (StartTests' program), with a prior installation registered as
+' the program finds it. The collection's name puts it with MenuTests, before the start's tests close the program.
+<Collection("ImportPriorSettings.MenuTests")>
 Public Class ImportPriorSettingsTests
 
     Private Const APP_PATHS As String = "SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\OT2007.exe"
