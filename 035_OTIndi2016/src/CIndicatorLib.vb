@@ -565,8 +565,13 @@ Public Class CIndicatorLib
         Return True
     End Function
 
+    ' The breadth of the exchange's stocks on the chart's bars (CMarketBreadthData). The put/call
+    ' ratios and the VIX need option quotes, which the options data doesn't keep: they stay False.
     Public Overrides Function indMarketBreadth(nIndicator As enuMarketBreadthIndicator, nExchange As enuMarketBreadthExchange, oDP As CNSDPBase, ByRef afOut() As Single, ByRef lStart As Integer, ByRef lNumRec As Integer) As Boolean
-        Return False
+        If oDP Is Nothing OrElse oDP.NumRec = 0 OrElse nIndicator >= enuMarketBreadthIndicator.enuPCRE Then Return False
+        afOut = CMarketBreadthData.Series(nIndicator, nExchange, oDP)
+        lStart = 0 : lNumRec = oDP.NumRec
+        Return afOut IsNot Nothing
     End Function
 
     Public Overrides Function indMarketFacilitationIndex(lStart As Integer, lNumRec As Integer, afHigh() As Single, afLow() As Single, afVolume() As Single, ByRef afOut() As Single) As Boolean
