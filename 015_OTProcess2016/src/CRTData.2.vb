@@ -205,7 +205,8 @@ Partial Public Class CRTData
 
 	Public ReadOnly Property DPObject(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) As IOTDP Implements IOTRTData.DPObject
 		Get
-			Return maryPCS(PCRecord(nPeriodicity, nCompression)).oDP
+			Dim i As Integer = PCRecord(nPeriodicity, nCompression) ' (first: it may grow maryPCS)
+			Return maryPCS(i).oDP
 		End Get
 	End Property
 

@@ -229,8 +229,11 @@ Public Class CCoreLib
     Public Sub QueueAnalysis(ByVal oAnalyze As IAnalyze, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) Implements IOTProcessCallback.QueueAnalysis
     End Sub
 
+    ' The symbol asked for, in the reference symbol's country, exchange and type where it names none
     Public Function ResolveSymbolEx(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType, ByRef tDPSymbol As tSymbol, ByRef tResolved As tSymbol) As Boolean Implements IOTProcessCallback.ResolveSymbolEx
-        Return Nothing
+        If String.IsNullOrEmpty(sSymbol) Then Return False
+        tResolved = New tSymbol With {.sSymbol = sSymbol, .sCountry = If(String.IsNullOrEmpty(sCountry), tDPSymbol.sCountry, sCountry), .sExchange = If(String.IsNullOrEmpty(sExchange), tDPSymbol.sExchange, sExchange), .nSymbolType = If(nSymbolType <= 0, tDPSymbol.nSymbolType, nSymbolType)}
+        Return True
     End Function
 
     Public Function LoadOTDataNET(ByVal oSymbol As INSSymbol, ByVal dDate As Date, ByVal nSymbolType As enuSymbolType, ByVal oPeriod As IPeriod, ByRef bAdjustNumRec As Boolean, ByRef dStartDate As Date) As Object Implements IOTProcessCallback.LoadOTDataNET
