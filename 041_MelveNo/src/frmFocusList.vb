@@ -28,6 +28,12 @@ Public Class frmFocusList
         If lstSymbols.SelectedItem IsNot Nothing Then goOTProcessCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, Split(CStr(lstSymbols.SelectedItem), vbTab)(0), enuProcessRequire.None)
     End Sub
 
+    ' Closed by the user it is hidden, to be shown again by View > Focus List
+    Protected Overrides Sub OnFormClosing(ByVal e As FormClosingEventArgs)
+        If e.CloseReason = CloseReason.UserClosing Then e.Cancel = True : Hide()
+        MyBase.OnFormClosing(e)
+    End Sub
+
     Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
         If Visible Then RefreshList()
         MyBase.OnVisibleChanged(e)
