@@ -16,6 +16,7 @@ Public Module modFileUtils
     ' folders; bFlatten puts all files into sDest itself, bMove deletes each source file once copied.
     ' An existing target file is replaced as nOverwrite says.
     Public Sub CopyDirectory(ByVal sSource As String, ByVal bRecursive As Boolean, ByVal sDest As String, ByVal bFlatten As Boolean, ByVal bMove As Boolean, ByVal nOverwrite As enuOverwriteMode)
+        Dim asFolders() As String = IO.Directory.GetDirectories(sSource) ' before sDest is made: it may lie inside sSource (a backup folder)
         IO.Directory.CreateDirectory(sDest)
         For Each sFile As String In IO.Directory.GetFiles(sSource)
             Dim sTarget As String = IO.Path.Combine(sDest, IO.Path.GetFileName(sFile))
@@ -24,7 +25,7 @@ Public Module modFileUtils
             If bMove Then IO.File.Delete(sFile)
         Next
         If bRecursive Then
-            For Each sFolder As String In IO.Directory.GetDirectories(sSource)
+            For Each sFolder As String In asFolders
                 CopyDirectory(sFolder, True, If(bFlatten, sDest, IO.Path.Combine(sDest, IO.Path.GetFileName(sFolder))), bFlatten, bMove, nOverwrite)
             Next
         End If

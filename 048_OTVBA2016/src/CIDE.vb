@@ -108,6 +108,7 @@ Public Class CIDE
             Case enuVBACompileProject.enuCompileDSSSignalRanks : Return enumVBAScriptType.enuDSSSignalRankFunc
             Case enuVBACompileProject.enuCompileDSSMarketFilters : Return enumVBAScriptType.enuDSSMarketFilterFunc
             Case enuVBACompileProject.enuCompileQuickIndicators : Return enumVBAScriptType.enuQuickIndicator
+            Case enuVBACompileProject.enuCompileDynamicTrends : Return enumVBAScriptType.enuDynamicTrendFunc
             Case enuVBACompileProject.enuCompileStrategies : Return enumVBAScriptType.enuBoolFunc
         End Select
         Return enumVBAScriptType.enuInvalid

@@ -44,4 +44,32 @@ Public Class BookTests
         Assert.NotNull(Chart("QQB"))
     End Sub
 
+    ' A ProfitView (dynamic trend) edited in the manager's editor: its properties changed, the editor saved; the
+    ' program's manager reads it back from its file.
+    <Fact>
+    Public Sub DynamicTrendEditedInTheEditorIsSavedAndReloaded()
+        Dim oManager As CDynamicTrendManager = CType(OTUtility2016.modUtilityMain.goDynamicTrendManager, CDynamicTrendManager)
+        Dim sPath As String = oManager.Path, sTemp As String = IO.Path.Combine(IO.Path.GetTempPath(), "pv_" & Guid.NewGuid.ToString("N"))
+        oManager.Load(sTemp)
+        oManager.Add(New CDynamicTrend("Swing", "Close", "", 0, 1, 0, CIndicatorLibBase.enuDynamicTrendMethod.dtrRecent))
+        oManager.Save()
+        Dim nStep As Integer
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 Dim frm As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible)
+                                 If nStep > 2 OrElse frm Is Nothing OrElse frm.GetType() IsNot If(nStep = 1, GetType(frmDynamicTrendProperties), GetType(frmDynamicTrend)) Then Exit Sub
+                                 If nStep = 1 Then frm.Controls.Find("txtPeriodsPerSegment", True)(0).Text = "7"
+                                 frm.BeginInvoke(New Action(AddressOf CType(frm.Controls.Find({"cmdProperties", "cmdOK", "cmdSave"}(nStep), True)(0), Button).PerformClick))
+                                 nStep += 1
+                             End Sub
+        tmr.Start()
+        Dim bSaved As Boolean = oManager.Edit()
+        tmr.Dispose()
+        Dim nSegments As Integer = OTUtility2016.modUtilityMain.goDynamicTrendManager.Trend("Swing").Segments
+        OTUtility2016.modUtilityMain.goDynamicTrendManager.Load(sPath)
+        Assert.True(bSaved)
+        Assert.Equal(3, nStep)
+        Assert.Equal(7, nSegments)
+    End Sub
+
 End Class
