@@ -4,7 +4,9 @@ Imports MelveNo
 Imports Xunit
 
 ' The chart book of the running program (StartTests' program; these run before it closes): its pages and their charts
-' saved to the profile and brought back.
+' saved to the profile and brought back. In a collection named as the menu tests' (StartLastOrderer): after the tests
+' that want no program's window open.
+<Collection("Book.MenuTests")>
 Public Class BookTests
 
     Public Sub New()
