@@ -409,8 +409,10 @@ Partial Public Class CChart
     If moTemplate IsNot Nothing AndAlso (bForce OrElse moTemplate.Dirty) Then moTemplate.Save()
   End Sub
 
+  ' The chart's own changes go into its own copy of the template: custom and without a name, which the chart book
+  ' saves with the chart (CPage.Save) instead of changing the named template the other charts share.
   Private Sub SwitchToCustomIfApplicable()
-    If moTemplate IsNot Nothing AndAlso Not moTemplate.Custom Then moTemplate.Custom = True
+    If moTemplate IsNot Nothing AndAlso Not moTemplate.Custom Then moTemplate = moTemplate.Clone() : moTemplate.Custom = True : moTemplate.Name = ""
   End Sub
 
   '=== INSChart ==========================================================================================

@@ -73,7 +73,7 @@ Public Class CChartTemplateMgr
   ' A chart's own template, kept in table sTable of the database sPath (a chart book's custom templates).
   Public Function CreateCustomTemplate(ByVal sPath As String, ByVal sTable As String) As CChartTemplate
     CreateCustomTemplate = New CChartTemplate
-    CreateCustomTemplate.Open(sPath, sTable, sTable)
+    CreateCustomTemplate.Open(sPath, sTable, "")
     CreateCustomTemplate.Custom = True
   End Function
 
