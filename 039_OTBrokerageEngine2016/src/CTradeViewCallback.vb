@@ -3,19 +3,15 @@ Imports OmniVest
 Imports StrategyRunner
 Imports TELDAREL
 
-' The TradeView window's side of its duplex session with the strategy-runner server (046): the server's
-' messages and trader-community changes, shown while the window is open.
+' The TradeView window's side of its duplex session with the strategy-runner server (046); the session lasts one
+' request (CBrokerManager.ShowTradeViewUI), so the server's calls back have nothing to update.
 <CallbackBehavior(UseSynchronizationContext:=False, ConcurrencyMode:=ConcurrencyMode.Multiple)>
 Friend Class CTradeViewCallback
 	Implements IStrategyRunnerServerCallback
 
-	Friend ReadOnly Messages As New List(Of String)
-
 	Public Sub AdminMessage(sMessage As String, format As String, displayMode As Integer) Implements IStrategyRunnerServerCallback.AdminMessage
-		Messages.Add(sMessage)
 	End Sub
 	Public Sub Disconnected(sReason As String, bManualReconnect As Boolean) Implements IStrategyRunnerServerCallback.Disconnected
-		Messages.Add(sReason)
 	End Sub
 	Public Sub HeartBeat() Implements IStrategyRunnerServerCallback.HeartBeat
 	End Sub
