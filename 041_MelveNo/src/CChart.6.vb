@@ -855,6 +855,7 @@ Partial Public Class CChart
       SetDirty("DeleteGraph")
     ElseIf SelectedPlot IsNot Nothing Then
       Dim oPlot As IOTSystemPlotEx = SelectedPlot
+      SwitchToCustomIfApplicable()
       mcolPlots.Remove(oPlot)
       IOTPicture_ReleasePlotArea(oPlot.PlotArea)
       oPlot.Terminate(True)

@@ -93,7 +93,15 @@ Partial Public Class CChart
     End If
     SwitchToCustomIfApplicable()
     SetupSystemPlot(oPlottable, sProgID, oPlottable.Name, nType, oPlottable.Name, CType(nZone, enuPCDChartZone))
-    If moTemplate IsNot Nothing Then SavePlotsToTemplate()
+    If moTemplate IsNot Nothing Then
+      ' The template lists the new plot under a sub prog id of its own, so that SavePlotsToTemplate keeps it.
+      Dim colTemplates As New CPlotTemplateCollectionCore
+      moTemplate.GetPlots(colTemplates)
+      colTemplates.Add(CType(nZone, enuPCDChartZone), nType, CChartTemplate.ClonePlottable(oPlottable, sProgID), sProgID, moTemplate.GetNextSubProgId(sProgID, colTemplates))
+      moTemplate.SetPlots(colTemplates)
+      colTemplates.Dispose()
+      SavePlotsToTemplate()
+    End If
     Draw()
   End Sub
 
@@ -117,6 +125,7 @@ Partial Public Class CChart
   ' gives the price pane and each other pane the same height.
   Private Sub EditPanes(ByVal sId As String)
     Dim nArea As Integer = mnMouseClickArea
+    SwitchToCustomIfApplicable()
     Select Case sId
       Case "mnuPaneInsert"
         nArea = Array.FindIndex(matPlotInfo, 17, 16, Function(t) Not t.bVisible)

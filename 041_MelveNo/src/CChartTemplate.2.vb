@@ -234,7 +234,7 @@ Partial Public Class CChartTemplate
     Return oCopy
   End Function
 
-  Private Function GetNextSubProgId(ByVal sProgId As String, ByVal colPlotTemplates As CPlotTemplateCollectionCore) As Integer
+  Friend Function GetNextSubProgId(ByVal sProgId As String, ByVal colPlotTemplates As CPlotTemplateCollectionCore) As Integer
     Dim nNext As Integer = 0
     For i As Integer = 0 To colPlotTemplates.Count - 1
       If String.Compare(colPlotTemplates.Item(i).ProgID, sProgId, True) = 0 Then nNext = Math.Max(nNext, colPlotTemplates.Item(i).SubProgId + 1)
