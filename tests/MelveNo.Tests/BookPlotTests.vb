@@ -1,0 +1,40 @@
+Imports System.Windows.Forms
+Imports DrasaDex
+Imports MelveNo
+Imports Xunit
+
+' A chart of the running program (StartTests' program) and its own plots, saved with the chart book. In the chart
+' book tests' collection (after the tests that want no program's window open).
+<Collection("Book.MenuTests")>
+Public Class BookPlotTests
+
+    Public Sub New()
+        If StartTests.moMain Is Nothing Then StartTests.moMain = modStart.StartProgram()
+    End Sub
+
+    Private Shared Function Chart(ByVal sSymbol As String) As frmChart
+        Return StartTests.moMain.MdiChildren.OfType(Of frmChart).FirstOrDefault(Function(f) f.Symbol = sSymbol AndAlso f.Visible)
+    End Function
+
+    ' An indicator added from the chart's right-click menu goes into the chart's own template, which the chart book
+    ' saves with the chart: opening the profile again gives the chart with the indicator.
+    <Fact>
+    Public Sub IndicatorAddedFromTheChartMenuIsSavedWithTheChartBook()
+        Dim oCallback As IOTProcessCallback = OTUtility2016.modUtilityMain.goOTProcessCallback
+        Dim sName As String = "P" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        oCallback.CmdRequest(enuCommandId.enuNewProfile, sName, enuProcessRequire.None)
+        oCallback.ProcessCommands(True, True)
+        IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQP.csv"), {"Date,Open,High,Low,Close,Volume,OpenInt",
+            "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0"})
+        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('QQP', 'US', 'NYSE', 1)")
+        oCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, "QQP", enuProcessRequire.None)
+        oCallback.ProcessCommands(True, True)
+        Application.DoEvents()
+        Chart("QQP").Chart.ChartMenuClick("mnuAddIndicator", "Bollinger Bands")
+        oCallback.CmdRequest(enuCommandId.enuOpenProfile, sName, enuProcessRequire.None)
+        oCallback.ProcessCommands(True, True)
+        Application.DoEvents()
+        Assert.Contains(Chart("QQP").Chart.Plots, Function(p) p.GetChild() IsNot Nothing AndAlso CType(p.GetChild(), CPlottableBase).Name = "Bollinger Bands")
+    End Sub
+
+End Class
