@@ -641,7 +641,7 @@ Imports OTToolbars2016
     ' Parameters:   None
     ' Returns:      None
     '
-    ' Description:  Printing of the book is currently disabled.
+    ' Description:  Prints the current page's charts or every page's (chosen in the chart print dialog).
     '
     ' Notes:        
     '--------------------------------------------------------------------------------------------
@@ -649,6 +649,18 @@ Imports OTToolbars2016
         Dim sNativeInfo As String = String.Empty
 
         Try
+            Dim nTab As Integer = CurrentTab, nPage As Integer
+            If nTab <= 0 Then Exit Sub
+            Using frm As New frmChartPrint
+                If Not frm.Edit(frmChartPrint.enuPrintMode.enuPMODE_CHARTBOOK, moPages(nTab).TabCaption, enuPeriodicity.enuPeriodDaily, 1, Now, Now) Then Exit Sub
+            End Using
+            Dim bAll As Boolean = Not goGlobals.goIni.LoadData(frmChartPrint.INI_SECT_CHART_PRINT, frmChartPrint.INI_ITEM_PRINTCB, False)
+            Call FinishVoting()
+            For nPage = If(bAll, 1, nTab) To If(bAll, NumTabs, nTab)
+                CurrentTab = nPage
+                moPages(nPage).PrintPage(nPage, NumTabs, Now)
+            Next
+            CurrentTab = nTab
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)

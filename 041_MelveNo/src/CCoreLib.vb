@@ -311,7 +311,11 @@ Public Class CCoreLib
     Public Sub CloseFloatingCharts() Implements IOTProcessCallback.CloseFloatingCharts
     End Sub
 
+    ' Print Setup (the chart print dialog's button): the printer the charts print on
     Public Sub EditPrintSetup() Implements IOTProcessCallback.EditPrintSetup
+        Using oDlg As New PrintDialog With {.PrinterSettings = ctlChart.PrinterSettings, .UseEXDialog = True}
+            oDlg.ShowDialog()
+        End Using
     End Sub
 
     Public Sub EditTradeplans() Implements IOTProcessCallback.EditTradeplans

@@ -285,6 +285,11 @@ Imports OTToolbars2016
 		Dim e As String = String.Empty
 		
 		Try
+			' The page's charts are its open chart windows.
+			UpdateChartInformation()
+			For i As Integer = 1 To mnNumCharts
+				matCharts(i).fChart.ctlChart.PrintChart(False)
+			Next
 		Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), e)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & e, False)
 		End Try

@@ -167,26 +167,66 @@ Partial Public Class ctlChart
     Chart.Draw()
   End Sub
 
-  ' Prints the chart's picture on one page, through the print dialog when asked.
+  ' The printer the charts print on (Print Setup of the chart print dialog).
+  Public Shared PrinterSettings As New System.Drawing.Printing.PrinterSettings
+  Private moPrint As Bitmap, mnPrintPages As Integer, mnPrintPage As Integer, mbPrintColor As Boolean
+
+  ' Prints the chart, after the chart print dialog (frmChartPrint) when asked: the choices it saves under "Chart Printing"
+  ' (chart and signals sections, colour; with the dialog also the range of bars and the pages wide) are used.
   Public Sub PrintChart(ByVal bShowDialog As Boolean)
-    Using oDoc As New System.Drawing.Printing.PrintDocument
-      oDoc.DocumentName = Symbol
-      oDoc.DefaultPageSettings.Landscape = True
-      If bShowDialog Then
-        Using oDlg As New PrintDialog With {.Document = oDoc, .UseEXDialog = True}
-          If oDlg.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
-        End Using
+    If bShowDialog Then
+      Using frm As New frmChartPrint
+        If Not frm.Edit(frmChartPrint.enuPrintMode.enuPMODE_SINGLE_CHART, Symbol, Periodicity, Compression, FirstDate, RightDate) Then Exit Sub
+      End Using
+    End If
+    Dim oIni As OTUtility2016.CIni = OTUtility2016.modUtilityMain.goGlobals.goIni, s As String = frmChartPrint.INI_SECT_CHART_PRINT
+    Dim nBars As Integer = NumBarsDisplayed, dRight As Date = RightDate, bRange As Boolean = bShowDialog AndAlso Not oIni.LoadData(s, frmChartPrint.INI_ITEM_RANGEVIS, True)
+    Try
+      If bRange Then
+        Dim bAbs As Boolean = oIni.LoadData(s, frmChartPrint.INI_ITEM_RANGEABS, False), dBeg As Date = oIni.LoadData(s, frmChartPrint.INI_ITEM_RANGEBEG, FirstDate)
+        RightDate = If(bAbs, oIni.LoadData(s, frmChartPrint.INI_ITEM_RANGEEND, LastBarDate), Date.MaxValue)
+        NumBarsDisplayed = If(bAbs, Enumerable.Range(0, NumBars).Count(Function(i) Chart.DP.Date(i) >= dBeg AndAlso Chart.DP.Date(i) <= RightDate), CInt(oIni.LoadData(s, frmChartPrint.INI_ITEM_RANGELEN, 90)))
       End If
-      AddHandler oDoc.PrintPage, AddressOf PrintPage
-      oDoc.Print()
-    End Using
+      Dim bPCD As Boolean = oIni.LoadData(s, frmChartPrint.INI_ITEM_PRINTPCD, True)
+      Dim nSID As Integer = If(oIni.LoadData(s, frmChartPrint.INI_ITEM_PRINTSID, True) AndAlso moSID IsNot Nothing AndAlso moSID.Visible, moSID.Height, 0)
+      mbPrintColor = oIni.LoadData(s, frmChartPrint.INI_ITEM_PRINTINCOLOR, False)
+      mnPrintPages = If(Not bShowDialog, 1, If(oIni.LoadData(s, frmChartPrint.INI_ITEM_WIDTHOPT, False), 0, Math.Max(1, CInt(oIni.LoadData(s, frmChartPrint.INI_ITEM_WIDTHPGS, 1)))))
+      If Not bPCD AndAlso nSID = 0 Then Exit Sub
+      moPrint = New Bitmap(Picture.Width, If(bPCD, Picture.Height, 0) + nSID)
+      Using g As Graphics = Graphics.FromImage(moPrint)
+        g.Clear(Color.White)
+        If bPCD Then g.DrawImageUnscaled(Picture, 0, 0)
+      End Using
+      If nSID > 0 Then moSID.DrawToBitmap(moPrint, New Rectangle(0, moPrint.Height - nSID, Math.Min(moSID.Width, moPrint.Width), nSID))
+      Using oDoc As New System.Drawing.Printing.PrintDocument With {.PrinterSettings = PrinterSettings, .DocumentName = Symbol}
+        oDoc.DefaultPageSettings.Landscape = True
+        mnPrintPage = 0
+        AddHandler oDoc.PrintPage, AddressOf PrintPage
+        oDoc.Print()
+      End Using
+    Finally
+      If moPrint IsNot Nothing Then moPrint.Dispose()
+      moPrint = Nothing
+      If bRange Then NumBarsDisplayed = nBars : RightDate = dRight
+    End Try
   End Sub
 
+  ' One page: its part of the chart (pages wide; 0 pages: as many as print the chart at its size on screen), in grey
+  ' unless printed in colour. The part is cut out first: Mono's printer drawing scales a part of an image wrongly.
   Private Sub PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
     Dim r As Rectangle = e.MarginBounds
-    Dim f As Single = Math.Min(r.Width / CSng(Math.Max(1, Picture.Width)), r.Height / CSng(Math.Max(1, Picture.Height)))
-    e.Graphics.DrawImage(Picture, r.Left, r.Top, Picture.Width * f, Picture.Height * f)
-    e.HasMorePages = False
+    If mnPrintPages = 0 Then mnPrintPages = Math.Max(1, CInt(Math.Ceiling(moPrint.Width * 100 / moPrint.HorizontalResolution / r.Width)))
+    Dim w As Integer = moPrint.Width \ mnPrintPages
+    Dim f As Single = Math.Min(r.Width / CSng(w), r.Height / CSng(moPrint.Height))
+    Using oPart As New Bitmap(w, moPrint.Height), oAttr As New Imaging.ImageAttributes
+      If Not mbPrintColor Then oAttr.SetColorMatrix(New Imaging.ColorMatrix({New Single() {0.3F, 0.3F, 0.3F, 0, 0}, New Single() {0.59F, 0.59F, 0.59F, 0, 0}, New Single() {0.11F, 0.11F, 0.11F, 0, 0}, New Single() {0, 0, 0, 1, 0}, New Single() {0, 0, 0, 0, 1}}))
+      Using g As Graphics = Graphics.FromImage(oPart)
+        g.DrawImage(moPrint, New Rectangle(0, 0, w, moPrint.Height), mnPrintPage * w, 0, w, moPrint.Height, GraphicsUnit.Pixel, oAttr)
+      End Using
+      e.Graphics.DrawImage(oPart, r.Left, r.Top, w * f, moPrint.Height * f)
+    End Using
+    mnPrintPage += 1
+    e.HasMorePages = mnPrintPage < mnPrintPages
   End Sub
 
   ' The window is closing: the chart lets go of its data.
