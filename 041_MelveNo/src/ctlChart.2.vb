@@ -215,7 +215,11 @@ Partial Public Class ctlChart
   ' unless printed in colour. The part is cut out first: Mono's printer drawing scales a part of an image wrongly.
   Private Sub PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
     Dim r As Rectangle = e.MarginBounds
-    If mnPrintPages = 0 Then mnPrintPages = Math.Max(1, CInt(Math.Ceiling(moPrint.Width * 100 / moPrint.HorizontalResolution / r.Width)))
+    If mnPrintPages = 0 Then
+      Using gScreen As Graphics = CreateGraphics()
+        mnPrintPages = Math.Max(1, CInt(Math.Ceiling(moPrint.Width * 100 / gScreen.DpiX / r.Width)))
+      End Using
+    End If
     Dim w As Integer = moPrint.Width \ mnPrintPages
     Dim f As Single = Math.Min(r.Width / CSng(w), r.Height / CSng(moPrint.Height))
     Using oPart As New Bitmap(w, moPrint.Height), oAttr As New Imaging.ImageAttributes

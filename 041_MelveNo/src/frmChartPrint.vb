@@ -209,7 +209,7 @@ Imports OTUtility2016
 
         goGlobals.goIni.SaveData(INI_SECT_CHART_PRINT, INI_ITEM_RANGEVIS, optVisible.Checked)
         goGlobals.goIni.SaveData(INI_SECT_CHART_PRINT, INI_ITEM_RANGEABS, optAbsolute.Checked)
-        goGlobals.goIni.SaveData(INI_SECT_CHART_PRINT, INI_ITEM_RANGELEN, CInt(txtLength.Text))
+        If IsNumeric(txtLength.Text) Then goGlobals.goIni.SaveData(INI_SECT_CHART_PRINT, INI_ITEM_RANGELEN, CInt(txtLength.Text))
 
         If IsDate(txtBegin.Text) Then
             goGlobals.goIni.SaveData(INI_SECT_CHART_PRINT, _
