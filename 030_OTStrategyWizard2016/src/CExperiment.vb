@@ -255,10 +255,11 @@ Public Class CExperiment
                 oConn.Close()
                 oConn.Dispose()
 
-                ' The period rows are copied from the currently open profile's .otp file.
+                ' The period rows are copied from the currently open profile's .otp file; a profile
+                ' without that table has its data periods in the program's (goVote), which SaveExperiment writes.
                 oConn = New CADOConnection(CADOConnection.FormatDSNJET(AppPath() & "\PROFILES\" & goProfile.Name & ".otp"))
                 oConn.Open()
-                dt = GetDataPeriods(oConn)
+                If oConn.TableExists(PERIOD_TABLE) Then dt = GetDataPeriods(oConn) Else maoPeriods = Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i).Clone()).ToArray()
                 oConn.Close()
                 oConn.Dispose()
 

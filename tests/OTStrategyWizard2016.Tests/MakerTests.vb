@@ -3,6 +3,7 @@ Imports OTStrategyWizard2016
 Imports OTVotingEngine2016
 Imports Xunit
 
+<Collection("The program's globals")>
 Public Class MakerTests
 
     Private ReadOnly msBase As String = "SM" & Guid.NewGuid.ToString("N").Substring(0, 8)

@@ -2,6 +2,7 @@ Imports DrasaDex
 Imports OTStrategyWizard2016
 Imports Xunit
 
+<Collection("The program's globals")>
 Public Class WizardTests
 
     Public Sub New()
@@ -98,6 +99,23 @@ Public Class WizardTests
         oExperiment.InitializeDataTables()
         Assert.True(oExperiment.mdtStatistics.Columns.Contains("Param 1"))
         Assert.DoesNotContain(oExperiment.mdtStatistics.Columns.Cast(Of DataColumn), Function(c) c.ColumnName.Contains("Profit Factor") OrElse c.ColumnName = "Timeframe")
+    End Sub
+
+    ' A profile's data periods are the program's (goVote), not a PeriodSettings table in its file: a new experiment file takes them.
+    <Fact>
+    Public Sub NewExperimentTakesTheProfilesDataPeriods()
+        Dim sName As String = "SW" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim sBase As String = IO.Path.Combine(IO.Path.GetTempPath(), sName)
+        IO.Directory.CreateDirectory(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PROFILES"))
+        OTUtility2016.modUtilityMain.goGlobals = New OTUtility2016.CGlobals With {.goIni = New OTUtility2016.CIni(sBase & ".ini", "INI")}
+        OTUtility2016.modUtilityMain.goGlobals.goIni.SaveData("Strategy Wizard", "ResultsPath", sBase & ".otd")
+        OTUtility2016.modUtilityMain.goProfile = New OTUtility2016.CProfile With {.Name = sName}
+        Dim oVote As New OTVotingEngine2016.CStrategyManager
+        oVote.AddPeriod(New OTUtility2016.CPeriod(enuPeriodicity.enuPeriodWeekly, 1))
+        OTUtility2016.modUtilityMain.goVote = oVote
+        Dim oExperiment As New CExperiment With {.Optimizer = New COptimizerExhaustive}
+        oExperiment.LoadExperiment()
+        Assert.Equal(enuPeriodicity.enuPeriodWeekly, oExperiment.maoPeriods.Single.Periodicity)
     End Sub
 
 End Class
