@@ -284,10 +284,17 @@ Public Class CCoreLib
         End Get
     End Property
 
+    ' A chart activated: the chart toolbars show it
     Public Sub SetupChartControls() Implements IOTProcessCallback.SetupChartControls
+        UpdateChartDate()
     End Sub
 
+    ' The Chart Date toolbar shows the active chart: the range of its bars, its last bar drawn (at its chart date) and that bar's date
     Public Sub UpdateChartDate() Implements IOTProcessCallback.UpdateChartDate
+        If gfrmActiveChart Is Nothing OrElse gfrmActiveChart.Chart.DP Is Nothing OrElse gfrmActiveChart.Chart.DP.NumRec = 0 Then Exit Sub
+        Dim oDP As CNSDPBase = CType(gfrmActiveChart.Chart.DP, CNSDPBase), nRec As Integer = Math.Max(0, oDP.FindRecordByDate(gfrmActiveChart.ChartDate))
+        goToolBars.TB.ChartDateInitialize(oDP.TBO(0), oDP.TBO(oDP.NumRec - 1))
+        goToolBars.TB.ChartDateSetTBO(oDP.TBO(nRec), Format(oDP.Date(nRec), "MM/dd/yyyy"))
     End Sub
 
     Public Sub SetDataValuesWindow(ByVal oChart As INSChart, ByVal dDate As Date) Implements IOTProcessCallback.SetDataValuesWindow

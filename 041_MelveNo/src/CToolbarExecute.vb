@@ -89,7 +89,11 @@ Public Class CToolbarExecute
         goChartBook.Reset()
     End Sub
 
+    ' The Chart Date toolbar's bar: the active chart drawn up to the bar at nTBO (at its end, up to the last bar as bars come)
     Public Sub ChartDateSetTBO(ByVal nTBO As Integer, ByVal bLastBar As Boolean) Implements INSToolbarExecute.ChartDateSetTBO
+        If gfrmActiveChart Is Nothing OrElse gfrmActiveChart.Chart.DP Is Nothing OrElse gfrmActiveChart.Chart.DP.NumRec = 0 Then Exit Sub
+        gfrmActiveChart.ChartDate = If(bLastBar, Date.MaxValue, gfrmActiveChart.Chart.DP.Date(gfrmActiveChart.Chart.DP.FindRecordByTBO(nTBO)))
+        goOTProcessCallback.UpdateChartDate()
     End Sub
     ' The chart toolbars act on the active chart: the date of its last bar, its bars of the last months (-1: all), its number of bars
     Public Sub ChartDateSetDate(ByVal dDate As Date, ByVal nCurrentTBO As Integer, ByVal nMinTBO As Integer, ByVal nMaxTBO As Integer) Implements INSToolbarExecute.ChartDateSetDate
@@ -143,6 +147,7 @@ Public Class CToolbarExecute
         goOTProcessCallback.InitializeTradeScopes(sTradeScope, False, bSymbol)
     End Sub
     Public Sub TradeScopesEditTradeScope() Implements INSToolbarExecute.TradeScopesEditTradeScope
+        If gfrmActiveChart IsNot Nothing Then gfrmActiveChart.Chart.EditTradeScope()
     End Sub
 
     Public Sub SwitchMode(ByVal nMode As enuMode) Implements INSToolbarExecute.SwitchMode
@@ -150,7 +155,15 @@ Public Class CToolbarExecute
         Cmd(enuCommandId.enuModeChange, nMode)
     End Sub
 
+    ' The options of the active chart's template (frmChartOptions saves them on closing), the charts showing it plotted again
     Public Sub ViewChartOptions() Implements INSToolbarExecute.ViewChartOptions
+        If gfrmActiveChart Is Nothing Then Exit Sub
+        Dim oTemplate As CChartTemplate = CType(gfrmActiveChart.Chart.Template, CChartTemplate)
+        Using frm As New frmChartOptions
+            frm.Init(goChartTemplateMgr, oTemplate, AppPath() & INI_DB, CChartTemplateMgr.enuTemplateCategory.enuDefault, goGlobals.Mode)
+            frm.ShowDialog(moMain)
+        End Using
+        oTemplate.Refresh()
     End Sub
     Public Sub ViewFocuslist() Implements INSToolbarExecute.ViewFocuslist
         FLVisible = Not FLVisible

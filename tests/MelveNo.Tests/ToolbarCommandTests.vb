@@ -26,6 +26,62 @@ Public Class ToolbarCommandTests
         goOTProcessCallback.ProcessCommands(True, True)
     End Sub
 
+    ' A quick chart of a symbol of a new profile over three bars (5 to 7 January 2021), the active chart
+    Private Shared Function OpenChart(ByVal sSymbol As String) As frmChart
+        NewProfile()
+        IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), sSymbol & ".csv"), {"Date,Open,High,Low,Close,Volume,OpenInt", "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0", "01/07/2021,11.75,12.5,11,12,1200,0"})
+        goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('" & sSymbol & "', 'US', 'NYSE', 1)")
+        goOTProcessCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, sSymbol, enuProcessRequire.None)
+        goOTProcessCallback.ProcessCommands(True, True)
+        Return StartTests.moMain.MdiChildren.OfType(Of frmChart).First(Function(f) f.Symbol = sSymbol)
+    End Function
+
+    ' The Chart Date toolbar follows the active chart's bars; its bar a step back has the chart drawn up to the bar
+    ' before the last, whose date it shows
+    <Fact>
+    Public Sub ChartDateBarDrawsTheActiveChartUpToItsBar()
+        Dim frm As frmChart = OpenChart("QQD")
+        OTToolbars2016.modMain.goToolBars.Activate("Chart Date", 400)
+        Dim hsc As HScrollBar = CType(ToolbarControl("frmTBChartDate", "hscDate"), HScrollBar)
+        Assert.Equal(2, hsc.Maximum)
+        hsc.Value = 1
+        Assert.Equal(1, frm.Chart.EndRec)
+        Assert.Equal("01/06/2021", ToolbarControl("frmTBChartDate", "cmdDate").Text)
+    End Sub
+
+    ' The Chart Options toolbar's button opens the options of the active chart's template; closed, they are kept in it
+    <Fact>
+    Public Sub ChartOptionsButtonEditsTheActiveChartsTemplate()
+        Dim frm As frmChart = OpenChart("QQO")
+        frm.Chart.Template = New CChartTemplateMgr().GetTemplate("TB" & Guid.NewGuid.ToString("N").Substring(0, 8), True)
+        Dim oTimer As New Timer With {.Interval = 100}
+        AddHandler oTimer.Tick,
+            Sub()
+                Dim oDlg As Form = Application.OpenForms.OfType(Of frmChartOptions).FirstOrDefault()
+                If oDlg Is Nothing Then Exit Sub
+                oTimer.Stop()
+                CType(oDlg.Controls.Find("chkShowStops", True)(0), CheckBox).Checked = True
+                oDlg.Close()
+            End Sub
+        oTimer.Start()
+        OTToolbars2016.modMain.goToolBars.Activate("Chart Options", 400)
+        Raise(ToolbarControl("frmTBChartOptions", "cmdChartOptSmall"), "OnClick", EventArgs.Empty)
+        Assert.True(CType(frm.Chart.Template, CChartTemplate).ShowStops)
+    End Sub
+
+    ' Without a TradeScope licence the TradeScope toolbar's command opens no TradeScope dialog on the active chart
+    <Fact>
+    Public Sub TradeScopeEditStaysUnderItsLicence()
+        OpenChart("QQT")
+        Dim bOpened As Boolean, oTimer As New Timer With {.Interval = 100}
+        AddHandler oTimer.Tick, Sub() If Application.OpenForms.OfType(Of frmTradeScopeSettings).Any() Then bOpened = True : oTimer.Stop() : Application.OpenForms.OfType(Of frmTradeScopeSettings).First().Close()
+        oTimer.Start()
+        OTToolbars2016.modMain.goToolbarExecute.TradeScopesEditTradeScope()
+        Application.DoEvents()
+        oTimer.Stop()
+        Assert.False(bOpened)
+    End Sub
+
     ' In a lab session the button moves the market date to the next bar (a Friday's next is the Monday)
     <Fact>
     Public Sub AdvanceDateButtonMovesTheLabMarketDateABar()
