@@ -40,7 +40,7 @@ Public Class ToolbarCommandTests
     ' before the last, whose date it shows
     <Fact>
     Public Sub ChartDateBarDrawsTheActiveChartUpToItsBar()
-        Dim frm As frmChart = OpenChart("QQD")
+        Dim frm As frmChart = OpenChart("QQC")
         OTToolbars2016.modMain.goToolBars.Activate("Chart Date", 400)
         Dim hsc As HScrollBar = CType(ToolbarControl("frmTBChartDate", "hscDate"), HScrollBar)
         Assert.Equal(2, hsc.Maximum)
