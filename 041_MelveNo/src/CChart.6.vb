@@ -337,9 +337,11 @@ Partial Public Class CChart
     moRTData = Nothing : moAnalyze = Nothing
   End Sub
 
-  ' Builds the plots from the template (bRecalc also re-plots) and draws.
+  ' Takes the template's colours, builds its enabled plots (bRecalc also re-plots) and draws.
   Public Sub ApplyTemplate(ByVal bRecalc As Boolean, ByVal bSave As Boolean, ByVal nUpdate As CChartTemplate.enuTemplateUpdate)
     If moTemplate Is Nothing Then Exit Sub
+    mlColorBackground = moTemplate.ColorBackground : mlColorText = moTemplate.Setting("mnColorText") : mlColorGrid = moTemplate.ColorGrid
+    mlColorBarUp = moTemplate.Setting("mnColorPriceBarEdgeUp") : mlColorBarDown = moTemplate.Setting("mnColorPriceBarEdgeDown") : mlColorVolume = moTemplate.Setting("mnColorVolumeUp")
     For Each oPlot As IOTSystemPlotEx In mcolPlots
       oPlot.Terminate(True)
     Next
@@ -351,6 +353,7 @@ Partial Public Class CChart
     moTemplate.GetPlots(colTemplates)
     For i As Integer = 0 To colTemplates.Count - 1
       Dim oPT As CPlotTemplate = colTemplates(i)
+      If TypeOf oPT.Plottable Is CPlottableBase AndAlso Not CType(oPT.Plottable, CPlottableBase).Enabled Then Continue For
       Dim sName As String = If(oPT.Plottable Is Nothing, oPT.Type.ToString, oPT.Plottable.Name)
       SetupSystemPlot(oPT.Plottable, oPT.ProgID, sName, oPT.Type, sName, oPT.PlotArea)
     Next

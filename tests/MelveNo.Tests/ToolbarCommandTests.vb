@@ -49,7 +49,8 @@ Public Class ToolbarCommandTests
         Assert.Equal("01/06/2021", ToolbarControl("frmTBChartDate", "cmdDate").Text)
     End Sub
 
-    ' The Chart Options toolbar's button opens the options of the active chart's template; closed, they are kept in it
+    ' The Chart Options toolbar's button opens the options of the active chart's template; closed, they are kept in it and
+    ' the chart is drawn in them (the Reversed scheme's black background)
     <Fact>
     Public Sub ChartOptionsButtonEditsTheActiveChartsTemplate()
         Dim frm As frmChart = OpenChart("QQO")
@@ -61,12 +62,14 @@ Public Class ToolbarCommandTests
                 If oDlg Is Nothing Then Exit Sub
                 oTimer.Stop()
                 CType(oDlg.Controls.Find("chkShowStops", True)(0), CheckBox).Checked = True
+                oDlg.Controls.Find("cmbColorScheme", True)(0).Text = CType(oDlg, frmChartOptions).enuChartColorSchemeToString(enuChartColorScheme.enuChartColorSchemeReversed)
                 oDlg.Close()
             End Sub
         oTimer.Start()
         OTToolbars2016.modMain.goToolBars.Activate("Chart Options", 400)
         Raise(ToolbarControl("frmTBChartOptions", "cmdChartOptSmall"), "OnClick", EventArgs.Empty)
         Assert.True(CType(frm.Chart.Template, CChartTemplate).ShowStops)
+        Assert.Equal(Drawing.Color.Black.ToArgb, frm.Controls.OfType(Of ctlChart).First.BackColor.ToArgb)
     End Sub
 
     ' Without a TradeScope licence the TradeScope toolbar's command opens no TradeScope dialog on the active chart
