@@ -11,6 +11,8 @@ Public Class CWalkForward
     ' The last analysis: each focus-list symbol's current signal per strategy ("symbol|strategy")
     Private Shared ReadOnly mcolSignals As New Dictionary(Of String, enuSignals)(StringComparer.OrdinalIgnoreCase)
     Private mdStartBalance As Double
+    ' the lab paper broker's account that a lab session trades in
+    Private Const LAB_ACCOUNT As String = "Lab Account"
 
     ' A command run through the program's queue at once
     Friend Shared Sub RunCommand(ByVal nCommand As enuCommandId, ByVal vParam As Object)
@@ -75,7 +77,7 @@ Public Class CWalkForward
     End Sub
 
     Public Sub ChangeMode(ByVal nMode As enuMode) Implements IOTWalkForward.ChangeMode
-        RunCommand(enuCommandId.enuModeChange, nMode)
+        RunCommand(enuCommandId.enuModeChangeProgramatically, nMode)
     End Sub
 
     Public Sub CloseProfile() Implements IOTWalkForward.CloseProfile
@@ -189,6 +191,7 @@ Public Class CWalkForward
     Public Sub SetModeLab(ByVal dMarketdate As Date, ByVal dStartBal As Double) Implements IOTWalkForward.SetModeLab
         ChangeMode(enuMode.LAB_MODE)
         mdStartBalance = dStartBal
+        goBrokerManager.LabControl.StartLabSession(LAB_ACCOUNT, dMarketdate, dStartBal)
         goGlobals.LabMarketDate = dMarketdate
         goGlobals.LabModeBegin = True
         Analyze()

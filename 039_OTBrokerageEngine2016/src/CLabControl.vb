@@ -19,8 +19,11 @@ Public Class CLabControl
 	Public Sub Dispose() Implements IDisposable.Dispose
 	End Sub
 
+	' A new session: the lab client's account opened afresh (the earlier session's records dropped) with the starting capital at the start date
 	Public Sub StartLabSession(ByVal sAccountName As String, ByVal dStartDate As Date, ByVal dStartingCapital As Double) Implements ILabControl.StartLabSession
-		Throw New NotSupportedException()
+		Dim sError As String = ""
+		Client.DeleteAccount(sAccountName, sError)
+		Client.AddAccount(sAccountName, sAccountName, dStartingCapital, Nothing, 1, True, dStartDate, sError)
 	End Sub
 	Public Sub ContinueLabSession() Implements ILabControl.ContinueLabSession
 		Throw New NotSupportedException()

@@ -29,12 +29,18 @@ Public Class CCoreLib
                 goChartBook.SaveBook()
                 moMain.CloseVB6()
                 Application.Exit()
-            Case enuCommandId.enuModeChange
+            Case enuCommandId.enuModeChange, enuCommandId.enuModeChangeProgramatically
+                ' Lab picked by the user (menu, mode bar) asks for its session first; the walk-forward engine's lab start
+                ' changes the mode programmatically and asks nothing
+                If nCommand = enuCommandId.enuModeChange AndAlso CType(vParam, enuMode) = enuMode.LAB_MODE Then StartLab() : Exit Sub
                 ' The operating mode: menus checked, toolbars of that mode shown
                 goGlobals.Mode = CType(vParam, enuMode)
                 moMain.SetMenuCheckBoxes(goGlobals.Mode)
                 goToolBars.Mode = goGlobals.Mode
                 If goGlobals.Mode = enuMode.HOT_STRATEGY_FINDER_MODE Then ShowHotStrategyFinder()
+                ' Auto mode: the timer window counts down to its event; it closes when another mode is picked
+                If goGlobals.Mode = enuMode.AUTO_MODE AndAlso mfrmAutoTimer Is Nothing Then mfrmAutoTimer = New frmAutoTimer : mfrmAutoTimer.ShowForm() : SetAutoModeTarget() : mfrmAutoTimer.EnableTimer(True)
+                If goGlobals.Mode <> enuMode.AUTO_MODE AndAlso mfrmAutoTimer IsNot Nothing Then mfrmAutoTimer.CloseForm()
                 ' Simulation mode: the portfolio simulation over the client area, on the open profile's symbols, strategies and data periods
                 If goSimulation IsNot Nothing Then goSimulation.Hide() : goSimulation = Nothing
                 If goGlobals.Mode = enuMode.SIMULATION_MODE AndAlso goProfile IsNot Nothing Then
@@ -70,6 +76,21 @@ Public Class CCoreLib
             Case enuCommandId.enuMDI_ViewBrokerageSettings
                 goBrokerManager.EditSettings()
         End Select
+    End Sub
+
+    ' Mode > Lab: a lab session under way goes on (frmLabModeContinue), else a new one starts at the date and with the
+    ' balance asked (frmLabmodeBegin) through the walk-forward engine's lab start, the charts drawn up to that date.
+    ' Cancel keeps the mode as it was.
+    Private Sub StartLab()
+        Dim bContinue As Boolean, dDate As Date = goGlobals.OT_Now().Date, dBalance As Double = 100000
+        If goGlobals.LabModeBegin AndAlso Not New frmLabModeContinue().ContinueSession(bContinue) Then Exit Sub
+        If bContinue Then
+            RunCommand(enuCommandId.enuModeChangeProgramatically, enuMode.LAB_MODE)
+        ElseIf New frmLabmodeBegin().GetLabmodeOptions(dDate, dBalance) Then
+            DrasaDex.modMain.goOTWalkForward.SetModeLab(dDate, dBalance)
+            goToolBars.TB.AdvanceDateSetDate(Format(dDate, "MM/dd/yyyy"))
+            For Each frm As frmChart In moMain.MdiChildren.OfType(Of frmChart)() : frm.ChartDate = dDate : Next
+        End If
     End Sub
 
     ' Strategy Finder mode: the hot strategy finder over the open profile, its curves on a chart of their own (over the
@@ -413,10 +434,31 @@ Public Class CCoreLib
         End Set
     End Property
 
-    Public Sub AutoModeTimerTick() Implements IOTProcessCallback.AutoModeTimerTick
+    ' Auto mode's event: the close of the main period's trading day (today's when still to come, else the next trading
+    ' day's), when the day's bar is complete
+    Private mfrmAutoTimer As frmAutoTimer, mdAutoModeTarget As Date
+    Private Sub SetAutoModeTarget()
+        Dim oTP As INSTradePeriodPC = goTradePeriodMgr.DefaultTP(goGlobals.MainPeriodicity, goGlobals.MainCompression)
+        mdAutoModeTarget = oTP.MakeCloseDate(Now)
+        If mdAutoModeTarget <= Now Then mdAutoModeTarget = oTP.MakeCloseDate(oTP.NextTradeDate(Now))
+        mfrmAutoTimer.SetTargetTime(mdAutoModeTarget)
+        mfrmAutoTimer.TimerStatus = TL("Waiting")
     End Sub
 
+    ' Each tick shows the time; once the event's time has come the usual to-do runs (data brought up to date, the
+    ' focus list analysed) and the next event is set
+    Public Sub AutoModeTimerTick() Implements IOTProcessCallback.AutoModeTimerTick
+        mfrmAutoTimer.SetCurrentTime(Now)
+        If Now < mdAutoModeTarget Then Exit Sub
+        mfrmAutoTimer.EnableTimer(False) : mfrmAutoTimer.TimerStatus = TL("Running")
+        DrasaDex.modMain.goOTWalkForward.RunToDoDefault(True)
+        SetAutoModeTarget() : mfrmAutoTimer.EnableTimer(True)
+    End Sub
+
+    ' The timer window closed (Cancel): auto mode ends, back to Real
     Public Sub AutoModeTimerFormClosed() Implements IOTProcessCallback.AutoModeTimerFormClosed
+        mfrmAutoTimer = Nothing
+        If goGlobals.Mode = enuMode.AUTO_MODE Then RunCommand(enuCommandId.enuModeChange, enuMode.REAL_MODE)
     End Sub
 
     Public Function Edition(ByVal bLong As Boolean) As String Implements IOTProcessCallback.Edition
