@@ -63,12 +63,27 @@ Public Class StartTests
         Assert.True(sbStatus.Visible AndAlso sbStatus.Items.Count >= 1)
     End Sub
 
-    ' Mode > Lab goes through the command queue that the running timer works off
+    ' Mode > Lab goes through the command queue that the running timer works off: the lab starts at the date and with the
+    ' balance its dialog asks (the lab broker's account opened with it)
     <Fact>
     Public Sub B_ModeLabSwitchesTheModeThroughTheCommandQueue()
-        Click("mnuModeLab")
-        Assert.True(WaitFor(Function() OTUtility2016.modUtilityMain.goGlobals.Mode = enuMode.LAB_MODE))
-        Assert.True(Member(Of ToolStripMenuItem)("mnuModeLab").Checked)
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = "frmLabmodeBegin" AndAlso f.Visible)
+                                 If frm Is Nothing Then Exit Sub
+                                 frm.Controls("txtLabMarketDate").Text = "01/08/2021" : frm.Controls("txtBalance").Text = "25000"
+                                 CType(frm.Controls("cmdOK"), Button).PerformClick()
+                             End Sub
+        tmr.Start()
+        Try
+            Click("mnuModeLab")
+            Assert.True(WaitFor(Function() OTUtility2016.modUtilityMain.goGlobals.Mode = enuMode.LAB_MODE))
+            Assert.True(Member(Of ToolStripMenuItem)("mnuModeLab").Checked)
+            Assert.Equal(#1/8/2021#, OTUtility2016.modUtilityMain.goGlobals.LabMarketDate)
+            Assert.Equal(25000.0, OTUtility2016.modUtilityMain.goBrokerManager.LabControl.Client.DefaultAccount.OpeningBalance)
+        Finally
+            tmr.Dispose() : OTUtility2016.modUtilityMain.goGlobals.LabModeBegin = False
+        End Try
     End Sub
 
     <Fact>
