@@ -199,4 +199,44 @@ Public Class MenuTests
         Assert.Equal(enuGraphType.enuGraphTypeSupport, CType(oGraph.GetProperties(-9996), enuGraphType))
     End Sub
 
+    ' Mode > Lab: Cancel in the lab's start dialog keeps the mode as it was
+    <Fact>
+    Public Sub CancelInTheLabStartDialogKeepsTheMode()
+        SwitchMode(enuMode.REAL_MODE)
+        Dim bShown As Boolean
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 If OpenForm("frmLabmodeBegin") Is Nothing Then Exit Sub
+                                 bShown = True
+                                 CType(OpenForm("frmLabmodeBegin").Controls("cmdCancel"), Button).PerformClick()
+                             End Sub
+        tmr.Start()
+        Member(Of ToolStripMenuItem)("mnuModeLab").PerformClick()
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        tmr.Dispose()
+        Assert.True(bShown)
+        Assert.Equal(enuMode.REAL_MODE, OTUtility2016.modUtilityMain.goGlobals.Mode)
+    End Sub
+
+    ' Mode > Auto: once the timer window's event time has come its tick runs the usual to-do (the charts' data read
+    ' again: a bar added to the file shows); closing the window goes back to Real
+    <Fact>
+    Public Sub AutoModeTimerRunsTheToDoWhenItsTimeHasCome_AndClosingItLeavesAutoMode()
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, "A" & Guid.NewGuid.ToString("N").Substring(0, 8), enuProcessRequire.None)
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        Dim sFile As String = IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQA.csv")
+        IO.File.WriteAllLines(sFile, {"Date,Open,High,Low,Close,Volume,OpenInt", "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0"})
+        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('QQA', 'US', 'NYSE', 1)")
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, "QQA", enuProcessRequire.None)
+        Member(Of ToolStripMenuItem)("mnuModeAuto").PerformClick()
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        Dim frmTimer As frmAutoTimer = CType(OpenForm("frmAutoTimer"), frmAutoTimer)
+        IO.File.AppendAllLines(sFile, {"01/07/2021,11.75,12.5,11,12,1200,0"})
+        OTUtility2016.modUtilityMain.goOTProcessCallback.GetType().GetField("mdAutoModeTarget", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(OTUtility2016.modUtilityMain.goOTProcessCallback, Now.AddMinutes(-1))
+        Raise(GetType(frmAutoTimer).GetProperty("tmrAuto", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frmTimer), "OnTick", EventArgs.Empty)
+        Assert.Equal(3, StartTests.moMain.MdiChildren.OfType(Of frmChart).First(Function(f) f.Symbol = "QQA").Chart.DP.NumRec)
+        frmTimer.Close()
+        Assert.Equal(enuMode.REAL_MODE, OTUtility2016.modUtilityMain.goGlobals.Mode)
+    End Sub
+
 End Class
