@@ -17,9 +17,22 @@ Public Class CEquity
 
     Public ReadOnly SimulationMethods As New List(Of CSimulationMethodBase)
 
+    ' Holds the simulation methods the loaded libraries (the plug-ins) offer, until LoadEquityParameters reads a
+    ' portfolio's own.
     Public Sub New(ByVal oDB As dao.Database)
         moDB = oDB
+        For Each t As Type In AppDomain.CurrentDomain.GetAssemblies.SelectMany(AddressOf ExportedTypes).Where(Function(x) x.IsSubclassOf(GetType(CSimulationMethodBase)) AndAlso Not x.IsAbstract AndAlso x.GetConstructor(Type.EmptyTypes) IsNot Nothing)
+            SimulationMethods.Add(Activator.CreateInstance(t))
+        Next
     End Sub
+
+    Private Shared Function ExportedTypes(ByVal oAssembly As Assembly) As Type()
+        Try
+            Return If(oAssembly.IsDynamic, Type.EmptyTypes, oAssembly.GetExportedTypes)
+        Catch ex As Exception
+            Return Type.EmptyTypes
+        End Try
+    End Function
 
     Private Shared Function IniFields(ByVal t As Type) As IEnumerable(Of FieldInfo)
         Return t.GetFields.Where(Function(f) f.FieldType.IsPrimitive OrElse f.FieldType.IsEnum OrElse f.FieldType Is GetType(String) OrElse f.FieldType Is GetType(Date))
@@ -106,7 +119,7 @@ Public Class CEquity
             Dim dQty As Double = o.dblQuantity
             Dim tSym As tSymbol
             Dim oDP As CNSDPBase = Nothing
-            If oDPManager IsNot Nothing Then oDP = TryCast(oDPManager.GetDPEx(o.sSymbol, "", "", 0, tSym, oParams.nBasePeriodicity, oParams.nBaseCompression, False), CNSDPBase)
+            If oDPManager IsNot Nothing Then oDP = TryCast(oDPManager.GetDPEx(o.sSymbol, "", "", goProfile.SymbolTypeEnum, tSym, oParams.nBasePeriodicity, oParams.nBaseCompression, False), CNSDPBase)
             If oDP IsNot Nothing Then
                 dQty = oMethod.CalculateInvestment(oDP, oParams, oRun, New CEquityOrder() {New CEquityOrder With {.dDate = o.dEntryDate}}, 0, aoAll)
                 If oMethod.PositionUnit = enuPositionUnit.enuDollars AndAlso o.dblEntryPrice <> 0 Then dQty /= o.dblEntryPrice

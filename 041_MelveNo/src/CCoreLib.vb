@@ -43,12 +43,12 @@ Public Class CCoreLib
                 If goGlobals.Mode <> enuMode.AUTO_MODE AndAlso mfrmAutoTimer IsNot Nothing Then mfrmAutoTimer.CloseForm()
                 ' Simulation mode: the portfolio simulation over the client area, on the open profile's symbols, strategies and data periods
                 If goSimulation IsNot Nothing Then goSimulation.Hide() : goSimulation = Nothing
-                If goGlobals.Mode = enuMode.SIMULATION_MODE AndAlso goProfile IsNot Nothing Then
+                If goGlobals.Mode = enuMode.SIMULATION_MODE AndAlso goProfile IsNot Nothing AndAlso goVote.NumPeriods > 0 Then
                     Dim atSymbols() As tSymbol = Nothing
                     goProfile.GetProfileListSymbols("", atSymbols)
                     goSimulation = New CPortfolioSimulation
                     goSimulation.Initialize(goProfile.ProfileDatabase, goProfile.Name, New String() {}, Enumerable.Range(0, goVote.NumStrategies).Select(Function(i) goVote.Strategy(i)).ToArray(), If(goGlobals.goOmniScans.GetOmniScansLists(False), New List(Of IOmniScansList)).Select(Function(o) o.Name).ToArray(), atSymbols,
-                        Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i)).ToArray(), ZalneVo.modNSDataMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, moMain.Handle,
+                        Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i)).ToArray(), ZalneVo.modNSDataMain.goDPMgr, New OTControl2016.CCTRLSignalWatch, Enumerable.Range(0, goSimulation.NumSimulationMethods() + 1).Select(Function(n) ProfileChart()).ToArray(), Nothing, Nothing, moMain.Handle,
                         CInt(goToolBars.ClientAreaLeft), CInt(goToolBars.ClientAreaTop), CInt(goToolBars.ClientAreaRight - goToolBars.ClientAreaLeft), CInt(goToolBars.ClientAreaBottom - goToolBars.ClientAreaTop), False)
                     moMain.tmrSimulationModeInterval = 250 : moMain.tmrSimulationModeEnabled = True
                 End If
@@ -98,13 +98,19 @@ Public Class CCoreLib
     Private moHotStrategyFinder As CHotStrategyFinder
     Private Sub ShowHotStrategyFinder()
         If goProfile Is Nothing OrElse goVote.NumPeriods = 0 Then Exit Sub
-        Dim oChart As IOTGraph = New ctlChart().Chart, anSettings() As Byte = Nothing, hWnd As IntPtr
-        Dim oDP As New OTVotingEngine2016.CDP, oPeriod As CPeriod = goVote.Period(0)
-        oDP.Initialize(goProfile.Name, "", "", goProfile.SymbolTypeEnum, 0.01, oPeriod, goTradePeriodMgr.DefaultTP(oPeriod.BasePeriodicity, oPeriod.BaseCompression), Nothing, Nothing, Nothing)
-        CType(oChart, CChart).SetData(oDP)
+        Dim oChart As IOTGraph = ProfileChart(), anSettings() As Byte = Nothing, hWnd As IntPtr
         moHotStrategyFinder = New CHotStrategyFinder
         moHotStrategyFinder.Initialize(ProfilesFolder(), goProfile.Name, New OTControl2016.CCTRLSignalWatch, New CUtility, oChart, anSettings, Me, moMain.Handle, 0, 0, moMain.ClientSize.Width, moMain.ClientSize.Height, hWnd)
     End Sub
+
+    ' A chart of the finder's or the simulation's own, over the trade days of the profile's first period
+    Private Function ProfileChart() As IOTGraph
+        Dim oChart As IOTGraph = New ctlChart().Chart
+        Dim oDP As New OTVotingEngine2016.CDP, oPeriod As CPeriod = goVote.Period(0)
+        oDP.Initialize(goProfile.Name, "", "", goProfile.SymbolTypeEnum, 0.01, oPeriod, goTradePeriodMgr.DefaultTP(oPeriod.BasePeriodicity, oPeriod.BaseCompression), Nothing, Nothing, Nothing)
+        CType(oChart, CChart).SetData(oDP)
+        Return oChart
+    End Function
 
     ' The finder's results changed: its summary picture is drawn again
     Public Sub MyCallback(ByVal nID As Integer) Implements INSGenericCallback.MyCallback

@@ -57,6 +57,11 @@ Partial Friend Class frmPortfolioSimulation
         Dim oIni As New CIni(msIniPath, "Ini")
         moParameters = moEquity.LoadEquityParameters(oIni, "EquityParameters", mdtMethods)
         oIni.Dispose()
+        ' A portfolio that names no simulation method yet takes those the libraries offer (saved with its next run).
+        If mdtMethods.Rows.Count = 0 Then
+            moEquity.SimulationMethods.AddRange(New CEquity(ResultsDB).SimulationMethods)
+            moEquity.SimulationMethods.ForEach(Sub(o) mdtMethods.Rows.Add(o.GetType.FullName, o.Enabled, ""))
+        End If
         mdtSimulationParameters = New DataTable("SimulationParameters")
         For Each sColumn As String In {"Name", "Parameter"}
             mdtSimulationParameters.Columns.Add(sColumn, GetType(String))
@@ -152,9 +157,9 @@ Partial Friend Class frmPortfolioSimulation
         If Not bSilent Then ViewStatistics(False)
     End Function
 
-    ' The active method's statistics in the statistics box (the selected summary row on the summary tab).
+    ' The active method's statistics in the statistics box (the selected summary row on the summary tab, else its first).
     Friend Sub ViewStatistics(ByVal bSilent As Boolean)
-        Dim n As Integer = If(tabsMain.SelectedIndex = 0 AndAlso tdbSummary.SelectedRows.Count > 0, GetSelectedMethod(tdbSummary.SelectedRows(0)), ActiveMethod())
+        Dim n As Integer = If(tabsMain.SelectedIndex > 0, ActiveMethod(), If(tdbSummary.SelectedRows.Count > 0, GetSelectedMethod(tdbSummary.SelectedRows(0)), 0))
         If maoStats Is Nothing OrElse n >= maoStats.Length OrElse maoStats(n) Is Nothing Then
             lblStatistics.Text = TL("No Results")
             If Not bSilent Then MsgBox(TL("Please run analysis again"), MsgBoxStyle.Exclamation, TL("No Results"))
@@ -184,6 +189,11 @@ Partial Friend Class frmPortfolioSimulation
             oForm.Controls.Add(New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .DataSource = dt, .AllowUserToAddRows = False})
             oForm.ShowDialog(Me)
         End Using
+    End Sub
+
+    ' The statistics box shows the last run's statistics (or that there are none) in place of its placeholder text.
+    Private Sub frmPortfolioSimulation_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+        ViewStatistics(True)
     End Sub
 
     Private Sub cmdRunAnalysis_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdRunAnalysis.Click

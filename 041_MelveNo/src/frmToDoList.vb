@@ -81,6 +81,7 @@ Public Class frmToDoList
     End Sub
 
     Private Sub cmdRun_Click(ByVal sender As Object, ByVal e As EventArgs)
+        goProfile.EnableDataForReports = chkSaveData.Checked
         DrasaDex.modMain.goOTWalkForward.RunToDo(False, chkUpdatePortfolio.Checked, False, chkDownloadData.Checked, False, False, chkAnalyze.Checked, False, False, chkTrain.Checked, False, chkPortfolioSimulation.Checked, True)
     End Sub
 

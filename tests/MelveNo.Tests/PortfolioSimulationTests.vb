@@ -56,6 +56,18 @@ Public Class PortfolioSimulationTests
         rs.Update()
     End Sub
 
+    ' A chart over 60 daily bars of 2015, the simulation's days
+    Private Shared Function BarsChart() As IOTGraph
+        Dim ad(59) As Date, af(59) As Single
+        For i As Integer = 0 To 59 : ad(i) = #1/5/2015#.AddDays(i) : af(i) = 100 : Next
+        Dim oBars As New OTVotingEngine2016.CDP
+        oBars.Initialize("ABC", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, 0.01, New CPeriod(enuPeriodicity.enuPeriodDaily, 1), Nothing, Nothing, Nothing, Nothing)
+        oBars.SetPriceArr(60, af, af, af, af, af, ad, Nothing)
+        Dim oCtl As New ctlChart
+        oCtl.Chart.SetData(oBars)
+        Return oCtl.Chart
+    End Function
+
     ' A portfolio simulation of a profile's trades from 10,000: the back test's long gain (+100) and short loss
     ' (-60) make its equity, the 2016 trade outside the back test does not; the drawdown is the loss off the peak.
     <Fact>
@@ -79,15 +91,8 @@ Public Class PortfolioSimulationTests
         Call New CEquity(oDB).SaveEquityParameters(oIni, "EquityParameters", oParameters, dtMethods)
         oIni.Dispose()
 
-        Dim ad(59) As Date, af(59) As Single
-        For i As Integer = 0 To 59 : ad(i) = #1/5/2015#.AddDays(i) : af(i) = 100 : Next
-        Dim oBars As New OTVotingEngine2016.CDP
-        oBars.Initialize("ABC", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, 0.01, New CPeriod(enuPeriodicity.enuPeriodDaily, 1), Nothing, Nothing, Nothing, Nothing)
-        oBars.SetPriceArr(60, af, af, af, af, af, ad, Nothing)
-        Dim oCtl As New ctlChart
-        oCtl.Chart.SetData(oBars)
-
-        Dim aoChart() As IOTGraph = {oCtl.Chart, oCtl.Chart}
+        Dim oChart As IOTGraph = BarsChart()
+        Dim aoChart() As IOTGraph = {oChart, oChart}
         Dim aoPeriods() As CPeriod = {New CPeriod(enuPeriodicity.enuPeriodDaily, 1)}
         Dim oSignalWatch As IOTSignalWatch = CType(New BackTest2015(GetType(IOTSignalWatch)).GetTransparentProxy(), IOTSignalWatch)
         Assert.True(New CPortfolioSimulation().RunAnalysis(sPortfolio, sProfile, Nothing, oSignalWatch, aoChart, aoPeriods, Nothing))
@@ -102,6 +107,42 @@ Public Class PortfolioSimulationTests
         Assert.Equal(40.0, aoStats(0).dblNetProfit, 6)
         Assert.Equal(10040.0, aoPlots(0).dCurrentEquity, 6)
         Assert.Equal(CSng(60 / 10100), aoStats(0).fMaxDrawDownPercent, 5)
+    End Sub
+
+    ' The simulation window over a portfolio that names no simulation method yet (charts one a method the libraries
+    ' offer and one for all trades, as the main window hands them) runs those methods: Keep Trade Size makes the
+    ' back test's two trades.
+    <Fact>
+    Public Sub NewPortfolioRunsTheMethodsOffered()
+        Dim sProfile As String = "PS" & Guid.NewGuid.ToString("N")
+        Call New CUtility().InitializeResults(sProfile)
+        Dim oDB As dao.Database = goDBResults()
+        oDB.Execute("CREATE TABLE [Orders_All Strategies] ([Symbol] TEXT(20), [TradeType] SHORT, [EntryDate] DATETIME, [EntryPrice] DOUBLE, [ExitDate] DATETIME, [ExitPrice] DOUBLE, [Quantity] DOUBLE, [Commission] DOUBLE, [Periodicity] SHORT, [Compression] SHORT)")
+        Dim rs As dao.Recordset = oDB.OpenRecordset("SELECT * FROM [Orders_All Strategies]", dao.RecordsetTypeEnum.dbOpenDynaset)
+        AddTrade(rs, enuTradeTypes.enuLongs, #2/2/2015#, 100, #2/20/2015#, 110)
+        AddTrade(rs, enuTradeTypes.enuShorts, #3/2/2015#, 120, #3/10/2015#, 126)
+        rs.Close()
+        Dim sPortfolio As String = IO.Path.Combine(IO.Path.GetTempPath(), sProfile & ".otp")
+        Dim oIni As New CIni(sPortfolio, "Ini")
+        Call New CEquity(oDB).SaveEquityParameters(oIni, "EquityParameters", New CEquityParameters With {.nPeriodicity = enuPeriodicity.enuPeriodDaily, .nCompression = 1, .dblStartingBalance = 10000, .nLeverage = 1}, Nothing)
+        oIni.Dispose()
+
+        GetType(ctlChart).Assembly.GetType("MelveNo.modMain").GetField("goSecurity", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).SetValue(Nothing, New CSecurity)
+        Dim oSimulation As New CPortfolioSimulation
+        Dim aoChart() As IOTGraph = Enumerable.Range(0, oSimulation.NumSimulationMethods() + 1).Select(Function(n) BarsChart()).ToArray
+        oSimulation.Initialize(sPortfolio, sProfile, New String() {}, New String() {}, New String() {}, New tSymbol() {}, New CPeriod() {New CPeriod(enuPeriodicity.enuPeriodDaily, 1)}, Nothing,
+                               CType(New BackTest2015(GetType(IOTSignalWatch)).GetTransparentProxy(), IOTSignalWatch), aoChart, Nothing, Nothing, IntPtr.Zero, 0, 0, 800, 600, False)
+        Dim oForm As Object = GetType(CPortfolioSimulation).GetProperty("GetForm", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(oSimulation)
+        Assert.True(CBool(oForm.GetType.GetMethod("RunAnalysis", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oForm, New Object() {True, False})))
+        oSimulation.Hide()
+
+        Dim oEquity As New CEquity(oDB)
+        oIni = New CIni(sPortfolio, "Ini")
+        oEquity.LoadEquityParameters(oIni, "EquityParameters", Nothing)
+        oIni.Dispose()
+        Dim aoPlots() As CEquityRunDetails = Nothing, aoStats() As CEquityStatistics = Nothing
+        oEquity.LoadEquityResults(oDB, oEquity.SimulationMethods, aoPlots, aoStats)
+        Assert.Equal(2, aoStats(oEquity.SimulationMethods.FindIndex(Function(o) TypeOf o Is KeepTradeSize)).nNumberOfTrades)
     End Sub
 
 End Class
