@@ -5,6 +5,7 @@ Imports System.IO
 ' The voted signals of a strategy set on one symbol (see INSVotingSignals); the children hold each
 ' strategy's own. Orders are saved to the results database's Orders_<strategy> table when Database is set.
 Public Class CVotingSignalsBase
+    Inherits CVoteLineBase
     Implements INSVotingSignals
 
     Private Class CPeriodSignals
