@@ -243,6 +243,8 @@ Friend Class frmTBChartBook
             mbUser = False
         End Try
 
+        ' The first page added to an empty strip becomes selected, which is not a user's click.
+        mbUser = True
         While tabHorizontal.TabPages.Count < nNumTabs
             oTab = New System.Windows.Forms.TabPage
             oTab.Text = ""
@@ -251,6 +253,7 @@ Friend Class frmTBChartBook
             oTab.Text = ""
             tabVertical.TabPages.Add(oTab)
         End While
+        mbUser = False
         CurrentTab = nNumTabs
 
         ' Tab count changes the needed height and font size of the vertical layout.
