@@ -32,10 +32,10 @@ Public Class BookReplotTests
         For i As Integer = 0 To 39
             asLines.Add(String.Format("{0:MM/dd/yyyy},{1},{1},{1},{1},1000,0", #1/5/2015#.AddDays(i), 30 - Math.Abs(20 - i)))
         Next
-        IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQR.csv"), asLines)
-        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('QQR', 'US', 'NYSE', 1)")
-        Run(enuCommandId.enuFL_SetQuickChart, "QQR")
-        Chart("QQR").Chart.ChartMenuClick("mnuAddIndicator", "Simple Moving Average")
+        IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QZR.csv"), asLines)
+        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('QZR', 'US', 'NYSE', 1)")
+        Run(enuCommandId.enuFL_SetQuickChart, "QZR")
+        Chart("QZR").Chart.ChartMenuClick("mnuAddIndicator", "Simple Moving Average")
         Dim oBlock As New OTVotingEngine2016.CSystemBlock With {.Name = "Dual SMA", .UniqueID = "A", .ProgId = "OTTurtle2016.CTurtleDualSMA"}
         oBlock.Parameters.AddRange({2, 4})
         Dim oStrategy As New OTVotingEngine2016.CStrategyMain With {.Name = "Dual SMA " & sName, .Threshold = 1}
@@ -43,7 +43,7 @@ Public Class BookReplotTests
         CType(OTUtility2016.modUtilityMain.goVote, OTVotingEngine2016.CStrategyManager).AddStrategy(oStrategy)
         OTUtility2016.modUtilityMain.goVote.BestStrategy = oStrategy.Name
         DrasaDex.modMain.goOTWalkForward.RunToDo(False, False, False, False, False, False, True, False, False, False, False, False, True)
-        Dim oPlot As IOTSystemPlotEx = Chart("QQR").Chart.Plots.Single(Function(p) p.Name = "Simple Moving Average")
+        Dim oPlot As IOTSystemPlotEx = Chart("QZR").Chart.Plots.Single(Function(p) p.Name = "Simple Moving Average")
         Assert.NotEmpty(CType(oPlot, CSystemPlotBase).Items)
     End Sub
 
