@@ -578,6 +578,8 @@ Partial Public Class CChart
   Private Sub IOTAnalyzeNotify_NotifyChange(ByVal oAnalyze As IAnalyze, ByVal nChange As IOTAnalyzeNotify.enuAnalysisChangedType, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) Implements IOTAnalyzeNotify.NotifyChange
     ReplotAll()
     Draw()
+    ' The signals strip below the chart lists the strategies and the best one's vote again.
+    If moPicture IsNot Nothing AndAlso moPicture.oSID.Parent IsNot Nothing Then moPicture.oSID.ListStrategies(moDP, mnNumBarsDisplayed)
   End Sub
 
   Private Sub IOTAnalyzeNotify_NotifyChangeDSS(ByVal oAnalyze As IAnalyze, ByVal nChange As IOTAnalyzeNotify.enuAnalysisChangedType, ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) Implements IOTAnalyzeNotify.NotifyChangeDSS

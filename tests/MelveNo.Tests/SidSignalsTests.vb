@@ -1,0 +1,46 @@
+Imports System.Windows.Forms
+Imports DrasaDex
+Imports Xunit
+
+' The signals strip below a chart of the running program after an analysis. In the chart book tests' collection
+' (after the tests that want no program's window open).
+<Collection("Book.MenuTests")>
+Public Class SidSignalsTests
+
+    Public Sub New()
+        If StartTests.moMain Is Nothing Then StartTests.moMain = MelveNo.modStart.StartProgram()
+    End Sub
+
+    Private Shared Sub Run(ByVal nCommand As enuCommandId, ByVal vParam As Object)
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(nCommand, vParam, enuProcessRequire.None)
+        OTUtility2016.modUtilityMain.goOTProcessCallback.ProcessCommands(True, True)
+        Application.DoEvents()
+    End Sub
+
+    ' A strategy made while a chart is open, then the To Do list's analysis: the chart's strip lists the strategy and
+    ' shows its voted signals.
+    <Fact>
+    Public Sub AnalysisRunListsTheNewStrategysSignalsBelowTheOpenChart()
+        Dim sName As String = "S" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Run(enuCommandId.enuNewProfile, sName)
+        Dim asLines As New List(Of String) From {"Date,Open,High,Low,Close,Volume,OpenInt"}
+        For i As Integer = 0 To 39
+            asLines.Add(String.Format("{0:MM/dd/yyyy},{1},{1},{1},{1},1000,0", #1/5/2015#.AddDays(i), 30 - Math.Abs(20 - i)))
+        Next
+        IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QZS.csv"), asLines)
+        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('QZS', 'US', 'NYSE', 1)")
+        Run(enuCommandId.enuFL_SetQuickChart, "QZS")
+        Dim oBlock As New OTVotingEngine2016.CSystemBlock With {.Name = "Dual SMA", .UniqueID = "A", .ProgId = "OTTurtle2016.CTurtleDualSMA"}
+        oBlock.Parameters.AddRange({2, 4})
+        Dim oStrategy As New OTVotingEngine2016.CStrategyMain With {.Name = "Dual SMA " & sName, .Threshold = 1}
+        oStrategy.GetVotingTree().AddChild(New OTVotingEngine2016.CVotingTree(oBlock))
+        CType(OTUtility2016.modUtilityMain.goVote, OTVotingEngine2016.CStrategyManager).AddStrategy(oStrategy)
+        OTUtility2016.modUtilityMain.goVote.BestStrategy = oStrategy.Name
+        DrasaDex.modMain.goOTWalkForward.RunToDo(False, False, False, False, False, False, True, False, False, False, False, False, True)
+        Dim oSID As MelveNo.ctlSID = StartTests.moMain.MdiChildren.OfType(Of MelveNo.frmChart).First(Function(f) f.Symbol = "QZS" AndAlso f.Visible).oSID
+        Assert.Equal(1, oSID.ItemCount)
+        Assert.Equal(oStrategy.Name, CType(oSID.Controls(0), TreeView).Nodes(0).Text)
+        Assert.NotEqual(-11, oSID.CurrentMaskSignal())
+    End Sub
+
+End Class
