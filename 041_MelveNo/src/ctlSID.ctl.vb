@@ -2184,6 +2184,8 @@ BlocksSignal_exit:
         mtRect.Right = tSig.Right
         ' Draw signals
         DrawOrderSignals(tSig, mlNumSignals, malSignals, mlNumOrders, matOrderRecs, malTBO, mbHaveOrders, moDP.Periodicity, moDP.Compression, mbShowReinforcedSig, False, mlRightTBO, mfNumDays)
+        ' Signals without order records are drawn as DrawItemSignals draws them, in the window just set.
+        If mlNumOrders = 0 Then DrawSystemSignals(tSig, mlNumSignals, malSignals, malTBO, mbHaveOrders, moDP.Periodicity, moDP.Compression, mbShowReinforcedSig, False, mlRightTBO, mfNumDays)
 
         ' Draw voteline
         sSymbol = " Vote "

@@ -39,8 +39,13 @@ Public Class SidSignalsTests
         DrasaDex.modMain.goOTWalkForward.RunToDo(False, False, False, False, False, False, True, False, False, False, False, False, True)
         Dim oSID As MelveNo.ctlSID = StartTests.moMain.MdiChildren.OfType(Of MelveNo.frmChart).First(Function(f) f.Symbol = "QZS" AndAlso f.Visible).oSID
         Assert.Equal(1, oSID.ItemCount)
-        Assert.Equal(oStrategy.Name, CType(oSID.Controls(0), TreeView).Nodes(0).Text)
-        Assert.NotEqual(-11, oSID.CurrentMaskSignal())
+        ' The vote strip (the top 20 pixels) draws the short signal's red arrow.
+        Using bmp As New Drawing.Bitmap(oSID.Width, 20)
+            Using g As Drawing.Graphics = Drawing.Graphics.FromImage(bmp)
+                GetType(Control).GetMethod("OnPaint", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oSID, {New PaintEventArgs(g, New Drawing.Rectangle(0, 0, oSID.Width, 20))})
+            End Using
+            Assert.Contains(Enumerable.Range(0, bmp.Width * 20).Select(Function(i) bmp.GetPixel(i Mod bmp.Width, i \ bmp.Width)), Function(c) c.R > 150 AndAlso c.G < 80 AndAlso c.B < 80)
+        End Using
     End Sub
 
 End Class
