@@ -65,6 +65,7 @@ Public Class CStrategyManager
         Dim oStrategy As New CStrategyMain
         oStrategy.LoadSettings(sPath)
         mcolStrategies(oStrategy.Name) = oStrategy
+        If msBestStrategy = "" Then msBestStrategy = oStrategy.Name
         Return oStrategy
     End Function
 

@@ -34,8 +34,10 @@ Public Class SidSignalsTests
         oBlock.Parameters.AddRange({2, 4})
         Dim oStrategy As New OTVotingEngine2016.CStrategyMain With {.Name = "Dual SMA " & sName, .Threshold = 1}
         oStrategy.GetVotingTree().AddChild(New OTVotingEngine2016.CVotingTree(oBlock))
-        CType(OTUtility2016.modUtilityMain.goVote, OTVotingEngine2016.CStrategyManager).AddStrategy(oStrategy)
-        OTUtility2016.modUtilityMain.goVote.BestStrategy = oStrategy.Name
+        ' Written and loaded from its file, as the To Do list's New does
+        Dim sPath As String = IO.Path.Combine(OTVotingEngine2016.CStrategyManager.StrategyFolder, oStrategy.Name & OTVotingEngine2016.CStrategyManager.STRATEGY_EXT)
+        oStrategy.SaveSettings(sPath, False)
+        CType(OTUtility2016.modUtilityMain.goVote, OTVotingEngine2016.CStrategyManager).AddStrategy(sPath)
         DrasaDex.modMain.goOTWalkForward.RunToDo(False, False, False, False, False, False, True, False, False, False, False, False, True)
         Dim oSID As MelveNo.ctlSID = StartTests.moMain.MdiChildren.OfType(Of MelveNo.frmChart).First(Function(f) f.Symbol = "QZS" AndAlso f.Visible).oSID
         Assert.Equal(1, oSID.ItemCount)
