@@ -143,4 +143,8 @@ Module modGUIDs
   ''' </summary>
   Friend Const CDrawTargetInterfaceID As String = "698EA3F6-A1D6-4469-9911-6D27738E294B"
 
+  '--- CDrawText ---
+  Friend Const CDrawTextClassID As String = "309E284D-63EF-4915-A83D-40C1F85C5620"
+  Friend Const CDrawTextInterfaceID As String = "8A9B3AE3-BF06-49F6-A9D9-BA9DBA27AF3B"
+
 End Module

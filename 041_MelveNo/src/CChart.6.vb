@@ -814,7 +814,8 @@ Partial Public Class CChart
       bHandled = moActiveGraph.MouseUp(nButton, nShift, fX, fY, tgScale.fOriginX, tgScale.fOriginY, tgScale.fWidth, tgScale.fHeight)
       If mbAddNewGraphStart Then
         mbAddNewGraphStart = False
-        If Not mcolGraphs.Contains(moActiveGraph) Then mcolGraphs.Add(moActiveGraph)
+        ' (a tool that left on its release, such as a text label given no text, is not kept)
+        If moActiveGraph IsNot Nothing AndAlso Not mcolGraphs.Contains(moActiveGraph) Then mcolGraphs.Add(moActiveGraph)
         SetDirty("AddGraph")
       End If
       bHandled = True

@@ -57,6 +57,7 @@ Partial Public Class CChart
       Case "mnuFibExts" : AddGraph(New CDrawFibonacciExt)
       Case "mnuSineWave" : AddGraph(New CDrawSineWave)
       Case "mnuFulcrum" : AddGraph(New CDrawFulcrum)
+      Case "mnuTextLabel" : AddGraph(New CDrawText)
       Case "mnuLongSignal" : AddSignal(enuSignals.enuSignalsLong)
       Case "mnuShortSignal" : AddSignal(enuSignals.enuSignalsShort)
       Case "mnuReinforcingLongSignal" : AddSignal(enuSignals.enuSignalsReinforcingLong)

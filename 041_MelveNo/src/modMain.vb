@@ -140,6 +140,7 @@ Module modMain
         Dim oGraph As IOTGraph = Nothing
         Select Case nCommand
             Case enuDrawCommand.enuDrawDelete : oChart.DeleteGraphMode()
+            Case enuDrawCommand.enuDrawText : oGraph = New OTGraphs2016.CDrawText
             Case enuDrawCommand.enuDrawSupport, enuDrawCommand.enuDrawRay, enuDrawCommand.enuDrawLine, enuDrawCommand.enuDrawSegment
                 oGraph = New OTGraphs2016.CDrawTrendline
                 oGraph.SetProperties(-9996, {enuGraphType.enuGraphTypeSupport, enuGraphType.enuGraphTypeRay, enuGraphType.enuGraphTypeLine, enuGraphType.enuGraphTypeSegment}(nCommand - enuDrawCommand.enuDrawSupport))
