@@ -135,11 +135,13 @@ Module modMain
 
     '------------------------------ Copied from modDrawingRoutines --------------------
     ' The drawing toolbar's command on a chart: a new drawing tool of that kind, which the next mouse press on the chart
-    ' places (a line's kind set on the trend line); Delete makes the next press delete the drawing it hits
+    ' places (a line's kind set on the trend line); Delete makes the next press delete the drawing it hits; Edit
+    ' Properties opens the selected drawing's settings, as the chart menu's Properties does
     Public Sub DrawCommand(ByVal oChartCtl As ctlChart, ByVal oChart As CChart, ByVal nCommand As DrasaDex.enuDrawCommand)
         Dim oGraph As IOTGraph = Nothing
         Select Case nCommand
             Case enuDrawCommand.enuDrawDelete : oChart.DeleteGraphMode()
+            Case enuDrawCommand.enuDrawProp : oChart.ChartMenuClick("", "mnuGraphProperties")
             Case enuDrawCommand.enuDrawText : oGraph = New OTGraphs2016.CDrawText
             Case enuDrawCommand.enuDrawSupport, enuDrawCommand.enuDrawRay, enuDrawCommand.enuDrawLine, enuDrawCommand.enuDrawSegment
                 oGraph = New OTGraphs2016.CDrawTrendline

@@ -49,6 +49,31 @@ Public Class ToolbarCommandTests
         Assert.Equal("01/06/2021", ToolbarControl("frmTBChartDate", "cmdDate").Text)
     End Sub
 
+    ' The Drawing toolbar's Edit Properties opens the settings of the active chart's selected drawing (a segment just
+    ' drawn), as the chart menu's Properties does: the width chosen there is the segment's
+    <Fact>
+    Public Sub DrawingPropertiesButtonEditsTheSelectedDrawing()
+        Dim frm As frmChart = OpenChart("QQE")
+        Dim oPicture As IOTPicture = frm.Chart, L As enuMouseButtons = enuMouseButtons.enuLeftButton
+        Dim x1 As Single = oPicture.XUserToDev(frm.Chart.DP.TBO(0), enuChartArea.enuChartAreaPrice), y1 As Single = oPicture.YUserToDev(10.5, enuChartArea.enuChartAreaPrice)
+        Dim x2 As Single = oPicture.XUserToDev(frm.Chart.DP.TBO(2), enuChartArea.enuChartAreaPrice), y2 As Single = oPicture.YUserToDev(12, enuChartArea.enuChartAreaPrice)
+        frm.Chart.ChartMenuClick("", "mnuSegment")
+        frm.Chart.MouseDown(L, 0, x1, y1) : frm.Chart.MouseMove(L, 0, x2, y2) : frm.Chart.MouseUp(L, 0, x2, y2)
+        Dim oTimer As New Timer With {.Interval = 100}
+        AddHandler oTimer.Tick,
+            Sub()
+                Dim oDlg As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.Text = "TrendLine Settings")
+                If oDlg Is Nothing Then Exit Sub
+                oTimer.Stop()
+                CType(oDlg.Controls.Find("UdLineWidth", True)(0), NumericUpDown).Value = 3
+                CType(oDlg.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+            End Sub
+        oTimer.Start()
+        OTToolbars2016.modMain.goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawProp)
+        oTimer.Dispose()
+        Assert.Equal(3, CInt(frm.Chart.Graphs.Single().GetProperties(101)))
+    End Sub
+
     ' The Chart Options toolbar's button opens the options of the active chart's template; closed, they are kept in it and
     ' the chart is drawn in them (the Reversed scheme's black background)
     <Fact>
