@@ -769,6 +769,7 @@ Imports OTToolbars2016
             ' Drop tables Charts and Pages.
             Call DAODeleteTable(goGlobals.gdbProfile, "Pages")
             Call DAODeleteTable(goGlobals.gdbProfile, "Charts")
+            Call DAODeleteTable(goGlobals.gdbProfile, "ChartGraphs")
 
             ' The Pages table is rebuilt empty. The tab numbers written below run 1..NumTabs with
             ' no gaps, and LoadFromTable uses them as slot numbers.

@@ -1616,10 +1616,11 @@ Partial Public Class CChart
     End Get
   End Property
 
-  ' A graph drawn at once in a zone (the strategy finder's curve): kept with the drawing tools, on the price scale.
+  ' A graph drawn at once in a zone (the strategy finder's curve, a drawing kept with the chart book): kept with the
+  ' drawing tools, in the chart area of that zone (the price area for none or the whole picture).
   Private Sub IOTGraphManager_AddGraph(ByVal oGraph As IOTGraph, ByVal nZone As enuPCDChartZone) Implements IOTGraphManager.AddGraph
     If oGraph Is Nothing Then Exit Sub
-    oGraph.GraphScale = enuChartArea.enuChartAreaPrice
+    oGraph.GraphScale = If(nZone > 0, CInt(nZone), enuChartArea.enuChartAreaPrice)
     oGraph.Initialize(Me, Me, moDP)
     If Not mcolGraphs.Contains(oGraph) Then mcolGraphs.Add(oGraph)
     SetDirty("AddGraph")

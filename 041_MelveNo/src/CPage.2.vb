@@ -22,6 +22,14 @@ Partial Public Class CPage
     Dim nWindowState As System.Windows.Forms.FormWindowState
     Dim nChartDays As Integer
     Dim fChart As frmChart
+    Dim colGraphs As List(Of tGraph)
+  End Structure
+
+  ' A drawing kept with its chart (a ChartGraphs row): its class, its chart area and the settings it wrote of itself.
+  Friend Structure tGraph
+    Dim sKind As String
+    Dim nArea As Integer
+    Dim abySettings() As Byte
   End Structure
 
   Private matCharts(1) As tChart

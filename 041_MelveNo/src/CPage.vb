@@ -139,6 +139,7 @@ Imports OTToolbars2016
 					rs.MoveNext()
 				Loop 
 			End If
+			LoadGraphs(nTab)
 			
 		Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), e)
 			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & e, False)
@@ -392,6 +393,7 @@ Imports OTToolbars2016
 			rs = goGlobals.gdbProfile.OpenRecordset("Charts", dao.RecordsetTypeEnum.dbOpenDynaset)
 			
 			lWinState = 6
+			Dim nChart As Integer
 			For i = 1 To mnNumCharts
 				
 				' Entries missing a symbol, country or exchange are not saved. Rows are only
@@ -441,6 +443,8 @@ Imports OTToolbars2016
 						End If
 					End If
 					rs.Update(1, False)
+					nChart = nChart + 1
+					SaveGraphs(nTab, nChart, matCharts(i).fChart)
 				End If
 			Next 
 			lWinState = 7
@@ -572,6 +576,18 @@ Imports OTToolbars2016
 			
 			goChartBook.SetChartSymbol(pChart, (.sSymbol))
 			
+			' The drawings kept with the chart, back in their areas with their own settings.
+			If Not .colGraphs Is Nothing Then
+				For Each t As tGraph In .colGraphs
+					' (a drawing class of 014, by its name)
+					Dim oGraph As IOTGraph = CType(GetType(OTGraphs2016.CDrawText).Assembly.CreateInstance(t.sKind), IOTGraph)
+					If oGraph Is Nothing Then Continue For
+					CType(pChart.Chart, IOTGraphManager).AddGraph(oGraph, CType(t.nArea, enuPCDChartZone))
+					oGraph.SetSettings(t.abySettings)
+				Next
+				pChart.Chart.Draw()
+			End If
+			
 			' nChart can be past the count if entries were removed. The form is then shown but not
 			' recorded.
 			If nChart <= mnNumCharts Then
@@ -580,6 +596,55 @@ Imports OTToolbars2016
 			
 			goOTProcessCallback.SetupChartControls()
 		End With
+		
+	End Sub
+	
+	' Each drawing placed on the chart, in the ChartGraphs table: its page, its chart's number there (the order of
+	' the page's Charts rows, as Initialize reads them), its class, its area and the settings it writes of itself.
+	Private Sub SaveGraphs(ByVal nTab As Integer, ByVal nChart As Integer, ByVal fChart As frmChart)
+		
+		If fChart Is Nothing Then Exit Sub
+		If Not DAOTableExists(goGlobals.gdbProfile, "ChartGraphs") Then
+			Dim tblDef As dao.TableDef = goGlobals.gdbProfile.CreateTableDef("ChartGraphs")
+			CreateDBField(tblDef, "tab", dao.DataTypeEnum.dbInteger, True, 1)
+			CreateDBField(tblDef, "chart", dao.DataTypeEnum.dbInteger, True, 1)
+			CreateDBFieldText(tblDef, "kind", 255, True, "")
+			CreateDBField(tblDef, "area", dao.DataTypeEnum.dbInteger, True, enuChartArea.enuChartAreaPrice)
+			CreateDBField(tblDef, "settings", dao.DataTypeEnum.dbLongBinary, False, Nothing)
+			goGlobals.gdbProfile.TableDefs.Append(tblDef)
+		End If
+		
+		Dim rs As dao.Recordset = goGlobals.gdbProfile.OpenRecordset("ChartGraphs", dao.RecordsetTypeEnum.dbOpenDynaset)
+		For Each oGraph As IOTGraph In fChart.Chart.Graphs
+			Dim vSettings As Object = oGraph.GetSettings()
+			If TypeOf vSettings Is Byte() Then
+				rs.AddNew()
+				rs.Fields("tab").Value = nTab
+				rs.Fields("chart").Value = nChart
+				rs.Fields("kind").Value = oGraph.GetType().FullName
+				rs.Fields("area").Value = oGraph.GraphScale
+				rs.Fields("settings").Value = vSettings
+				rs.Update(1, False)
+			End If
+		Next
+		rs.Close()
+		
+	End Sub
+	
+	' The drawings Save kept for the page's charts (their rows of ChartGraphs), each with its chart.
+	Private Sub LoadGraphs(ByVal nTab As Integer)
+		
+		If Not DAOTableExists(goGlobals.gdbProfile, "ChartGraphs") Then Exit Sub
+		Dim rs As dao.Recordset = goGlobals.gdbProfile.OpenRecordset("ChartGraphs", dao.RecordsetTypeEnum.dbOpenForwardOnly)
+		Do Until rs.EOF
+			Dim nChart As Integer = rs.Fields("chart").Value
+			If rs.Fields("tab").Value = nTab And nChart >= 1 And nChart <= mnNumCharts Then
+				If matCharts(nChart).colGraphs Is Nothing Then matCharts(nChart).colGraphs = New List(Of tGraph)
+				matCharts(nChart).colGraphs.Add(New tGraph With {.sKind = rs.Fields("kind").Value, .nArea = rs.Fields("area").Value, .abySettings = rs.Fields("settings").Value})
+			End If
+			rs.MoveNext()
+		Loop
+		rs.Close()
 		
 	End Sub
 	

@@ -46,6 +46,55 @@ Public Class BookTests
         Assert.NotNull(Chart("QQB"))
     End Sub
 
+    ' A trend line drawn from the chart menu and a text label from the Drawing toolbar's text command on a chart of the
+    ' book: opening the profile again gives the chart with both, each of its own kind, the line where it was (a press
+    ' on its middle selects it) and the label with its text.
+    <Fact>
+    Public Sub ChartDrawingsAreSavedAndReloadedWithTheChartBook()
+        Dim oCallback As IOTProcessCallback = OTUtility2016.modUtilityMain.goOTProcessCallback
+        Dim sName As String = "G" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        oCallback.CmdRequest(enuCommandId.enuNewProfile, sName, enuProcessRequire.None)
+        oCallback.ProcessCommands(True, True)
+        IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQG.csv"), {"Date,Open,High,Low,Close,Volume,OpenInt"}.Concat(
+            Enumerable.Range(0, 20).Select(Function(i) #1/4/2021#.AddDays(i).ToString("MM\/dd\/yyyy") & "," & (10 + i) & "," & (11 + i) & "," & (9 + i) & "," & (10 + i) & ",1000,0")))
+        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('QQG', 'US', 'NYSE', 1)")
+        oCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, "QQG", enuProcessRequire.None)
+        oCallback.ProcessCommands(True, True)
+        Application.DoEvents()
+        Dim oChart As CChart = Chart("QQG").Chart, L As enuMouseButtons = enuMouseButtons.enuLeftButton
+        Dim oPicture As IOTPicture = oChart
+        Dim x1 As Single = oPicture.XUserToDev(oChart.DP.TBO(4), enuChartArea.enuChartAreaPrice), y1 As Single = oPicture.YUserToDev(14, enuChartArea.enuChartAreaPrice)
+        Dim x2 As Single = oPicture.XUserToDev(oChart.DP.TBO(14), enuChartArea.enuChartAreaPrice), y2 As Single = oPicture.YUserToDev(24, enuChartArea.enuChartAreaPrice)
+        oChart.ChartMenuClick("", "mnuSegment")
+        oChart.MouseDown(L, 0, x1, y1) : oChart.MouseMove(L, 0, x2, y2) : oChart.MouseUp(L, 0, x2, y2)
+        OTToolbars2016.modMain.goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawText)
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.Text = "Add Text")
+                                 If frm Is Nothing Then Exit Sub
+                                 tmr.Stop()
+                                 frm.Controls.OfType(Of TextBox).First().Text = "Gap"
+                                 CType(frm.AcceptButton, Button).PerformClick()
+                             End Sub
+        tmr.Start()
+        oChart.MouseDown(L, 0, x1, y2)
+        oChart.MouseUp(L, 0, x1, y2)
+        tmr.Dispose()
+        Assert.Equal(2, oChart.Graphs.Count)
+        oCallback.CmdRequest(enuCommandId.enuOpenProfile, sName, enuProcessRequire.None)
+        oCallback.ProcessCommands(True, True)
+        Application.DoEvents()
+        oChart = Chart("QQG").Chart
+        Assert.NotSame(oPicture, oChart)
+        Dim oLine As IOTGraph = oChart.Graphs.Single(Function(g) TypeOf g Is OTGraphs2016.CDrawTrendline)
+        Assert.Equal(enuGraphType.enuGraphTypeSegment, oLine.Type)
+        Assert.Contains("Gap", System.Text.Encoding.UTF8.GetString(CType(oChart.Graphs.Single(Function(g) TypeOf g Is OTGraphs2016.CDrawText).GetSettings(), Byte())))
+        oPicture = oChart
+        oChart.MouseDown(L, 0, (oPicture.XUserToDev(oChart.DP.TBO(4), enuChartArea.enuChartAreaPrice) + oPicture.XUserToDev(oChart.DP.TBO(14), enuChartArea.enuChartAreaPrice)) / 2,
+                         oPicture.YUserToDev(19, enuChartArea.enuChartAreaPrice))
+        Assert.Same(oLine, oChart.SelectedGraph)
+    End Sub
+
     ' A ProfitView (dynamic trend) edited in the manager's editor: its properties changed, the editor saved; the
     ' program's manager reads it back from its file.
     <Fact>
