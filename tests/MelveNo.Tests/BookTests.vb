@@ -46,6 +46,22 @@ Public Class BookTests
         Assert.NotNull(Chart("QQB"))
     End Sub
 
+    ' A press and its release at (x, y) on the chart, the text label's input box (Add Text) answered with sText.
+    Friend Shared Sub PlaceTextLabel(ByVal oChart As CChart, ByVal sText As String, ByVal x As Single, ByVal y As Single)
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.Text = "Add Text")
+                                 If frm Is Nothing Then Exit Sub
+                                 tmr.Stop()
+                                 frm.Controls.OfType(Of TextBox).First().Text = sText
+                                 CType(frm.AcceptButton, Button).PerformClick()
+                             End Sub
+        tmr.Start()
+        oChart.MouseDown(enuMouseButtons.enuLeftButton, 0, x, y)
+        oChart.MouseUp(enuMouseButtons.enuLeftButton, 0, x, y)
+        tmr.Dispose()
+    End Sub
+
     ' A trend line drawn from the chart menu and a text label from the Drawing toolbar's text command on a chart of the
     ' book: opening the profile again gives the chart with both, each of its own kind, the line where it was (a press
     ' on its middle selects it) and the label with its text.
@@ -68,18 +84,7 @@ Public Class BookTests
         oChart.ChartMenuClick("", "mnuSegment")
         oChart.MouseDown(L, 0, x1, y1) : oChart.MouseMove(L, 0, x2, y2) : oChart.MouseUp(L, 0, x2, y2)
         OTToolbars2016.modMain.goToolbarExecute.DrawCommand(enuDrawCommand.enuDrawText)
-        Dim tmr As New Timer With {.Interval = 100}
-        AddHandler tmr.Tick, Sub()
-                                 Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.Text = "Add Text")
-                                 If frm Is Nothing Then Exit Sub
-                                 tmr.Stop()
-                                 frm.Controls.OfType(Of TextBox).First().Text = "Gap"
-                                 CType(frm.AcceptButton, Button).PerformClick()
-                             End Sub
-        tmr.Start()
-        oChart.MouseDown(L, 0, x1, y2)
-        oChart.MouseUp(L, 0, x1, y2)
-        tmr.Dispose()
+        PlaceTextLabel(oChart, "Gap", x1, y2)
         Assert.Equal(2, oChart.Graphs.Count)
         oCallback.CmdRequest(enuCommandId.enuOpenProfile, sName, enuProcessRequire.None)
         oCallback.ProcessCommands(True, True)

@@ -1,5 +1,4 @@
 Imports System.Drawing
-Imports System.Windows.Forms
 Imports DrasaDex
 Imports MelveNo
 Imports Xunit
@@ -51,18 +50,7 @@ Public Class DrawToolChartTests
         oCtl.Chart.ChartMenuClick("", "mnuTextLabel")
         Dim oPicture As IOTPicture = oCtl.Chart, L As enuMouseButtons = enuMouseButtons.enuLeftButton
         Dim x As Single = oPicture.XUserToDev(10, enuChartArea.enuChartAreaPrice), y As Single = oPicture.YUserToDev(120, enuChartArea.enuChartAreaPrice)
-        Dim tmr As New Timer With {.Interval = 100}
-        AddHandler tmr.Tick, Sub()
-                                 Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.Text = "Add Text")
-                                 If frm Is Nothing Then Exit Sub
-                                 tmr.Stop()
-                                 frm.Controls.OfType(Of TextBox).First().Text = "Breakout"
-                                 CType(frm.AcceptButton, Button).PerformClick()
-                             End Sub
-        tmr.Start()
-        oCtl.Chart.MouseDown(L, 0, x, y)
-        oCtl.Chart.MouseUp(L, 0, x, y)
-        tmr.Dispose()
+        BookTests.PlaceTextLabel(oCtl.Chart, "Breakout", x, y)
         Dim oLabel As IOTGraph = oCtl.Chart.Graphs.Single()
         Assert.Equal(enuGraphType.enuGraphTypeText, oLabel.Type)
         Assert.Contains("Breakout", System.Text.Encoding.UTF8.GetString(CType(oLabel.GetSettings(), Byte())))
