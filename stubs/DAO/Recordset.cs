@@ -112,7 +112,7 @@ namespace DAO
         public void MoveLast() { pos = rows.Count - 1; deleted = false; }
         public void MoveNext()
         {
-            if (EOF) throw new InvalidOperationException("No current record.");
+            if (EOF && !deleted) throw new InvalidOperationException("No current record.");
             if (deleted) deleted = false; else pos++;
         }
 

@@ -111,7 +111,7 @@ Public Class PortfolioSimulationTests
 
     ' The simulation window over a portfolio that names no simulation method yet (charts one a method the libraries
     ' offer and one for all trades, as the main window hands them) runs those methods: Keep Trade Size makes the
-    ' back test's two trades.
+    ' back test's two trades, also when it runs a second time.
     <Fact>
     Public Sub NewPortfolioRunsTheMethodsOffered()
         Dim sProfile As String = "PS" & Guid.NewGuid.ToString("N")
@@ -133,7 +133,9 @@ Public Class PortfolioSimulationTests
         oSimulation.Initialize(sPortfolio, sProfile, New String() {}, New String() {}, New String() {}, New tSymbol() {}, New CPeriod() {New CPeriod(enuPeriodicity.enuPeriodDaily, 1)}, Nothing,
                                CType(New BackTest2015(GetType(IOTSignalWatch)).GetTransparentProxy(), IOTSignalWatch), aoChart, Nothing, Nothing, IntPtr.Zero, 0, 0, 800, 600, False)
         Dim oForm As Object = GetType(CPortfolioSimulation).GetProperty("GetForm", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(oSimulation)
-        Assert.True(CBool(oForm.GetType.GetMethod("RunAnalysis", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oForm, New Object() {True, False})))
+        For n As Integer = 1 To 2
+            Assert.True(CBool(oForm.GetType.GetMethod("RunAnalysis", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oForm, New Object() {True, False})))
+        Next
         oSimulation.Hide()
 
         Dim oEquity As New CEquity(oDB)
