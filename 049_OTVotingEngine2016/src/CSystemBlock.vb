@@ -35,7 +35,7 @@ Public Class CSystemBlock
             For i As Integer = nEntry To nLast
                 anPos(i) = If(bLong, 1, -1)
             Next
-            If nLast >= oDP.NumRec - 1 Then Exit Do
+            If nExit <= nEntry Then Exit Do
             nStart = nExit - 1
         Loop
         Return anPos

@@ -110,6 +110,14 @@ Public Class VotingEngineTests
         Assert.Equal("L7", Recs(oLoaded.GetSignals("Two SMA", oDP, oIndicators)))
     End Sub
 
+    ' The 2/4 averages cross down on bar 7 and up again on the newest bar: the short ends there and the long begins.
+    <Fact>
+    Public Sub Strategy_VotesACrossoverOnTheNewestBar()
+        Dim oStrategy As New CStrategyMain With {.Name = "Last Bar", .Threshold = 1}
+        oStrategy.GetVotingTree().AddChild(DualSMABlock("A"))
+        Assert.Equal("S7 L12", Recs(oStrategy.GetSignals(MakeDP(New Single() {5, 6, 7, 8, 9, 10, 9, 8, 7, 6, 5, 4, 12}), New OTIndi2016.CIndicatorLib)))
+    End Sub
+
     <Fact>
     Public Sub NeuralNetwork_LearnsXor()
         Dim oNN As New OTNeuralNetworkSolver2016.CNeuralNetworkLib
