@@ -92,8 +92,9 @@ Public Class CEquity
     End Function
 
     ' Runs every enabled method over the test period's trades, in entry order, from the starting
-    ' balance; each method sizes the trade (shares, or dollars bought at the entry price). Where no
-    ' data of the symbol can be had the trade keeps its own quantity. Fills aoStats by method.
+    ' balance; each method sizes the trade (shares, or dollars bought at the entry price) on the
+    ' equity of the trades closed by then, and its result counts at its exit. Where no data of the
+    ' symbol can be had the trade keeps its own quantity. Fills aoStats by method.
     Public Function CalculateEquityCurve(ByVal oParams As CEquityParameters, ByVal oDPManager As IOTDPMgr, ByVal oTradePeriod As INSTradePeriodPC, ByVal oSignalWatch As IOTSignalWatch,
                                          ByVal aoCalcs As Object, ByVal oProgress As Object, ByRef aoStats() As CEquityStatistics, ByVal bSilent As Boolean) As Boolean
         Dim oOrders As New COrders(moDB)
@@ -115,7 +116,21 @@ Public Class CEquity
         Dim dPeak As Double = oRun.dCurrentEquity, dWin, dLoss As Double, nWins, nLosses As Integer
         Dim adGains As New List(Of Double), dDays As Double
         Dim aoAll() As CEquityOrder = aoTrades.Select(Function(o) New CEquityOrder With {.dDate = o.dEntryDate}).ToArray
-        For Each o As COrderData In aoTrades
+        Dim aoOpen As New List(Of Tuple(Of Date, Double))
+        For n As Integer = 0 To aoTrades.Length
+            ' the trades closed by this entry (all after the last) move the equity, in exit order
+            Dim dNow As Date = If(n < aoTrades.Length, aoTrades(n).dEntryDate, Date.MaxValue)
+            For Each t As Tuple(Of Date, Double) In aoOpen.Where(Function(x) x.Item1 <= dNow).OrderBy(Function(x) x.Item1).ToArray
+                Dim dGain As Double = t.Item2
+                If oRun.dCurrentEquity <> 0 Then adGains.Add(dGain / oRun.dCurrentEquity)
+                oRun.dCurrentEquity += dGain
+                dPeak = Math.Max(dPeak, oRun.dCurrentEquity)
+                If dPeak > 0 Then oStats.fMaxDrawDownPercent = Math.Max(oStats.fMaxDrawDownPercent, (dPeak - oRun.dCurrentEquity) / dPeak)
+                If dGain > 0 Then nWins += 1 : dWin += dGain Else nLosses += 1 : dLoss += dGain
+            Next
+            aoOpen.RemoveAll(Function(x) x.Item1 <= dNow)
+            If n = aoTrades.Length Then Exit For
+            Dim o As COrderData = aoTrades(n)
             Dim dQty As Double = o.dblQuantity
             Dim tSym As tSymbol
             Dim oDP As CNSDPBase = Nothing
@@ -125,12 +140,7 @@ Public Class CEquity
                 If oMethod.PositionUnit = enuPositionUnit.enuDollars AndAlso o.dblEntryPrice <> 0 Then dQty /= o.dblEntryPrice
             End If
             If dQty <= 0 Then Continue For
-            Dim dGain As Double = IIf(o.nTradeType = enuTradeTypes.enuShorts, -1, 1) * (o.dblExitPrice - o.dblEntryPrice) * dQty - o.dblCommission
-            If oRun.dCurrentEquity <> 0 Then adGains.Add(dGain / oRun.dCurrentEquity)
-            oRun.dCurrentEquity += dGain
-            dPeak = Math.Max(dPeak, oRun.dCurrentEquity)
-            If dPeak > 0 Then oStats.fMaxDrawDownPercent = Math.Max(oStats.fMaxDrawDownPercent, (dPeak - oRun.dCurrentEquity) / dPeak)
-            If dGain > 0 Then nWins += 1 : dWin += dGain Else nLosses += 1 : dLoss += dGain
+            aoOpen.Add(New Tuple(Of Date, Double)(o.dExitDate, IIf(o.nTradeType = enuTradeTypes.enuShorts, -1, 1) * (o.dblExitPrice - o.dblEntryPrice) * dQty - o.dblCommission))
             dDays += o.DaysInTrade
         Next
         With oStats

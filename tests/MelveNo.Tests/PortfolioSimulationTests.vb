@@ -69,7 +69,8 @@ Public Class PortfolioSimulationTests
     End Function
 
     ' A portfolio simulation of a profile's trades from 10,000: the back test's long gain (+100) and short loss
-    ' (-60) make its equity, the 2016 trade outside the back test does not; the drawdown is the loss off the peak.
+    ' (-60) make its equity, the 2016 trade outside the back test does not; each counts at its exit, so the short,
+    ' closed while the long is open, loses off the starting balance.
     <Fact>
     Public Sub SimulationEquityIsTheBackTestsTrades()
         Dim sProfile As String = "PS" & Guid.NewGuid.ToString("N")
@@ -78,7 +79,7 @@ Public Class PortfolioSimulationTests
         oDB.Execute("CREATE TABLE [Orders_All Strategies] ([Symbol] TEXT(20), [TradeType] SHORT, [EntryDate] DATETIME, [EntryPrice] DOUBLE, [ExitDate] DATETIME, [ExitPrice] DOUBLE, [Quantity] DOUBLE, [Commission] DOUBLE, [Periodicity] SHORT, [Compression] SHORT)")
         Dim rs As dao.Recordset = oDB.OpenRecordset("SELECT * FROM [Orders_All Strategies]", dao.RecordsetTypeEnum.dbOpenDynaset)
         AddTrade(rs, enuTradeTypes.enuLongs, #2/2/2015#, 100, #2/20/2015#, 110)
-        AddTrade(rs, enuTradeTypes.enuShorts, #3/2/2015#, 120, #3/10/2015#, 126)
+        AddTrade(rs, enuTradeTypes.enuShorts, #2/5/2015#, 120, #2/10/2015#, 126)
         AddTrade(rs, enuTradeTypes.enuLongs, #2/1/2016#, 100, #2/10/2016#, 200)
         rs.Close()
 
@@ -106,7 +107,7 @@ Public Class PortfolioSimulationTests
         Assert.Equal(2, aoStats(0).nNumberOfTrades)
         Assert.Equal(40.0, aoStats(0).dblNetProfit, 6)
         Assert.Equal(10040.0, aoPlots(0).dCurrentEquity, 6)
-        Assert.Equal(CSng(60 / 10100), aoStats(0).fMaxDrawDownPercent, 5)
+        Assert.Equal(CSng(60 / 10000), aoStats(0).fMaxDrawDownPercent, 5)
     End Sub
 
     ' The simulation window over a portfolio that names no simulation method yet (charts one a method the libraries
