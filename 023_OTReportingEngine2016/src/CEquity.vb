@@ -101,7 +101,7 @@ Public Class CEquity
         oOrders.InitializeDB(If(String.IsNullOrEmpty(oParams.sStrategy), "All Strategies", oParams.sStrategy), IIf(oParams.nTradeSource = enuSymbolSource.enuSymbol, oParams.sSymbol, ""))
         oOrders.LoadOrders(oParams.nPeriodicity, oParams.nCompression)
         Dim aoTrades() As COrderData = If(oOrders.OrderData, New COrderData() {}).Where(Function(o) InTest(o, oParams) AndAlso
-            (oParams.nTradeSource <> enuSymbolSource.enuSymbolList OrElse oDPManager Is Nothing OrElse oDPManager.InList(oParams.sList, o.sSymbol, "", "", 0))).OrderBy(Function(o) o.dEntryDate).ToArray
+            (oParams.nTradeSource <> enuSymbolSource.enuSymbolList OrElse oDPManager Is Nothing OrElse oDPManager.InList(oParams.sList, o.sSymbol, "", "", -1))).OrderBy(Function(o) o.dEntryDate).ToArray
         ReDim aoStats(SimulationMethods.Count - 1)
         For i As Integer = 0 To SimulationMethods.Count - 1
             aoStats(i) = New CEquityStatistics With {.sMethodName = SimulationMethods(i).Name, .moEquityParameters = oParams}

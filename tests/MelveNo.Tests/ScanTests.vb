@@ -29,6 +29,38 @@ Public Class ScanTests
         Assert.False(oScans.UpdateLists(enuSymbolType.enuSymbolTypeStock, True, True, False))
     End Sub
 
+    ' A portfolio simulation over a symbol list (Symbol list chosen) takes the trades of the list's stock alone
+    <Fact>
+    Public Sub PortfolioSimulationOfASymbolListTakesItsStocksTrades()
+        Dim sName As String = "P" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Assert.True(CType(OTUtility2016.modUtilityMain.goOTProcessCallback, CCoreLib).NewProfile(sName))
+        Dim oFolder As CSymbolListFolder = goSymbolListManager.Folders.AddFolder(New CSymbolListFolder("My Lists"))
+        oFolder.Lists.Add(New CSymbolList(sName, oFolder.FolderID)).AddSymbol(New TypeSymbol With {.sSymbol = "QLS", .sCountry = "US", .sExchange = "NYSE", .nType = enuSymbolType.enuSymbolTypeStock})
+        goSymbolListManager.Save()
+        OTProcess2016.modMain.goOmniScans.Initialize(OTUtility2016.modUtilityMain.goProfile.ProfileDatabase, enuSymbolType.enuSymbolTypeStock, False)
+        Dim oDB As dao.Database = OTUtility2016.goDBResults()
+        oDB.Execute("CREATE TABLE [Orders_All Strategies] ([Symbol] TEXT(20), [TradeType] SHORT, [EntryDate] DATETIME, [EntryPrice] DOUBLE, [ExitDate] DATETIME, [ExitPrice] DOUBLE, [Quantity] DOUBLE, [Commission] DOUBLE, [Periodicity] SHORT, [Compression] SHORT)")
+        Dim rs As dao.Recordset = oDB.OpenRecordset("SELECT * FROM [Orders_All Strategies]", dao.RecordsetTypeEnum.dbOpenDynaset)
+        For Each a As Object() In {New Object() {"QLS", #2/2/2015#, 110}, New Object() {"QLO", #3/2/2015#, 150}}
+            rs.AddNew()
+            rs.Fields("Symbol").Value = a(0) : rs.Fields("TradeType").Value = CInt(enuTradeTypes.enuLongs) : rs.Fields("EntryDate").Value = a(1) : rs.Fields("EntryPrice").Value = 100
+            rs.Fields("ExitDate").Value = CDate(a(1)).AddDays(14) : rs.Fields("ExitPrice").Value = a(2) : rs.Fields("Quantity").Value = 10 : rs.Fields("Commission").Value = 0
+            rs.Fields("Periodicity").Value = CInt(enuPeriodicity.enuPeriodDaily) : rs.Fields("Compression").Value = 1
+            rs.Update()
+        Next
+        rs.Close()
+        ' the list's stock's bars (range 2), on which the Turtle plug-in's fixed risk sizes the trade: 2% of 10,000 over 2 ATRs, 50 shares
+        IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QLS.csv"), {"Date,Open,High,Low,Close,Volume,OpenInt"}.Concat(
+            Enumerable.Range(0, 120).Select(Function(n) #1/1/2015#.AddDays(n)).Where(Function(d) d.DayOfWeek <> DayOfWeek.Saturday AndAlso d.DayOfWeek <> DayOfWeek.Sunday).Select(Function(d) d.ToString("MM\/dd\/yyyy") & ",100,101,99,100,1000,0")))
+        Dim oEquity As New OTReportingEngine2016.CEquity(oDB)
+        oEquity.SimulationMethods.RemoveAll(Function(o) o.Name <> "Turtle Fixed Risk")
+        Dim aoStats() As CEquityStatistics = Nothing
+        oEquity.CalculateEquityCurve(New CEquityParameters With {.nPeriodicity = enuPeriodicity.enuPeriodDaily, .nCompression = 1, .nBasePeriodicity = enuPeriodicity.enuPeriodDaily, .nBaseCompression = 1, .dblStartingBalance = 10000, .nTradeSource = enuSymbolSource.enuSymbolList,
+                                     .sList = sName, .dBTStartDate = #1/1/2015#, .dBTEndDate = #12/31/2015#}, ZalneVo.modNSDataMain.goDPMgr, Nothing, Nothing, Nothing, Nothing, aoStats, True)
+        Assert.Equal(1, aoStats(0).nNumberOfTrades)
+        Assert.Equal(500.0, aoStats(0).dblNetProfit, 6)
+    End Sub
+
     ' A symbol's fundamentals history in the symbols database, read by the data manager for the dates asked
     <Fact>
     Public Sub TheDataManagerReadsFundamentalsFromTheSymbolsDatabase()
