@@ -166,6 +166,7 @@ Public Class CCoreLib
         goVote.ClearPeriods()
         goVote.AddPeriod(New CPeriod(enuPeriodicity.enuPeriodDaily, 1, enuPeriodicity.enuPeriodDaily, 1, String.Empty))
         goGlobals.MainPeriodicity = enuPeriodicity.enuPeriodDaily : goGlobals.MainCompression = 1
+        ProfileToolbarsInitialize()
         moMain.AddNewProfileSelection()
         moMain.SetProfileMenuSelections()
         moMain.Redraw()
@@ -173,6 +174,15 @@ Public Class CCoreLib
         FLRefresh()
         Return True
     End Function
+
+    ' The Periodicity and Strategies toolbars list the open profile's data periods (the charts' main one chosen) and its
+    ' strategies (the best one chosen); filled when the profile opens and when they change
+    Public Shared Sub ProfileToolbarsInitialize()
+        Dim asStrategies() As String = Nothing
+        goVote.GetStrategyNames(asStrategies)
+        goToolBars.TB.PeriodicityFillPeriodNameComboBox(CType(goVote, OTVotingEngine2016.CStrategyManager), goGlobals.MainPeriodicity, goGlobals.MainCompression, goProfile.ProfileMode = enuProfileMode.enuEOD)
+        goToolBars.TB.StrategiesInitialize(asStrategies, goVote.BestStrategy, True)
+    End Sub
 
     ' A focus list's columns: the symbol's key, then what the analysis writes into its row (CAnalyze.SetFieldsForSignals: the statistics
     ' CProfile.GetUpdateStatsSQL updates, typed as its CreateDefaultParameters declares them; Tag, Setup and ProfitView)
@@ -311,9 +321,12 @@ Public Class CCoreLib
         End Get
     End Property
 
-    ' A chart activated: the chart toolbars show it
+    ' A chart activated: the chart toolbars show it (its date; the number of its bars shown, out of those it has)
     Public Sub SetupChartControls() Implements IOTProcessCallback.SetupChartControls
         UpdateChartDate()
+        If gfrmActiveChart Is Nothing OrElse gfrmActiveChart.Chart.DP Is Nothing OrElse gfrmActiveChart.Chart.DP.NumRec = 0 Then Exit Sub
+        goToolBars.TB.ChartPeriodsInitialize(1, gfrmActiveChart.Chart.DP.NumRec)
+        goToolBars.TB.ChartPeriodsSetPeriod(gfrmActiveChart.ChartDays)
     End Sub
 
     ' The Chart Date toolbar shows the active chart: the range of its bars, its last bar drawn (at its chart date) and that bar's date
@@ -371,6 +384,7 @@ Public Class CCoreLib
             frm.Initialize(bEOD, True, Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i)).ToArray())
             If frm.GetPeriod(oPeriod, bEOD, nBars, bSuccess) Then goVote.AddPeriod(oPeriod)
         End Using
+        If goProfile IsNot Nothing Then ProfileToolbarsInitialize()
     End Sub
 
     Public Property FLVisible() As Boolean Implements IOTProcessCallback.FLVisible

@@ -105,7 +105,9 @@ Public Class CToolbarExecute
         gfrmActiveChart.ChartDays = If(nMonths < 0, oDP.NumRec, Enumerable.Range(0, oDP.NumRec).Count(Function(i) oDP.Date(i) > dFrom))
     End Sub
     Public Sub ChartPeriodsSetPeriods(ByVal nPeriods As Integer) Implements INSToolbarExecute.ChartPeriodsSetPeriods
-        If gfrmActiveChart IsNot Nothing Then gfrmActiveChart.ChartDays = nPeriods
+        If gfrmActiveChart Is Nothing Then Exit Sub
+        gfrmActiveChart.ChartDays = nPeriods
+        goOTProcessCallback.SetupChartControls()
     End Sub
     Public Sub DrawCommand(ByVal nCommand As enuDrawCommand) Implements INSToolbarExecute.DrawCommand
         If gfrmActiveChart IsNot Nothing Then modMain.DrawCommand(gfrmActiveChart.ctlChart, gfrmActiveChart.Chart, nCommand)
@@ -122,9 +124,13 @@ Public Class CToolbarExecute
     Public Sub PatternsSetPower(ByVal nPower As enuPatternPower) Implements INSToolbarExecute.PatternsSetPower
         goChartBook.ReLoad(True, "")
     End Sub
+    ' The period chosen becomes the charts' main one; the active chart is drawn in it (the chart toolbars follow)
     Public Sub PeriodicitySetPeriodicityCompression(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) Implements INSToolbarExecute.PeriodicitySetPeriodicityCompression
         goGlobals.MainPeriodicity = nPeriodicity
         goGlobals.MainCompression = nCompression
+        If gfrmActiveChart Is Nothing Then Exit Sub
+        gfrmActiveChart.PeriodicityCompression(nPeriodicity, nCompression)
+        goOTProcessCallback.SetupChartControls()
     End Sub
     Public Sub QuickChartChartSymbol(ByVal sSymbol As String) Implements INSToolbarExecute.QuickChartChartSymbol
         Cmd(enuCommandId.enuFL_SetQuickChart, sSymbol)
@@ -140,8 +146,9 @@ Public Class CToolbarExecute
     Public Sub StrategiesEditStrategy(ByVal sStrategy As String) Implements INSToolbarExecute.StrategiesEditStrategy
         Cmd(enuCommandId.enuProfile_EditStrategy, True)
     End Sub
+    ' The strategy chosen becomes the best one; "All Strategies" (no strategy of that name) leaves none the best
     Public Sub StrategiesSwitchStrategy(ByVal sStrategy As String) Implements INSToolbarExecute.StrategiesSwitchStrategy
-        goVote.BestStrategy = sStrategy
+        goVote.BestStrategy = If(goVote.StrategyLoaded(sStrategy), sStrategy, "")
     End Sub
     Public Sub TradeScopesSwitchTradeScope(ByVal bSymbol As Boolean, ByVal sTradeScope As String) Implements INSToolbarExecute.TradeScopesSwitchTradeScope
         goOTProcessCallback.InitializeTradeScopes(sTradeScope, False, bSymbol)
@@ -176,7 +183,7 @@ Public Class CToolbarExecute
     End Sub
 
     Public Sub WindowsTile(ByVal nTile As Integer) Implements INSToolbarExecute.WindowsTile
-        moMain.Tile(CType(nTile, MdiLayout), True, True)
+        moMain.Tile(CType(nTile, MdiLayout), True, False)
     End Sub
     Public Sub WindowsTileAuto(ByVal bLock As Boolean) Implements INSToolbarExecute.WindowsTileAuto
         moMain.TileLock = bLock

@@ -59,12 +59,14 @@ Public Class frmToDoList
         cmdNew.Text = TL("&New") : cmdEdit.Text = TL("&Edit") : cmdDelete.Text = TL("&Delete") : cmdOK.Text = TL("&OK") : cmdCancel.Text = TL("&Cancel")
     End Sub
 
-    ' Shown on the Strategies page (bStrategies) or the to-do page, over the open profile's strategies
+    ' Shown on the Strategies page (bStrategies) or the to-do page, over the open profile's strategies; closed, the
+    ' Strategies toolbar lists them as they are now
     Public Sub ShowToDo(ByVal bStrategies As Boolean)
         tabPages.SelectedTab = If(bStrategies, tabStrategies, tabToDo)
         ListStrategies()
         chkSaveData.Checked = goProfile.EnableDataForReports
         ShowDialog(goGlobals.DotNetMainWindow)
+        CCoreLib.ProfileToolbarsInitialize()
     End Sub
 
     ' The strategy files listed, the loaded ones ticked

@@ -89,14 +89,15 @@ Public Class MenuTests
         Member(Of ToolStripMenuItem)("mnuViewModeBar").PerformClick()
     End Sub
 
-    ' In Real mode the Windows toolbar's Cascade button reaches the main window through the program's CToolbarExecute
+    ' In Real mode the Windows toolbar's Cascade button lays the charts out as the Windows menu's Cascade does (after
+    ' the menu's Tile Vertically), through the program's CToolbarExecute
     <Fact>
     Public Sub WindowsToolbarCascadesTheChartsInRealMode()
         SwitchMode(enuMode.REAL_MODE)
         OTToolbars2016.modMain.goToolBars.Activate("Windows", 400)
-        Dim oCascade As RadioButton = CType(OpenForm("frmTBWindows").Controls.Find("optCascade", True)(0), RadioButton)
-        oCascade.Checked = False
-        oCascade.Checked = True
+        Member(Of ToolStripMenuItem)("mnuWindowTileVertical").PerformClick()
+        Assert.Equal(MdiLayout.TileVertical, StartTests.moMain.TileMode)
+        CType(OpenForm("frmTBWindows").Controls.Find("optCascade", True)(0), RadioButton).Checked = True
         Assert.Equal(MdiLayout.Cascade, StartTests.moMain.TileMode)
     End Sub
 

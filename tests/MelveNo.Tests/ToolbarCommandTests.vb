@@ -72,6 +72,75 @@ Public Class ToolbarCommandTests
         Assert.Equal(Drawing.Color.Black.ToArgb, frm.Controls.OfType(Of ctlChart).First.BackColor.ToArgb)
     End Sub
 
+    ' The Periodicity toolbar lists the profile's data periods (when it opens and when Edit > Data Periods adds one);
+    ' the period chosen draws the active chart in it (its three days of one week a single weekly bar)
+    <Fact>
+    Public Sub PeriodicityBarListsTheProfilesPeriodsAndDrawsTheActiveChartInTheOneChosen()
+        Dim frm As frmChart = OpenChart("QQW")
+        OTToolbars2016.modMain.goToolBars.Activate("Periodicity", 400)
+        Dim cmb As ComboBox = ToolbarControl("frmTBPeriodicity", "ctlCmbPC1").Controls.OfType(Of ComboBox).Single()
+        Assert.Equal(1, cmb.Items.Count)
+        Dim oTimer As New Timer With {.Interval = 100}
+        AddHandler oTimer.Tick,
+            Sub()
+                Dim oDlg As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.Text = "Add Data Period")
+                If oDlg Is Nothing Then Exit Sub
+                oTimer.Stop()
+                oDlg.Controls.OfType(Of ComboBox).First().SelectedItem = enuPeriodicity.enuPeriodWeekly
+                CType(oDlg.AcceptButton, Button).PerformClick()
+            End Sub
+        oTimer.Start()
+        goOTProcessCallback.ViewDataPeriod()
+        oTimer.Dispose()
+        Assert.Equal(2, cmb.Items.Count)
+        cmb.SelectedIndex = 1
+        Try
+            Assert.Equal(enuPeriodicity.enuPeriodWeekly, frm.Periodicity)
+            Assert.Equal(1, frm.Chart.DP.NumRec)
+            Assert.Equal(12.5F, CType(frm.Chart.DP, CNSDPBase).High(0))
+        Finally
+            cmb.SelectedIndex = 0
+        End Try
+    End Sub
+
+    ' The Strategies toolbar lists the strategies of the profile opened, its best one chosen
+    <Fact>
+    Public Sub StrategiesBarListsTheStrategiesOfTheProfileOpened()
+        NewProfile()
+        Dim sStrategy As String = "S" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim sPath As String = IO.Path.Combine(OTVotingEngine2016.CStrategyManager.StrategyFolder, sStrategy & OTVotingEngine2016.CStrategyManager.STRATEGY_EXT)
+        IO.Directory.CreateDirectory(OTVotingEngine2016.CStrategyManager.StrategyFolder)
+        Call New OTVotingEngine2016.CStrategyMain With {.Name = sStrategy}.SaveSettings(sPath, False)
+        Try
+            Using oIni As New OTUtility2016.CIni(goProfile.ProfileDatabase, "INI")
+                oIni.SaveData("Strategies", sStrategy, True)
+            End Using
+            goOTProcessCallback.CmdRequest(enuCommandId.enuOpenProfile, goProfile.Name, enuProcessRequire.None)
+            goOTProcessCallback.ProcessCommands(True, True)
+            OTToolbars2016.modMain.goToolBars.Activate("Strategies", 400)
+            Dim cmb As ComboBox = CType(ToolbarControl("frmTBStrategy", "cmbStrategy"), ComboBox)
+            Assert.Equal({"All Strategies", sStrategy}, cmb.Items.Cast(Of String).ToArray())
+            Assert.Equal(sStrategy, cmb.Text)
+        Finally
+            IO.File.Delete(sPath)
+        End Try
+    End Sub
+
+    ' The Chart Periods toolbar follows the chart activated: its bar runs over the chart's bars and shows how many are
+    ' drawn; a step back draws (and shows) one bar less
+    <Fact>
+    Public Sub ChartPeriodsBarFollowsTheActiveChartsBars()
+        Dim frm As frmChart = OpenChart("QQN")
+        OTToolbars2016.modMain.goToolBars.Activate("Chart Periods", 400)
+        Raise(frm, "OnActivated", EventArgs.Empty)
+        Dim hsc As HScrollBar = CType(ToolbarControl("frmTBChartPeriods", "hscPeriods"), HScrollBar)
+        Assert.Equal(3, hsc.Maximum)
+        Assert.Equal("3", ToolbarControl("frmTBChartPeriods", "cmdPeriods").Text)
+        hsc.Value = 2
+        Assert.Equal(2, frm.ChartDays)
+        Assert.Equal("2", ToolbarControl("frmTBChartPeriods", "cmdPeriods").Text)
+    End Sub
+
     ' Without a TradeScope licence the TradeScope toolbar's command opens no TradeScope dialog on the active chart
     <Fact>
     Public Sub TradeScopeEditStaysUnderItsLicence()

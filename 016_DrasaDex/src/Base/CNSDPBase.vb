@@ -62,14 +62,25 @@ Public Class CNSDPBase
     End Sub
 
     ' Adds bars in date order: a bar with the date of an existing bar replaces it, a later one is appended.
+    ' A series of weeks (months, quarters, years) takes the days it is filled from into the bar of their period, dated
+    ' as its trade period dates it: the first day's open, the highest high, the lowest low, the last close, the volumes summed.
     ' Returns the record of the first bar added or replaced.
     Public Overridable Function AddBarsToDP(nNumRecs As Integer, afOpen() As Single, afHigh() As Single, afLow() As Single, afClose() As Single, afVolume() As Single, adDateTime() As Date, afOpenInt() As Single, bAllowReuseOfVolumeZeroBars As Boolean) As Integer
         Dim nFirst As Integer = -1
+        Dim bFold As Boolean = moTradePeriod IsNot Nothing AndAlso mnPeriodicity >= enuPeriodicity.enuPeriodWeekly AndAlso mnPeriodicity <= enuPeriodicity.enuPeriodYearly
         For i As Integer = 0 To nNumRecs - 1
+            Dim dBar As Date = If(bFold, moTradePeriod.MakeTradeDate(adDateTime(i)), adDateTime(i))
             Dim nRec As Integer = mnNumRec
-            If mnNumRec > 0 AndAlso adDateTime(i) <= madDate(mnNumRec - 1) Then
-                nRec = FindRecordByDate(adDateTime(i))
-                If nRec < 0 OrElse madDate(nRec) <> adDateTime(i) Then
+            If bFold AndAlso mnNumRec > 0 AndAlso madDate(mnNumRec - 1) = dBar Then
+                nRec = mnNumRec - 1
+                mafHigh(nRec) = Math.Max(mafHigh(nRec), ValueAt(afHigh, i)) : mafLow(nRec) = Math.Min(mafLow(nRec), ValueAt(afLow, i))
+                mafClose(nRec) = ValueAt(afClose, i) : mafVolume(nRec) += ValueAt(afVolume, i) : mafOpenInt(nRec) = ValueAt(afOpenInt, i)
+                If nFirst < 0 Then nFirst = nRec
+                Continue For
+            End If
+            If mnNumRec > 0 AndAlso dBar <= madDate(mnNumRec - 1) Then
+                nRec = FindRecordByDate(dBar)
+                If nRec < 0 OrElse madDate(nRec) <> dBar Then
                     nRec = InsertAt(nRec + 1)
                 End If
             ElseIf bAllowReuseOfVolumeZeroBars AndAlso mnNumRec > 0 AndAlso mafVolume(mnNumRec - 1) = 0 Then
@@ -79,7 +90,7 @@ Public Class CNSDPBase
             End If
             mafOpen(nRec) = ValueAt(afOpen, i) : mafHigh(nRec) = ValueAt(afHigh, i) : mafLow(nRec) = ValueAt(afLow, i)
             mafClose(nRec) = ValueAt(afClose, i) : mafVolume(nRec) = ValueAt(afVolume, i) : mafOpenInt(nRec) = ValueAt(afOpenInt, i)
-            madDate(nRec) = adDateTime(i)
+            madDate(nRec) = dBar
             If nFirst < 0 OrElse nRec < nFirst Then nFirst = nRec
         Next
         Return nFirst
