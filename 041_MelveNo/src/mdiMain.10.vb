@@ -643,6 +643,8 @@ Partial Public Class mdiMain
 
 						Case STATUS_CASE_EMPTY
 							ilabel.Text = ""
+						Case enumStatusBarType.OTSB_LocalTime
+							ilabel.Text = Format(Now, "Short Time")
 						Case STATUS_CASE_VT_CONNECT_STATE
 						Case STATUS_CASE_CQG_CONNECT_STATE
 						Case STATUS_CASE_RT_CONNECT_STATE

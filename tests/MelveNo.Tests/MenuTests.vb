@@ -50,7 +50,6 @@ Public Class MenuTests
     <Fact>
     Public Sub StatusBarPanelMenuInsertsAPanelAfterTheClickedOne()
         Dim sbStatus As StatusStrip = Member(Of StatusStrip)("sbStatus")
-        If sbStatus.Items.Count < 2 Then sbStatus.Items.Add(New ToolStripStatusLabel With {.Tag = mdiMain.enumStatusBarType.OTSB_LocalTime})
         Dim oClicked As ToolStripItem = sbStatus.Items(1), nCount As Integer = sbStatus.Items.Count
         Raise(sbStatus, "OnItemClicked", New ToolStripItemClickedEventArgs(oClicked))
         Member(Of ToolStripMenuItem)("mnuSB_InsertPanel").PerformClick()
@@ -58,6 +57,21 @@ Public Class MenuTests
         Assert.Equal(nCount + 1, sbStatus.Items.Count)
         Assert.Same(oClicked, sbStatus.Items(1))
         Assert.Equal(mdiMain.enumStatusBarType.OTSB_None, CType(sbStatus.Items(2).Tag, mdiMain.enumStatusBarType))
+    End Sub
+
+    ' A new installation's status bar (the options file the build ships): besides the process image, panels whose menu
+    ' offers Remove Panel and the panel kinds; the local time panel shows the time, written each second
+    <Fact>
+    Public Sub StatusBarOfANewInstallationShowsTheLocalTime()
+        Dim sbStatus As StatusStrip = Member(Of StatusStrip)("sbStatus")
+        Dim oTime As ToolStripItem = sbStatus.Items.Cast(Of ToolStripItem).Single(Function(o) CType(o.Tag, mdiMain.enumStatusBarType) = mdiMain.enumStatusBarType.OTSB_LocalTime)
+        Raise(sbStatus, "OnItemClicked", New ToolStripItemClickedEventArgs(oTime))
+        Member(Of ContextMenuStrip)("mnuStatusbar").Hide()
+        Assert.True(Member(Of ToolStripMenuItem)("mnuSB_RemovePanel").Enabled)
+        Assert.True(Member(Of ToolStripMenuItem)("mnuSB_LocalTime").Checked)
+        Dim sBefore As String = Format(Now, "Short Time")
+        Raise(Member(Of Timer)("tmrPeriodicTasks"), "OnTick", EventArgs.Empty)
+        Assert.Contains(oTime.Text, {sBefore, Format(Now, "Short Time")})
     End Sub
 
     ' A right click on a tool pad opens the Toolbars dialog
