@@ -24,8 +24,10 @@ Public Class frmAbout
         Controls.AddRange(New Control() {lblInfo, cmdOK})
     End Sub
 
+    ' The title and version of the program's assembly (its project file names them)
     Public Sub Display(ByVal sEdition As String)
-        lblInfo.Text = Application.ProductName & " " & sEdition & vbCrLf & "Version " & Application.ProductVersion
+        Dim oInfo As New ApplicationServices.AssemblyInfo(GetType(frmAbout).Assembly)
+        lblInfo.Text = oInfo.Title & " " & sEdition & vbCrLf & "Version " & oInfo.Version.ToString
         ShowDialog()
     End Sub
 

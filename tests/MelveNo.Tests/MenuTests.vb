@@ -74,6 +74,24 @@ Public Class MenuTests
         Assert.Contains(oTime.Text, {sBefore, Format(Now, "Short Time")})
     End Sub
 
+    ' Help > About (after the registration notice) shows the program's title and version
+    <Fact>
+    Public Sub HelpAboutShowsTheProgramsTitleAndVersion()
+        Dim sInfo As String = Nothing
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 For Each oForm As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible).ToArray()
+                                     If oForm.Text = "Registration" Then oForm.DialogResult = DialogResult.OK
+                                     If TypeOf oForm Is frmAbout Then sInfo = oForm.Controls.OfType(Of Label).Single().Text : oForm.Close()
+                                 Next
+                             End Sub
+        tmr.Start()
+        Member(Of ToolStripMenuItem)("mnuHelpAbout").PerformClick()
+        tmr.Dispose()
+        Assert.StartsWith("MelveNo", sInfo)
+        Assert.EndsWith("Version 22.3.26.0", sInfo)
+    End Sub
+
     ' A right click on a tool pad opens the Toolbars dialog
     <Fact>
     Public Sub ToolPadRightClickOpensTheToolbarsDialog()
