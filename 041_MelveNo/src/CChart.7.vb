@@ -71,22 +71,20 @@ Partial Public Class CChart
   End Sub
 
   ' The quick indicator the dialog compiled (AppPath\VBA\QuickIndicator\<name>.txt), in a new pane or over the prices;
-  ' not kept in the template (no ProgID names its script).
+  ' kept in the template as the other plots are, under the ProgID that names its script.
   Friend Sub AddQuickIndicator(ByVal frm As frmAddQuickIndicator)
     Dim sName As String = ""
     If Not frm.AddIndicator(sName) Then Exit Sub
-    Dim nZone As Integer = If(frm.optCreateNewPane.Checked, Array.FindIndex(matPlotInfo, 17, 16, Function(t) Not t.bVisible), enuPCDChartZone.enuChartZonePricePlot)
-    SetupSystemPlot(New OTVBA2016.CVBAIndicator(OTUtility2016.AppPath() & VBA_DIR & OTVBA2016.CIDE.GetScriptDirectory(enumVBAScriptType.enuQuickIndicator, "") & "\" & sName, False), "", sName, enuPlotType.enuPlotTypeIndicator, sName, CType(Math.Max(nZone, 0), enuPCDChartZone))
-    Draw()
+    AddPlottable(CChartTemplate.QUICK_INDICATOR_PROGID & sName, enuPlotType.enuPlotTypeIndicator, False, Not frm.optCreateNewPane.Checked)
   End Sub
 
-  ' A new plot of the plottable sProgID names: an indicator in a new pane of its own, a system on the prices;
-  ' kept in the chart's template.
-  Private Sub AddPlottable(ByVal sProgID As String, ByVal nType As enuPlotType, ByVal bHeatmap As Boolean)
-    Dim oPlottable As CPlottableBase = CVotingEngineLib.CreatePlottableObject(sProgID)
+  ' A new plot of the plottable sProgID names: an indicator in a new pane of its own (or over the prices), a system on
+  ' the prices; kept in the chart's template.
+  Private Sub AddPlottable(ByVal sProgID As String, ByVal nType As enuPlotType, ByVal bHeatmap As Boolean, Optional ByVal bOverPrices As Boolean = False)
+    Dim oPlottable As CPlottableBase = CChartTemplate.CreatePlottable(sProgID)
     If oPlottable Is Nothing Then Exit Sub
     Dim nZone As Integer = enuPCDChartZone.enuChartZonePricePlot
-    If nType = enuPlotType.enuPlotTypeIndicator Then
+    If nType = enuPlotType.enuPlotTypeIndicator AndAlso Not bOverPrices Then
       CType(oPlottable, CIndicatorBase).HeatMap = bHeatmap
       nZone = Array.FindIndex(matPlotInfo, 17, 16, Function(t) Not t.bVisible)
       If nZone < 0 Then nZone = enuPCDChartZone.enuChartZonePricePlot

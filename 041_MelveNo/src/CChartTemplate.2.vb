@@ -142,7 +142,7 @@ Partial Public Class CChartTemplate
         End If
       Else
         ProgIDFixup(sProgId)
-        Dim oPlottable As CPlottableBase = OTVotingEngine2016.CVotingEngineLib.CreatePlottableObject(sProgId)
+        Dim oPlottable As CPlottableBase = CreatePlottable(sProgId)
         ' A plottable whose library is gone is dropped from the template.
         If oPlottable Is Nothing Then Continue For
         CPlottableUtil.LoadPlottable(oPlottable, True, True, oIni, sSection)
@@ -216,11 +216,22 @@ Partial Public Class CChartTemplate
     Next
   End Sub
 
+  ' A quick indicator (chart menu > Add Quick Indicator) is kept under this ProgID followed by its name.
+  Friend Const QUICK_INDICATOR_PROGID As String = "QuickIndicator."
+
+  ' A new plottable of sProgID: a quick indicator's script (AppPath\VBA\QuickIndicator\<name>.txt) compiled, Nothing
+  ' once the script is gone; else the libraries' class of that name.
+  Public Shared Function CreatePlottable(ByVal sProgID As String) As CPlottableBase
+    If sProgID Is Nothing OrElse Not sProgID.StartsWith(QUICK_INDICATOR_PROGID, StringComparison.OrdinalIgnoreCase) Then Return OTVotingEngine2016.CVotingEngineLib.CreatePlottableObject(sProgID)
+    Dim sScript As String = AppPath() & VBA_DIR & OTVBA2016.CIDE.GetScriptDirectory(enumVBAScriptType.enuQuickIndicator, "") & "\" & sProgID.Substring(QUICK_INDICATOR_PROGID.Length)
+    Return If(IO.File.Exists(sScript & ".txt"), New OTVBA2016.CVBAIndicator(sScript, False), Nothing)
+  End Function
+
   ' A new plottable of sProgID (or of oPlottable's class) with oPlottable's parameters, lines and symbol.
   Public Shared Function ClonePlottable(ByVal oPlottable As CPlottableBase, ByVal sProgID As String) As CPlottableBase
     Dim oCopy As CPlottableBase
     If oPlottable Is Nothing Then Return Nothing
-    oCopy = OTVotingEngine2016.CVotingEngineLib.CreatePlottableObject(sProgID)
+    oCopy = CreatePlottable(sProgID)
     If oCopy Is Nothing OrElse oCopy.GetType IsNot oPlottable.GetType Then oCopy = CType(Activator.CreateInstance(oPlottable.GetType), CPlottableBase)
     Dim oIni As New CIni
     CPlottableUtil.SavePlottable(oPlottable, True, True, oIni, "Plottable")

@@ -37,4 +37,45 @@ Public Class BookPlotTests
         Assert.Contains(Chart("QQP").Chart.Plots, Function(p) p.GetChild() IsNot Nothing AndAlso CType(p.GetChild(), CPlottableBase).Name = "Bollinger Bands")
     End Sub
 
+    ' A quick indicator (chart menu > Add Quick Indicator) is kept with the chart as the other plots are: it stays when
+    ' the Chart Options toolbar's dialog closes unchanged and comes back when the profile is opened again.
+    <Fact>
+    Public Sub QuickIndicatorStaysWithTheChartThroughChartOptionsAndTheProfileOpenedAgain()
+        Dim oCallback As IOTProcessCallback = OTUtility2016.modUtilityMain.goOTProcessCallback
+        Dim sName As String = "Q" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        oCallback.CmdRequest(enuCommandId.enuNewProfile, sName, enuProcessRequire.None)
+        oCallback.ProcessCommands(True, True)
+        IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQI.csv"), {"Date,Open,High,Low,Close,Volume,OpenInt",
+            "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0"})
+        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('QQI', 'US', 'NYSE', 1)")
+        oCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, "QQI", enuProcessRequire.None)
+        oCallback.ProcessCommands(True, True)
+        Application.DoEvents()
+        Dim sFile As String = OTUtility2016.AppPath() & "\VBA\QuickIndicator\" & sName & ".txt"
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 Dim frmQuick As frmAddQuickIndicator = Application.OpenForms.OfType(Of frmAddQuickIndicator).FirstOrDefault(Function(f) f.Visible)
+                                 If frmQuick IsNot Nothing Then
+                                     frmQuick.Controls.Find("txtName", True)(0).Text = sName
+                                     frmQuick.Controls.Find("grpIndicatorFormula", True)(0).Controls.Cast(Of Control).First(Function(c) c.GetType().Name = "TextEditorControl").Text = "Close * 2"
+                                     CType(frmQuick.Controls.Find("cmdAdd", True)(0), Button).PerformClick()
+                                 End If
+                                 Dim frmOptions As Form = Application.OpenForms.OfType(Of frmChartOptions).FirstOrDefault(Function(f) f.Visible)
+                                 If frmOptions IsNot Nothing Then frmOptions.Close()
+                             End Sub
+        tmr.Start()
+        Try
+            Chart("QQI").Chart.ChartMenuClick("", "mnuAddQuickIndicator")
+            OTToolbars2016.modMain.goToolbarExecute.ViewChartOptions()
+            Assert.Contains(Chart("QQI").Chart.Plots, Function(p) p.Name = sName)
+            oCallback.CmdRequest(enuCommandId.enuOpenProfile, sName, enuProcessRequire.None)
+            oCallback.ProcessCommands(True, True)
+            Application.DoEvents()
+            Assert.Contains(Chart("QQI").Chart.Plots, Function(p) p.Name = sName)
+        Finally
+            tmr.Dispose()
+            IO.File.Delete(sFile)
+        End Try
+    End Sub
+
 End Class
