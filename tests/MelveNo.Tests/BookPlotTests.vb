@@ -16,24 +16,35 @@ Public Class BookPlotTests
         Return StartTests.moMain.MdiChildren.OfType(Of frmChart).FirstOrDefault(Function(f) f.Symbol = sSymbol AndAlso f.Visible)
     End Function
 
+    ' A new profile (named sPrefix and a number) whose focus list holds sSymbol (two bars), its chart opened; its name
+    Private Shared Function ProfileWithChart(ByVal sPrefix As String, ByVal sSymbol As String) As String
+        Dim oCallback As IOTProcessCallback = OTUtility2016.modUtilityMain.goOTProcessCallback
+        Dim sName As String = sPrefix & Guid.NewGuid.ToString("N").Substring(0, 8)
+        oCallback.CmdRequest(enuCommandId.enuNewProfile, sName, enuProcessRequire.None)
+        oCallback.ProcessCommands(True, True)
+        IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), sSymbol & ".csv"), {"Date,Open,High,Low,Close,Volume,OpenInt",
+            "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0"})
+        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('" & sSymbol & "', 'US', 'NYSE', 1)")
+        oCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, sSymbol, enuProcessRequire.None)
+        oCallback.ProcessCommands(True, True)
+        Application.DoEvents()
+        Return sName
+    End Function
+
+    ' The profile sName opened again
+    Private Shared Sub OpenAgain(ByVal sName As String)
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuOpenProfile, sName, enuProcessRequire.None)
+        OTUtility2016.modUtilityMain.goOTProcessCallback.ProcessCommands(True, True)
+        Application.DoEvents()
+    End Sub
+
     ' An indicator added from the chart's right-click menu goes into the chart's own template, which the chart book
     ' saves with the chart: opening the profile again gives the chart with the indicator.
     <Fact>
     Public Sub IndicatorAddedFromTheChartMenuIsSavedWithTheChartBook()
-        Dim oCallback As IOTProcessCallback = OTUtility2016.modUtilityMain.goOTProcessCallback
-        Dim sName As String = "P" & Guid.NewGuid.ToString("N").Substring(0, 8)
-        oCallback.CmdRequest(enuCommandId.enuNewProfile, sName, enuProcessRequire.None)
-        oCallback.ProcessCommands(True, True)
-        IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQP.csv"), {"Date,Open,High,Low,Close,Volume,OpenInt",
-            "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0"})
-        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('QQP', 'US', 'NYSE', 1)")
-        oCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, "QQP", enuProcessRequire.None)
-        oCallback.ProcessCommands(True, True)
-        Application.DoEvents()
+        Dim sName As String = ProfileWithChart("P", "QQP")
         Chart("QQP").Chart.ChartMenuClick("mnuAddIndicator", "Bollinger Bands")
-        oCallback.CmdRequest(enuCommandId.enuOpenProfile, sName, enuProcessRequire.None)
-        oCallback.ProcessCommands(True, True)
-        Application.DoEvents()
+        OpenAgain(sName)
         Assert.Contains(Chart("QQP").Chart.Plots, Function(p) p.GetChild() IsNot Nothing AndAlso CType(p.GetChild(), CPlottableBase).Name = "Bollinger Bands")
     End Sub
 
@@ -41,16 +52,7 @@ Public Class BookPlotTests
     ' the Chart Options toolbar's dialog closes unchanged and comes back when the profile is opened again.
     <Fact>
     Public Sub QuickIndicatorStaysWithTheChartThroughChartOptionsAndTheProfileOpenedAgain()
-        Dim oCallback As IOTProcessCallback = OTUtility2016.modUtilityMain.goOTProcessCallback
-        Dim sName As String = "Q" & Guid.NewGuid.ToString("N").Substring(0, 8)
-        oCallback.CmdRequest(enuCommandId.enuNewProfile, sName, enuProcessRequire.None)
-        oCallback.ProcessCommands(True, True)
-        IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQI.csv"), {"Date,Open,High,Low,Close,Volume,OpenInt",
-            "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0"})
-        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('QQI', 'US', 'NYSE', 1)")
-        oCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, "QQI", enuProcessRequire.None)
-        oCallback.ProcessCommands(True, True)
-        Application.DoEvents()
+        Dim sName As String = ProfileWithChart("Q", "QQI")
         Dim sFile As String = OTUtility2016.AppPath() & "\VBA\QuickIndicator\" & sName & ".txt"
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
@@ -68,9 +70,7 @@ Public Class BookPlotTests
             Chart("QQI").Chart.ChartMenuClick("", "mnuAddQuickIndicator")
             OTToolbars2016.modMain.goToolbarExecute.ViewChartOptions()
             Assert.Contains(Chart("QQI").Chart.Plots, Function(p) p.Name = sName)
-            oCallback.CmdRequest(enuCommandId.enuOpenProfile, sName, enuProcessRequire.None)
-            oCallback.ProcessCommands(True, True)
-            Application.DoEvents()
+            OpenAgain(sName)
             Assert.Contains(Chart("QQI").Chart.Plots, Function(p) p.Name = sName)
         Finally
             tmr.Dispose()
