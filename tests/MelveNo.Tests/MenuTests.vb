@@ -50,7 +50,6 @@ Public Class MenuTests
     <Fact>
     Public Sub StatusBarPanelMenuInsertsAPanelAfterTheClickedOne()
         Dim sbStatus As StatusStrip = Member(Of StatusStrip)("sbStatus")
-        If sbStatus.Items.Count < 2 Then sbStatus.Items.Add(New ToolStripStatusLabel With {.Tag = mdiMain.enumStatusBarType.OTSB_LocalTime})
         Dim oClicked As ToolStripItem = sbStatus.Items(1), nCount As Integer = sbStatus.Items.Count
         Raise(sbStatus, "OnItemClicked", New ToolStripItemClickedEventArgs(oClicked))
         Member(Of ToolStripMenuItem)("mnuSB_InsertPanel").PerformClick()
@@ -58,6 +57,39 @@ Public Class MenuTests
         Assert.Equal(nCount + 1, sbStatus.Items.Count)
         Assert.Same(oClicked, sbStatus.Items(1))
         Assert.Equal(mdiMain.enumStatusBarType.OTSB_None, CType(sbStatus.Items(2).Tag, mdiMain.enumStatusBarType))
+    End Sub
+
+    ' A new installation's status bar (the options file the build ships): besides the process image, panels whose menu
+    ' offers Remove Panel and the panel kinds; the local time panel shows the time, written each second
+    <Fact>
+    Public Sub StatusBarOfANewInstallationShowsTheLocalTime()
+        Dim sbStatus As StatusStrip = Member(Of StatusStrip)("sbStatus")
+        Dim oTime As ToolStripItem = sbStatus.Items.Cast(Of ToolStripItem).Single(Function(o) CType(o.Tag, mdiMain.enumStatusBarType) = mdiMain.enumStatusBarType.OTSB_LocalTime)
+        Raise(sbStatus, "OnItemClicked", New ToolStripItemClickedEventArgs(oTime))
+        Member(Of ContextMenuStrip)("mnuStatusbar").Hide()
+        Assert.True(Member(Of ToolStripMenuItem)("mnuSB_RemovePanel").Enabled)
+        Assert.True(Member(Of ToolStripMenuItem)("mnuSB_LocalTime").Checked)
+        Dim sBefore As String = Format(Now, "Short Time")
+        Raise(Member(Of Timer)("tmrPeriodicTasks"), "OnTick", EventArgs.Empty)
+        Assert.Contains(oTime.Text, {sBefore, Format(Now, "Short Time")})
+    End Sub
+
+    ' Help > About (after the registration notice) shows the program's title and version
+    <Fact>
+    Public Sub HelpAboutShowsTheProgramsTitleAndVersion()
+        Dim sInfo As String = Nothing
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 For Each oForm As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible).ToArray()
+                                     If oForm.Text = "Registration" Then oForm.DialogResult = DialogResult.OK
+                                     If TypeOf oForm Is frmAbout Then sInfo = oForm.Controls.OfType(Of Label).Single().Text : oForm.Close()
+                                 Next
+                             End Sub
+        tmr.Start()
+        Member(Of ToolStripMenuItem)("mnuHelpAbout").PerformClick()
+        tmr.Dispose()
+        Assert.StartsWith("MelveNo", sInfo)
+        Assert.EndsWith("Version 22.3.26.0", sInfo)
     End Sub
 
     ' A right click on a tool pad opens the Toolbars dialog
@@ -89,14 +121,15 @@ Public Class MenuTests
         Member(Of ToolStripMenuItem)("mnuViewModeBar").PerformClick()
     End Sub
 
-    ' In Real mode the Windows toolbar's Cascade button reaches the main window through the program's CToolbarExecute
+    ' In Real mode the Windows toolbar's Cascade button lays the charts out as the Windows menu's Cascade does (after
+    ' the menu's Tile Vertically), through the program's CToolbarExecute
     <Fact>
     Public Sub WindowsToolbarCascadesTheChartsInRealMode()
         SwitchMode(enuMode.REAL_MODE)
         OTToolbars2016.modMain.goToolBars.Activate("Windows", 400)
-        Dim oCascade As RadioButton = CType(OpenForm("frmTBWindows").Controls.Find("optCascade", True)(0), RadioButton)
-        oCascade.Checked = False
-        oCascade.Checked = True
+        Member(Of ToolStripMenuItem)("mnuWindowTileVertical").PerformClick()
+        Assert.Equal(MdiLayout.TileVertical, StartTests.moMain.TileMode)
+        CType(OpenForm("frmTBWindows").Controls.Find("optCascade", True)(0), RadioButton).Checked = True
         Assert.Equal(MdiLayout.Cascade, StartTests.moMain.TileMode)
     End Sub
 
