@@ -162,10 +162,11 @@ Public Class CCoreLib
         goGlobals.goOmniScans.Initialize(goProfile.ProfileDatabase, enuSymbolType.enuSymbolTypeStock, False)
         Call New CUtility().InitializeResults(sName)
         goVote.LoadStrategies(goProfile.ProfileDatabase, goProfile.ProfileMode, Nothing, False)
-        ' The profile's data period, the charts' main one: its end-of-day bars (no list of data periods is stored with a profile yet)
+        ' The profile's data periods (its PeriodSettings table; end-of-day bars where it keeps none), the first the charts' main one
         goVote.ClearPeriods()
-        goVote.AddPeriod(New CPeriod(enuPeriodicity.enuPeriodDaily, 1, enuPeriodicity.enuPeriodDaily, 1, String.Empty))
-        goGlobals.MainPeriodicity = enuPeriodicity.enuPeriodDaily : goGlobals.MainCompression = 1
+        LoadDataPeriods()
+        If goVote.NumPeriods = 0 Then goVote.AddPeriod(New CPeriod(enuPeriodicity.enuPeriodDaily, 1, enuPeriodicity.enuPeriodDaily, 1, String.Empty))
+        goGlobals.MainPeriodicity = goVote.Period(0).Periodicity : goGlobals.MainCompression = goVote.Period(0).Compression
         moMain.AddNewProfileSelection()
         moMain.SetProfileMenuSelections()
         moMain.Redraw()
@@ -369,8 +370,37 @@ Public Class CCoreLib
         Dim bEOD As Boolean = goProfile IsNot Nothing AndAlso goProfile.ProfileMode = enuProfileMode.enuEOD
         Using frm As New frmDataPeriodsAdd
             frm.Initialize(bEOD, True, Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i)).ToArray())
-            If frm.GetPeriod(oPeriod, bEOD, nBars, bSuccess) Then goVote.AddPeriod(oPeriod)
+            If frm.GetPeriod(oPeriod, bEOD, nBars, bSuccess) Then goVote.AddPeriod(oPeriod) : SaveDataPeriods()
         End Using
+    End Sub
+
+    ' The profile's data periods in its PeriodSettings table, in their order, as 030's strategy finder reads and writes it
+    ' (Use: the period analysed, Bars: its bar count)
+    Private Shared Sub SaveDataPeriods()
+        If goProfile Is Nothing Then Exit Sub
+        Dim oDB As dao.Database = goGlobals.gdbProfile
+        If DAOTableExists(oDB, "PeriodSettings") Then oDB.Execute("DROP TABLE [PeriodSettings]")
+        oDB.Execute("CREATE TABLE [PeriodSettings] ([Use] INT, [Description] TEXT(255), [Bars] INT, [Periodicity] INT, [Compression] INT, [BasePeriodicity] INT, [BaseCompression] INT, [Parameters] TEXT(255))")
+        Dim rs As dao.Recordset = oDB.OpenRecordset("PeriodSettings", dao.RecordsetTypeEnum.dbOpenDynaset)
+        For Each oPeriod As CPeriod In Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i))
+            rs.AddNew()
+            rs.Fields("Use").Value = If(oPeriod.Analyze, 1, 0) : rs.Fields("Description").Value = oPeriod.Description : rs.Fields("Bars").Value = oPeriod.MinRecs
+            rs.Fields("Periodicity").Value = CInt(oPeriod.Periodicity) : rs.Fields("Compression").Value = oPeriod.Compression
+            rs.Fields("BasePeriodicity").Value = CInt(oPeriod.BasePeriodicity) : rs.Fields("BaseCompression").Value = oPeriod.BaseCompression : rs.Fields("Parameters").Value = oPeriod.Parameters
+            rs.Update()
+        Next
+        rs.Close()
+    End Sub
+
+    Private Shared Sub LoadDataPeriods()
+        If Not DAOTableExists(goGlobals.gdbProfile, "PeriodSettings") Then Exit Sub
+        Dim rs As dao.Recordset = goGlobals.gdbProfile.OpenRecordset("PeriodSettings", dao.RecordsetTypeEnum.dbOpenDynaset)
+        Do Until rs.EOF
+            goVote.AddPeriod(New CPeriod(CType(rs.Fields("Periodicity").Value, enuPeriodicity), CShort(rs.Fields("Compression").Value), CType(rs.Fields("BasePeriodicity").Value, enuPeriodicity), CShort(rs.Fields("BaseCompression").Value), CStr(ScreenForNull(rs.Fields("Parameters").Value, ""))) With
+                {.Analyze = CInt(rs.Fields("Use").Value) <> 0, .MinRecs = CInt(rs.Fields("Bars").Value)})
+            rs.MoveNext()
+        Loop
+        rs.Close()
     End Sub
 
     Public Property FLVisible() As Boolean Implements IOTProcessCallback.FLVisible

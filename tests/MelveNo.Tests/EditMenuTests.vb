@@ -60,17 +60,21 @@ Public Class EditMenuTests
         Assert.Contains(sName, asListed)
     End Sub
 
-    ' Edit > Data Periods adds the period chosen (weekly bars) to the profile's periods
+    ' Edit > Data Periods adds the period chosen (weekly, its 250 bars) to the profile's periods, which the profile keeps:
+    ' opened again, it has them
     <Fact>
-    Public Sub DataPeriodsAddsThePeriodChosen()
+    Public Sub DataPeriodsAddsThePeriodChosenAndTheProfileKeepsIt()
         NewProfile()
         Answering(New Dictionary(Of String, Action(Of Form)) From {{"Add Data Period", Sub(f)
                                                                                          f.Controls.OfType(Of ComboBox).First().SelectedItem = enuPeriodicity.enuPeriodWeekly
+                                                                                         f.Controls.OfType(Of NumericUpDown).Last().Value = 250
                                                                                          CType(f.AcceptButton, Button).PerformClick()
                                                                                      End Sub}},
                   Sub() MenuItem("mnuEditDataPeriods").PerformClick())
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuOpenProfile, OTUtility2016.modUtilityMain.goProfile.Name, enuProcessRequire.None)
+        OTUtility2016.modUtilityMain.goOTProcessCallback.ProcessCommands(True, False)
         Dim oVote = OTUtility2016.modUtilityMain.goVote
-        Assert.NotNull(oVote(enuPeriodicity.enuPeriodWeekly, 1))
+        Assert.Equal(250, oVote(enuPeriodicity.enuPeriodWeekly, 1).MinRecs)
     End Sub
 
     ' Tools > Repair Database, confirmed, compacts the open profile's database: the pages of a dropped table given back

@@ -101,7 +101,7 @@ Public Class WizardTests
         Assert.DoesNotContain(oExperiment.mdtStatistics.Columns.Cast(Of DataColumn), Function(c) c.ColumnName.Contains("Profit Factor") OrElse c.ColumnName = "Timeframe")
     End Sub
 
-    ' A profile's data periods are the program's (goVote), not a PeriodSettings table in its file: a new experiment file takes them.
+    ' A profile that keeps no PeriodSettings table has its data periods in the program's (goVote): a new experiment file takes them.
     <Fact>
     Public Sub NewExperimentTakesTheProfilesDataPeriods()
         Dim sName As String = "SW" & Guid.NewGuid.ToString("N").Substring(0, 8)
