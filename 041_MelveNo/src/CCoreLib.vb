@@ -26,7 +26,8 @@ Public Class CCoreLib
                 moMain.SaveStatusBarConfig()
                 moMain.ChartControlsSave()
                 moMain.SaveFormPosition()
-                goChartBook.SaveBook()
+                ' The chart book is saved into its profile (none after File > Delete of the open profile)
+                If goProfile IsNot Nothing Then goChartBook.SaveBook()
                 moMain.CloseVB6()
                 Application.Exit()
             Case enuCommandId.enuModeChange, enuCommandId.enuModeChangeProgramatically
@@ -528,6 +529,8 @@ Public Class CCoreLib
         If MsgBox(TL("Repair the database of the profile '%1'?", goProfile.Name), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, TL("Repair Database")) <> MsgBoxResult.Yes Then Exit Sub
         goChartBook.SaveBook()
         DBCompact(goProfile.ProfileDatabase)
+        ' Saving hid the current page's charts: they are shown again
+        goChartBook.ChartsVisible = True
     End Sub
 
     Public Sub SubmitLogs() Implements IOTProcessCallback.SubmitLogs

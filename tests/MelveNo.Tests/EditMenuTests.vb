@@ -77,10 +77,11 @@ Public Class EditMenuTests
         Assert.Equal(250, oVote(enuPeriodicity.enuPeriodWeekly, 1).MinRecs)
     End Sub
 
-    ' Tools > Repair Database, confirmed, compacts the open profile's database: the pages of a dropped table given back
+    ' Tools > Repair Database, confirmed, compacts the open profile's database (the pages of a dropped table given back)
+    ' and leaves its chart windows shown
     <Fact>
     Public Sub RepairDatabaseCompactsTheProfilesDatabase()
-        NewProfile()
+        Dim frm As frmChart = ToolbarCommandTests.OpenChart("QQR")
         Dim oDB = OTUtility2016.modUtilityMain.goGlobals.gdbProfile
         oDB.Execute("CREATE TABLE [Scratch] ([Note] MEMO)")
         For i As Integer = 1 To 200
@@ -91,6 +92,7 @@ Public Class EditMenuTests
         Answering(New Dictionary(Of String, Action(Of Form)) From {{"Repair Database", Sub(f) f.DialogResult = DialogResult.Yes}},
                   Sub() MenuItem("mnuToolsRepairDB").PerformClick())
         Assert.True(New IO.FileInfo(sFile).Length < nBefore / 2)
+        Assert.True(frm.Visible)
     End Sub
 
 End Class

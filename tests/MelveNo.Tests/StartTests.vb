@@ -144,10 +144,30 @@ Public Class StartTests
         Assert.DoesNotContain("BT Profit Factor", asColumns)
     End Sub
 
+    ' File > Delete of the open profile (chosen in its file dialog, confirmed), then File > Exit: the program closes
+    ' with no error logged
     <Fact>
-    Public Sub Z_FileExitClosesTheProgram()
+    Public Sub Z_FileExitAfterDeletingTheOpenProfileClosesTheProgram()
+        Dim sFile As String = OTUtility2016.modUtilityMain.goProfile.ProfileDatabase
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 For Each frm As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f IsNot moMain).ToArray()
+                                     If frm.Text = "Delete Profile" Then
+                                         frm.Controls.OfType(Of ComboBox).Last(Function(c) c.GetType() Is GetType(ComboBox)).Text = IO.Path.GetFileName(sFile.Replace("\", "/"))
+                                         frm.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+                                     ElseIf frm.GetType().Name = "MessageBoxForm" Then
+                                         frm.DialogResult = DialogResult.Yes
+                                     End If
+                                 Next
+                             End Sub
+        tmr.Start()
+        Click("mnuFileDelete")
+        tmr.Dispose()
+        Assert.False(IO.File.Exists(sFile))
+        DrasaDex.modOTError.ResetError()
         Click("mnuFileExit")
         Assert.True(WaitFor(Function() Not moMain.Visible))
+        Assert.False(DrasaDex.modOTError.ErrorOccurred())
     End Sub
 
 End Class

@@ -27,7 +27,7 @@ Public Class ToolbarCommandTests
     End Sub
 
     ' A quick chart of a symbol of a new profile over three bars (5 to 7 January 2021), the active chart
-    Private Shared Function OpenChart(ByVal sSymbol As String) As frmChart
+    Friend Shared Function OpenChart(ByVal sSymbol As String) As frmChart
         NewProfile()
         IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), sSymbol & ".csv"), {"Date,Open,High,Low,Close,Volume,OpenInt", "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0", "01/07/2021,11.75,12.5,11,12,1200,0"})
         goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('" & sSymbol & "', 'US', 'NYSE', 1)")
