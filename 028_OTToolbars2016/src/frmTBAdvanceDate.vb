@@ -39,9 +39,9 @@ Partial Friend Class frmTBAdvanceDate
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_HORIZ, txtDate, 3, 0, 9, 2)
         moToolBar.SetPos(enuTB_Size.TB_ICON_TEXT, enuTB_Orientation.TB_HORIZ, cmdAdvance, 12, 0, 2, 2)
 
-        ' The toolbar is offered in both online and offline modes.
+        ' The toolbar is offered in both online (Real) and offline (Lab) modes.
         moToolBar.Allow(enuMode.REAL_MODE, "TB")
-        moToolBar.Allow(enuMode.REMOTE_MODE, "TB")
+        moToolBar.Allow(enuMode.LAB_MODE, "TB")
     End Sub
 
     Public Overrides Sub SyncMenuEnabled(ByVal bEnabled As Boolean)

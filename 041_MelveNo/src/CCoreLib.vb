@@ -34,10 +34,18 @@ Public Class CCoreLib
                 ' Lab picked by the user (menu, mode bar) asks for its session first; the walk-forward engine's lab start
                 ' changes the mode programmatically and asks nothing
                 If nCommand = enuCommandId.enuModeChange AndAlso CType(vParam, enuMode) = enuMode.LAB_MODE Then StartLab() : Exit Sub
+                ' Real picked after a lab session ends it through the walk-forward engine (the lab date cleared), the charts drawn up to their latest bars
+                If nCommand = enuCommandId.enuModeChange AndAlso CType(vParam, enuMode) = enuMode.REAL_MODE AndAlso goGlobals.LabModeBegin Then
+                    DrasaDex.modMain.goOTWalkForward.SetModeReal()
+                    ChartsToDate(Date.MaxValue)
+                    Exit Sub
+                End If
                 ' The operating mode: menus checked, toolbars of that mode shown
                 goGlobals.Mode = CType(vParam, enuMode)
                 moMain.SetMenuCheckBoxes(goGlobals.Mode)
                 goToolBars.Mode = goGlobals.Mode
+                ' The Date Advance toolbar's date box and button serve the lab
+                goToolBars.TB.AdvanceDateEnable(goGlobals.Mode = enuMode.LAB_MODE)
                 If goGlobals.Mode = enuMode.HOT_STRATEGY_FINDER_MODE Then ShowHotStrategyFinder()
                 ' Auto mode: the timer window counts down to its event; it closes when another mode is picked
                 If goGlobals.Mode = enuMode.AUTO_MODE AndAlso mfrmAutoTimer Is Nothing Then mfrmAutoTimer = New frmAutoTimer : mfrmAutoTimer.ShowForm() : SetAutoModeTarget() : mfrmAutoTimer.EnableTimer(True)
@@ -90,8 +98,13 @@ Public Class CCoreLib
         ElseIf New frmLabmodeBegin().GetLabmodeOptions(dDate, dBalance) Then
             DrasaDex.modMain.goOTWalkForward.SetModeLab(dDate, dBalance)
             goToolBars.TB.AdvanceDateSetDate(Format(dDate, "MM/dd/yyyy"))
-            For Each frm As frmChart In moMain.MdiChildren.OfType(Of frmChart)() : frm.ChartDate = dDate : Next
+            ChartsToDate(dDate)
         End If
+    End Sub
+
+    ' The chart windows drawn up to dDate (Date.MaxValue: their latest bars)
+    Friend Shared Sub ChartsToDate(ByVal dDate As Date)
+        For Each frm As frmChart In gmdiMain.MdiChildren.OfType(Of frmChart)() : frm.ChartDate = dDate : Next
     End Sub
 
     ' Strategy Finder mode: the hot strategy finder over the open profile, its curves on a chart of their own (over the

@@ -25,10 +25,13 @@ Public Class CToolbarExecute
     ' ---- INSToolbarExecute ----
 
     ' In a lab session the market date moves to the next bar (the walk-forward engine); the toolbar shows it, the charts reload
+    ' and are drawn up to it
     Public Sub AdvanceDate() Implements INSToolbarExecute.AdvanceDate
         If Not goGlobals.LabModeBegin Then Exit Sub
-        goToolBars.TB.AdvanceDateSetDate(Format(DrasaDex.modMain.goOTWalkForward.AdvanceBar(), "MM/dd/yyyy"))
+        Dim dDate As Date = DrasaDex.modMain.goOTWalkForward.AdvanceBar()
+        goToolBars.TB.AdvanceDateSetDate(Format(dDate, "MM/dd/yyyy"))
         goChartBook.ReLoad(True, "")
+        CCoreLib.ChartsToDate(dDate)
     End Sub
     Public Sub BrokerageEnterLong() Implements INSToolbarExecute.BrokerageEnterLong
         EnterTradePlan(DrasaDex.IOrder.enuOrderAction.enuBuy)

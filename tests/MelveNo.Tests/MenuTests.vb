@@ -199,6 +199,52 @@ Public Class MenuTests
         Assert.Equal(enuGraphType.enuGraphTypeSupport, CType(oGraph.GetProperties(-9996), enuGraphType))
     End Sub
 
+    ' Mode > Lab, the lab's start dialog answered: a session from the date given
+    Private Shared Sub StartLab(ByVal sDate As String)
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 If OpenForm("frmLabmodeBegin") Is Nothing Then Exit Sub
+                                 OpenForm("frmLabmodeBegin").Controls("txtLabMarketDate").Text = sDate
+                                 CType(OpenForm("frmLabmodeBegin").Controls("cmdOK"), Button).PerformClick()
+                             End Sub
+        tmr.Start()
+        Member(Of ToolStripMenuItem)("mnuModeLab").PerformClick()
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        tmr.Dispose()
+    End Sub
+
+    ' Mode > Real after a lab session ends it: the lab date cleared and the charts drawn up to their latest bars again
+    <Fact>
+    Public Sub RealAfterALabSessionClearsTheLabDateAndShowsTheLatestBars()
+        Dim frm As frmChart = ToolbarCommandTests.OpenChart("QQL")
+        SwitchMode(enuMode.REAL_MODE)
+        StartLab("01/06/2021")
+        Try
+            Assert.Equal(1, frm.Chart.EndRec)
+            SwitchMode(enuMode.REAL_MODE)
+            Assert.False(OTUtility2016.modUtilityMain.goGlobals.LabModeBegin)
+            Assert.Equal(2, frm.Chart.EndRec)
+        Finally
+            OTUtility2016.modUtilityMain.goGlobals.LabModeBegin = False
+        End Try
+    End Sub
+
+    ' In Lab mode the Toolbars dialog offers the Date Advance toolbar, and its date box is enabled
+    <Fact>
+    Public Sub LabModeOffersTheDateAdvanceToolbarWithItsDateBoxEnabled()
+        SwitchMode(enuMode.REAL_MODE)
+        StartLab("01/06/2021")
+        Try
+            Raise(Member(Of PictureBox)("picToolpadLeft"), "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 2, 2, 0))
+            Dim bOffered As Boolean = OpenForm("frmToolBars").Controls.Find("Date Advance", True)(0).Enabled
+            OpenForm("frmToolBars").Close()
+            Assert.True(bOffered)
+            Assert.True(Application.OpenForms.Cast(Of Form).First(Function(f) f.Name = "frmTBAdvanceDate").Controls.Find("txtDate", True)(0).Enabled)
+        Finally
+            SwitchMode(enuMode.REAL_MODE) : OTUtility2016.modUtilityMain.goGlobals.LabModeBegin = False
+        End Try
+    End Sub
+
     ' Mode > Lab: Cancel in the lab's start dialog keeps the mode as it was
     <Fact>
     Public Sub CancelInTheLabStartDialogKeepsTheMode()

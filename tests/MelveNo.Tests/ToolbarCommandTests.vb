@@ -85,16 +85,18 @@ Public Class ToolbarCommandTests
         Assert.False(bOpened)
     End Sub
 
-    ' In a lab session the button moves the market date to the next bar (a Friday's next is the Monday)
+    ' In a lab session the button moves the market date to the next bar, and the charts are drawn up to it
     <Fact>
     Public Sub AdvanceDateButtonMovesTheLabMarketDateABar()
-        goGlobals.LabMarketDate = #1/8/2021#
+        Dim frm As frmChart = OpenChart("QQV")
+        goGlobals.LabMarketDate = #1/5/2021#
         goGlobals.LabModeBegin = True
         Try
             OTToolbars2016.modMain.goToolBars.Activate("Date Advance", 400)
             Raise(ToolbarControl("frmTBAdvanceDate", "cmdAdvance"), "OnClick", EventArgs.Empty)
-            Assert.Equal(#1/11/2021#, goGlobals.LabMarketDate)
-            Assert.Equal("01/11/2021", ToolbarControl("frmTBAdvanceDate", "txtDate").Text)
+            Assert.Equal(#1/6/2021#, goGlobals.LabMarketDate)
+            Assert.Equal("01/06/2021", ToolbarControl("frmTBAdvanceDate", "txtDate").Text)
+            Assert.Equal(1, frm.Chart.EndRec)
         Finally
             goGlobals.LabModeBegin = False
         End Try
