@@ -199,18 +199,25 @@ Public Class MenuTests
         Assert.Equal(enuGraphType.enuGraphTypeSupport, CType(oGraph.GetProperties(-9996), enuGraphType))
     End Sub
 
-    ' Mode > Lab, the lab's start dialog answered: a session from the date given
-    Private Shared Sub StartLab(ByVal sDate As String)
+    ' Mode > Lab, the lab's start dialog handed to fAnswer when it shows
+    Private Shared Sub ModeLab(ByVal fAnswer As Action(Of Form))
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
                                  If OpenForm("frmLabmodeBegin") Is Nothing Then Exit Sub
-                                 OpenForm("frmLabmodeBegin").Controls("txtLabMarketDate").Text = sDate
-                                 CType(OpenForm("frmLabmodeBegin").Controls("cmdOK"), Button).PerformClick()
+                                 fAnswer(OpenForm("frmLabmodeBegin"))
                              End Sub
         tmr.Start()
         Member(Of ToolStripMenuItem)("mnuModeLab").PerformClick()
         Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
         tmr.Dispose()
+    End Sub
+
+    ' Mode > Lab, a session from the date given
+    Private Shared Sub StartLab(ByVal sDate As String)
+        ModeLab(Sub(f)
+                    f.Controls("txtLabMarketDate").Text = sDate
+                    CType(f.Controls("cmdOK"), Button).PerformClick()
+                End Sub)
     End Sub
 
     ' Mode > Real after a lab session ends it: the lab date cleared and the charts drawn up to their latest bars again
@@ -250,16 +257,10 @@ Public Class MenuTests
     Public Sub CancelInTheLabStartDialogKeepsTheMode()
         SwitchMode(enuMode.REAL_MODE)
         Dim bShown As Boolean
-        Dim tmr As New Timer With {.Interval = 100}
-        AddHandler tmr.Tick, Sub()
-                                 If OpenForm("frmLabmodeBegin") Is Nothing Then Exit Sub
-                                 bShown = True
-                                 CType(OpenForm("frmLabmodeBegin").Controls("cmdCancel"), Button).PerformClick()
-                             End Sub
-        tmr.Start()
-        Member(Of ToolStripMenuItem)("mnuModeLab").PerformClick()
-        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
-        tmr.Dispose()
+        ModeLab(Sub(f)
+                    bShown = True
+                    CType(f.Controls("cmdCancel"), Button).PerformClick()
+                End Sub)
         Assert.True(bShown)
         Assert.Equal(enuMode.REAL_MODE, OTUtility2016.modUtilityMain.goGlobals.Mode)
     End Sub
