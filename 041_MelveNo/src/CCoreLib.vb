@@ -26,17 +26,26 @@ Public Class CCoreLib
                 moMain.SaveStatusBarConfig()
                 moMain.ChartControlsSave()
                 moMain.SaveFormPosition()
-                goChartBook.SaveBook()
+                ' The chart book is saved into its profile (none after File > Delete of the open profile)
+                If goProfile IsNot Nothing Then goChartBook.SaveBook()
                 moMain.CloseVB6()
                 Application.Exit()
             Case enuCommandId.enuModeChange, enuCommandId.enuModeChangeProgramatically
                 ' Lab picked by the user (menu, mode bar) asks for its session first; the walk-forward engine's lab start
                 ' changes the mode programmatically and asks nothing
                 If nCommand = enuCommandId.enuModeChange AndAlso CType(vParam, enuMode) = enuMode.LAB_MODE Then StartLab() : Exit Sub
+                ' Real picked after a lab session ends it through the walk-forward engine (the lab date cleared), the charts drawn up to their latest bars
+                If nCommand = enuCommandId.enuModeChange AndAlso CType(vParam, enuMode) = enuMode.REAL_MODE AndAlso goGlobals.LabModeBegin Then
+                    DrasaDex.modMain.goOTWalkForward.SetModeReal()
+                    ChartsToDate(Date.MaxValue)
+                    Exit Sub
+                End If
                 ' The operating mode: menus checked, toolbars of that mode shown
                 goGlobals.Mode = CType(vParam, enuMode)
                 moMain.SetMenuCheckBoxes(goGlobals.Mode)
                 goToolBars.Mode = goGlobals.Mode
+                ' The Date Advance toolbar's date box and button serve the lab
+                goToolBars.TB.AdvanceDateEnable(goGlobals.Mode = enuMode.LAB_MODE)
                 If goGlobals.Mode = enuMode.HOT_STRATEGY_FINDER_MODE Then ShowHotStrategyFinder()
                 ' Auto mode: the timer window counts down to its event; it closes when another mode is picked
                 If goGlobals.Mode = enuMode.AUTO_MODE AndAlso mfrmAutoTimer Is Nothing Then mfrmAutoTimer = New frmAutoTimer : mfrmAutoTimer.ShowForm() : SetAutoModeTarget() : mfrmAutoTimer.EnableTimer(True)
@@ -89,8 +98,13 @@ Public Class CCoreLib
         ElseIf New frmLabmodeBegin().GetLabmodeOptions(dDate, dBalance) Then
             DrasaDex.modMain.goOTWalkForward.SetModeLab(dDate, dBalance)
             goToolBars.TB.AdvanceDateSetDate(Format(dDate, "MM/dd/yyyy"))
-            For Each frm As frmChart In moMain.MdiChildren.OfType(Of frmChart)() : frm.ChartDate = dDate : Next
+            ChartsToDate(dDate)
         End If
+    End Sub
+
+    ' The chart windows drawn up to dDate (Date.MaxValue: their latest bars)
+    Friend Shared Sub ChartsToDate(ByVal dDate As Date)
+        For Each frm As frmChart In gmdiMain.MdiChildren.OfType(Of frmChart)() : frm.ChartDate = dDate : Next
     End Sub
 
     ' Strategy Finder mode: the hot strategy finder over the open profile, its curves on a chart of their own (over the
@@ -162,10 +176,11 @@ Public Class CCoreLib
         goGlobals.goOmniScans.Initialize(goProfile.ProfileDatabase, enuSymbolType.enuSymbolTypeStock, False)
         Call New CUtility().InitializeResults(sName)
         goVote.LoadStrategies(goProfile.ProfileDatabase, goProfile.ProfileMode, Nothing, False)
-        ' The profile's data period, the charts' main one: its end-of-day bars (no list of data periods is stored with a profile yet)
+        ' The profile's data periods (its PeriodSettings table; end-of-day bars where it keeps none), the first the charts' main one
         goVote.ClearPeriods()
-        goVote.AddPeriod(New CPeriod(enuPeriodicity.enuPeriodDaily, 1, enuPeriodicity.enuPeriodDaily, 1, String.Empty))
-        goGlobals.MainPeriodicity = enuPeriodicity.enuPeriodDaily : goGlobals.MainCompression = 1
+        LoadDataPeriods()
+        If goVote.NumPeriods = 0 Then goVote.AddPeriod(New CPeriod(enuPeriodicity.enuPeriodDaily, 1, enuPeriodicity.enuPeriodDaily, 1, String.Empty))
+        goGlobals.MainPeriodicity = goVote.Period(0).Periodicity : goGlobals.MainCompression = goVote.Period(0).Compression
         ProfileToolbarsInitialize()
         moMain.AddNewProfileSelection()
         moMain.SetProfileMenuSelections()
@@ -382,9 +397,38 @@ Public Class CCoreLib
         Dim bEOD As Boolean = goProfile IsNot Nothing AndAlso goProfile.ProfileMode = enuProfileMode.enuEOD
         Using frm As New frmDataPeriodsAdd
             frm.Initialize(bEOD, True, Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i)).ToArray())
-            If frm.GetPeriod(oPeriod, bEOD, nBars, bSuccess) Then goVote.AddPeriod(oPeriod)
+            If frm.GetPeriod(oPeriod, bEOD, nBars, bSuccess) Then goVote.AddPeriod(oPeriod) : SaveDataPeriods()
         End Using
         If goProfile IsNot Nothing Then ProfileToolbarsInitialize()
+    End Sub
+
+    ' The profile's data periods in its PeriodSettings table, in their order, as 030's strategy finder reads and writes it
+    ' (Use: the period analysed, Bars: its bar count)
+    Private Shared Sub SaveDataPeriods()
+        If goProfile Is Nothing Then Exit Sub
+        Dim oDB As dao.Database = goGlobals.gdbProfile
+        If DAOTableExists(oDB, "PeriodSettings") Then oDB.Execute("DROP TABLE [PeriodSettings]")
+        oDB.Execute("CREATE TABLE [PeriodSettings] ([Use] INT, [Description] TEXT(255), [Bars] INT, [Periodicity] INT, [Compression] INT, [BasePeriodicity] INT, [BaseCompression] INT, [Parameters] TEXT(255))")
+        Dim rs As dao.Recordset = oDB.OpenRecordset("PeriodSettings", dao.RecordsetTypeEnum.dbOpenDynaset)
+        For Each oPeriod As CPeriod In Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i))
+            rs.AddNew()
+            rs.Fields("Use").Value = If(oPeriod.Analyze, 1, 0) : rs.Fields("Description").Value = oPeriod.Description : rs.Fields("Bars").Value = oPeriod.MinRecs
+            rs.Fields("Periodicity").Value = CInt(oPeriod.Periodicity) : rs.Fields("Compression").Value = oPeriod.Compression
+            rs.Fields("BasePeriodicity").Value = CInt(oPeriod.BasePeriodicity) : rs.Fields("BaseCompression").Value = oPeriod.BaseCompression : rs.Fields("Parameters").Value = oPeriod.Parameters
+            rs.Update()
+        Next
+        rs.Close()
+    End Sub
+
+    Private Shared Sub LoadDataPeriods()
+        If Not DAOTableExists(goGlobals.gdbProfile, "PeriodSettings") Then Exit Sub
+        Dim rs As dao.Recordset = goGlobals.gdbProfile.OpenRecordset("PeriodSettings", dao.RecordsetTypeEnum.dbOpenDynaset)
+        Do Until rs.EOF
+            goVote.AddPeriod(New CPeriod(CType(rs.Fields("Periodicity").Value, enuPeriodicity), CShort(rs.Fields("Compression").Value), CType(rs.Fields("BasePeriodicity").Value, enuPeriodicity), CShort(rs.Fields("BaseCompression").Value), CStr(ScreenForNull(rs.Fields("Parameters").Value, ""))) With
+                {.Analyze = CInt(rs.Fields("Use").Value) <> 0, .MinRecs = CInt(rs.Fields("Bars").Value)})
+            rs.MoveNext()
+        Loop
+        rs.Close()
     End Sub
 
     Public Property FLVisible() As Boolean Implements IOTProcessCallback.FLVisible
@@ -512,6 +556,8 @@ Public Class CCoreLib
         If MsgBox(TL("Repair the database of the profile '%1'?", goProfile.Name), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, TL("Repair Database")) <> MsgBoxResult.Yes Then Exit Sub
         goChartBook.SaveBook()
         DBCompact(goProfile.ProfileDatabase)
+        ' Saving hid the current page's charts: they are shown again
+        goChartBook.ChartsVisible = True
     End Sub
 
     Public Sub SubmitLogs() Implements IOTProcessCallback.SubmitLogs

@@ -60,23 +60,28 @@ Public Class EditMenuTests
         Assert.Contains(sName, asListed)
     End Sub
 
-    ' Edit > Data Periods adds the period chosen (weekly bars) to the profile's periods
+    ' Edit > Data Periods adds the period chosen (weekly, its 250 bars) to the profile's periods, which the profile keeps:
+    ' opened again, it has them
     <Fact>
-    Public Sub DataPeriodsAddsThePeriodChosen()
+    Public Sub DataPeriodsAddsThePeriodChosenAndTheProfileKeepsIt()
         NewProfile()
         Answering(New Dictionary(Of String, Action(Of Form)) From {{"Add Data Period", Sub(f)
                                                                                          f.Controls.OfType(Of ComboBox).First().SelectedItem = enuPeriodicity.enuPeriodWeekly
+                                                                                         f.Controls.OfType(Of NumericUpDown).Last().Value = 250
                                                                                          CType(f.AcceptButton, Button).PerformClick()
                                                                                      End Sub}},
                   Sub() MenuItem("mnuEditDataPeriods").PerformClick())
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuOpenProfile, OTUtility2016.modUtilityMain.goProfile.Name, enuProcessRequire.None)
+        OTUtility2016.modUtilityMain.goOTProcessCallback.ProcessCommands(True, False)
         Dim oVote = OTUtility2016.modUtilityMain.goVote
-        Assert.NotNull(oVote(enuPeriodicity.enuPeriodWeekly, 1))
+        Assert.Equal(250, oVote(enuPeriodicity.enuPeriodWeekly, 1).MinRecs)
     End Sub
 
-    ' Tools > Repair Database, confirmed, compacts the open profile's database: the pages of a dropped table given back
+    ' Tools > Repair Database, confirmed, compacts the open profile's database (the pages of a dropped table given back)
+    ' and leaves its chart windows shown
     <Fact>
     Public Sub RepairDatabaseCompactsTheProfilesDatabase()
-        NewProfile()
+        Dim frm As frmChart = ToolbarCommandTests.OpenChart("QQR")
         Dim oDB = OTUtility2016.modUtilityMain.goGlobals.gdbProfile
         oDB.Execute("CREATE TABLE [Scratch] ([Note] MEMO)")
         For i As Integer = 1 To 200
@@ -87,6 +92,7 @@ Public Class EditMenuTests
         Answering(New Dictionary(Of String, Action(Of Form)) From {{"Repair Database", Sub(f) f.DialogResult = DialogResult.Yes}},
                   Sub() MenuItem("mnuToolsRepairDB").PerformClick())
         Assert.True(New IO.FileInfo(sFile).Length < nBefore / 2)
+        Assert.True(frm.Visible)
     End Sub
 
 End Class
