@@ -216,7 +216,8 @@ Public Class CBrokerManager
 	End Function
 
 	' TradeView, the strategy-runner server's trader community (046): a session for the default account, opened at the
-	' address of the program's StrategyRunnerServerAddress setting; a message tells whether it started or the server's refusal.
+	' address of the program's StrategyRunnerServerAddress setting; a message tells whether it started, the server's refusal
+	' or that the server can't be reached.
 	Public Sub ShowTradeViewUI(oParent As System.Windows.Forms.IWin32Window) Implements IBrokerManager.ShowTradeViewUI
 		Dim oChannel As New StrategyRunner.StrategyRunnerServerChannel(New ServiceModel.InstanceContext(New CTradeViewCallback), New ServiceModel.NetTcpBinding(ServiceModel.SecurityMode.None), New ServiceModel.EndpointAddress(Configuration.ConfigurationManager.AppSettings("StrategyRunnerServerAddress")))
 		' Mono's channel leaves a transaction of its own as the thread's ambient one, which the program's later database
@@ -227,8 +228,12 @@ Public Class CBrokerManager
 			Dim oResult As OmniVest.OmniVestResult = oChannel.Server.EndStartTradeViewSession(oChannel.Server.BeginStartTradeViewSession(sAccount, False, Nothing, Nothing))
 			If oResult.Success Then oResult = oChannel.Server.EndGetTradeViewTradersData(oChannel.Server.BeginGetTradeViewTradersData(Nothing, Nothing))
 			System.Windows.Forms.MessageBox.Show(oParent, If(oResult.Success, TL("TradeView session started."), TL("The TradeView server refused: %1", oResult.ErrorMessage)), TL("TradeView"))
+		Catch ex As Exception When TypeOf ex Is ServiceModel.CommunicationException OrElse TypeOf ex Is TimeoutException OrElse TypeOf ex Is Net.Sockets.SocketException
+			' Mono's channel that could not be made can't be aborted either
+			If TypeOf ex Is Net.Sockets.SocketException Then oChannel = Nothing
+			System.Windows.Forms.MessageBox.Show(oParent, TL("The TradeView server can't be reached."), TL("TradeView"))
 		Finally
-			oChannel.Abort()
+			oChannel?.Abort()
 			Transactions.Transaction.Current = oAmbient
 		End Try
 	End Sub

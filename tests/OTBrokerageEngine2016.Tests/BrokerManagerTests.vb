@@ -53,6 +53,24 @@ Public Class BrokerManagerTests
         oManager.Dispose()
     End Sub
 
+    ' The TradeView toolbar's button with no strategy-runner server at the program's address: the program's message, no exception.
+    <Fact>
+    Public Sub TradeViewWithNoServer_SaysTheServerCannotBeReached()
+        Dim oManager As IBrokerManager = New CBrokerManager, sShown As String = Nothing, oTimer As New Timer With {.Interval = 100}
+        AddHandler oTimer.Tick, Sub()
+                                    Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm") ' Mono's message box
+                                    If frm Is Nothing Then Return
+                                    oTimer.Stop()
+                                    sShown = CStr(frm.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(frm))
+                                    frm.Close()
+                                End Sub
+        oTimer.Start()
+        oManager.ShowTradeViewUI(Nothing)
+        oTimer.Dispose()
+        Assert.Equal(TL("The TradeView server can't be reached."), sShown)
+        oManager.Dispose()
+    End Sub
+
     ' Edit > Trade Plans: a template saved in the brokerage database is listed back by the next start's manager.
     <Fact>
     Public Sub TradePlanTemplate_IsSavedAndListedBack()
