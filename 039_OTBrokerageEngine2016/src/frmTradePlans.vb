@@ -21,8 +21,8 @@ Namespace Global.OTTradePlanEngine2016
 			Next
 			Dim oSplit As New SplitContainer With {.Dock = DockStyle.Fill}
 			oSplit.Panel1.Controls.Add(lstTemplates)
-			oSplit.Panel1.Controls.Add(Bar(TL("Templates"), Button(TL("New..."), Sub() RunTemplate(Function(s) moManager.CreateTemplate(ITradePlanTemplate.enuTemplateTarget.enuStocksFutures, s))),
-				Button(TL("Edit..."), Sub() If lstTemplates.SelectedItem IsNot Nothing Then RunTemplate(Function(s) moManager.EditTemplate(CStr(lstTemplates.SelectedItem), False, s)))))
+			oSplit.Panel1.Controls.Add(Bar(TL("Templates"), Button(TL("New..."), Sub() RunTemplate(Function(ByRef s As String) moManager.CreateTemplate(ITradePlanTemplate.enuTemplateTarget.enuStocksFutures, s))),
+				Button(TL("Edit..."), Sub() If lstTemplates.SelectedItem IsNot Nothing Then RunTemplate(Function(ByRef s As String) moManager.EditTemplate(CStr(lstTemplates.SelectedItem), False, s)))))
 			oSplit.Panel2.Controls.Add(lvPlans)
 			oSplit.Panel2.Controls.Add(Bar(TL("Active trade plans"), Button(TL("Close Plan"), AddressOf ClosePlan)))
 			Controls.Add(oSplit)
@@ -42,7 +42,10 @@ Namespace Global.OTTradePlanEngine2016
 			Return oBar
 		End Function
 
-		Private Sub RunTemplate(delRun As Func(Of String, Boolean))
+		' A template's New or Edit, which hands its error text back
+		Private Delegate Function TemplateRun(ByRef sError As String) As Boolean
+
+		Private Sub RunTemplate(delRun As TemplateRun)
 			Dim sError As String = ""
 			If Not delRun(sError) AndAlso sError.Length > 0 Then MessageBox.Show(Me, sError, Text)
 			RefreshLists()

@@ -53,21 +53,43 @@ Public Class BrokerManagerTests
         oManager.Dispose()
     End Sub
 
+    ' The action run while a timer answers the windows it opens: the trade plan template dialog with OK, and Mono's message
+    ' box closed, its text kept
+    Private Shared Function MessageOf(oAction As Action) As String
+        Dim sShown As String = Nothing, oTimer As New Timer With {.Interval = 100}
+        AddHandler oTimer.Tick, Sub()
+                                    For Each frm As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                        If frm.GetType().Name = "MessageBoxForm" Then
+                                            sShown = CStr(frm.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(frm))
+                                            frm.Close()
+                                        ElseIf frm.Text = TL("Trade Plan Template") Then
+                                            frm.AcceptButton.PerformClick()
+                                        End If
+                                    Next
+                                End Sub
+        oTimer.Start()
+        oAction()
+        oTimer.Dispose()
+        Return sShown
+    End Function
+
     ' The TradeView toolbar's button with no strategy-runner server at the program's address: the program's message, no exception.
     <Fact>
     Public Sub TradeViewWithNoServer_SaysTheServerCannotBeReached()
-        Dim oManager As IBrokerManager = New CBrokerManager, sShown As String = Nothing, oTimer As New Timer With {.Interval = 100}
-        AddHandler oTimer.Tick, Sub()
-                                    Dim frm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm") ' Mono's message box
-                                    If frm Is Nothing Then Return
-                                    oTimer.Stop()
-                                    sShown = CStr(frm.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(frm))
-                                    frm.Close()
-                                End Sub
-        oTimer.Start()
-        oManager.ShowTradeViewUI(Nothing)
-        oTimer.Dispose()
-        Assert.Equal(TL("The TradeView server can't be reached."), sShown)
+        Dim oManager As IBrokerManager = New CBrokerManager
+        Assert.Equal(TL("The TradeView server can't be reached."), MessageOf(Sub() oManager.ShowTradeViewUI(Nothing)))
+        oManager.Dispose()
+    End Sub
+
+    ' Edit > Trade Plans, New: a template left without a name is not saved, and the user is told why.
+    <Fact>
+    Public Sub TradePlanTemplateWithoutName_TellsTheUser()
+        Dim oManager As IBrokerManager = New CBrokerManager, sError As String = ""
+        oManager.TradePlanManager.ManageTemplates(False, sError)
+        Dim frm As OTTradePlanEngine2016.frmTradePlans = Application.OpenForms.OfType(Of OTTradePlanEngine2016.frmTradePlans).Last()
+        Dim cmdNew As Button = frm.lstTemplates.Parent.Controls.OfType(Of FlowLayoutPanel).Single().Controls.OfType(Of Button).First(Function(b) b.Text = TL("New..."))
+        Assert.Equal(TL("The template needs a name."), MessageOf(Sub() cmdNew.PerformClick()))
+        frm.Close()
         oManager.Dispose()
     End Sub
 
