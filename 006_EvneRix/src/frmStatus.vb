@@ -34,10 +34,12 @@ Partial Public Class frmStatus
     End Sub
 
     ''' <summary>
-    ''' This runs the default My.Forms instance, so the handlers below all act on that one form.
+    ''' This runs the default My.Forms instance, so the handlers below all act on that one form. The error log (whose
+    ''' module serves the Catch filters) is set up first.
     ''' </summary>
     <STAThread()>
     Public Shared Shadows Sub Main()
+        InitError(AppDomain.CurrentDomain.BaseDirectory, "Logs\" & PROJECT_NAMESPACE & ".log")
         System.Windows.Forms.Application.Run(My.Forms.frmStatus)
     End Sub
 
