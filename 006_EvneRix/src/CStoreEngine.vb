@@ -73,7 +73,13 @@ Public Class CStoreEngine
     End Sub
 
 
-    Public Sub Dispose1() Implements DrasaDex.IStoreEngine.Terminate
+    ' 002 CDataStoreAPI.Terminate over the channel: the call returns to its caller, then the engine stops listening (Mono's
+    ' StopListening ends the channel's threads, the one answering this call among them, so its answer is let go first).
+    Public Sub Terminate() Implements DrasaDex.IStoreEngine.Terminate
+        Tasks.Task.Delay(500).ContinueWith(Sub(t) Dispose1())
+    End Sub
+
+    Public Sub Dispose1()
         Const lProcId As Long = 1806
 
         Dim bFilterNativeError As Boolean

@@ -21,6 +21,8 @@ Public Class DataStoreAPITests
     <Fact>
     Public Sub TerminateThroughTheAPIStopsTheEngineListening()
         Dim sExe As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "EvneRix.exe")
+        Dim sLog As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Logs", "EvneRix.log")
+        IO.File.Delete(sLog)
         Using p As Process = Process.Start(New ProcessStartInfo("mono", """" & sExe & """") With {.UseShellExecute = False})
             Try
                 Dim tEnd As Date = Now.AddSeconds(30)
@@ -29,10 +31,14 @@ Public Class DataStoreAPITests
                 Loop
                 Assert.True(CanConnect(50606))
                 Dim oAPI As New CDataStoreAPI
-                ' Under Mono the engine's Dispose1 ends in the remoting runtime's NotImplementedException once its
-                ' channel is closed; what is checked is that the call reached the engine and stopped it listening.
-                Record.Exception(Sub() oAPI.Terminate())
+                ' the call returns to the caller, then the engine stops listening; it logs no error of its own call
+                oAPI.Terminate()
+                tEnd = Now.AddSeconds(30)
+                Do While CanConnect(50606) AndAlso Now < tEnd
+                    Threading.Thread.Sleep(200)
+                Loop
                 Assert.False(CanConnect(50606))
+                Assert.False(IO.File.Exists(sLog))
             Finally
                 For Each c As Runtime.Remoting.Channels.IChannel In Runtime.Remoting.Channels.ChannelServices.RegisteredChannels
                     Runtime.Remoting.Channels.ChannelServices.UnregisterChannel(c)
