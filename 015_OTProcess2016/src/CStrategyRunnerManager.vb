@@ -110,7 +110,21 @@ Public Class CStrategyRunnerManager
     End Sub
     Private Sub AdminMessage(sMessage As String, format As String, displayMode As Integer) Implements IStrategyRunnerServerCallback.AdminMessage
     End Sub
+    ' The server's heartbeat is answered with ImAlive, which keeps the session open (the server closes an idle one); from
+    ' a thread of its own, as the channel takes the answer's reply only once this callback has returned
     Private Sub HeartBeat() Implements IStrategyRunnerServerCallback.HeartBeat
+        Dim oChannel As StrategyRunnerServerChannel = moChannel
+        If oChannel IsNot Nothing Then Threading.ThreadPool.QueueUserWorkItem(Sub(o) ImAlive(oChannel))
+    End Sub
+    Private Shared Sub ImAlive(oChannel As StrategyRunnerServerChannel)
+        Dim oAmbient As Transactions.Transaction = Transactions.Transaction.Current
+        Try
+            oChannel.Server.ImAlive()
+        Catch ex As Exception When TypeOf ex Is CommunicationException OrElse TypeOf ex Is TimeoutException OrElse TypeOf ex Is Net.Sockets.SocketException
+            ' the session was closed meanwhile
+        Finally
+            Transactions.Transaction.Current = oAmbient
+        End Try
     End Sub
     Private Sub DataFieldsChanged(updates As List(Of TELDAREL.SymbolDataFieldUpdates)) Implements IStrategyRunnerServerCallback.DataFieldsChanged
     End Sub

@@ -2,8 +2,8 @@
 // contract IStrategyRunnerServer on NetTcp (loopback, address from App.config), keeps uploaded
 // strategies with their symbols, published orders and positions, symbol interest and strategy
 // subscriptions in memory, and calls the clients back (strategy added / updated / status,
-// heartbeats, disconnection). Entitlements are always empty and the trader-community (TradeView)
-// session always answers "not entitled". Vote lines and the server's symbol lists come from the
+// heartbeats, disconnection; a session that has not said ImAlive for the idle time is closed).
+// Entitlements are always empty and the trader-community (TradeView) session always answers "not entitled". Vote lines and the server's symbol lists come from the
 // maker's strategy engine, which is not rebuilt: they answer "not available".
 using System;
 using System.Collections.Generic;
@@ -34,11 +34,15 @@ namespace StrategyRunnerServer
         readonly Dictionary<string, decimal> lastPrices = new Dictionary<string, decimal>();
         readonly Dictionary<string, int> customers = new Dictionary<string, int>();
         readonly Timer heartBeat;
+        readonly TimeSpan idleTime;
         int nextId;
 
-        public StrategyRunnerService(TimeSpan heartBeatInterval)
+        public StrategyRunnerService(TimeSpan heartBeatInterval) : this(heartBeatInterval, TimeSpan.FromMinutes(10)) { }
+
+        public StrategyRunnerService(TimeSpan heartBeatInterval, TimeSpan idleTime)
         {
-            heartBeat = new Timer(_ => Send(s => true, c => c.HeartBeat()), null, heartBeatInterval, heartBeatInterval);
+            this.idleTime = idleTime;
+            heartBeat = new Timer(_ => { CloseIdle(); Send(s => true, c => c.HeartBeat()); }, null, heartBeatInterval, heartBeatInterval);
         }
 
         public static ServiceHost Start(StrategyRunnerService service, Uri address)
@@ -75,6 +79,14 @@ namespace StrategyRunnerServer
             foreach (var p in all)
                 try { call(p.Value.Client); }
                 catch (Exception) { lock (gate) sessions.Remove(p.Key); }
+        }
+
+        /// <summary>Closes the sessions that have not said ImAlive for the idle time.</summary>
+        void CloseIdle()
+        {
+            Func<Session, bool> idle = s => DateTime.Now - s.LastAlive > idleTime;
+            Send(idle, c => c.Disconnected("Session idle", false));
+            lock (gate) foreach (var key in sessions.Where(p => idle(p.Value)).Select(p => p.Key).ToList()) sessions.Remove(key);
         }
 
         void Updated(int strategyId, Action<IStrategyRunnerServerCallback> call) { Send(s => s.Strategies.Contains(strategyId), call); }

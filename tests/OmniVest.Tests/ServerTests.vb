@@ -147,16 +147,17 @@ Public Class ServerTests
         End Using
     End Sub
 
-    ' The program's client (015) at the program's address setting lists a strategy uploaded to the stand-in as a server strategy and the user's own
+    ' The program's client (015) at the program's address setting lists a strategy uploaded to the stand-in as a server strategy and the user's own,
+    ' and keeps its session past the server's idle time
     <Fact>
-    Public Sub RunnerManagerListsTheServersStrategies()
+    Public Sub RunnerManagerListsTheServersStrategiesAndKeepsItsSession()
         Dim oAddress As New Uri(System.Configuration.ConfigurationManager.AppSettings("StrategyRunnerServerAddress"))
         Dim oManager As New OTProcess2016.CStrategyRunnerManager
         oManager.Initialize("trader", "")
         ' no server yet: no exception, and the thread keeps no transaction of the failed channel (its databases would join it)
         oManager.Connect()
         Assert.Null(Transactions.Transaction.Current)
-        Using oService As New StrategyRunnerService(TimeSpan.FromMinutes(1))
+        Using oService As New StrategyRunnerService(TimeSpan.FromMilliseconds(200), TimeSpan.FromSeconds(1))
             Dim oHost = StrategyRunnerService.Start(oService, oAddress)
             Dim oChannel As New StrategyRunnerServerChannel(New InstanceContext(New RunnerClient), New NetTcpBinding(SecurityMode.None), New EndpointAddress(oAddress))
             Try
@@ -168,6 +169,16 @@ Public Class ServerTests
                 Assert.True(oManager.IsServerStrategy("Trend-Daily"))
                 Assert.True(oManager.MyStrategyExists("Trend-Daily"))
                 Assert.False(oManager.IsServerStrategy("Dual SMA"))
+                ' past the idle time the session still lists its strategies and hears of new ones
+                Thread.Sleep(3000)
+                Assert.True(oManager.IsServerStrategy("Trend-Daily"))
+                oUpload = oServer.EndUploadStrategy(oServer.BeginUploadStrategy("<Strategy/>", "IBM", Nothing, Nothing))
+                oServer.EndFinalizeStrategyUpload(oServer.BeginFinalizeStrategyUpload(oUpload.StrategyId, "Swing-Daily", "Main", False, Nothing, Nothing))
+                Dim tEnd As Date = Now.AddSeconds(10)
+                Do Until oManager.IsServerStrategy("Swing-Daily") OrElse Now > tEnd
+                    Thread.Sleep(100)
+                Loop
+                Assert.True(oManager.IsServerStrategy("Swing-Daily"))
             Finally
                 oManager.Disconnect()
                 oChannel.Abort()
