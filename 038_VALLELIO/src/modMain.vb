@@ -10,8 +10,10 @@ Friend Module modMain
         Const LOG_SWITCH As String = "/LogFile:"
         Dim sArg As String = asArgs.FirstOrDefault(Function(s) s.StartsWith(LOG_SWITCH, StringComparison.OrdinalIgnoreCase))
         If sArg Is Nothing Then Exit Sub
+        ' the form sizes itself by the lines' carriage returns, which a log written under Mono leaves out
+        Dim sLog As String = IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, sArg.Substring(LOG_SWITCH.Length))).Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
         Using frm As New frmMsgBox
-            frm.Activate_Form(MAIN_FORM_CAPTION, IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, sArg.Substring(LOG_SWITCH.Length))), 60)
+            frm.Activate_Form(MAIN_FORM_CAPTION, sLog, 60)
         End Using
     End Sub
 
