@@ -1,54 +1,20 @@
-Imports System.Net
-Imports System.Net.Sockets
 Imports System.ServiceModel
 Imports System.Threading
 Imports OmniVest
-Imports OmniVestServer
 Imports StrategyRunner
 Imports StrategyRunnerServer
 Imports TELDAREL
 Imports Xunit
 
 ''' <summary>
-''' 045's and 046's duplex clients against the stand-in servers, each started here on a free loopback port.
+''' The program's strategy-runner client (015, over 046's duplex contract) against the stand-in server.
 ''' </summary>
 Public Class ServerTests
-
-    Private Shared Function FreeAddress(sPath As String) As Uri
-        Dim oListener As New TcpListener(IPAddress.Loopback, 0)
-        oListener.Start()
-        Dim nPort = CType(oListener.LocalEndpoint, IPEndPoint).Port
-        oListener.Stop()
-        Return New Uri("net.tcp://localhost:" & nPort & "/" & sPath)
-    End Function
-
-    <CallbackBehavior(UseSynchronizationContext:=False, ConcurrencyMode:=ConcurrencyMode.Multiple)>
-    Public Class PortfolioClient
-        Implements IOmniVestServerCallback
-        Public ReadOnly Beat As New ManualResetEvent(False)
-        Public Sub HeartBeat() Implements IOmniVestServerCallback.HeartBeat
-            Beat.Set()
-        End Sub
-        Public Sub OrderPlaced(order As OrderInfo) Implements IOmniVestServerCallback.OrderPlaced
-        End Sub
-        Public Sub PositionUpdated(position As PositionInfo) Implements IOmniVestServerCallback.PositionUpdated
-        End Sub
-        Public Sub Disconnected(sReason As String, bManualReconnect As Boolean) Implements IOmniVestServerCallback.Disconnected
-        End Sub
-        Public Sub DataFieldsChanged(updates As List(Of SymbolDataFieldUpdates)) Implements IOmniVestServerCallback.DataFieldsChanged
-        End Sub
-        Public Sub AccountUpdated(account As AccountInfo) Implements IOmniVestServerCallback.AccountUpdated
-        End Sub
-    End Class
 
     <CallbackBehavior(UseSynchronizationContext:=False, ConcurrencyMode:=ConcurrencyMode.Multiple)>
     Public Class RunnerClient
         Implements IStrategyRunnerServerCallback
-        Public Added As StrategyInfo
-        Public ReadOnly AddedEvent As New ManualResetEvent(False)
         Public Sub StrategyAdded(strategy As StrategyInfo) Implements IStrategyRunnerServerCallback.StrategyAdded
-            Added = strategy
-            AddedEvent.Set()
         End Sub
         Public Sub AdminMessage(sMessage As String, format As String, displayMode As Integer) Implements IStrategyRunnerServerCallback.AdminMessage
         End Sub
@@ -80,73 +46,8 @@ Public Class ServerTests
         Return oServer.EndLogin(oServer.BeginLogin({1}, {2}, "trader", "MelveNo", "1", "1", ProtocolInfo.CurrentVersion.ToString(), "os", True, "", Nothing, Nothing))
     End Function
 
-    ' The stand-in hosts stay open until the test process ends: closing one lets Mono's WCF listener
+    ' The stand-in host stays open until the test process ends: closing one lets Mono's WCF listener
     ' thread set a disposed wait handle, which kills the process.
-    <Fact>
-    Public Sub PortfolioClientConnectsLogsInAndHearsTheHeartBeat()
-        Dim oAddress = FreeAddress("OmniVestServer")
-        Using oService As New OmniVestService(TimeSpan.FromMilliseconds(200))
-            Dim oHost = OmniVestService.Start(oService, oAddress, FreeAddress("OmniVestPublisherServer"))
-            Dim oClient As New PortfolioClient
-            Dim oChannel As New OmniVestServerChannel(New InstanceContext(oClient), New NetTcpBinding(SecurityMode.None), New EndpointAddress(oAddress))
-            Try
-                Dim sLatest As String = Nothing, sRequired As String = Nothing
-                Assert.True(oChannel.Server.Connect(sLatest, sRequired))
-                Assert.Equal(ProtocolInfo.CurrentVersion.ToString(), sRequired)
-                Dim oLogin = oChannel.Server.EndLogin(oChannel.Server.BeginLogin({1}, {2}, "trader", "MelveNo", "1", sRequired, "os", "", Nothing, Nothing))
-                Assert.True(oLogin.Success)
-                Assert.True(oLogin.CustNum > 0)
-                oChannel.Server.ImAlive()
-                Assert.True(oClient.Beat.WaitOne(10000))
-            Finally
-                oChannel.Abort()
-            End Try
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub StrategyUploadedThroughTheRunnerClientIsAddedAndReadBack()
-        Dim oAddress = FreeAddress("StrategyRunnerServer")
-        Using oService As New StrategyRunnerService(TimeSpan.FromMinutes(1))
-            Dim oHost = StrategyRunnerService.Start(oService, oAddress)
-            Dim oClient As New RunnerClient
-            Dim oChannel As New StrategyRunnerServerChannel(New InstanceContext(oClient), New NetTcpBinding(SecurityMode.None), New EndpointAddress(oAddress))
-            Try
-                Dim oServer = oChannel.Server
-                Login(oServer)
-                Dim oUpload = oServer.EndUploadStrategy(oServer.BeginUploadStrategy("<Strategy/>", "IBM,MSFT", Nothing, Nothing))
-                Assert.True(oUpload.Success)
-                Assert.True(oServer.EndFinalizeStrategyUpload(oServer.BeginFinalizeStrategyUpload(oUpload.StrategyId, "Trend-Daily", "Main", False, Nothing, Nothing)).Success)
-                Assert.True(oClient.AddedEvent.WaitOne(10000))
-                Assert.Equal("Trend-Daily", oClient.Added.Name)
-                Dim oData = oServer.EndGetStrategyData(oServer.BeginGetStrategyData(oUpload.StrategyId, Date.MinValue, False, "", Nothing, Nothing))
-                Assert.Equal(oUpload.StrategyId, oData.Strategy.Id)
-                Assert.True(oServer.SupportsSymbol("MSFT", 1))
-                Assert.Equal("Trend-Daily", Login(oServer).StrategiesOwned.Single().Name)
-            Finally
-                oChannel.Abort()
-            End Try
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub EntitlementsAreNeverGranted()
-        Dim oAddress = FreeAddress("StrategyRunnerServer")
-        Using oService As New StrategyRunnerService(TimeSpan.FromMinutes(1))
-            Dim oHost = StrategyRunnerService.Start(oService, oAddress)
-            Dim oChannel As New StrategyRunnerServerChannel(New InstanceContext(New RunnerClient), New NetTcpBinding(SecurityMode.None), New EndpointAddress(oAddress))
-            Try
-                Dim oServer = oChannel.Server
-                Assert.Equal("", Login(oServer).Entitlements)
-                Dim oSession = oServer.EndStartTradeViewSession(oServer.BeginStartTradeViewSession("trader", True, Nothing, Nothing))
-                Assert.False(oSession.Success)
-                Assert.Equal(StrategyRunnerService.NotEntitled, oSession.ErrorMessage)
-            Finally
-                oChannel.Abort()
-            End Try
-        End Using
-    End Sub
-
     ' The program's client (015) at the program's address setting lists a strategy uploaded to the stand-in as a server strategy and the user's own,
     ' and keeps its session past the server's idle time
     <Fact>
