@@ -238,13 +238,15 @@ Public Class CBrokerManager
 		moDefaultClient?.ShowNotifications()
 	End Sub
 
+	' Elite Trader's settings are kept by the maker's Elite account service, which this engine never connects to (ConnectToElite)
+	Public Sub EditEliteTraderSettings() Implements IBrokerManager.EditEliteTraderSettings
+		System.Windows.Forms.MessageBox.Show(TL("The account service cannot be reached."), TL("Elite Trader"), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation)
+	End Sub
+
 #Region "Not called by any job yet"
 	Public Function GenerateReport(oDPMgr As IOTDPMgr, nReportType As enuReportTypes, sAccountName As String, dBeginDate As Date, dEndDate As Date, bShortTerm As Boolean, bPrint As Boolean) As Boolean Implements IBrokerManager.GenerateReport
 		Throw New NotSupportedException()
 	End Function
-	Public Sub EditEliteTraderSettings() Implements IBrokerManager.EditEliteTraderSettings
-		Throw New NotSupportedException()
-	End Sub
 	Public Sub RefreshEliteTraderAccounts() Implements IBrokerManager.RefreshEliteTraderAccounts
 		Throw New NotSupportedException()
 	End Sub

@@ -65,6 +65,23 @@ Public Class CCoreLib
             Case enuCommandId.enuProfile_EditStrategy
                 ' Edit > Trading Strategy (True: the strategies) and View > To Do List (False: the to-do page)
                 If goProfile IsNot Nothing Then Call New frmToDoList().ShowToDo(CBool(vParam))
+            ' The toolbars' and the To Do list's commands, each handed on to what does its job (File > Print Reports and
+            ' Edit > Data Settings have nothing to go to: no report or data settings window is in the files)
+            Case enuCommandId.enuViewTODOList
+                RunCommand(enuCommandId.enuProfile_EditStrategy, False)
+            Case enuCommandId.enuEditEliteTraderSettings
+                goBrokerManager.EditEliteTraderSettings()
+            Case enuCommandId.enuUpdateAllSessions
+                goGlobals.AllSessions = CBool(vParam)
+                goChartBook.ReLoad(True, "")
+            Case enuCommandId.enuRunPortfolioSimulation
+                RunPortfolioSimulation()
+            Case enuCommandId.enuTrainNeuralNetwork
+                RunTestsAndSignals(False, True, Date.MinValue, Date.MinValue, 0, False, enuNeuralNetworkPass.enuTrain, False, True, False)
+            Case enuCommandId.enuImportSymbols
+                ImportProfile()
+            Case enuCommandId.enuViewPatternSettings
+                OTPatternEngine2016.modMain.goPatternTool.LoadPatternManager(DrasaDex.modMain.goOTWalkForward, New OTControl2016.CCTRLSignalWatch)
             Case enuCommandId.enuCopyProfile
                 CopyProfile(InputBox(TL("Name of the copy:"), TL("Copy Profile")))
             Case enuCommandId.enuFL_SetQuickChart
@@ -111,6 +128,16 @@ Public Class CCoreLib
         CType(oChart, CChart).SetData(oDP)
         Return oChart
     End Function
+
+    ' The To Do list's portfolio simulation on the open profile, as Simulation mode's Run Analysis runs it: in its window
+    ' when shown, else on the profile's portfolio settings, the results kept for that window
+    Private Sub RunPortfolioSimulation()
+        If goSimulation IsNot Nothing Then goSimulation.GetForm.RunAnalysis(True, True) : Exit Sub
+        If goProfile Is Nothing OrElse goVote.NumPeriods = 0 Then Exit Sub
+        Dim oSimulation As New CPortfolioSimulation
+        oSimulation.RunAnalysis(goProfile.ProfileDatabase, goProfile.Name, ZalneVo.modNSDataMain.goDPMgr, New OTControl2016.CCTRLSignalWatch, Enumerable.Range(0, oSimulation.NumSimulationMethods() + 1).Select(Function(n) ProfileChart()).ToArray(),
+            Enumerable.Range(0, goVote.NumPeriods).Select(Function(i) goVote.Period(i)).ToArray(), Nothing)
+    End Sub
 
     ' The finder's results changed: its summary picture is drawn again
     Public Sub MyCallback(ByVal nID As Integer) Implements INSGenericCallback.MyCallback
@@ -541,15 +568,40 @@ Public Class CCoreLib
 
     ' A profile or symbol list file (.otp) that holds a focus list, with a profile open to take its symbols
     Public Function ValidProfileToImport(ByVal sPath As String, ByVal bShowError As Boolean) As Boolean Implements IOTProcessCallback.ValidProfileToImport
-        Dim bValid As Boolean = goProfile IsNot Nothing AndAlso IO.File.Exists(sPath)
-        If bValid Then
-            Dim oDB As dao.Database = goDBEngine().OpenDatabase(sPath)
-            bValid = oDB.TableDefs.Cast(Of dao.TableDef).Any(Function(td) String.Compare(td.Name, "FocusList", True) = 0)
-            oDB.Close()
-        End If
+        Dim bValid As Boolean = goProfile IsNot Nothing AndAlso HoldsFocusList(sPath)
         If Not bValid And bShowError Then MsgBox(TL("'%1' is no profile whose symbols can be imported.", sPath), MsgBoxStyle.Exclamation)
         Return bValid
     End Function
+
+    ' A profile file: a database that holds a focus list (a file that is no database holds none)
+    Private Shared Function HoldsFocusList(ByVal sPath As String) As Boolean
+        If Not IO.File.Exists(sPath) Then Return False
+        Dim oDB As dao.Database = Nothing
+        Try
+            oDB = goDBEngine().OpenDatabase(sPath)
+            Return oDB.TableDefs.Cast(Of dao.TableDef).Any(Function(td) String.Compare(td.Name, "FocusList", True) = 0)
+        Catch ex As Data.Common.DbException
+            Return False
+        Finally
+            If oDB IsNot Nothing Then oDB.Close()
+        End Try
+    End Function
+
+    ' File > Import > Profile: a profile file chosen is brought into PROFILES, where File > Open offers it
+    Private Sub ImportProfile()
+        IO.Directory.CreateDirectory(ProfilesFolder())
+        Using dlg As New OpenFileDialog With {.Title = TL("Import Profile"), .Filter = TL("Profiles") & " (*.otp)|*.otp"}
+            If dlg.ShowDialog(moMain) <> DialogResult.OK Then Exit Sub
+            Dim sName As String = IO.Path.GetFileNameWithoutExtension(dlg.FileName)
+            If Not HoldsFocusList(dlg.FileName) Then
+                MsgBox(TL("'%1' is no profile.", dlg.FileName), MsgBoxStyle.Exclamation, TL("Import Profile"))
+            ElseIf IO.File.Exists(ProfilesFolder() & "\" & sName & ".otp") Then
+                MsgBox(TL("The profile '%1' already exists.", sName), MsgBoxStyle.Exclamation, TL("Import Profile"))
+            Else
+                IO.File.Copy(dlg.FileName, ProfilesFolder() & "\" & sName & ".otp")
+            End If
+        End Using
+    End Sub
 
     ' The focus-list symbols of the profile sPath that this profile's focus list lacks, added to it
     Public Sub ImportSymbols(ByVal sPath As String, ByVal nList As enuScanList, ByVal sListName As String) Implements IOTProcessCallback.ImportSymbols

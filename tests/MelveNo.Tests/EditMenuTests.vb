@@ -13,7 +13,7 @@ Public Class EditMenuTests
         If StartTests.moMain Is Nothing Then StartTests.moMain = modStart.StartProgram()
     End Sub
 
-    Private Shared Function MenuItem(ByVal sName As String) As ToolStripMenuItem
+    Friend Shared Function MenuItem(ByVal sName As String) As ToolStripMenuItem
         Dim oItem = CType(GetType(mdiMain).GetProperty(sName, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(StartTests.moMain), ToolStripMenuItem)
         oItem.Enabled = True
         Return oItem
@@ -25,7 +25,7 @@ Public Class EditMenuTests
     End Sub
 
     ' Runs fAction while a timer hands each dialog that shows (by its title) to its answer, once.
-    Private Shared Sub Answering(ByVal colAnswers As Dictionary(Of String, Action(Of Form)), ByVal fAction As Action)
+    Friend Shared Sub Answering(ByVal colAnswers As Dictionary(Of String, Action(Of Form)), ByVal fAction As Action)
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
                                  For Each oForm As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso colAnswers.ContainsKey(f.Text)).ToArray()
