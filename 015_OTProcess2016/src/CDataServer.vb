@@ -6,8 +6,8 @@ Imports OTUtility2016
 
 ' The data server (goDataServer): one CRTData a symbol, shared by reference count among the charts,
 ' analyses and data managers that ask for it. Bars come from the data files through the load/save
-' object goRTLoadSave; no real-time feed can be had here, so the server is never connected and the
-' data of each period is what the files hold.
+' object goRTLoadSave; the data of each period is what the files hold. The real-time start hands it
+' the data vendor's feed (InitializeRT), connected while the feed is.
 <ComClass(CDataServerClassID, CDataServerInterfaceID)>
 Public Class CDataServer
     Implements IDataServer
@@ -110,15 +110,24 @@ Public Class CDataServer
         mnGlobalSymbolType = nSymbolType
     End Sub
 
-    ' ---- real-time side: no feed can be had, so nothing is ever connected ----
+    ' ---- real-time side: the data vendor's feed the real-time start hands over ----
+
+    Private moFeed As IOTDownload
+
+    ' The feed logs on as the data service's user (the password is kept nowhere).
+    Public Sub InitializeRT(ByVal oFeed As IOTDownload)
+        moFeed = oFeed
+        moFeed.Initialize(CStr(goGlobals.goIni.LoadData("Data Service", "UserName", "")), "", 0, 0, 0)
+        moFeed.Connect()
+    End Sub
 
     Public Function RTConnected(Optional ByVal nService As enuService = enuService.enuServiceAll) As Boolean
-        Return False
+        Return moFeed IsNot Nothing AndAlso moFeed.Connected
     End Function
 
     Public ReadOnly Property RTInitialized() As Boolean
         Get
-            Return False
+            Return moFeed IsNot Nothing
         End Get
     End Property
 

@@ -326,7 +326,11 @@ Public Class CCoreLib
     Public Sub UpdateAllStrategyTables() Implements IOTProcessCallback.UpdateAllStrategyTables
     End Sub
 
+    ' Tools > Initialize Realtime: with a real-time licence, a real-time profile's data server takes the data vendor's feed
+    ' (043, over the vendor's utilities), which logs on
     Public Sub StartupRealtime(ByVal nStartup As enuRTStartup) Implements IOTProcessCallback.StartupRealtime
+        If Not goSecurity.AuthorizedRT OrElse goProfile Is Nothing OrElse Not goProfile.IsRTProfile Then Exit Sub
+        goDataServer.InitializeRT(New OTNaneXX2016.EODNanexx(goTradePeriodMgr))
     End Sub
 
     Public Sub InitializeTradeScopes(ByVal sTradeScope As String, ByVal bReset As Boolean, ByVal bSymbol As Boolean) Implements IOTProcessCallback.InitializeTradeScopes

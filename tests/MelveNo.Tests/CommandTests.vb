@@ -181,4 +181,14 @@ Public Class CommandTests
         frm.Close()
     End Sub
 
+    ' Tools > Initialize Realtime on a real-time profile stays behind the real-time licence: the data server takes no feed
+    <Fact>
+    Public Sub InitializeRealtimeStaysBehindItsLicence()
+        NewProfile()
+        goProfile.Create(enuProfileType.enuStocks, enuProfileMode.enuRT)
+        Assert.True(goProfile.IsRTProfile)
+        EditMenuTests.MenuItem("mnuToolsInitRealtime").PerformClick()
+        Assert.False(OTProcess2016.modMain.goDataServer.RTInitialized)
+    End Sub
+
 End Class
