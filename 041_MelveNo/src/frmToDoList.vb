@@ -19,8 +19,10 @@ Public Class frmToDoList
     Private ReadOnly chkAnalyze As New CheckBox With {.Name = "chkAnalyze", .Left = 12, .Top = 68, .Width = 300, .Checked = True}
     Private ReadOnly chkTrain As New CheckBox With {.Name = "chkTrain", .Left = 12, .Top = 96, .Width = 300}
     Private ReadOnly chkPortfolioSimulation As New CheckBox With {.Name = "chkPortfolioSimulation", .Left = 12, .Top = 124, .Width = 300}
-    Private ReadOnly chkSaveData As New CheckBox With {.Name = "chkSaveData", .Left = 12, .Top = 196, .Width = 460}
-    Private ReadOnly cmdRun As New Button With {.Name = "cmdRun", .Left = 12, .Top = 160, .Width = 90}
+    Private ReadOnly chkRunLists As New CheckBox With {.Name = "chkRunLists", .Left = 12, .Top = 152, .Width = 300}
+    Private ReadOnly chkRecalcAllLists As New CheckBox With {.Name = "chkRecalcAllLists", .Left = 12, .Top = 180, .Width = 300}
+    Private ReadOnly chkSaveData As New CheckBox With {.Name = "chkSaveData", .Left = 12, .Top = 252, .Width = 460}
+    Private ReadOnly cmdRun As New Button With {.Name = "cmdRun", .Left = 12, .Top = 216, .Width = 90}
     Private ReadOnly ctlStrategies As New ctlStrategySelector With {.Name = "ctlStrategies", .Dock = DockStyle.Fill}
     Private ReadOnly cmdNew As New Button With {.Name = "cmdNewStrategy", .Left = 6, .Top = 4, .Width = 90}
     Private ReadOnly cmdEdit As New Button With {.Name = "cmdEditStrategy", .Left = 6, .Top = 34, .Width = 90}
@@ -32,7 +34,7 @@ Public Class frmToDoList
         Dim pnlButtons As New Panel With {.Dock = DockStyle.Bottom, .Height = 30}
         ClientSize = New Size(500, 380)
         StartPosition = FormStartPosition.CenterParent
-        tabToDo.Controls.AddRange(New Control() {chkDownloadData, chkUpdatePortfolio, chkAnalyze, chkTrain, chkPortfolioSimulation, cmdRun, chkSaveData})
+        tabToDo.Controls.AddRange(New Control() {chkDownloadData, chkUpdatePortfolio, chkAnalyze, chkTrain, chkPortfolioSimulation, chkRunLists, chkRecalcAllLists, cmdRun, chkSaveData})
         Dim pnlStrategyButtons As New Panel With {.Dock = DockStyle.Right, .Width = 100}
         pnlStrategyButtons.Controls.AddRange(New Control() {cmdNew, cmdEdit, cmdDelete})
         tabStrategies.Controls.AddRange(New Control() {ctlStrategies, pnlStrategyButtons})
@@ -55,6 +57,7 @@ Public Class frmToDoList
         tabToDo.Text = TL("To Do") : tabStrategies.Text = TL("Strategies")
         chkDownloadData.Text = TL("Download data") : chkUpdatePortfolio.Text = TL("Update portfolio") : chkAnalyze.Text = TL("Analyze the focus list")
         chkTrain.Text = TL("Train") : chkPortfolioSimulation.Text = TL("Run the portfolio simulation") : cmdRun.Text = TL("&Run")
+        chkRunLists.Text = TL("Update the scan lists") : chkRecalcAllLists.Text = TL("Recalculate all scan lists")
         chkSaveData.Text = TL("Save Data for Reports and Portfolio Simulation")
         cmdNew.Text = TL("&New") : cmdEdit.Text = TL("&Edit") : cmdDelete.Text = TL("&Delete") : cmdOK.Text = TL("&OK") : cmdCancel.Text = TL("&Cancel")
     End Sub
@@ -82,7 +85,7 @@ Public Class frmToDoList
 
     Private Sub cmdRun_Click(ByVal sender As Object, ByVal e As EventArgs)
         goProfile.EnableDataForReports = chkSaveData.Checked
-        DrasaDex.modMain.goOTWalkForward.RunToDo(False, chkUpdatePortfolio.Checked, False, chkDownloadData.Checked, False, False, chkAnalyze.Checked, False, False, chkTrain.Checked, False, chkPortfolioSimulation.Checked, True)
+        DrasaDex.modMain.goOTWalkForward.RunToDo(False, chkUpdatePortfolio.Checked, False, chkDownloadData.Checked, chkRunLists.Checked, chkRecalcAllLists.Checked, chkAnalyze.Checked, False, False, chkTrain.Checked, False, chkPortfolioSimulation.Checked, True)
     End Sub
 
     ' A new strategy from the chosen template (an empty one without), loaded and ticked
