@@ -15,20 +15,7 @@ Partial Public Class StartTests
         Dim sName As String = "A" & Guid.NewGuid.ToString("N").Substring(0, 8)
         modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, sName, enuProcessRequire.None)
         Assert.True(WaitFor(Function() modUtilityMain.goProfile IsNot Nothing AndAlso modUtilityMain.goProfile.Name = sName))
-        ' falling closes, then rising: the fast average crosses above the slow one on bar 7
-        Dim asLines As New List(Of String) From {"Date,Open,High,Low,Close,Volume,OpenInt"}
-        Dim afClose() As Single = {10, 9, 8, 7, 6, 5, 6, 7, 8, 9, 10, 11}
-        For i As Integer = 0 To afClose.Length - 1
-            asLines.Add(String.Format("{0:MM/dd/yyyy},{1},{1},{1},{1},1000,0", #1/5/2015#.AddDays(i), afClose(i)))
-        Next
-        IO.File.WriteAllLines(IO.Path.Combine(modAppUtils.AppPath(), "AZX.csv"), asLines)
-        Assert.True(modUtilityMain.goOTProcessCallback.frmFocusListSymbolExists("AZX", True, ""))
-
-        Dim oBlock As New CSystemBlock With {.Name = "Dual SMA", .UniqueID = "A", .ProgId = "OTTurtle2016.CTurtleDualSMA"}
-        oBlock.Parameters.AddRange({2, 4})
-        Dim oStrategy As New CStrategyMain With {.Name = "Dual SMA " & sName, .Threshold = 1}
-        oStrategy.GetVotingTree().AddChild(New CVotingTree(oBlock))
-        CType(modUtilityMain.goVote, CStrategyManager).AddStrategy(oStrategy)
+        Dim oStrategy As CStrategyMain = DualSMAOnFocusList("AZX", "Dual SMA " & sName)
         If bBest Then modUtilityMain.goVote.BestStrategy = oStrategy.Name
         ' View > To Do List's Run with "Analyze the focus list" ticked
         DrasaDex.modMain.goOTWalkForward.RunToDo(False, False, False, False, False, False, True, False, False, False, False, False, True)
@@ -46,5 +33,24 @@ Partial Public Class StartTests
             Assert.Equal(CInt(enuSignal.OTLong), CInt(rs.Fields("Sig").Value))
         Next
     End Sub
+
+    ' A data file's symbol put on the open profile's focus list and a strategy voting with the Turtle plug-in's dual SMA
+    ' (2/4) over it: falling closes, then rising, the fast average crosses above the slow one on bar 7
+    Friend Shared Function DualSMAOnFocusList(ByVal sSymbol As String, ByVal sStrategy As String) As CStrategyMain
+        Dim asLines As New List(Of String) From {"Date,Open,High,Low,Close,Volume,OpenInt"}
+        Dim afClose() As Single = {10, 9, 8, 7, 6, 5, 6, 7, 8, 9, 10, 11}
+        For i As Integer = 0 To afClose.Length - 1
+            asLines.Add(String.Format("{0:MM/dd/yyyy},{1},{1},{1},{1},1000,0", #1/5/2015#.AddDays(i), afClose(i)))
+        Next
+        IO.File.WriteAllLines(IO.Path.Combine(modAppUtils.AppPath(), sSymbol & ".csv"), asLines)
+        Assert.True(modUtilityMain.goOTProcessCallback.frmFocusListSymbolExists(sSymbol, True, ""))
+
+        Dim oBlock As New CSystemBlock With {.Name = "Dual SMA", .UniqueID = "A", .ProgId = "OTTurtle2016.CTurtleDualSMA"}
+        oBlock.Parameters.AddRange({2, 4})
+        Dim oStrategy As New CStrategyMain With {.Name = sStrategy, .Threshold = 1}
+        oStrategy.GetVotingTree().AddChild(New CVotingTree(oBlock))
+        CType(modUtilityMain.goVote, CStrategyManager).AddStrategy(oStrategy)
+        Return oStrategy
+    End Function
 
 End Class

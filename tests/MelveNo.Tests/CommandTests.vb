@@ -21,7 +21,8 @@ Public Class TenShares
 End Class
 
 ' The commands the toolbars, the menus and the To Do list send to the command processor, in the running program (on
-' the program StartTests starts), each handed on to what does its job.
+' the program StartTests starts), each handed on to what does its job. The collection's name puts them with MenuTests.
+<Collection("Edit.MenuTests")>
 Public Class CommandTests
 
     Public Sub New()
@@ -117,18 +118,7 @@ Public Class CommandTests
     <Fact>
     Public Sub ToDoTrainRunsTheAnalysisTrainingPass()
         NewProfile()
-        Dim asLines As New List(Of String) From {"Date,Open,High,Low,Close,Volume,OpenInt"}
-        Dim afClose() As Single = {10, 9, 8, 7, 6, 5, 6, 7, 8, 9, 10, 11}
-        For i As Integer = 0 To afClose.Length - 1
-            asLines.Add(String.Format("{0:MM/dd/yyyy},{1},{1},{1},{1},1000,0", #1/5/2015#.AddDays(i), afClose(i)))
-        Next
-        IO.File.WriteAllLines(IO.Path.Combine(modAppUtils.AppPath(), "TRX.csv"), asLines)
-        goOTProcessCallback.frmFocusListSymbolExists("TRX", True, "")
-        Dim oBlock As New OTVotingEngine2016.CSystemBlock With {.Name = "Dual SMA", .UniqueID = "A", .ProgId = "OTTurtle2016.CTurtleDualSMA"}
-        oBlock.Parameters.AddRange({2, 4})
-        Dim oStrategy As New OTVotingEngine2016.CStrategyMain With {.Name = "Train " & goProfile.Name, .Threshold = 1}
-        oStrategy.GetVotingTree().AddChild(New OTVotingEngine2016.CVotingTree(oBlock))
-        CType(goVote, OTVotingEngine2016.CStrategyManager).AddStrategy(oStrategy)
+        Dim oStrategy As OTVotingEngine2016.CStrategyMain = StartTests.DualSMAOnFocusList("TRX", "Train " & goProfile.Name)
 
         DrasaDex.modMain.goOTWalkForward.RunToDo(False, False, False, False, False, False, False, False, False, True, False, False, True)
 
