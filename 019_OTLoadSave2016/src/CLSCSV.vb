@@ -5,7 +5,7 @@ Imports System.Globalization
 
 ' Price bars in text files of separated values, one bar a line (date [time] open high low close
 ' volume open-interest), one file a symbol (<data path>\<symbol>.csv). File > Import Data File
-' loads one through LoadData; SaveData writes one.
+' loads one through LoadData; SaveData writes one, DeleteData deletes one.
 <ComClass(CLSCSVClassID, CLSCSVInterfaceID)>
 Public Class CLSCSV
 	Implements DrasaDex.INSLoadSave
@@ -182,6 +182,11 @@ Public Class CLSCSV
 		Return True
 
 	End Function
+
+	' Deletes sSymbol's file under sDataPath (the focus list's Delete Data), unless the folder is read-only.
+	Public Sub DeleteData(ByVal sSymbol As String, ByVal sDataPath As String)
+		If Not Me.ReadOnly Then File.Delete(DataFile(sDataPath, sSymbol))
+	End Sub
 
 	Private Shared Function ItemOrZero(ByVal af() As Single, ByVal i As Integer) As Single
 		If af Is Nothing OrElse i > UBound(af) Then Return 0

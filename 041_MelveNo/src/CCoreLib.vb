@@ -69,6 +69,12 @@ Public Class CCoreLib
                 CopyProfile(InputBox(TL("Name of the copy:"), TL("Copy Profile")))
             Case enuCommandId.enuFL_SetQuickChart
                 QuickChart(CStr(vParam))
+            Case enuCommandId.enuFL_EditSymbols
+                AddSymbols(CStr(vParam))
+            Case enuCommandId.enuFL_RemoveSymbols
+                RemoveSymbols(CType(vParam, String()))
+            Case enuCommandId.enuFL_DeleteData
+                DeleteSymbolsData(CType(vParam, String()))
             Case enuCommandId.enuUpdatePortfolio
                 goBrokerManager.UpdatePortfolio()
             Case enuCommandId.enuRunDynamicScansAnalysis
@@ -415,10 +421,46 @@ Public Class CCoreLib
         qd.Execute()
     End Sub
 
+    ' The Focus List window's Add: each symbol typed (apart by spaces, commas or semicolons) put on the focus list; no symbol,
+    ' or one already listed, gets the program's message
+    Private Sub AddSymbols(ByVal sSymbols As String)
+        If goProfile Is Nothing Then MsgBox(TL("Open a profile first."), MsgBoxStyle.Exclamation) : Exit Sub
+        Dim asSymbols() As String = UCase(sSymbols).Split({" "c, ","c, ";"c}, StringSplitOptions.RemoveEmptyEntries)
+        If asSymbols.Length = 0 Then MsgBox(TL("Please enter a symbol"), MsgBoxStyle.Exclamation) : Exit Sub
+        For Each sSymbol As String In asSymbols
+            If frmFocusListSymbolExists(sSymbol, False, "") Then MsgBox(TL("'%1' is already in the focus list.", sSymbol), MsgBoxStyle.Exclamation) Else frmFocusListSymbolExists(sSymbol, True, "")
+        Next
+    End Sub
+
+    ' The Focus List window's Remove: the symbols' rows gone from the focus list and the strategies' focus lists
+    Private Sub RemoveSymbols(ByVal asSymbols() As String)
+        If goProfile Is Nothing Then Exit Sub
+        For Each sTable As String In goGlobals.gdbProfile.TableDefs.Cast(Of dao.TableDef).Select(Function(td) td.Name).Where(Function(s) s.StartsWith("FocusList", StringComparison.OrdinalIgnoreCase)).ToArray()
+            Dim qd As dao.QueryDef = goGlobals.gdbProfile.CreateQueryDef("", "PARAMETERS [pSymbol] TEXT(20); DELETE FROM [" & sTable & "] WHERE [Symbol] = [pSymbol]")
+            For Each sSymbol As String In asSymbols
+                qd.Parameters("pSymbol").Value = sSymbol : qd.Execute()
+            Next
+        Next
+        FLRefresh()
+    End Sub
+
+    ' The Focus List window's Delete Data: the symbols' stored bars deleted where the data server keeps them (its load/save
+    ' object's files), the data it holds and the charts read again
+    Private Sub DeleteSymbolsData(ByVal asSymbols() As String)
+        For Each sSymbol As String In asSymbols
+            CType(goDataServer.goRTLoadSave, OTLoadSave2016.CLSCSV).DeleteData(sSymbol, "")
+        Next
+        goDataServer.ReloadAllData(False, False)
+        ChartBookReload(True, "")
+    End Sub
+
+    ' An analysis wrote a symbol's row, or the focus list's data: the Focus List window shows it
     Public Sub frmFocusListRefreshRow(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType) Implements IOTProcessCallback.frmFocusListRefreshRow
+        FLRefresh()
     End Sub
 
     Public Sub frmFocusListDataChanged() Implements IOTProcessCallback.frmFocusListDataChanged
+        FLRefresh()
     End Sub
 
     Public Sub frmFocusListDataChangedSetup() Implements IOTProcessCallback.frmFocusListDataChangedSetup

@@ -4,12 +4,17 @@ Option Explicit On
 Imports OTToolbars2016
 Imports OTUtility2016
 
-' The Focus List window: the profile's symbols, docked and placed by the toolbars as their "Focus List" (INSfrmToolbar).
+' The Focus List window: the profile's symbols, docked and placed by the toolbars as their "Focus List" (INSfrmToolbar);
+' its bar adds the symbols typed, removes the selected ones or deletes their stored data, through the command processor.
 Public Class frmFocusList
     Inherits Form
     Implements INSfrmToolbar
 
-    Friend WithEvents lstSymbols As New ListBox
+    Friend WithEvents lstSymbols As New ListBox With {.SelectionMode = SelectionMode.MultiExtended}
+    Friend WithEvents txtSymbols As New TextBox With {.Name = "txtSymbols", .Dock = DockStyle.Top}
+    Friend WithEvents cmdAdd As New ToolStripButton(TL("Add")) With {.Name = "cmdAdd", .ToolTipText = TL("Adds the symbols typed above (apart by spaces)")}
+    Friend WithEvents cmdRemove As New ToolStripButton(TL("Remove")) With {.Name = "cmdRemove"}
+    Friend WithEvents cmdDeleteData As New ToolStripButton(TL("Delete Data")) With {.Name = "cmdDeleteData"}
     Private mbHidden As Boolean
 
     Public Sub New()
@@ -21,7 +26,34 @@ Public Class frmFocusList
         lstSymbols.Dock = DockStyle.Fill
         lstSymbols.IntegralHeight = False
         Controls.Add(lstSymbols)
+        Dim tbSymbols As New ToolStrip With {.GripStyle = ToolStripGripStyle.Hidden}
+        tbSymbols.Items.AddRange(New ToolStripItem() {cmdAdd, cmdRemove, cmdDeleteData})
+        Controls.Add(tbSymbols)
+        Controls.Add(txtSymbols)
     End Sub
+
+    Private Sub cmdAdd_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdAdd.Click
+        goOTProcessCallback.CmdRequest(enuCommandId.enuFL_EditSymbols, txtSymbols.Text, enuProcessRequire.None)
+        txtSymbols.Text = ""
+    End Sub
+
+    Private Sub txtSymbols_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtSymbols.KeyDown
+        If e.KeyCode = Keys.Enter Then e.SuppressKeyPress = True : cmdAdd.PerformClick()
+    End Sub
+
+    Private Sub cmdRemove_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdRemove.Click
+        goOTProcessCallback.CmdRequest(enuCommandId.enuFL_RemoveSymbols, SelectedSymbols(), enuProcessRequire.None)
+    End Sub
+
+    ' The selected symbols' stored bars deleted, once confirmed
+    Private Sub cmdDeleteData_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdDeleteData.Click
+        If lstSymbols.SelectedItems.Count = 0 OrElse MsgBox(TL("Delete the stored data of the selected symbols?"), MsgBoxStyle.YesNo Or MsgBoxStyle.Question) <> MsgBoxResult.Yes Then Exit Sub
+        goOTProcessCallback.CmdRequest(enuCommandId.enuFL_DeleteData, SelectedSymbols(), enuProcessRequire.None)
+    End Sub
+
+    Private Function SelectedSymbols() As String()
+        Return lstSymbols.SelectedItems.Cast(Of String).Select(Function(s) Split(s, vbTab)(0)).ToArray()
+    End Function
 
     ' A symbol double-clicked is charted (the quick chart command)
     Private Sub lstSymbols_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles lstSymbols.DoubleClick
