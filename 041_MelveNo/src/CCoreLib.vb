@@ -61,7 +61,9 @@ Public Class CCoreLib
                 Dim sProfile As String = If(TypeOf vParam Is String, CStr(vParam), AskProfileToOpen())
                 If sProfile <> "" Then OpenProfile(sProfile)
             Case enuCommandId.enuNewProfile
-                NewProfile(If(TypeOf vParam Is String, CStr(vParam), InputBox(TL("Name of the new profile:"), TL("New Profile"))))
+                ' File > New asks the name and mode (frmProfileNew); a name given makes an end-of-day profile
+                Dim sName As String = TryCast(vParam, String), nMode As enuProfileMode = enuProfileMode.enuEOD
+                If sName IsNot Nothing OrElse New frmProfileNew().GetNewProfile(sName, nMode) Then NewProfile(sName, nMode)
             Case enuCommandId.enuProfile_EditStrategy
                 ' Edit > Trading Strategy (True: the strategies) and View > To Do List (False: the to-do page)
                 If goProfile IsNot Nothing Then Call New frmToDoList().ShowToDo(CBool(vParam))
@@ -188,12 +190,12 @@ Public Class CCoreLib
         "[FTHR] LONG, [FTAPR] LONG, [FTPROFPCT] LONG, [FTTDAYS] LONG, [FTNL] LONG, [FTNS] LONG, [FTNT] LONG, [FTPL] LONG, [FTPS] LONG, [FTPT] LONG, [FTZS] LONG, " &
         "[PAT] TEXT(255), [PNAME] TEXT(255), [PD] LONG, [STR] LONG, [PBARS] LONG, [GSIG] LONG, [GSIGCOUNT] FLOAT, [FULCRUM] LONG"
 
-    ' A new stock profile of end-of-day data with an empty focus list (and confirm list), then opened
-    Public Function NewProfile(ByVal sName As String) As Boolean
+    ' A new stock profile of the mode given (end-of-day data unless told) with an empty focus list (and confirm list), then opened
+    Public Function NewProfile(ByVal sName As String, Optional ByVal nMode As enuProfileMode = enuProfileMode.enuEOD) As Boolean
         If sName = "" OrElse Not CProfile.ValidateProfileName(sName) Then Return False
         IO.Directory.CreateDirectory(ProfilesFolder())
         Using oProfile As New CProfile With {.Name = sName}
-            oProfile.Create(enuProfileType.enuStocks, enuProfileMode.enuEOD)
+            oProfile.Create(enuProfileType.enuStocks, nMode)
             Dim oDB As dao.Database = goDBEngine().OpenDatabase(oProfile.ProfileDatabase)
             For Each sTable As String In {"FocusList", "ConfirmList"}
                 oDB.Execute("CREATE TABLE [" & sTable & "] (" & FL_COLUMNS & ")")

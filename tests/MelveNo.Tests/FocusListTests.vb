@@ -6,7 +6,7 @@ Imports OTUtility2016.modUtilityMain
 Imports Xunit
 
 ' View > Focus List fills the profile's focus list through the command processor (add the symbols typed, remove or
-' delete the data of the selected ones) (on the program StartTests starts)
+' delete the data of the selected ones), and File > New makes a profile of the mode chosen (on the program StartTests starts)
 Public Class FocusListTests
 
     Public Sub New()
@@ -116,6 +116,31 @@ Public Class FocusListTests
         goGlobals.gdbProfile.Execute("UPDATE [FocusList] SET [Sig] = " & CInt(OTUtility2016.enuSignal.OTLong) & " WHERE [Symbol] = 'QQH'")
         goOTProcessCallback.frmFocusListRefreshRow("QQH", "", "", goProfile.SymbolTypeEnum)
         Assert.Equal("QQH" & vbTab & "Long", ListBox(frm).Items(0))
+    End Sub
+
+    ' File > New with the Test mode chosen: the profile is a test profile, and the File menu offers Import > Data File
+    <Fact>
+    Public Sub FileNewMakesATestProfileThatOffersImportDataFile()
+        Dim sName As String = "N" & Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim tmr As New Timer With {.Interval = 100}
+        AddHandler tmr.Tick, Sub()
+                                 Dim oAsk As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.Name = "frmProfileNew")
+                                 If oAsk Is Nothing Then Exit Sub
+                                 tmr.Stop()
+                                 oAsk.Controls("txtName").Text = sName
+                                 CType(oAsk.Controls("cmbMode"), ComboBox).SelectedIndex = enuProfileMode.enuTest
+                                 oAsk.BeginInvoke(Sub() CType(oAsk.AcceptButton, Button).PerformClick())
+                             End Sub
+        tmr.Start()
+        Dim fItem As Func(Of String, ToolStripMenuItem) = Function(s) CType(GetType(mdiMain).GetProperty(s, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(StartTests.moMain), ToolStripMenuItem)
+        fItem("mnuFileNew").Enabled = True
+        fItem("mnuFileNew").PerformClick()
+        goOTProcessCallback.ProcessCommands(True, True)
+        tmr.Dispose()
+        Assert.Equal(sName, goProfile.Name)
+        Assert.True(goProfile.IsTestProfile)
+        fItem("mnuFile").PerformClick()
+        Assert.True(fItem("mnuFileImportDataFile").Available)
     End Sub
 
 End Class
