@@ -6,7 +6,9 @@ Imports OTUtility2016.modUtilityMain
 Imports Xunit
 
 ' View > Focus List fills the profile's focus list through the command processor (add the symbols typed, remove or
-' delete the data of the selected ones), and File > New makes a profile of the mode chosen (on the program StartTests starts)
+' delete the data of the selected ones), and File > New makes a profile of the mode chosen (on the program StartTests starts,
+' in a collection run after the tests that want no program started)
+<Collection("FocusList.MenuTests")>
 Public Class FocusListTests
 
     Public Sub New()
