@@ -70,7 +70,9 @@ Public Class CCoreLib
                 Dim sProfile As String = If(TypeOf vParam Is String, CStr(vParam), AskProfileToOpen())
                 If sProfile <> "" Then OpenProfile(sProfile)
             Case enuCommandId.enuNewProfile
-                NewProfile(If(TypeOf vParam Is String, CStr(vParam), InputBox(TL("Name of the new profile:"), TL("New Profile"))))
+                ' File > New asks the name and mode (frmProfileNew); a name given makes an end-of-day profile
+                Dim sName As String = TryCast(vParam, String), nMode As enuProfileMode = enuProfileMode.enuEOD
+                If sName IsNot Nothing OrElse New frmProfileNew().GetNewProfile(sName, nMode) Then NewProfile(sName, nMode)
             Case enuCommandId.enuProfile_EditStrategy
                 ' Edit > Trading Strategy (True: the strategies) and View > To Do List (False: the to-do page)
                 If goProfile IsNot Nothing Then Call New frmToDoList().ShowToDo(CBool(vParam))
@@ -95,6 +97,12 @@ Public Class CCoreLib
                 CopyProfile(InputBox(TL("Name of the copy:"), TL("Copy Profile")))
             Case enuCommandId.enuFL_SetQuickChart
                 QuickChart(CStr(vParam))
+            Case enuCommandId.enuFL_EditSymbols
+                AddSymbols(CStr(vParam))
+            Case enuCommandId.enuFL_RemoveSymbols
+                RemoveSymbols(CType(vParam, String()))
+            Case enuCommandId.enuFL_DeleteData
+                DeleteSymbolsData(CType(vParam, String()))
             Case enuCommandId.enuUpdatePortfolio
                 goBrokerManager.UpdatePortfolio()
             Case enuCommandId.enuRunDynamicScansAnalysis
@@ -234,12 +242,12 @@ Public Class CCoreLib
         "[FTHR] LONG, [FTAPR] LONG, [FTPROFPCT] LONG, [FTTDAYS] LONG, [FTNL] LONG, [FTNS] LONG, [FTNT] LONG, [FTPL] LONG, [FTPS] LONG, [FTPT] LONG, [FTZS] LONG, " &
         "[PAT] TEXT(255), [PNAME] TEXT(255), [PD] LONG, [STR] LONG, [PBARS] LONG, [GSIG] LONG, [GSIGCOUNT] FLOAT, [FULCRUM] LONG"
 
-    ' A new stock profile of end-of-day data with an empty focus list (and confirm list), then opened
-    Public Function NewProfile(ByVal sName As String) As Boolean
+    ' A new stock profile of the mode given (end-of-day data unless told) with an empty focus list (and confirm list), then opened
+    Public Function NewProfile(ByVal sName As String, Optional ByVal nMode As enuProfileMode = enuProfileMode.enuEOD) As Boolean
         If sName = "" OrElse Not CProfile.ValidateProfileName(sName) Then Return False
         IO.Directory.CreateDirectory(ProfilesFolder())
         Using oProfile As New CProfile With {.Name = sName}
-            oProfile.Create(enuProfileType.enuStocks, enuProfileMode.enuEOD)
+            oProfile.Create(enuProfileType.enuStocks, nMode)
             Dim oDB As dao.Database = goDBEngine().OpenDatabase(oProfile.ProfileDatabase)
             For Each sTable As String In {"FocusList", "ConfirmList"}
                 oDB.Execute("CREATE TABLE [" & sTable & "] (" & FL_COLUMNS & ")")
@@ -504,10 +512,46 @@ Public Class CCoreLib
         qd.Execute()
     End Sub
 
+    ' The Focus List window's Add: each symbol typed (apart by spaces, commas or semicolons) put on the focus list; no symbol,
+    ' or one already listed, gets the program's message
+    Private Sub AddSymbols(ByVal sSymbols As String)
+        If goProfile Is Nothing Then MsgBox(TL("Open a profile first."), MsgBoxStyle.Exclamation) : Exit Sub
+        Dim asSymbols() As String = UCase(sSymbols).Split({" "c, ","c, ";"c}, StringSplitOptions.RemoveEmptyEntries)
+        If asSymbols.Length = 0 Then MsgBox(TL("Please enter a symbol"), MsgBoxStyle.Exclamation) : Exit Sub
+        For Each sSymbol As String In asSymbols
+            If frmFocusListSymbolExists(sSymbol, False, "") Then MsgBox(TL("'%1' is already in the focus list.", sSymbol), MsgBoxStyle.Exclamation) Else frmFocusListSymbolExists(sSymbol, True, "")
+        Next
+    End Sub
+
+    ' The Focus List window's Remove: the symbols' rows gone from the focus list and the strategies' focus lists
+    Private Sub RemoveSymbols(ByVal asSymbols() As String)
+        If goProfile Is Nothing Then Exit Sub
+        For Each sTable As String In goGlobals.gdbProfile.TableDefs.Cast(Of dao.TableDef).Select(Function(td) td.Name).Where(Function(s) s.StartsWith("FocusList", StringComparison.OrdinalIgnoreCase)).ToArray()
+            Dim qd As dao.QueryDef = goGlobals.gdbProfile.CreateQueryDef("", "PARAMETERS [pSymbol] TEXT(20); DELETE FROM [" & sTable & "] WHERE [Symbol] = [pSymbol]")
+            For Each sSymbol As String In asSymbols
+                qd.Parameters("pSymbol").Value = sSymbol : qd.Execute()
+            Next
+        Next
+        FLRefresh()
+    End Sub
+
+    ' The Focus List window's Delete Data: the symbols' stored bars deleted where the data server keeps them (its load/save
+    ' object's files), the data it holds and the charts read again
+    Private Sub DeleteSymbolsData(ByVal asSymbols() As String)
+        For Each sSymbol As String In asSymbols
+            CType(goDataServer.goRTLoadSave, OTLoadSave2016.CLSCSV).DeleteData(sSymbol, "")
+        Next
+        goDataServer.ReloadAllData(False, False)
+        ChartBookReload(True, "")
+    End Sub
+
+    ' An analysis wrote a symbol's row, or the focus list's data: the Focus List window shows it
     Public Sub frmFocusListRefreshRow(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As enuSymbolType) Implements IOTProcessCallback.frmFocusListRefreshRow
+        FLRefresh()
     End Sub
 
     Public Sub frmFocusListDataChanged() Implements IOTProcessCallback.frmFocusListDataChanged
+        FLRefresh()
     End Sub
 
     Public Sub frmFocusListDataChangedSetup() Implements IOTProcessCallback.frmFocusListDataChangedSetup
