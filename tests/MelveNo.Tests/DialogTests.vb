@@ -18,7 +18,7 @@ Public Class DialogTests
         Dim oTimer As New Timer With {.Interval = 100}
         AddHandler oTimer.Tick,
             Sub()
-                Dim oBox = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f IsNot oForm AndAlso f.Visible)
+                Dim oBox = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f IsNot oForm AndAlso f.Visible AndAlso f.Modal)
                 If oBox IsNot Nothing Then
                     sMessage = oBox.Text
                     oBox.Close()

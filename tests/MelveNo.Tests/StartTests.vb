@@ -11,6 +11,7 @@ Imports Xunit.Sdk
 Public Class StartLastOrderer
     Implements ITestCollectionOrderer
     Public Function OrderTestCollections(ByVal testCollections As IEnumerable(Of ITestCollection)) As IEnumerable(Of ITestCollection) Implements ITestCollectionOrderer.OrderTestCollections
+        modWatchdog.Start()
         Return testCollections.OrderBy(Function(c) c.DisplayName.EndsWith(".StartTests")).ThenBy(Function(c) c.DisplayName.EndsWith(".MenuTests"))
     End Function
 End Class
