@@ -34,19 +34,23 @@ Friend Module modWatchdog
     Private Sub Sweep()
         mdLastSweep = Now
         mbReported = False
-        Dim afrm() As Form = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal).ToArray()
-        For Each frm As Form In mcolSeen.Keys.Except(afrm).ToArray()
-            mcolSeen.Remove(frm)
-        Next
-        For Each frm As Form In afrm
-            If Not mcolSeen.ContainsKey(frm) Then
-                mcolSeen(frm) = Now
-            ElseIf (Now - mcolSeen(frm)).TotalSeconds > LIMIT_SECONDS Then
-                Console.Error.WriteLine("watchdog: closed the window """ & frm.Text & """ (" & frm.GetType().FullName & "), open and unanswered for " & LIMIT_SECONDS & " s")
+        Try
+            Dim afrm() As Form = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal).ToArray()
+            For Each frm As Form In mcolSeen.Keys.Except(afrm).ToArray()
                 mcolSeen.Remove(frm)
-                frm.Close()
-            End If
-        Next
+            Next
+            For Each frm As Form In afrm
+                If Not mcolSeen.ContainsKey(frm) Then
+                    mcolSeen(frm) = Now
+                ElseIf (Now - mcolSeen(frm)).TotalSeconds > LIMIT_SECONDS Then
+                    Console.Error.WriteLine("watchdog: closed the window """ & frm.Text & """ (" & frm.GetType().FullName & "), open and unanswered for " & LIMIT_SECONDS & " s")
+                    mcolSeen.Remove(frm)
+                    frm.Close()
+                End If
+            Next
+        Catch ex As Exception
+            ' a window closed while being looked at: the next sweep looks again
+        End Try
     End Sub
 
 End Module
