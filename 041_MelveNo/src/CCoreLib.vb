@@ -698,7 +698,7 @@ Public Class CCoreLib
     ' File > Import > Profile: a profile file chosen is brought into PROFILES, where File > Open offers it
     Private Sub ImportProfile()
         IO.Directory.CreateDirectory(ProfilesFolder())
-        Using dlg As New OpenFileDialog With {.Title = TL("Import Profile"), .Filter = TL("Profiles") & " (*.otp)|*.otp"}
+        Using dlg As New OpenFileDialog With {.Title = TL("Import Profile"), .Filter = TL("Profiles") & " (*.otp)|*.otp", .InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments)}
             If dlg.ShowDialog(moMain) <> DialogResult.OK Then Exit Sub
             Dim sName As String = IO.Path.GetFileNameWithoutExtension(dlg.FileName)
             If Not HoldsFocusList(dlg.FileName) Then
