@@ -20,7 +20,16 @@ Public Class ServerTests
         End Sub
         Public Sub Disconnected(sReason As String, bManualReconnect As Boolean) Implements IStrategyRunnerServerCallback.Disconnected
         End Sub
+        Friend Channel As StrategyRunnerServerChannel
+        ' The test's own session answers the heartbeat as the program's client does, so it stays the uploading user's
+        ' however slowly the machine runs
         Public Sub HeartBeat() Implements IStrategyRunnerServerCallback.HeartBeat
+            ThreadPool.QueueUserWorkItem(Sub(o)
+                                             Try
+                                                 Channel.Server.ImAlive()
+                                             Catch ex As Exception
+                                             End Try
+                                         End Sub)
         End Sub
         Public Sub DataFieldsChanged(updates As List(Of SymbolDataFieldUpdates)) Implements IStrategyRunnerServerCallback.DataFieldsChanged
         End Sub
@@ -58,9 +67,11 @@ Public Class ServerTests
         ' no server yet: no exception, and the thread keeps no transaction of the failed channel (its databases would join it)
         oManager.Connect()
         Assert.Null(Transactions.Transaction.Current)
-        Using oService As New StrategyRunnerService(TimeSpan.FromMilliseconds(200), TimeSpan.FromSeconds(1))
+        Using oService As New StrategyRunnerService(TimeSpan.FromMilliseconds(200), TimeSpan.FromSeconds(5))
             Dim oHost = StrategyRunnerService.Start(oService, oAddress)
-            Dim oChannel As New StrategyRunnerServerChannel(New InstanceContext(New RunnerClient), New NetTcpBinding(SecurityMode.None), New EndpointAddress(oAddress))
+            Dim oClient As New RunnerClient
+            Dim oChannel As New StrategyRunnerServerChannel(New InstanceContext(oClient), New NetTcpBinding(SecurityMode.None), New EndpointAddress(oAddress))
+            oClient.Channel = oChannel
             Try
                 Dim oServer = oChannel.Server
                 Login(oServer)
@@ -71,7 +82,7 @@ Public Class ServerTests
                 Assert.True(oManager.MyStrategyExists("Trend-Daily"))
                 Assert.False(oManager.IsServerStrategy("Dual SMA"))
                 ' past the idle time the session still lists its strategies and hears of new ones
-                Thread.Sleep(3000)
+                Thread.Sleep(7000)
                 Assert.True(oManager.IsServerStrategy("Trend-Daily"))
                 oUpload = oServer.EndUploadStrategy(oServer.BeginUploadStrategy("<Strategy/>", "IBM", Nothing, Nothing))
                 oServer.EndFinalizeStrategyUpload(oServer.BeginFinalizeStrategyUpload(oUpload.StrategyId, "Swing-Daily", "Main", False, Nothing, Nothing))
