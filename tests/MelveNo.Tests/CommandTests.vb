@@ -29,7 +29,7 @@ Public Class CommandTests
         If StartTests.moMain Is Nothing Then StartTests.moMain = modStart.StartProgram()
     End Sub
 
-    Private Shared Sub NewProfile()
+    Friend Shared Sub NewProfile()
         goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, "K" & Guid.NewGuid.ToString("N").Substring(0, 8), enuProcessRequire.None)
         goOTProcessCallback.ProcessCommands(True, False)
     End Sub

@@ -15,11 +15,6 @@ Public Class FocusListTests
         If StartTests.moMain Is Nothing Then StartTests.moMain = modStart.StartProgram()
     End Sub
 
-    Private Shared Sub NewProfile()
-        goOTProcessCallback.CmdRequest(enuCommandId.enuNewProfile, "F" & Guid.NewGuid.ToString("N").Substring(0, 8), enuProcessRequire.None)
-        goOTProcessCallback.ProcessCommands(True, True)
-    End Sub
-
     ' View > Focus List shown
     Private Shared Function FocusList() As frmFocusList
         If Not Application.OpenForms.OfType(Of frmFocusList).Any(Function(f) f.Visible) Then OTToolbars2016.modMain.goToolbarExecute.ViewFocuslist()
@@ -63,7 +58,7 @@ Public Class FocusListTests
     ' selected and removed, it is gone from both
     <Fact>
     Public Sub FocusListAddsASymbolWhoseChartOpens_AndRemovesIt()
-        NewProfile()
+        CommandTests.NewProfile()
         IO.File.WriteAllLines(IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQF.csv"), {"Date,Open,High,Low,Close,Volume,OpenInt", "01/05/2021,10,11,9.5,10.5,1000,0", "01/06/2021,10.5,12,10,11.75,1500,0"})
         Dim frm As frmFocusList = FocusList()
         frm.Controls("txtSymbols").Text = "qqf"
@@ -85,7 +80,7 @@ Public Class FocusListTests
     ' No symbol typed, or one already listed: the program's message, and the focus list stays as it was
     <Theory, InlineData(" ", "Please enter a symbol"), InlineData("qqe", "'QQE' is already in the focus list.")>
     Public Sub AddingNoSymbolOrOneAlreadyListedGivesTheProgramsMessage(ByVal sTyped As String, ByVal sMessage As String)
-        NewProfile()
+        CommandTests.NewProfile()
         goOTProcessCallback.frmFocusListSymbolExists("QQE", True, "")
         Dim frm As frmFocusList = FocusList()
         frm.Controls("txtSymbols").Text = sTyped
@@ -96,7 +91,7 @@ Public Class FocusListTests
     ' Delete Data, confirmed: the selected symbol's data file is deleted and its open chart has no bars; it stays listed
     <Fact>
     Public Sub DeleteDataDeletesTheSelectedSymbolsStoredBars()
-        NewProfile()
+        CommandTests.NewProfile()
         Dim sFile As String = IO.Path.Combine(OTUtility2016.modAppUtils.AppPath(), "QQG.csv")
         IO.File.WriteAllLines(sFile, {"Date,Open,High,Low,Close,Volume,OpenInt", "01/05/2021,10,11,9.5,10.5,1000,0"})
         goOTProcessCallback.frmFocusListSymbolExists("QQG", True, "")
@@ -112,7 +107,7 @@ Public Class FocusListTests
     ' An analysis that wrote a symbol's row has the open window show its signal (the row's refresh it asks for)
     <Fact>
     Public Sub AnAnalysisRowRefreshShowsTheSignalInTheWindow()
-        NewProfile()
+        CommandTests.NewProfile()
         goOTProcessCallback.frmFocusListSymbolExists("QQH", True, "")
         Dim frm As frmFocusList = FocusList()
         goGlobals.gdbProfile.Execute("UPDATE [FocusList] SET [Sig] = " & CInt(OTUtility2016.enuSignal.OTLong) & " WHERE [Symbol] = 'QQH'")
