@@ -141,7 +141,8 @@ Partial Public Class CChartTemplate
           mcolPlots.Item(mcolPlots.Count - 1).PlotArea = nArea
         End If
       Else
-        ProgIDFixup(sProgId)
+        ' A quick indicator's ProgID names its script: the older libraries' names (an "80" anywhere) are not looked for in it
+        If Not sProgId.StartsWith(QUICK_INDICATOR_PROGID, StringComparison.OrdinalIgnoreCase) Then ProgIDFixup(sProgId)
         Dim oPlottable As CPlottableBase = CreatePlottable(sProgId)
         ' A plottable whose library is gone is dropped from the template.
         If oPlottable Is Nothing Then Continue For

@@ -49,10 +49,11 @@ Public Class BookPlotTests
     End Sub
 
     ' A quick indicator (chart menu > Add Quick Indicator) is kept with the chart as the other plots are: it stays when
-    ' the Chart Options toolbar's dialog closes unchanged and comes back when the profile is opened again.
+    ' the Chart Options toolbar's dialog closes unchanged and comes back when the profile is opened again, its name (with
+    ' an "80" in it) kept as typed.
     <Fact>
     Public Sub QuickIndicatorStaysWithTheChartThroughChartOptionsAndTheProfileOpenedAgain()
-        Dim sName As String = ProfileWithChart("Q", "QQI")
+        Dim sProfile As String = ProfileWithChart("Q", "QQI"), sName As String = sProfile & "80"
         Dim sFile As String = OTUtility2016.AppPath() & "\VBA\QuickIndicator\" & sName & ".txt"
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
@@ -70,7 +71,7 @@ Public Class BookPlotTests
             Chart("QQI").Chart.ChartMenuClick("", "mnuAddQuickIndicator")
             OTToolbars2016.modMain.goToolbarExecute.ViewChartOptions()
             Assert.Contains(Chart("QQI").Chart.Plots, Function(p) p.Name = sName)
-            OpenAgain(sName)
+            OpenAgain(sProfile)
             Assert.Contains(Chart("QQI").Chart.Plots, Function(p) p.Name = sName)
         Finally
             tmr.Dispose()
