@@ -184,8 +184,9 @@ Namespace Global.OTTradePlanEngine2016
 			Dim oTemplate As ITradePlanTemplate = CloneTemplate(TradePlanTemplate(sTemplate))
 			If oTemplate Is Nothing Then sError = TL("There is no trade plan template '%1'.", sTemplate) : Return False
 			If Not EditTemplate(oTemplate, bFulcrum) Then Return False
+			If Not SaveTemplate(oTemplate, sError) Then Return False
 			If String.Compare(oTemplate.TemplateName, sTemplate, True) <> 0 Then DeleteTemplate(sTemplate)
-			Return SaveTemplate(oTemplate, sError)
+			Return True
 		End Function
 		Public Function EditTemplate(ByRef oTemplate As ITradePlanTemplate, ByVal bFulcrum As Boolean) As Boolean Implements ITradePlanManager.EditTemplate
 			Return frmTradePlans.EditTemplate(oTemplate)
