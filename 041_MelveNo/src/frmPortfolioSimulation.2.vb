@@ -136,8 +136,9 @@ Partial Friend Class frmPortfolioSimulation
     End Sub
 
     ' Runs the simulation over the profile's trades and shows its results; refused (False) when a checked method's
-    ' optimization range is wrong.
+    ' optimization range is wrong, False with the error logged when the run fails (as CPortfolioSimulation.RunAnalysis).
     Friend Function RunAnalysis(ByVal bSilent As Boolean, ByVal bRepaint As Boolean) As Boolean
+        Dim sError As String = String.Empty
         If Not ValidateOptimizationParameters() Then Return False
         For n As Integer = 0 To moEquity.SimulationMethods.Count - 1
             mdtMethods.Rows(n)("Enabled") = machkEnabled(n).Checked
@@ -149,6 +150,8 @@ Partial Friend Class frmPortfolioSimulation
         Try
             Dim oSimulation As New CPortfolioSimulation
             RunAnalysis = oSimulation.RunAnalysisEx(msIniPath, msProfileName, moDPManager, moSignalWatch, maoChart, maoPeriods, manSettings, maoStats)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
         Finally
             Cursor = Cursors.Default
         End Try

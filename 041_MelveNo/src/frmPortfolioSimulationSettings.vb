@@ -87,6 +87,8 @@ Friend Class frmPortfolioSimulationSettings
             Fill(cmbAccount, asAccounts, .sAccount)
             Fill(cmbPeriod, maoPeriods.Select(Function(p) p.Description), Nothing)
             cmbPeriod.SelectedIndex = Array.FindIndex(maoPeriods, Function(p) p.Periodicity = .nPeriodicity AndAlso p.Compression = .nCompression)
+            ' A portfolio with no period of the profile's (a new one) starts at the profile's main data period
+            If cmbPeriod.SelectedIndex < 0 Then cmbPeriod.SelectedIndex = Array.FindIndex(maoPeriods, Function(p) p.Periodicity = goGlobals.MainPeriodicity AndAlso p.Compression = goGlobals.MainCompression)
             optPortfolio.Checked = .nTradeSource = enuSymbolSource.enuPortfolio
             optList.Checked = .nTradeSource = enuSymbolSource.enuSymbolList
             optSymbol.Checked = .nTradeSource = enuSymbolSource.enuSymbol
@@ -124,6 +126,7 @@ Friend Class frmPortfolioSimulationSettings
         For Each sLimit As String In masLimits
             If mcolLimitChecks(sLimit).Checked AndAlso Not Double.TryParse(mcolLimitValues(sLimit).Text, f) Then sWhat = TL("a number") : Return mcolLimitValues(sLimit)
         Next
+        If cmbPeriod.SelectedIndex < 0 Then sWhat = TL("a period") : Return cmbPeriod
         If optList.Checked AndAlso cmbList.SelectedIndex < 0 Then sWhat = TL("a symbol list") : Return cmbList
         If optSymbol.Checked AndAlso cmbSymbol.SelectedIndex < 0 Then sWhat = TL("a symbol") : Return cmbSymbol
         Return Nothing

@@ -148,4 +148,22 @@ Public Class PortfolioSimulationTests
         Assert.Equal(2, aoStats(oEquity.SimulationMethods.FindIndex(Function(o) TypeOf o Is KeepTradeSize)).nNumberOfTrades)
     End Sub
 
+    ' Run Analysis in the simulation window of a new profile, whose portfolio sets no period yet (the charts have no data
+    ' for period 0): the error is logged and the run answers False, as the To Do list's run does, instead of ending the program.
+    <Fact>
+    Public Sub RunWithNoPeriodIsLogged()
+        Dim sProfile As String = "PS" & Guid.NewGuid.ToString("N")
+        Call New CUtility().InitializeResults(sProfile)
+        GetType(ctlChart).Assembly.GetType("MelveNo.modMain").GetField("goSecurity", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).SetValue(Nothing, New CSecurity)
+        Dim oSimulation As New CPortfolioSimulation
+        Dim aoChart() As IOTGraph = Enumerable.Range(0, oSimulation.NumSimulationMethods() + 1).Select(Function(n) BarsChart()).ToArray
+        oSimulation.Initialize(IO.Path.Combine(IO.Path.GetTempPath(), sProfile & ".otp"), sProfile, New String() {}, New String() {}, New String() {}, New tSymbol() {}, New CPeriod() {New CPeriod(enuPeriodicity.enuPeriodDaily, 1)}, Nothing,
+                               CType(New BackTest2015(GetType(IOTSignalWatch)).GetTransparentProxy(), IOTSignalWatch), aoChart, Nothing, Nothing, IntPtr.Zero, 0, 0, 800, 600, False)
+        Dim oForm As Object = GetType(CPortfolioSimulation).GetProperty("GetForm", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(oSimulation)
+        modOTError.ResetError()
+        Assert.False(CBool(oForm.GetType.GetMethod("RunAnalysis", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oForm, New Object() {True, False})))
+        Assert.True(modOTError.ErrorOccurred())
+        oSimulation.Hide()
+    End Sub
+
 End Class
