@@ -244,7 +244,7 @@ Public Class CCoreLib
 
     ' A new stock profile of the mode given (end-of-day data unless told) with an empty focus list (and confirm list), then opened
     Public Function NewProfile(ByVal sName As String, Optional ByVal nMode As enuProfileMode = enuProfileMode.enuEOD) As Boolean
-        If sName = "" OrElse Not CProfile.ValidateProfileName(sName) Then Return False
+        If Not CProfile.ValidateProfileName(sName) Then Return False
         IO.Directory.CreateDirectory(ProfilesFolder())
         Using oProfile As New CProfile With {.Name = sName}
             oProfile.Create(enuProfileType.enuStocks, nMode)

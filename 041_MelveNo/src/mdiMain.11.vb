@@ -108,7 +108,7 @@ Partial Public Class mdiMain
         oPanel.Tag = enumStatusBarType.OTSB_None
 
 
-        sbStatus.Refresh()
+        sbStatus.PerformLayout()
 
     End Sub
 
@@ -328,7 +328,7 @@ Partial Public Class mdiMain
         If nIndex = 1 Then
             oPanel.Spring = True
         End If
-        sbStatus.Refresh()
+        sbStatus.PerformLayout()
         UpdateStatusBar(False)
 
     End Sub

@@ -87,6 +87,11 @@ Public Class CPeriod
         Return Unit(nPeriodicity, CStr(nPeriodicity), CStr(nPeriodicity), CStr(nPeriodicity), "P" & CInt(nPeriodicity))
     End Function
 
+    ' A periodicity's name as the descriptions give it: "Daily", "Minute", "Renko".
+    Public Shared Function PeriodicityName(ByVal nPeriodicity As enuPeriodicity) As String
+        Return FindUnit(nPeriodicity).sOne
+    End Function
+
     Private Shared Function IsCalculatedPeriodicity(ByVal nPeriodicity As enuPeriodicity) As Boolean
         Return nPeriodicity >= enuPeriodicity.enuPeriodHeikinAshi AndAlso nPeriodicity <= enuPeriodicity.enuPeriodThreeLineBreak
     End Function

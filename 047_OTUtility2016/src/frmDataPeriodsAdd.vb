@@ -29,6 +29,11 @@ Public Class frmDataPeriodsAdd
         Controls.Add(New Label With {.Text = "Base period:", .Left = 12, .Top = 75, .AutoSize = True})
         Controls.Add(New Label With {.Text = "Parameters:", .Left = 12, .Top = 105, .AutoSize = True})
         Controls.AddRange(New Control() {cmbPeriodicity, nudCompression, cmbBase, txtParameters, lblBars, nudBars, cmdOK, cmdCancel})
+        ' The lists hold the enuPeriodicity values and show their names
+        For Each cmb As ComboBox In {cmbPeriodicity, cmbBase}
+            cmb.FormattingEnabled = True
+            AddHandler cmb.Format, Sub(sender As Object, e As ListControlConvertEventArgs) e.Value = TL(CPeriod.PeriodicityName(CType(e.ListItem, enuPeriodicity)))
+        Next
         AcceptButton = cmdOK
         CancelButton = cmdCancel
         AddHandler cmbPeriodicity.SelectedIndexChanged, Sub()
