@@ -272,15 +272,16 @@ Partial Public Class ctlSID
   End Sub
 
   ' The profile's strategies over the chart's bars (oDP): one row each with the signals it votes, the
-  ' vote line showing the best strategy's; the last nNumDays + 1 bars are shown.
+  ' vote line showing the best strategy's; nNumDays + 1 bars are shown, ending at the chart's date (its last bar drawn).
   Public Sub ListStrategies(ByVal oDP As DrasaDex.IOTDP, ByVal nNumDays As Integer)
     Dim oVote As OTUtility2016.IStrategyManager = OTUtility2016.modUtilityMain.goVote
     Clear()
     mnNumStrategies = 0
     DP = oDP
     If oDP Is Nothing OrElse oVote Is Nothing OrElse TypeOf oDP IsNot DrasaDex.CNSDPBase Then Exit Sub
-    RightTBO = oDP.TBO(oDP.NumRec - 1)
-    NumDays = Math.Max(0, Math.Min(nNumDays, oDP.NumRec - 1))
+    Dim nRight As Integer = Math.Max(0, oDP.FindRecordByDate(If(TypeOf Parent Is frmChart, CType(Parent, frmChart).ChartDate, Date.MaxValue)))
+    RightTBO = oDP.TBO(nRight)
+    NumDays = Math.Max(0, Math.Min(nNumDays, nRight))
     For n As Integer = 0 To oVote.NumStrategies - 1
       Dim sStrategy As String = oVote.Strategy(n)
       Dim oSignals As DrasaDex.CSignalsBase = oVote.GetSignals(sStrategy, CType(oDP, DrasaDex.CNSDPBase), New OTIndi2016.CIndicatorLib)

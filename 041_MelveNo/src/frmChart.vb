@@ -330,6 +330,7 @@ Partial Public Class frmChart
         End Get
         Set(ByVal dDate As Date)
             mctlChart.RightDate = dDate
+            If oSID.Parent IsNot Nothing Then oSID.ListStrategies(mctlChart.Chart.DP, mctlChart.NumBarsDisplayed)
         End Set
     End Property
 
