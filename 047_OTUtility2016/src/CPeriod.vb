@@ -99,9 +99,10 @@ Public Class CPeriod
     ' "15 Minutes", "Daily", "2 Weeks"; a chart style names its parameters and base: "Renko 5 (Daily)".
     Private Function Describe(ByVal nType As enuCPeriodDescription) As String
         If Calculated Then
-            Dim oBase As New CPeriod(mnBasePeriodicity, mnBaseCompression)
+            ' A chart style with no time-based base (New(nPeriodicity, nCompression) makes it its own base) names none
+            Dim oBase As CPeriod = If(IsCalculatedPeriodicity(mnBasePeriodicity), Nothing, New CPeriod(mnBasePeriodicity, mnBaseCompression))
             Dim sName As String = If(nType = enuCPeriodDescription.Compact, FindUnit(mnPeriodicity).sOne, FindUnit(mnPeriodicity).sShort)
-            Return sName & If(msParameters.Length > 0, " " & msParameters, "") & " (" & oBase.Describe(nType) & ")"
+            Return sName & If(msParameters.Length > 0, " " & msParameters, "") & If(oBase Is Nothing, "", " (" & oBase.Describe(nType) & ")")
         End If
         Dim tUnit As TypeUnit = FindUnit(mnPeriodicity)
         Select Case nType

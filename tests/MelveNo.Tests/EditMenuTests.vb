@@ -60,12 +60,13 @@ Public Class EditMenuTests
         Assert.Contains(sName, asListed)
     End Sub
 
-    ' Edit > Data Periods adds the period chosen (weekly, its 250 bars) to the profile's periods, which the profile keeps:
-    ' opened again, it has them
+    ' Edit > Data Periods adds the period chosen (weekly, its 250 bars, after a chart style was looked at) to the profile's
+    ' periods, which the profile keeps: opened again, it has them
     <Fact>
     Public Sub DataPeriodsAddsThePeriodChosenAndTheProfileKeepsIt()
         NewProfile()
         Answering(New Dictionary(Of String, Action(Of Form)) From {{"Add Data Period", Sub(f)
+                                                                                         f.Controls.OfType(Of ComboBox).First().SelectedItem = enuPeriodicity.enuPeriodRenko
                                                                                          f.Controls.OfType(Of ComboBox).First().SelectedItem = enuPeriodicity.enuPeriodWeekly
                                                                                          f.Controls.OfType(Of NumericUpDown).Last().Value = 250
                                                                                          CType(f.AcceptButton, Button).PerformClick()
