@@ -127,8 +127,14 @@ Public Class CToolbarExecute
     Public Sub PatternsSetPower(ByVal nPower As enuPatternPower) Implements INSToolbarExecute.PatternsSetPower
         goChartBook.ReLoad(True, "")
     End Sub
-    ' The period chosen becomes the charts' main one; the active chart is drawn in it (the chart toolbars follow)
+    ' The period chosen becomes the charts' main one; the active chart is drawn in it (the chart toolbars follow). One typed
+    ' that the profile lacks is refused and the toolbar lists the profile's periods again
     Public Sub PeriodicitySetPeriodicityCompression(ByVal nPeriodicity As enuPeriodicity, ByVal nCompression As Short) Implements INSToolbarExecute.PeriodicitySetPeriodicityCompression
+        If goVote(nPeriodicity, nCompression) Is Nothing Then
+            MsgBox(TL("The profile has no %1 data period. Add it with Edit > Data Periods.", New CPeriod(nPeriodicity, nCompression).DescriptionTL), MsgBoxStyle.Exclamation, TL("Data Periods"))
+            goToolBars.TB.PeriodicityFillPeriodNameComboBox(CType(goVote, OTVotingEngine2016.CStrategyManager), goGlobals.MainPeriodicity, goGlobals.MainCompression, goProfile.ProfileMode = enuProfileMode.enuEOD)
+            Exit Sub
+        End If
         goGlobals.MainPeriodicity = nPeriodicity
         goGlobals.MainCompression = nCompression
         If gfrmActiveChart Is Nothing Then Exit Sub

@@ -38,7 +38,7 @@ Public Class FocusListTests
     End Function
 
     ' The text of the message box that fAction shows (Mono's MessageBoxForm), answered with the button sAnswer
-    Private Shared Function MessageOf(ByVal fAction As Action, Optional ByVal sAnswer As String = "OK") As String
+    Friend Shared Function MessageOf(ByVal fAction As Action, Optional ByVal sAnswer As String = "OK") As String
         Dim sText As String = Nothing
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()

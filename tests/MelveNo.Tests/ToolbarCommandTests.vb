@@ -128,6 +128,25 @@ Public Class ToolbarCommandTests
         End Try
     End Sub
 
+    ' A period typed in the Periodicity toolbar that the profile lacks (Weekly, no Edit > Data Periods) has the program
+    ' say so; the chart, the main period and the list stay as they were, and no error is logged
+    <Fact>
+    Public Sub PeriodicityBarRefusesAPeriodTheProfileLacks()
+        Dim frm As frmChart = OpenChart("QQWK")
+        OTToolbars2016.modMain.goToolBars.Activate("Periodicity", 400)
+        Dim cmb As ComboBox = ToolbarControl("frmTBPeriodicity", "ctlCmbPC1").Controls.OfType(Of ComboBox).Single()
+        Dim asItems() As String = cmb.Items.Cast(Of String).ToArray()
+        modOTError.ResetError()
+        cmb.Text = "Weekly"
+        Assert.Contains("Edit > Data Periods", FocusListTests.MessageOf(Sub() Raise(cmb, "OnKeyDown", New KeyEventArgs(Keys.Enter))))
+        Assert.Equal(enuPeriodicity.enuPeriodDaily, frm.Periodicity)
+        Assert.Equal(3, frm.Chart.DP.NumRec)
+        Assert.Equal(enuPeriodicity.enuPeriodDaily, goGlobals.MainPeriodicity)
+        Assert.Equal(asItems, cmb.Items.Cast(Of String).ToArray())
+        Assert.Equal(asItems(0), cmb.Text)
+        Assert.False(modOTError.ErrorOccurred())
+    End Sub
+
     ' The Strategies toolbar lists the strategies of the profile opened, its best one chosen
     <Fact>
     Public Sub StrategiesBarListsTheStrategiesOfTheProfileOpened()
