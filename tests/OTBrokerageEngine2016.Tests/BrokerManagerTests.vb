@@ -53,9 +53,9 @@ Public Class BrokerManagerTests
         oManager.Dispose()
     End Sub
 
-    ' The action run while a timer answers the windows it opens: the trade plan template dialog with OK, and Mono's message
-    ' box closed, its text kept
-    Private Shared Function MessageOf(oAction As Action) As String
+    ' The action run while a timer answers the windows it opens: the trade plan template dialog with OK (given the name
+    ' sName where one is given), and Mono's message box closed, its text kept
+    Friend Shared Function MessageOf(oAction As Action, Optional sName As String = Nothing) As String
         Dim sShown As String = Nothing, oTimer As New Timer With {.Interval = 100}
         AddHandler oTimer.Tick, Sub()
                                     For Each frm As Form In Application.OpenForms.Cast(Of Form).ToArray()
@@ -63,6 +63,7 @@ Public Class BrokerManagerTests
                                             sShown = CStr(frm.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(frm))
                                             frm.Close()
                                         ElseIf frm.Text = TL("Trade Plan Template") Then
+                                            If sName IsNot Nothing Then CType(frm.Controls.OfType(Of PropertyGrid).Single().SelectedObject, OTTradePlanEngine2016.CTradePlanTemplate).TemplateName = sName
                                             frm.AcceptButton.PerformClick()
                                         End If
                                     Next

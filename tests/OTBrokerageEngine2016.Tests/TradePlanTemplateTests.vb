@@ -9,24 +9,9 @@ Public Class TradePlanTemplateTests
         modOTError.InitError(IO.Path.GetTempPath(), "OTBrokerageEngine2016.Tests.log")
     End Sub
 
-    ' Edit > Trade Plans, Edit...: the template dialog given the name, OK; the message shown is handed back (Mono's message box closed)
+    ' Edit > Trade Plans, Edit...: the template dialog given the name, OK; the message shown is handed back
     Private Shared Function EditSelected(frm As frmTradePlans, sName As String) As String
-        Dim sShown As String = Nothing, oTimer As New Timer With {.Interval = 100}
-        AddHandler oTimer.Tick, Sub()
-                                    For Each frmOpen As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                        If frmOpen.GetType().Name = "MessageBoxForm" Then
-                                            sShown = CStr(frmOpen.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(frmOpen))
-                                            frmOpen.Close()
-                                        ElseIf frmOpen.Text = TL("Trade Plan Template") Then
-                                            CType(frmOpen.Controls.OfType(Of PropertyGrid).Single().SelectedObject, CTradePlanTemplate).TemplateName = sName
-                                            frmOpen.AcceptButton.PerformClick()
-                                        End If
-                                    Next
-                                End Sub
-        oTimer.Start()
-        frm.lstTemplates.Parent.Controls.OfType(Of FlowLayoutPanel).Single().Controls.OfType(Of Button).First(Function(b) b.Text = TL("Edit...")).PerformClick()
-        oTimer.Dispose()
-        Return sShown
+        Return BrokerManagerTests.MessageOf(Sub() frm.lstTemplates.Parent.Controls.OfType(Of FlowLayoutPanel).Single().Controls.OfType(Of Button).First(Function(b) b.Text = TL("Edit...")).PerformClick(), sName)
     End Function
 
     ' Edit > Trade Plans: a template edited to an empty name is refused and stays as it was; a rename that is accepted replaces it.
