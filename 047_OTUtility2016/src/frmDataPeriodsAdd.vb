@@ -2,20 +2,18 @@ Option Explicit On
 
 Imports DrasaDex
 
-' Asks for a new data period: periodicity and compression, the base period and parameters of a chart style,
-' and (when asked for) the number of bars. End-of-day data offers no intraday periods; a period already in
-' the list handed to Initialize is refused.
+' Asks for a new data period: periodicity and compression and (when asked for) the number of bars. Only the
+' time-based periods are offered (the program makes no chart style's bars); end-of-day data offers no intraday
+' periods; a period already in the list handed to Initialize is refused.
 Public Class frmDataPeriodsAdd
     Inherits frmBase
 
     Private ReadOnly cmbPeriodicity As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Left = 110, .Top = 12, .Width = 150}
     Private ReadOnly nudCompression As New NumericUpDown With {.Left = 110, .Top = 42, .Width = 80, .Minimum = 1, .Maximum = 9999, .Value = 1}
-    Private ReadOnly cmbBase As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Left = 110, .Top = 72, .Width = 150}
-    Private ReadOnly txtParameters As New TextBox With {.Left = 110, .Top = 102, .Width = 150}
-    Private ReadOnly nudBars As New NumericUpDown With {.Left = 110, .Top = 132, .Width = 80, .Minimum = 1, .Maximum = 1000000, .Value = 500}
-    Private ReadOnly lblBars As New Label With {.Text = "Bars:", .Left = 12, .Top = 134, .AutoSize = True}
-    Private WithEvents cmdOK As New Button With {.Text = "OK", .Left = 104, .Top = 170, .Width = 75}
-    Private ReadOnly cmdCancel As New Button With {.Text = "Cancel", .Left = 185, .Top = 170, .Width = 75, .DialogResult = DialogResult.Cancel}
+    Private ReadOnly nudBars As New NumericUpDown With {.Left = 110, .Top = 72, .Width = 80, .Minimum = 1, .Maximum = 1000000, .Value = 500}
+    Private ReadOnly lblBars As New Label With {.Text = "Bars:", .Left = 12, .Top = 74, .AutoSize = True}
+    Private WithEvents cmdOK As New Button With {.Text = "OK", .Left = 104, .Top = 110, .Width = 75}
+    Private ReadOnly cmdCancel As New Button With {.Text = "Cancel", .Left = 185, .Top = 110, .Width = 75, .DialogResult = DialogResult.Cancel}
     Private maoExisting() As CPeriod
 
     Public Sub New()
@@ -23,37 +21,27 @@ Public Class frmDataPeriodsAdd
         FormBorderStyle = FormBorderStyle.FixedDialog
         MaximizeBox = False : MinimizeBox = False
         StartPosition = FormStartPosition.CenterParent
-        ClientSize = New Size(275, 205)
+        ClientSize = New Size(275, 145)
         Controls.Add(New Label With {.Text = "Periodicity:", .Left = 12, .Top = 15, .AutoSize = True})
         Controls.Add(New Label With {.Text = "Compression:", .Left = 12, .Top = 44, .AutoSize = True})
-        Controls.Add(New Label With {.Text = "Base period:", .Left = 12, .Top = 75, .AutoSize = True})
-        Controls.Add(New Label With {.Text = "Parameters:", .Left = 12, .Top = 105, .AutoSize = True})
-        Controls.AddRange(New Control() {cmbPeriodicity, nudCompression, cmbBase, txtParameters, lblBars, nudBars, cmdOK, cmdCancel})
-        ' The lists hold the enuPeriodicity values and show their names
-        For Each cmb As ComboBox In {cmbPeriodicity, cmbBase}
-            cmb.FormattingEnabled = True
-            AddHandler cmb.Format, Sub(sender As Object, e As ListControlConvertEventArgs) e.Value = TL(CPeriod.PeriodicityName(CType(e.ListItem, enuPeriodicity)))
-        Next
+        Controls.AddRange(New Control() {cmbPeriodicity, nudCompression, lblBars, nudBars, cmdOK, cmdCancel})
+        ' The list holds the enuPeriodicity values and shows their names
+        cmbPeriodicity.FormattingEnabled = True
+        AddHandler cmbPeriodicity.Format, Sub(sender As Object, e As ListControlConvertEventArgs) e.Value = TL(CPeriod.PeriodicityName(CType(e.ListItem, enuPeriodicity)))
         AcceptButton = cmdOK
         CancelButton = cmdCancel
-        AddHandler cmbPeriodicity.SelectedIndexChanged, Sub()
-                                                             cmbBase.Enabled = New CPeriod(SelectedPeriodicity(cmbPeriodicity), 1).Calculated
-                                                             txtParameters.Enabled = cmbBase.Enabled
-                                                         End Sub
     End Sub
 
     Public Sub Initialize(ByVal bEODData As Boolean, ByVal bShowBars As Boolean, ByVal aoExistingPeriods() As CPeriod)
         maoExisting = aoExistingPeriods
         lblBars.Visible = bShowBars : nudBars.Visible = bShowBars
-        cmbPeriodicity.Items.Clear() : cmbBase.Items.Clear()
+        cmbPeriodicity.Items.Clear()
         For Each nPeriodicity As enuPeriodicity In [Enum].GetValues(GetType(enuPeriodicity))
-            If nPeriodicity = enuPeriodicity.enuPeriodInvalid OrElse Not [Enum].IsDefined(GetType(enuPeriodicity), nPeriodicity) OrElse CInt(nPeriodicity) > CInt(enuPeriodicity.enuPeriodYearly) Then Continue For
+            If Not CPeriod.IsTimeBased(nPeriodicity) Then Continue For
             If bEODData AndAlso CPeriod.IsIntradayPeriodicity(nPeriodicity) Then Continue For
             cmbPeriodicity.Items.Add(nPeriodicity)
-            If CPeriod.IsTimeBased(nPeriodicity) Then cmbBase.Items.Add(nPeriodicity)
         Next
         cmbPeriodicity.SelectedItem = enuPeriodicity.enuPeriodDaily
-        cmbBase.SelectedItem = enuPeriodicity.enuPeriodDaily
     End Sub
 
     Private Shared Function SelectedPeriodicity(ByVal cmb As ComboBox) As enuPeriodicity
@@ -63,9 +51,7 @@ Public Class frmDataPeriodsAdd
     ' The chosen period, or Nothing when it is already listed.
     Private Function ChosenPeriod() As CPeriod
         Dim nPeriodicity As enuPeriodicity = SelectedPeriodicity(cmbPeriodicity)
-        Dim oPeriod As CPeriod = If(New CPeriod(nPeriodicity, 1).Calculated,
-            New CPeriod(nPeriodicity, CShort(nudCompression.Value), SelectedPeriodicity(cmbBase), CShort(nudCompression.Value), txtParameters.Text.Trim),
-            New CPeriod(nPeriodicity, CShort(nudCompression.Value)))
+        Dim oPeriod As New CPeriod(nPeriodicity, CShort(nudCompression.Value))
         If maoExisting IsNot Nothing AndAlso Array.Exists(maoExisting, Function(o) o IsNot Nothing AndAlso o.Periodicity = oPeriod.Periodicity AndAlso o.Compression = oPeriod.Compression AndAlso
             o.BasePeriodicity = oPeriod.BasePeriodicity AndAlso o.BaseCompression = oPeriod.BaseCompression AndAlso o.Parameters = oPeriod.Parameters) Then Return Nothing
         Return oPeriod

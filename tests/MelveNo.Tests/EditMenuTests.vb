@@ -60,13 +60,15 @@ Public Class EditMenuTests
         Assert.Contains(sName, asListed)
     End Sub
 
-    ' Edit > Data Periods adds the period chosen (weekly, its 250 bars, after a chart style was looked at) to the profile's
-    ' periods, which the profile keeps: opened again, it has them
+    ' Edit > Data Periods offers (for the end-of-day profile) Daily to Yearly, no chart style whose bars the program never
+    ' makes, and adds the period chosen (weekly, its 250 bars) to the profile's periods, which the profile keeps: opened
+    ' again, it has them
     <Fact>
     Public Sub DataPeriodsAddsThePeriodChosenAndTheProfileKeepsIt()
+        Dim aoOffered() As Object = Nothing
         NewProfile()
         Answering(New Dictionary(Of String, Action(Of Form)) From {{"Add Data Period", Sub(f)
-                                                                                         f.Controls.OfType(Of ComboBox).First().SelectedItem = enuPeriodicity.enuPeriodRenko
+                                                                                         aoOffered = f.Controls.OfType(Of ComboBox).First().Items.Cast(Of Object).ToArray()
                                                                                          f.Controls.OfType(Of ComboBox).First().SelectedItem = enuPeriodicity.enuPeriodWeekly
                                                                                          f.Controls.OfType(Of NumericUpDown).Last().Value = 250
                                                                                          CType(f.AcceptButton, Button).PerformClick()
@@ -75,6 +77,7 @@ Public Class EditMenuTests
         OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuOpenProfile, OTUtility2016.modUtilityMain.goProfile.Name, enuProcessRequire.None)
         OTUtility2016.modUtilityMain.goOTProcessCallback.ProcessCommands(True, False)
         Dim oVote = OTUtility2016.modUtilityMain.goVote
+        Assert.Equal(New Object() {enuPeriodicity.enuPeriodDaily, enuPeriodicity.enuPeriodWeekly, enuPeriodicity.enuPeriodMonthly, enuPeriodicity.enuPeriodQuarterly, enuPeriodicity.enuPeriodYearly}, aoOffered)
         Assert.Equal(250, oVote(enuPeriodicity.enuPeriodWeekly, 1).MinRecs)
     End Sub
 
