@@ -359,6 +359,7 @@ Partial Public Class frmChart
         End Get
         Set(ByVal nBars As Integer)
             mctlChart.NumBarsDisplayed = nBars
+            If oSID.Parent IsNot Nothing Then oSID.ListStrategies(mctlChart.Chart.DP, mctlChart.NumBarsDisplayed)
         End Set
     End Property
 
@@ -561,6 +562,7 @@ Partial Public Class frmChart
         Dim sNativeInfo As String = String.Empty
         Try
             mctlChart.PeriodicityCompression(nPeriodicity, nCompression)
+            If oSID.Parent IsNot Nothing Then oSID.ListStrategies(mctlChart.Chart.DP, mctlChart.NumBarsDisplayed)
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try

@@ -21,4 +21,25 @@ Public Class SignalStripTests
         Assert.Equal(frm.Chart.DP.TBO(1), frm.oSID.RightTBO)
     End Sub
 
+    ' Weekly chosen in the Periodicity toolbar (added with Edit > Data Periods) draws the chart in weekly bars; the strip
+    ' below it lists those bars too, not the daily ones
+    <Fact>
+    Public Sub StripFollowsThePeriodThePeriodicityToolbarSets()
+        Dim frm As frmChart = ToolbarCommandTests.OpenChart("QSW")
+        OTToolbars2016.modMain.goToolBars.Activate("Periodicity", 400)
+        Dim cmb As ComboBox = Application.OpenForms.Cast(Of Form).First(Function(f) f.Name = "frmTBPeriodicity").Controls.Find("ctlCmbPC1", True)(0).Controls.OfType(Of ComboBox).Single()
+        EditMenuTests.Answering(New Dictionary(Of String, Action(Of Form)) From {{"Add Data Period", Sub(f)
+                                                                                                       f.Controls.OfType(Of ComboBox).First().SelectedItem = DrasaDex.enuPeriodicity.enuPeriodWeekly
+                                                                                                       CType(f.AcceptButton, Button).PerformClick()
+                                                                                                   End Sub}},
+                                Sub() OTUtility2016.modUtilityMain.goOTProcessCallback.ViewDataPeriod())
+        cmb.SelectedIndex = 1
+        Try
+            Assert.Same(frm.Chart.DP, frm.oSID.DP)
+            Assert.Equal(frm.Chart.DP.TBO(0), frm.oSID.RightTBO)
+        Finally
+            cmb.SelectedIndex = 0
+        End Try
+    End Sub
+
 End Class
