@@ -127,9 +127,10 @@ Public Class CCoreLib
         End If
     End Sub
 
-    ' The chart windows drawn up to dDate (Date.MaxValue: their latest bars)
+    ' The chart windows drawn up to dDate (Date.MaxValue: their latest bars), the Chart Date toolbar showing the active one's date
     Friend Shared Sub ChartsToDate(ByVal dDate As Date)
         For Each frm As frmChart In gmdiMain.MdiChildren.OfType(Of frmChart)() : frm.ChartDate = dDate : Next
+        goOTProcessCallback.UpdateChartDate()
     End Sub
 
     ' Strategy Finder mode: the hot strategy finder over the open profile, its curves on a chart of their own (over the

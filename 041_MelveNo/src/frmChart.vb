@@ -503,6 +503,9 @@ Partial Public Class frmChart
                 mctlChart.NumBarsDisplayed = goOTProcessCallback.ChartDays
             End If
 
+            ' In a lab session the chart is drawn up to the lab date, as Mode > Lab draws the open charts.
+            If goGlobals.LabModeBegin Then mctlChart.RightDate = goGlobals.OT_Now()
+
             ' The bar count is settled before the symbol is handed to the chart, and
             ' UpdateChartDate runs only after the symbol is in place. Unlike the getter, this
             ' setter has no Try, so failures reach the caller instead of being logged.

@@ -215,6 +215,23 @@ Public Class ToolbarCommandTests
         End Try
     End Sub
 
+    ' After the lab's Date Advance the Chart Date toolbar shows the date the charts are drawn up to, not the one before
+    <Fact>
+    Public Sub AdvanceDateButtonHasTheChartDateToolbarShowTheChartsDate()
+        Dim frm As frmChart = OpenChart("QQA")
+        goGlobals.LabMarketDate = #1/5/2021#
+        goGlobals.LabModeBegin = True
+        Try
+            frm.ChartDate = #1/5/2021#
+            OTToolbars2016.modMain.goToolBars.Activate("Chart Date", 400)
+            OTToolbars2016.modMain.goToolBars.Activate("Date Advance", 400)
+            Raise(ToolbarControl("frmTBAdvanceDate", "cmdAdvance"), "OnClick", EventArgs.Empty)
+            Assert.Equal(Format(frm.ChartDate, "MM/dd/yyyy"), ToolbarControl("frmTBChartDate", "cmdDate").Text)
+        Finally
+            goGlobals.LabModeBegin = False
+        End Try
+    End Sub
+
     ' A power button has the open charts plotted again over their data read again (a bar added to the file shows)
     <Fact>
     Public Sub PatternPowerButtonReloadsTheCharts()
