@@ -1,5 +1,6 @@
 Imports System.Windows.Forms
 Imports MelveNo
+Imports OTUtility2016.modUtilityMain
 Imports Xunit
 
 ' The chart's signal strip (ctlSID) in the running program (on the program StartTests starts)
@@ -39,6 +40,20 @@ Public Class SignalStripTests
             Assert.Equal(frm.Chart.DP.TBO(0), frm.oSID.RightTBO)
         Finally
             cmb.SelectedIndex = 0
+        End Try
+    End Sub
+
+    ' A chart opened in a lab session is drawn up to the lab date, not to its latest bar; its strip ends there too
+    <Fact>
+    Public Sub ChartOpenedInLabModeEndsAtTheLabDate()
+        goGlobals.LabMarketDate = #1/6/2021#
+        goGlobals.LabModeBegin = True
+        Try
+            Dim frm As frmChart = ToolbarCommandTests.OpenChart("QSL")
+            Assert.Equal(#1/6/2021#, frm.ChartDate)
+            Assert.Equal(frm.Chart.DP.TBO(1), frm.oSID.RightTBO)
+        Finally
+            goGlobals.LabModeBegin = False
         End Try
     End Sub
 

@@ -198,18 +198,21 @@ Public Class ToolbarCommandTests
         Assert.False(bOpened)
     End Sub
 
-    ' In a lab session the button moves the market date to the next bar, and the charts are drawn up to it
+    ' In a lab session the button moves the market date to the next bar, and the charts are drawn up to it; the Chart Date
+    ' toolbar shows that date, not the one before
     <Fact>
     Public Sub AdvanceDateButtonMovesTheLabMarketDateABar()
         Dim frm As frmChart = OpenChart("QQV")
         goGlobals.LabMarketDate = #1/5/2021#
         goGlobals.LabModeBegin = True
         Try
+            OTToolbars2016.modMain.goToolBars.Activate("Chart Date", 400)
             OTToolbars2016.modMain.goToolBars.Activate("Date Advance", 400)
             Raise(ToolbarControl("frmTBAdvanceDate", "cmdAdvance"), "OnClick", EventArgs.Empty)
             Assert.Equal(#1/6/2021#, goGlobals.LabMarketDate)
             Assert.Equal("01/06/2021", ToolbarControl("frmTBAdvanceDate", "txtDate").Text)
             Assert.Equal(1, frm.Chart.EndRec)
+            Assert.Equal("01/06/2021", ToolbarControl("frmTBChartDate", "cmdDate").Text)
         Finally
             goGlobals.LabModeBegin = False
         End Try
