@@ -272,7 +272,7 @@ Partial Public Class ctlSID
   End Sub
 
   ' The profile's strategies over the chart's bars (oDP): one row each with the signals it votes, the
-  ' vote line showing the best strategy's; nNumDays + 1 bars are shown, ending at the chart's date (its last bar drawn).
+  ' vote line showing the best strategy's; the nNumDays bars the chart draws are shown (NumDays + 1 slots), ending at the chart's date (its last bar drawn).
   Public Sub ListStrategies(ByVal oDP As DrasaDex.IOTDP, ByVal nNumDays As Integer)
     Dim oVote As OTUtility2016.IStrategyManager = OTUtility2016.modUtilityMain.goVote
     Clear()
@@ -281,7 +281,7 @@ Partial Public Class ctlSID
     If oDP Is Nothing OrElse oVote Is Nothing OrElse TypeOf oDP IsNot DrasaDex.CNSDPBase Then Exit Sub
     Dim nRight As Integer = Math.Max(0, oDP.FindRecordByDate(If(TypeOf Parent Is frmChart, CType(Parent, frmChart).ChartDate, Date.MaxValue)))
     RightTBO = oDP.TBO(nRight)
-    NumDays = Math.Max(0, Math.Min(nNumDays, nRight))
+    NumDays = Math.Max(0, Math.Min(nNumDays - 1, nRight))
     For n As Integer = 0 To oVote.NumStrategies - 1
       Dim sStrategy As String = oVote.Strategy(n)
       Dim oSignals As DrasaDex.CSignalsBase = oVote.GetSignals(sStrategy, CType(oDP, DrasaDex.CNSDPBase), New OTIndi2016.CIndicatorLib)
@@ -295,6 +295,8 @@ Partial Public Class ctlSID
       If StrComp(sStrategy, oVote.BestStrategy, CompareMethod.Text) = 0 Then SetSignals(oSignals.NumSignals, alSig, alTBO, 0, Nothing)
     Next
     MaxLenOfTextInTree()
+    ' The strip ends where the chart's last bar ends: the tree (no narrower than its captions) takes the chart's price scale.
+    If TypeOf Parent Is frmChart Then SetTreeWidthOffset(CShort(Width - CType(CType(Parent, frmChart).Chart, DrasaDex.IOTPicture).XUserToDev(RightTBO + 0.5F, enuChartArea.enuChartAreaPrice) - mlRightMargin - mlLeftMargin))
     RefreshSID()
   End Sub
 

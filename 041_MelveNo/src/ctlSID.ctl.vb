@@ -2121,6 +2121,8 @@ BlocksSignal_exit:
             TreeView.Refresh()
 
             moGDI.Render()
+            ' Render draws into the strip's buffer only: its paint shows it, at once, before the crosshair goes over it.
+            Invalidate() : Update()
 
             ' The repaint has already wiped the old reversible line. Drawing it again would
             ' bring it back instead of removing it.
