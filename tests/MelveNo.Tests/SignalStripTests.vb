@@ -11,15 +11,19 @@ Public Class SignalStripTests
     End Sub
 
     ' The Chart Date toolbar's bar a step back draws the chart up to the bar before the last; the strip below it ends at
-    ' that bar too, not at the latest
+    ' that bar too, not at the latest, and is painted at once, not only when another window is dragged across it
     <Fact>
     Public Sub StripEndsAtTheBarTheChartDateToolbarSets()
-        Dim frm As frmChart = ToolbarCommandTests.OpenChart("QSD")
+        Dim frm As frmChart = ToolbarCommandTests.OpenChart("QSD"), bPainted As Boolean
         Assert.Equal(2, frm.oSID.RightTBO)
         OTToolbars2016.modMain.goToolBars.Activate("Chart Date", 400)
+        Application.DoEvents()
+        AddHandler frm.oSID.Paint, Sub() bPainted = True
         CType(Application.OpenForms.Cast(Of Form).First(Function(f) f.Name = "frmTBChartDate").Controls.Find("hscDate", True)(0), HScrollBar).Value = 1
+        Application.DoEvents()
         Assert.Equal(1, frm.Chart.EndRec)
         Assert.Equal(frm.Chart.DP.TBO(1), frm.oSID.RightTBO)
+        Assert.True(bPainted)
     End Sub
 
     ' Weekly chosen in the Periodicity toolbar (added with Edit > Data Periods) draws the chart in weekly bars; the strip
@@ -55,6 +59,14 @@ Public Class SignalStripTests
         Finally
             goGlobals.LabModeBegin = False
         End Try
+    End Sub
+
+    ' A chart drawing two of its three bars has a strip of two slots, the first under the chart's first drawn bar
+    <Fact>
+    Public Sub StripHasASlotForEachBarTheChartDraws()
+        Dim frm As frmChart = ToolbarCommandTests.OpenChart("QSS")
+        frm.ChartDays = 2
+        Assert.Equal(frm.Chart.DP.TBO(frm.Chart.StartRec), frm.oSID.RightTBO - CInt(frm.oSID.NumDays))
     End Sub
 
 End Class
