@@ -61,11 +61,14 @@ Public Class SignalStripTests
         End Try
     End Sub
 
-    ' A chart drawing two of its three bars has a strip of two slots, the first under the chart's first drawn bar
+    ' A chart drawing two of its three bars has a strip of two slots, the first under the chart's first drawn bar; the
+    ' wheel's zoom out to three bars gives it three
     <Fact>
     Public Sub StripHasASlotForEachBarTheChartDraws()
         Dim frm As frmChart = ToolbarCommandTests.OpenChart("QSS")
         frm.ChartDays = 2
+        Assert.Equal(frm.Chart.DP.TBO(frm.Chart.StartRec), frm.oSID.RightTBO - CInt(frm.oSID.NumDays))
+        frm.Chart.MouseScroll(False, 0, 0, 0, 0, 0)
         Assert.Equal(frm.Chart.DP.TBO(frm.Chart.StartRec), frm.oSID.RightTBO - CInt(frm.oSID.NumDays))
     End Sub
 
