@@ -651,11 +651,12 @@ Partial Public Class CChart
     Return MouseUp(nButton, nShift, fX, fY)
   End Function
 
-  ' The wheel shows fewer bars (up) or more (down), unless the zoom is locked; the signals strip follows.
+  ' The wheel shows fewer bars (up) or more (down), unless the zoom is locked; the signals strip and the chart toolbars follow.
   Public Function MouseScroll(ByVal bScrollUp As Boolean, ByVal nKey As Short, ByVal fX As Single, ByVal fY As Single, ByVal fOri_X As Single, ByVal fOri_Y As Single) As Boolean Implements IOTGraph.MouseScroll
     If mbLockZoom Then Return False
     NumBarsDisplayed = If(bScrollUp, CInt(mnNumBarsDisplayed * 0.8), CInt(mnNumBarsDisplayed * 1.25) + 1)
     If moPicture IsNot Nothing AndAlso moPicture.oSID.Parent IsNot Nothing Then moPicture.oSID.ListStrategies(moDP, mnNumBarsDisplayed)
+    goOTProcessCallback.SetupChartControls()
     Return True
   End Function
 

@@ -105,7 +105,7 @@ Public Class CToolbarExecute
     Public Sub ChartMonths(ByVal nMonths As Integer) Implements INSToolbarExecute.ChartMonths
         If gfrmActiveChart Is Nothing OrElse gfrmActiveChart.Chart.DP Is Nothing OrElse gfrmActiveChart.Chart.DP.NumRec = 0 Then Exit Sub
         Dim oDP As IOTDP = gfrmActiveChart.Chart.DP, dFrom As Date = oDP.Date(oDP.NumRec - 1).AddMonths(-nMonths)
-        gfrmActiveChart.ChartDays = If(nMonths < 0, oDP.NumRec, Enumerable.Range(0, oDP.NumRec).Count(Function(i) oDP.Date(i) > dFrom))
+        ChartPeriodsSetPeriods(If(nMonths < 0, oDP.NumRec, Enumerable.Range(0, oDP.NumRec).Count(Function(i) oDP.Date(i) > dFrom)))
     End Sub
     Public Sub ChartPeriodsSetPeriods(ByVal nPeriods As Integer) Implements INSToolbarExecute.ChartPeriodsSetPeriods
         If gfrmActiveChart Is Nothing Then Exit Sub

@@ -171,7 +171,7 @@ Public Class ToolbarCommandTests
     End Sub
 
     ' The Chart Periods toolbar follows the chart activated: its bar runs over the chart's bars and shows how many are
-    ' drawn; a step back draws (and shows) one bar less
+    ' drawn; a step back draws (and shows) one bar less; it shows the bars Chart Months and the wheel's zoom draw too
     <Fact>
     Public Sub ChartPeriodsBarFollowsTheActiveChartsBars()
         Dim frm As frmChart = OpenChart("QQN")
@@ -182,6 +182,11 @@ Public Class ToolbarCommandTests
         Assert.Equal("3", ToolbarControl("frmTBChartPeriods", "cmdPeriods").Text)
         hsc.Value = 2
         Assert.Equal(2, frm.ChartDays)
+        Assert.Equal("2", ToolbarControl("frmTBChartPeriods", "cmdPeriods").Text)
+        OTToolbars2016.modMain.goToolBars.Activate("Chart Months", 400)
+        CType(ToolbarControl("frmTBChartMonths", "opt6"), RadioButton).Checked = True
+        Assert.Equal("3", ToolbarControl("frmTBChartPeriods", "cmdPeriods").Text)
+        Raise(frm.Controls("mctlChart"), "OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, 10, 10, 120))
         Assert.Equal("2", ToolbarControl("frmTBChartPeriods", "cmdPeriods").Text)
     End Sub
 
