@@ -384,11 +384,13 @@ Public Class CCoreLib
         goToolBars.TB.ChartPeriodsSetPeriod(gfrmActiveChart.ChartDays)
     End Sub
 
-    ' The Chart Date toolbar shows the active chart: the range of its bars, its last bar drawn (at its chart date) and that bar's date
+    ' The Chart Date toolbar shows the active chart: the range of its bars (in a lab session up to the lab date's), its last bar
+    ' drawn (at its chart date) and that bar's date
     Public Sub UpdateChartDate() Implements IOTProcessCallback.UpdateChartDate
         If gfrmActiveChart Is Nothing OrElse gfrmActiveChart.Chart.DP Is Nothing OrElse gfrmActiveChart.Chart.DP.NumRec = 0 Then Exit Sub
         Dim oDP As CNSDPBase = CType(gfrmActiveChart.Chart.DP, CNSDPBase), nRec As Integer = Math.Max(0, oDP.FindRecordByDate(gfrmActiveChart.ChartDate))
-        goToolBars.TB.ChartDateInitialize(oDP.TBO(0), oDP.TBO(oDP.NumRec - 1))
+        Dim nLast As Integer = If(goGlobals.LabModeBegin, Math.Max(0, oDP.FindRecordByDate(goGlobals.OT_Now())), oDP.NumRec - 1)
+        goToolBars.TB.ChartDateInitialize(oDP.TBO(0), oDP.TBO(nLast))
         goToolBars.TB.ChartDateSetTBO(oDP.TBO(nRec), Format(oDP.Date(nRec), "MM/dd/yyyy"))
     End Sub
 

@@ -92,15 +92,17 @@ Public Class CToolbarExecute
         goChartBook.Reset()
     End Sub
 
-    ' The Chart Date toolbar's bar: the active chart drawn up to the bar at nTBO (at its end, up to the last bar as bars come)
+    ' The Chart Date toolbar's bar: the active chart drawn up to the bar at nTBO (at its end, up to the last bar as bars come;
+    ' in a lab session the bar ends at the lab date's bar)
     Public Sub ChartDateSetTBO(ByVal nTBO As Integer, ByVal bLastBar As Boolean) Implements INSToolbarExecute.ChartDateSetTBO
         If gfrmActiveChart Is Nothing OrElse gfrmActiveChart.Chart.DP Is Nothing OrElse gfrmActiveChart.Chart.DP.NumRec = 0 Then Exit Sub
-        gfrmActiveChart.ChartDate = If(bLastBar, Date.MaxValue, gfrmActiveChart.Chart.DP.Date(gfrmActiveChart.Chart.DP.FindRecordByTBO(nTBO)))
+        gfrmActiveChart.ChartDate = If(bLastBar AndAlso Not goGlobals.LabModeBegin, Date.MaxValue, gfrmActiveChart.Chart.DP.Date(gfrmActiveChart.Chart.DP.FindRecordByTBO(nTBO)))
         goOTProcessCallback.UpdateChartDate()
     End Sub
     ' The chart toolbars act on the active chart: the date of its last bar, its bars of the last months (-1: all), its number of bars
     Public Sub ChartDateSetDate(ByVal dDate As Date, ByVal nCurrentTBO As Integer, ByVal nMinTBO As Integer, ByVal nMaxTBO As Integer) Implements INSToolbarExecute.ChartDateSetDate
-        If gfrmActiveChart IsNot Nothing Then gfrmActiveChart.ChartDate = dDate
+        If gfrmActiveChart IsNot Nothing Then gfrmActiveChart.ChartDate = If(goGlobals.LabModeBegin AndAlso dDate > goGlobals.OT_Now(), goGlobals.OT_Now(), dDate)
+        goOTProcessCallback.UpdateChartDate()
     End Sub
     Public Sub ChartMonths(ByVal nMonths As Integer) Implements INSToolbarExecute.ChartMonths
         If gfrmActiveChart Is Nothing OrElse gfrmActiveChart.Chart.DP Is Nothing OrElse gfrmActiveChart.Chart.DP.NumRec = 0 Then Exit Sub

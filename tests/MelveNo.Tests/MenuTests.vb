@@ -25,7 +25,7 @@ Public Class MenuTests
     End Function
 
     ' A command queued (here a mode change) runs when the command timer ticks
-    Private Shared Sub SwitchMode(ByVal nMode As enuMode)
+    Friend Shared Sub SwitchMode(ByVal nMode As enuMode)
         OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuModeChange, nMode, enuProcessRequire.None)
         Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
         Assert.Equal(nMode, OTUtility2016.modUtilityMain.goGlobals.Mode)
@@ -246,7 +246,7 @@ Public Class MenuTests
     End Sub
 
     ' Mode > Lab, a session from the date given
-    Private Shared Sub StartLab(ByVal sDate As String)
+    Friend Shared Sub StartLab(ByVal sDate As String)
         ModeLab(Sub(f)
                     f.Controls("txtLabMarketDate").Text = sDate
                     CType(f.Controls("cmdOK"), Button).PerformClick()

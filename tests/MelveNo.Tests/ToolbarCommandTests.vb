@@ -49,6 +49,48 @@ Public Class ToolbarCommandTests
         Assert.Equal("01/06/2021", ToolbarControl("frmTBChartDate", "cmdDate").Text)
     End Sub
 
+    ' In a lab session (Mode > Lab from 01/06/2021) the Chart Date toolbar reaches the lab date's bar and no further: its
+    ' bar ends there and at its end draws the chart up to that bar, and a later date typed draws it up to that bar too
+    <Fact>
+    Public Sub ChartDateToolbarStopsAtTheLabDate()
+        Dim frm As frmChart = OpenChart("QDL")
+        MenuTests.SwitchMode(enuMode.REAL_MODE)
+        MenuTests.StartLab("01/06/2021")
+        Try
+            OTToolbars2016.modMain.goToolBars.Activate("Chart Date", 400)
+            Dim hsc As HScrollBar = CType(ToolbarControl("frmTBChartDate", "hscDate"), HScrollBar)
+            hsc.Value = 0
+            hsc.Value = hsc.Maximum
+            Assert.Equal(1, frm.Chart.EndRec)
+            Assert.Equal("01/06/2021", ToolbarControl("frmTBChartDate", "cmdDate").Text)
+            EditMenuTests.Answering(New Dictionary(Of String, Action(Of Form)) From {{"Chart Date", Sub(f)
+                                                                                                      f.Controls.Find("txtInput", True)(0).Text = "01/07/2021"
+                                                                                                      CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                                                                                                  End Sub}},
+                                    Sub() Raise(ToolbarControl("frmTBChartDate", "cmdDate"), "OnClick", EventArgs.Empty))
+            Assert.Equal(1, frm.Chart.EndRec)
+        Finally
+            MenuTests.SwitchMode(enuMode.REAL_MODE) : goGlobals.LabModeBegin = False
+        End Try
+    End Sub
+
+    ' A date typed in the Chart Date toolbar draws the chart up to it; the toolbar shows it and its arrow steps back from it
+    <Fact>
+    Public Sub ChartDateTypedIsShownByTheToolbar()
+        Dim frm As frmChart = OpenChart("QDT")
+        OTToolbars2016.modMain.goToolBars.Activate("Chart Date", 400)
+        EditMenuTests.Answering(New Dictionary(Of String, Action(Of Form)) From {{"Chart Date", Sub(f)
+                                                                                                  f.Controls.Find("txtInput", True)(0).Text = "01/06/2021"
+                                                                                                  CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                                                                                              End Sub}},
+                                Sub() Raise(ToolbarControl("frmTBChartDate", "cmdDate"), "OnClick", EventArgs.Empty))
+        Assert.Equal(1, frm.Chart.EndRec)
+        Assert.Equal("01/06/2021", ToolbarControl("frmTBChartDate", "cmdDate").Text)
+        Dim hsc As HScrollBar = CType(ToolbarControl("frmTBChartDate", "hscDate"), HScrollBar)
+        hsc.Value -= 1
+        Assert.Equal(0, frm.Chart.EndRec)
+    End Sub
+
     ' The Drawing toolbar's Edit Properties opens the settings of the active chart's selected drawing (a segment just
     ' drawn), as the chart menu's Properties does: the width chosen there is the segment's
     <Fact>
