@@ -263,6 +263,7 @@ Partial Public Class ctlChart
 
   Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
     MyBase.OnMouseDown(e)
+    Focus()
     If moChart IsNot Nothing Then moChart.MouseDown(MouseButton(e.Button), KeyMask(), e.X, e.Y)
   End Sub
 

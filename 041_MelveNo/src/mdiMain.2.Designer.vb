@@ -1002,6 +1002,7 @@ Partial Class mdiMain
         Me.Controls.Add(Me.sbStatus)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.IsMdiContainer = True
+        Me.MainMenuStrip = Me.MenuStripMain
         Me.Name = "mdiMain"
         Me.MenuStripMain.ResumeLayout(False)
         Me.MenuStripMain.PerformLayout()

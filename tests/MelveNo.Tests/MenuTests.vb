@@ -232,6 +232,30 @@ Public Class MenuTests
         Assert.Equal(enuGraphType.enuGraphTypeSupport, CType(oGraph.GetProperties(-9996), enuGraphType))
     End Sub
 
+    ' The Windows menu lists the open charts (two of one profile); choosing one there activates it
+    <Fact>
+    Public Sub WindowsMenuListsTheOpenChartsAndActivatesTheOneChosen()
+        Dim frmFirst As frmChart = ToolbarCommandTests.OpenChart("QWA"), sData As String = OTUtility2016.modAppUtils.AppPath() & "\QW"
+        IO.File.Copy(sData & "A.csv", sData & "B.csv", True)
+        OTUtility2016.modUtilityMain.goGlobals.gdbProfile.Execute("INSERT INTO [FocusList] ([Symbol], [Country], [ExchangeName], [Type]) VALUES ('QWB', 'US', 'NYSE', 1)")
+        OTUtility2016.modUtilityMain.goOTProcessCallback.CmdRequest(enuCommandId.enuFL_SetQuickChart, "QWB", enuProcessRequire.None)
+        Raise(Member(Of Timer)("tmrProcessCmds"), "OnTick", EventArgs.Empty)
+        Dim aoItems As ToolStripItem() = Member(Of ToolStripMenuItem)("mnuWindows").DropDownItems.Cast(Of ToolStripItem).ToArray()
+        Assert.Contains(aoItems, Function(o) o.Text.EndsWith("QWB - Day"))
+        aoItems.Single(Function(o) o.Text.EndsWith(frmFirst.Text)).PerformClick()
+        Assert.Same(frmFirst, StartTests.moMain.ActiveMdiChild)
+    End Sub
+
+    ' A press on the chart after typing in a toolbar box gives the chart the keyboard focus, where the wheel and keys go
+    <Fact>
+    Public Sub PressOnTheChartGivesItTheKeyboardFocus()
+        Dim frm As frmChart = ToolbarCommandTests.OpenChart("QWF")
+        OTToolbars2016.modMain.goToolBars.Activate("Quick Chart", 400)
+        Assert.True(OpenForm("frmTBQuickChart").Controls.Find("txtSymbol", True)(0).Focus())
+        Raise(frm.ctlChart, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 20, 20, 0))
+        Assert.True(frm.ctlChart.Focused)
+    End Sub
+
     ' Mode > Lab, the lab's start dialog handed to fAnswer when it shows
     Private Shared Sub ModeLab(ByVal fAnswer As Action(Of Form))
         Dim tmr As New Timer With {.Interval = 100}
