@@ -130,9 +130,9 @@ Partial Public Class frmChart
 
         Dim sNativeInfo As String = String.Empty
         Try
-            ' Only closes started by the user are intercepted. Closes from code or from the MDI
-            ' parent closing skip both branches.
-            If e.CloseReason = CloseReason.UserClosing Then
+            ' Only UserClosing closes of a shown chart are intercepted (under Mono a Close() from code is
+            ' one too). Charts hidden first (CPage.CloseCharts) or the MDI parent closing skip both branches.
+            If e.CloseReason = CloseReason.UserClosing And Visible Then
                 If goGlobals.Mode = DrasaDex.enuMode.LAB_MODE Then ' do nothing
                     ' During a backtest the user cannot close the chart; the close is cancelled.
                     e.Cancel = True

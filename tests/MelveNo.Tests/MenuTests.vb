@@ -285,6 +285,22 @@ Public Class MenuTests
         End Try
     End Sub
 
+    ' In Lab mode Windows > Close All closes the open charts, while the user's Ctrl+F4 on a chart is still refused
+    <Fact>
+    Public Sub LabModeCloseAllClosesTheChartsThoughCtrlF4IsRefused()
+        SwitchMode(enuMode.REAL_MODE)
+        Dim frm As frmChart = ToolbarCommandTests.OpenChart("QQZ")
+        StartLab("01/06/2021")
+        Try
+            GetType(Form).GetMethod("ProcessCmdKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frm, {New Message(), Keys.Control Or Keys.F4})
+            Assert.False(frm.IsFormClosed)
+            Member(Of ToolStripMenuItem)("mnuWindowCloseAll").PerformClick()
+            Assert.True(frm.IsFormClosed)
+        Finally
+            SwitchMode(enuMode.REAL_MODE) : OTUtility2016.modUtilityMain.goGlobals.LabModeBegin = False
+        End Try
+    End Sub
+
     ' Mode > Lab: Cancel in the lab's start dialog keeps the mode as it was
     <Fact>
     Public Sub CancelInTheLabStartDialogKeepsTheMode()
