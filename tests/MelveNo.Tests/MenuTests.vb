@@ -296,6 +296,7 @@ Public Class MenuTests
     ' In Lab mode the Toolbars dialog offers the Date Advance toolbar, and its date box is enabled
     <Fact>
     Public Sub LabModeOffersTheDateAdvanceToolbarWithItsDateBoxEnabled()
+        CommandTests.NewProfile()
         SwitchMode(enuMode.REAL_MODE)
         StartLab("01/06/2021")
         Try
