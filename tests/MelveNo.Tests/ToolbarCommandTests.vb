@@ -49,6 +49,15 @@ Public Class ToolbarCommandTests
         Assert.Equal("01/06/2021", ToolbarControl("frmTBChartDate", "cmdDate").Text)
     End Sub
 
+    ' A date typed in the Chart Date toolbar's date button (its dialog answered)
+    Private Shared Sub TypeChartDate(ByVal sDate As String)
+        EditMenuTests.Answering(New Dictionary(Of String, Action(Of Form)) From {{"Chart Date", Sub(f)
+                                                                                                  f.Controls.Find("txtInput", True)(0).Text = sDate
+                                                                                                  CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                                                                                              End Sub}},
+                                Sub() Raise(ToolbarControl("frmTBChartDate", "cmdDate"), "OnClick", EventArgs.Empty))
+    End Sub
+
     ' In a lab session (Mode > Lab from 01/06/2021) the Chart Date toolbar reaches the lab date's bar and no further: its
     ' bar ends there and at its end draws the chart up to that bar, and a later date typed draws it up to that bar too
     <Fact>
@@ -63,11 +72,7 @@ Public Class ToolbarCommandTests
             hsc.Value = hsc.Maximum
             Assert.Equal(1, frm.Chart.EndRec)
             Assert.Equal("01/06/2021", ToolbarControl("frmTBChartDate", "cmdDate").Text)
-            EditMenuTests.Answering(New Dictionary(Of String, Action(Of Form)) From {{"Chart Date", Sub(f)
-                                                                                                      f.Controls.Find("txtInput", True)(0).Text = "01/07/2021"
-                                                                                                      CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
-                                                                                                  End Sub}},
-                                    Sub() Raise(ToolbarControl("frmTBChartDate", "cmdDate"), "OnClick", EventArgs.Empty))
+            TypeChartDate("01/07/2021")
             Assert.Equal(1, frm.Chart.EndRec)
         Finally
             MenuTests.SwitchMode(enuMode.REAL_MODE) : goGlobals.LabModeBegin = False
@@ -79,11 +84,7 @@ Public Class ToolbarCommandTests
     Public Sub ChartDateTypedIsShownByTheToolbar()
         Dim frm As frmChart = OpenChart("QDT")
         OTToolbars2016.modMain.goToolBars.Activate("Chart Date", 400)
-        EditMenuTests.Answering(New Dictionary(Of String, Action(Of Form)) From {{"Chart Date", Sub(f)
-                                                                                                  f.Controls.Find("txtInput", True)(0).Text = "01/06/2021"
-                                                                                                  CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
-                                                                                              End Sub}},
-                                Sub() Raise(ToolbarControl("frmTBChartDate", "cmdDate"), "OnClick", EventArgs.Empty))
+        TypeChartDate("01/06/2021")
         Assert.Equal(1, frm.Chart.EndRec)
         Assert.Equal("01/06/2021", ToolbarControl("frmTBChartDate", "cmdDate").Text)
         Dim hsc As HScrollBar = CType(ToolbarControl("frmTBChartDate", "hscDate"), HScrollBar)
