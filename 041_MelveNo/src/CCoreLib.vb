@@ -376,8 +376,10 @@ Public Class CCoreLib
         End Get
     End Property
 
-    ' A chart activated: the chart toolbars show it (its date; the number of its bars shown, out of those it has)
+    ' A chart activated or its bars changed: the chart toolbars show it (its date; the number of its bars shown, out of those
+    ' it has); the Chart Months buttons are cleared unless one of them made the change
     Public Sub SetupChartControls() Implements IOTProcessCallback.SetupChartControls
+        goToolBars.TB.ChartMonthsReset()
         UpdateChartDate()
         If gfrmActiveChart Is Nothing OrElse gfrmActiveChart.Chart.DP Is Nothing OrElse gfrmActiveChart.Chart.DP.NumRec = 0 Then Exit Sub
         goToolBars.TB.ChartPeriodsInitialize(1, gfrmActiveChart.Chart.DP.NumRec)

@@ -183,7 +183,9 @@ Public Class CToolbarExecute
         End Using
         oTemplate.Refresh()
     End Sub
+    ' First shown, the Focus List opens at the top-left of the main window's charts area, below its menus and tool pads
     Public Sub ViewFocuslist() Implements INSToolbarExecute.ViewFocuslist
+        If mfrmFL.Location.IsEmpty Then mfrmFL.Location = moMain.Controls.OfType(Of MdiClient)().First().PointToScreen(Point.Empty)
         FLVisible = Not FLVisible
         moMain.mnuViewFLChecked = FLVisible
     End Sub

@@ -115,6 +115,16 @@ Public Class FocusListTests
         Assert.Equal("QQH" & vbTab & "Long", ListBox(frm).Items(0))
     End Sub
 
+    ' View > Focus List opens the window below the main window's menus, which it leaves within reach
+    <Fact>
+    Public Sub ViewFocusListOpensTheWindowBelowTheMenus()
+        CommandTests.NewProfile()
+        FocusList().Hide()
+        CType(GetType(mdiMain).GetProperty("mnuViewFL", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(StartTests.moMain), ToolStripMenuItem).PerformClick()
+        Dim oMenus As MenuStrip = StartTests.moMain.MainMenuStrip
+        Assert.False(FocusList().Bounds.IntersectsWith(oMenus.RectangleToScreen(oMenus.ClientRectangle)))
+    End Sub
+
     ' File > New with the Test mode chosen: the profile is a test profile, and the File menu offers Import > Data File
     <Fact>
     Public Sub FileNewMakesATestProfileThatOffersImportDataFile()

@@ -214,7 +214,8 @@ Public Class ToolbarCommandTests
     End Sub
 
     ' The Chart Periods toolbar follows the chart activated: its bar runs over the chart's bars and shows how many are
-    ' drawn; a step back draws (and shows) one bar less; it shows the bars Chart Months and the wheel's zoom draw too
+    ' drawn; a step back draws (and shows) one bar less; it shows the bars Chart Months and the wheel's zoom draw too. The
+    ' month button pressed stays checked until the wheel changes the bars, so the same button pressed again draws its months
     <Fact>
     Public Sub ChartPeriodsBarFollowsTheActiveChartsBars()
         Dim frm As frmChart = OpenChart("QQN")
@@ -227,10 +228,14 @@ Public Class ToolbarCommandTests
         Assert.Equal(2, frm.ChartDays)
         Assert.Equal("2", ToolbarControl("frmTBChartPeriods", "cmdPeriods").Text)
         OTToolbars2016.modMain.goToolBars.Activate("Chart Months", 400)
-        CType(ToolbarControl("frmTBChartMonths", "opt6"), RadioButton).Checked = True
+        Dim opt6 As RadioButton = CType(ToolbarControl("frmTBChartMonths", "opt6"), RadioButton)
+        opt6.Checked = True
         Assert.Equal("3", ToolbarControl("frmTBChartPeriods", "cmdPeriods").Text)
+        Assert.True(opt6.Checked)
         Raise(frm.Controls("mctlChart"), "OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, 10, 10, 120))
         Assert.Equal("2", ToolbarControl("frmTBChartPeriods", "cmdPeriods").Text)
+        opt6.Checked = True
+        Assert.Equal("3", ToolbarControl("frmTBChartPeriods", "cmdPeriods").Text)
     End Sub
 
     ' Without a TradeScope licence the TradeScope toolbar's command opens no TradeScope dialog on the active chart
