@@ -585,11 +585,12 @@ namespace OTNaneXX2016
 					moRTObject.CloseSymbol(nHandle);
 				}
 
-				// A cancel clears the status text and, unlike a failure, falls through to return
-				// true with whatever arrays were last stored.
+				// A cancel clears the status text and returns false without handing back any
+				// stored arrays.
 				if (mbProcessCanceled)
 				{
 					msProcessStatus = "";
+					return false;
 				}
 
 				// The unboxing relies on moProcessResult always holding a bool here.
