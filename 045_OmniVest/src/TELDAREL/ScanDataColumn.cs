@@ -31,8 +31,7 @@ namespace TELDAREL
         public Type SystemType { get { return ScanDataTypeToSystemType(Type); } }
 
         /// <summary>
-        /// Bit and Boolean both map to Boolean; Decimal has no case here and throws, although
-        /// SystemTypeToScanDataType produces it, so a decimal column cannot round-trip.
+        /// Bit and Boolean both map to Boolean; Decimal maps to decimal.
         /// </summary>
         public static Type ScanDataTypeToSystemType(enuScanDataType scanType)
         {
@@ -46,6 +45,7 @@ namespace TELDAREL
                 case enuScanDataType.Int64: return typeof(Int64);
                 case enuScanDataType.Float: return typeof(float);
                 case enuScanDataType.Double: return typeof(Double);
+                case enuScanDataType.Decimal: return typeof(decimal);
                 case enuScanDataType.String: return typeof(string);
                 case enuScanDataType.DateTime: return typeof(System.DateTime);
                 default: throw new ArgumentOutOfRangeException("ScanDataType not recognized: " + scanType.ToString());
