@@ -97,7 +97,7 @@ Partial Public Class CChart
         If moDP Is Nothing Then
             nChevronWidth = 0
         Else
-            nChevronWidth = modUtilityMain.goBrokerManager.ChevronAreaWidth(msChartID, Me, CType(moDP, DrasaDex.CNSDPBase))
+            nChevronWidth = modUtilityMain.goBrokerManager.ChevronAreaWidth(msChartID, Me, moDP)
         End If
 
         ' With the scale at right, the offset covers the wider of scale and chevron plus all
@@ -195,7 +195,7 @@ Partial Public Class CChart
         SetChartScale(enuChartArea.enuChartAreaLockLeftDate, False, False, fRight, matScales(60).tDevScale.fOriginY, nWidth, -nToolbarHeight)
 
         If moDP IsNot Nothing Then
-            oPeriod = New OTUtility2016.CPeriod(CType(CType(moDP, DrasaDex.CNSDPBase).Period, OTUtility2016.CPeriod))
+            oPeriod = New OTUtility2016.CPeriod(CType(moDP.Period, OTUtility2016.CPeriod))
         Else
             oPeriod = OTUtility2016.CProfile.GetPeriod(mnPeriodicity, mnCompression)
         End If

@@ -133,7 +133,7 @@ Partial Public Class CChartTemplate
     For i = 0 To CInt(oIni.LoadData(msSECT_PLOTS, "NumPlots", 0)) - 1
       Dim sSection As String = "Plot_" & i
       Dim nType As enuPlotType = CType(CInt(oIni.LoadData(sSection, "Type", 0)), enuPlotType)
-      Dim sProgId As String = CStr(oIni.LoadData(sSection, "ProgID", ""))
+      Dim sProgId As String = oIni.LoadData(sSection, "ProgID", "")
       Dim nArea As enuPCDChartZone = CType(CInt(oIni.LoadData(sSection, "PlotArea", CInt(enuPCDChartZone.enuChartZonePricePlot))), enuPCDChartZone)
       If String.IsNullOrEmpty(sProgId) Then
         If mcolPlots.IndexOfKey(mcolPlots.GetKey(nType)) < 0 Then

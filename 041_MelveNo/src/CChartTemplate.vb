@@ -245,7 +245,7 @@ Partial Public Class CChartTemplate
       ' matches "OTGMMA2016" (10) and is rewritten, but a longer name that only happens to end in
       ' "PatternSystems2016", for example one ending in "CandlePatternSystems2016", fails the
       ' check and is left for its own entry.
-      If sDllName.ToUpper.EndsWith(CStr(sNameOnly & "2016").ToUpper) Then
+      If sDllName.ToUpper.EndsWith((sNameOnly & "2016").ToUpper) Then
         '  //Make sure name length is intact....
         If sDllName.Length = sNameSpace.Length Then
           ' //OK...

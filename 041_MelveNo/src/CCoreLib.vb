@@ -345,11 +345,11 @@ Public Class CCoreLib
         Next
         For Each t As tSymbol In atSymbols
             ' the symbol's bars of each period loaded (its data file), then its analysis run over them
-            Dim oData As CRTData = goDataServer.GetReference(t.sSymbol, t.sCountry, t.sExchange, CType(t.nSymbolType, enuSymbolType), Nothing)
+            Dim oData As CRTData = goDataServer.GetReference(t.sSymbol, t.sCountry, t.sExchange, t.nSymbolType, Nothing)
             For i As Integer = 0 To goVote.NumPeriods - 1
                 Dim oDP As IOTDP = oData.DP(goVote.Period(i).Periodicity, goVote.Period(i).Compression)
             Next
-            Dim oAnalyze As IAnalyze = goAnalyzeServer.GetReference(t.sSymbol, t.sCountry, t.sExchange, CType(t.nSymbolType, enuSymbolType), Nothing)
+            Dim oAnalyze As IAnalyze = goAnalyzeServer.GetReference(t.sSymbol, t.sCountry, t.sExchange, t.nSymbolType, Nothing)
             oAnalyze.GetDataObject()
             oAnalyze.RunAnalysis(True, bTests, nNNPass, False)
             goDataServer.FreeReference(oData, Nothing)

@@ -540,16 +540,16 @@ Public Class CHotStrategyFinder
         tSettings.nList = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_RUN_LISTS, CInt(enuListRunOptions.enuCurrentList))
         tSettings.nTestPeriod = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_TEST_PERIOD, CInt(enuSimulationPeriod.enuBoth))
         tSettings.nTradeType = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_TRADES_TO_EVALUATE, CInt(enuTradeTypes.enuBoth))
-        tSettings.nNumBins = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_TEST_BINS, CInt(5))
+        tSettings.nNumBins = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_TEST_BINS, 5)
         tSettings.nPeriodicity = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_PERIODICITY, CInt(maoPeriods(0).Periodicity))
         tSettings.nCompression = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_COMPRESSION, maoPeriods(0).Compression)
         tSettings.sRankBy = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_RANK_BY, "PPT*NT")
-        tSettings.nPlotTop = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_PLOT_TOP, CInt(4))
+        tSettings.nPlotTop = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_PLOT_TOP, 4)
 
         tSettings.nStrategyExitType = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_STRATEGY_EXIT, CInt(enuStrategyExitType.enuNextPivotPoint))
         tSettings.nStrategyOptimizationType = oIni.LoadData(INI_SECTION_SETTINGS, INI_ITEM_STRATEGY_OPTIMIZATION, CInt(enuStrategyOptimizationType.enuNonOptimized))
 
-        tSettings.nNumStrategiesToTest = oIni.LoadData(INI_SECTION_FINDER_STRATEGIES, INI_ITEM_STRATEGIES_COUNT, CInt(0))
+        tSettings.nNumStrategiesToTest = oIni.LoadData(INI_SECTION_FINDER_STRATEGIES, INI_ITEM_STRATEGIES_COUNT, 0)
         ' A saved finder list takes priority. Without one, the strategies enabled in the base
         ' profile become the list.
         If (tSettings.nNumStrategiesToTest > 0) Then
@@ -589,7 +589,7 @@ Public Class CHotStrategyFinder
         oIni.SaveData(INI_SECTION_SETTINGS, INI_ITEM_PERIODICITY, CInt(tSettings.nPeriodicity))
         oIni.SaveData(INI_SECTION_SETTINGS, INI_ITEM_COMPRESSION, CInt(tSettings.nCompression))
         oIni.SaveData(INI_SECTION_SETTINGS, INI_ITEM_RANK_BY, tSettings.sRankBy)
-        oIni.SaveData(INI_SECTION_SETTINGS, INI_ITEM_PLOT_TOP, CInt(tSettings.nPlotTop))
+        oIni.SaveData(INI_SECTION_SETTINGS, INI_ITEM_PLOT_TOP, tSettings.nPlotTop)
 
         oIni.SaveData(INI_SECTION_SETTINGS, INI_ITEM_STRATEGY_EXIT, CInt(tSettings.nStrategyExitType))
         oIni.SaveData(INI_SECTION_SETTINGS, INI_ITEM_STRATEGY_OPTIMIZATION, CInt(tSettings.nStrategyOptimizationType))
@@ -1260,7 +1260,7 @@ Public Class CHotStrategyFinder
         oProfile = New CIni(sProfile, "INI")
 
         For nStrategy = 0 To matStrategies.Length - 1
-            oProfile.SaveData(INI_SECT_STRATEGIES, CStr(matStrategies(nStrategy).sName), False)
+            oProfile.SaveData(INI_SECT_STRATEGIES, matStrategies(nStrategy).sName, False)
         Next
 
         oProfile.Dispose()

@@ -168,7 +168,7 @@ Imports OTIndi2016
                ' Each colour label gets a colour taken from its position in the sorted list:
                ' opaque, with red and green both equal to the index and blue 0. lIndex 2 gives
                ' &HFF020200. The bytes stay separate only while lIndex is below 256.
-               CType(oControl, Label).BackColor = Color.FromArgb(CInt(&HFF000000 + (lIndex * &H100) + (lIndex * &H10000)))
+               CType(oControl, Label).BackColor = Color.FromArgb(&HFF000000 + (lIndex * &H100) + (lIndex * &H10000))
             End If
          Next
 
@@ -1658,7 +1658,7 @@ Imports OTIndi2016
          .cmbColorScheme.Text = .enuChartColorSchemeToString(enuChartColorScheme.enuChartColorSchemeNormal)
 
          'notify every time the color changes
-         CType(oControl, Label).BackColor = Color.FromArgb(CInt(&HFF000000 + (nIndex * &H100) + (nIndex * &H10000)))
+         CType(oControl, Label).BackColor = Color.FromArgb(&HFF000000 + (nIndex * &H100) + (nIndex * &H10000))
 
          .UpdateColorsTab()
       End With
@@ -1682,7 +1682,7 @@ Imports OTIndi2016
       ' Date      Reason
       '************************************************************************************
 
-      CompareValueFuncColorLabel = (CType(oControl, Label).BackColor.ToArgb = CInt(&HFF000000 + (nIndex * &H100) + (nIndex * &H10000)))
+      CompareValueFuncColorLabel = (CType(oControl, Label).BackColor.ToArgb = &HFF000000 + (nIndex * &H100) + (nIndex * &H10000))
 
    End Function
 
@@ -1739,7 +1739,7 @@ Imports OTIndi2016
       ' The Enabled value is written between EditActive True and False so that it goes through the
       ' grid's edit cycle.
       tdb.EditActive = True
-      tdb.Columns("Enabled").Value = CBool(nIndex Mod 2 = 0)
+      tdb.Columns("Enabled").Value = nIndex Mod 2 = 0
 
       tdb.EditActive = False
 
@@ -1797,7 +1797,7 @@ Imports OTIndi2016
       Next
       lPlot = lIndex
       tdb.Bookmark = lPlot
-      CompareValueFuncGrid = (CBool(tdb.Columns("Enabled").Value) = CBool(nIndex Mod 2 = 0))
+      CompareValueFuncGrid = (CBool(tdb.Columns("Enabled").Value) = (nIndex Mod 2 = 0))
    End Function
 
    ''' <summary>

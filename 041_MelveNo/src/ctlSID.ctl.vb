@@ -1104,8 +1104,8 @@ Partial Public Class ctlSID
         Set(ByVal Value As System.Drawing.Font)
             ' Control, tree and digit extents change together, because items are measured with
             ' one font and drawn with the other.
-            MyBase.Font = CType(Value, System.Drawing.Font)
-            TreeView.Font = CType(Value, System.Drawing.Font)
+            MyBase.Font = Value
+            TreeView.Font = Value
             Call GetDigitExtent(FontHandle(Value), mnDigitHeight, mnDigitWidth)
 
         End Set
@@ -2560,7 +2560,7 @@ BlocksSignal_exit:
             fTreeVisibleWidth = TIIf(mnTreeWidth > 0, matSIDScale(0).tDevScale.fWidth - mnTreeWidth - mlRightMargin - mlLeftMargin, matSIDScale(0).tDevScale.fWidth)
             ' Left scale also gives up the chevron beyond the scroll bar, or else the scroll
             ' bar itself, e.g. 490 - (40 - 17) = 467.
-            fTreeVisibleWidth = fTreeVisibleWidth - TIIf(mnChevronWidth > mnScrollBarWidth, mnChevronWidth - mnScrollBarWidth, CInt(mnScrollBarWidth))
+            fTreeVisibleWidth = fTreeVisibleWidth - TIIf(mnChevronWidth > mnScrollBarWidth, mnChevronWidth - mnScrollBarWidth, mnScrollBarWidth)
             Call SetSIDScale(False, matSIDScale(1), matSIDScale(0).tDevScale.fOriginX + mnTreeWidth, matSIDScale(0).tDevScale.fOriginY + VOTELINEHEIGHT, fTreeVisibleWidth, -VOTELINEHEIGHT)
         End If
 

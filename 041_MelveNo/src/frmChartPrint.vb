@@ -288,7 +288,7 @@ Imports OTUtility2016
             Select Case True
                 ' Digits pass, and control keys such as Backspace pass so editing still works.
                 ' Every other typed key is discarded.
-                Case Char.IsDigit(CChar(e.KeyChar)), Char.IsControl(CChar(e.KeyChar))
+                Case Char.IsDigit(e.KeyChar), Char.IsControl(e.KeyChar)
                 Case Else
                     e.Handled = True
             End Select

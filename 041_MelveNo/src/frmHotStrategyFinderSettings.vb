@@ -299,21 +299,21 @@ Friend Class frmHotStrategyFinderSettings
            Dim nIndex As Integer
 
            ' Run Strategies On
-           optCurrentList.Checked = CBool(tSettings.nList = 1)
-           optAllLists.Checked = CBool(tSettings.nList = 2)
+           optCurrentList.Checked = tSettings.nList = 1
+           optAllLists.Checked = tSettings.nList = 2
 
            ' Evaluate these trades in:
-           optBackTest.Checked = CBool(tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.enuBackTest)
-           optForwardTest.Checked = CBool(tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.enuForwardTest)
+           optBackTest.Checked = tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.enuBackTest
+           optForwardTest.Checked = tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.enuForwardTest
            ' The Both option is stored as enuBoth.
-           optBothBTFT.Checked = CBool(tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.enuBoth)
+           optBothBTFT.Checked = tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.enuBoth
 
            ' Trades to Evaluate
-           optLongs.Checked = CBool(tSettings.nTradeType = DrasaDex.enuTradeTypes.enuLongs)
-           optShorts.Checked = CBool(tSettings.nTradeType = DrasaDex.enuTradeTypes.enuShorts)
+           optLongs.Checked = tSettings.nTradeType = DrasaDex.enuTradeTypes.enuLongs
+           optShorts.Checked = tSettings.nTradeType = DrasaDex.enuTradeTypes.enuShorts
            ' Both is stored as the bitwise Or of Shorts and Longs, and GetSettings writes the
            ' same combination back.
-           optBothLS.Checked = CBool(tSettings.nTradeType = (DrasaDex.enuTradeTypes.enuShorts Or DrasaDex.enuTradeTypes.enuLongs))
+           optBothLS.Checked = tSettings.nTradeType = (DrasaDex.enuTradeTypes.enuShorts Or DrasaDex.enuTradeTypes.enuLongs)
 
            ' Number of Test Segments
            nudTestBins.Value = CDec(tSettings.nNumBins)
@@ -344,14 +344,14 @@ Friend Class frmHotStrategyFinderSettings
            txtNumPlot.Text = tSettings.nPlotTop.ToString
 
            '''' Strategy Type
-           optMechanicalExits.Checked = CBool(tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.enuMechanical)
-           optReversalExits.Checked = CBool(tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.enuNextPivotPoint)
-           optBothExits.Checked = CBool(tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.enuAny)
+           optMechanicalExits.Checked = tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.enuMechanical
+           optReversalExits.Checked = tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.enuNextPivotPoint
+           optBothExits.Checked = tSettings.nStrategyExitType = DrasaDex.enuStrategyExitType.enuAny
 
            '''' Strategy Optimization
-           optNonOptimized.Checked = CBool(tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.enuNonOptimized)
-           optOptimized.Checked = CBool(tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.enuOptimized)
-           optBothOptimized.Checked = CBool(tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.enuAny)
+           optNonOptimized.Checked = tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.enuNonOptimized
+           optOptimized.Checked = tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.enuOptimized
+           optBothOptimized.Checked = tSettings.nStrategyOptimizationType = DrasaDex.enuStrategyOptimizationType.enuAny
 
 
            '''' Strategies
@@ -396,7 +396,7 @@ Friend Class frmHotStrategyFinderSettings
                Case optShorts.Checked
                    tSettings.nTradeType = DrasaDex.enuTradeTypes.enuShorts
                Case optBothLS.Checked
-                   tSettings.nTradeType = CType((DrasaDex.enuTradeTypes.enuShorts Or DrasaDex.enuTradeTypes.enuLongs), DrasaDex.enuTradeTypes)
+                   tSettings.nTradeType = DrasaDex.enuTradeTypes.enuShorts Or DrasaDex.enuTradeTypes.enuLongs
            End Select
 
            ' Number of Test Segments
@@ -443,7 +443,7 @@ Friend Class frmHotStrategyFinderSettings
            ' Get Strategies to Test
            tSettings.nNumStrategiesToTest = dvTempView.Count
            ' With zero matching rows this creates an empty array and the loop below does not run.
-           ReDim tSettings.asStrategiesToTest(CInt(tSettings.nNumStrategiesToTest - 1))
+           ReDim tSettings.asStrategiesToTest(tSettings.nNumStrategiesToTest - 1)
            For nIndex = 0 To tSettings.nNumStrategiesToTest - 1
                ' This view has no Sort, unlike mdvStrategies, so names follow table row order
                ' rather than the alphabetical order shown in the grid.

@@ -166,7 +166,7 @@ Public Class frmSplitAdd
                 ' A jump is a day-over-day close change of at least 25 percent either way.
                 ' Example: previous close 100 and close 50 give a ratio of 2.0, which is at least
                 ' 1.25, so that day is flagged.
-                bYes = (CBool(fRatio <= 0.75) Or CBool(fRatio >= 1.25))
+                bYes = (fRatio <= 0.75 Or fRatio >= 1.25)
                 If bYes = True Then
                     dSplit = moDP.Date(i)
                     DrasaDex.modMain.goMouse.Done()

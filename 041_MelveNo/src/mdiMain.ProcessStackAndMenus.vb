@@ -579,9 +579,9 @@ Partial Public Class mdiMain
 					' Rate is new records divided by elapsed seconds. For example, 5000 new
 					' records over 2 s gives 2500/s. With 4 charts reloading, the per-chart
 					' rate is 625/s. If no chart is reloading, the per-chart rate stays 0.
-					ibarsProcessedThisLoad = CInt(irecordTotalCount - snLastRecordCount) / fElapsedTime
+					ibarsProcessedThisLoad = (irecordTotalCount - snLastRecordCount) / fElapsedTime
 					If inumChartsReloading > 0 Then
-						ibarsPerSecondAverage = CInt(irecordTotalCount - snLastRecordCount) / fElapsedTime / inumChartsReloading
+						ibarsPerSecondAverage = (irecordTotalCount - snLastRecordCount) / fElapsedTime / inumChartsReloading
 					End If
 				Else
 					ibarsProcessedThisLoad = 0.0

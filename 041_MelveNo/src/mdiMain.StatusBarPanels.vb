@@ -398,7 +398,7 @@ Partial Public Class mdiMain
             Dim sCallstack As String = String.Empty
 
             Try
-                MDIhWnd = CInt(Handle.ToInt32)
+                MDIhWnd = Handle.ToInt32
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sCallstack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sCallstack, False)
