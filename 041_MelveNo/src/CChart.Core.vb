@@ -369,7 +369,7 @@ Partial Public Class CChart
     If nZone = enuPCDChartZone.enuChartZoneNone OrElse nZone = enuPCDChartZone.enuChartZoneSystemPlot Then nZone = enuPCDChartZone.enuChartZonePricePlot
     oPlot.Initialize(sName, sProgID, nPlotType, nZone, oPlottable)
     oPlot.GraphManager = Me
-    If nZone >= enuPCDChartZone.enuChartZonePlot1 AndAlso nZone <= 32 Then
+    If nZone >= enuPCDChartZone.enuChartZonePlot1 AndAlso nZone <= enuPCDChartZone.enuChartZonePlot16 Then
       If Not matPlotInfo(nZone).bVisible Then matPlotInfo(nZone).bVisible = True : matPlotInfo(nZone).fHeightPercent = 0.2F
       matPlotInfo(nZone).nNumPlots += 1
     End If
@@ -897,7 +897,7 @@ Partial Public Class CChart
 
   ' A plot left its zone: a plot pane with no plot left closes.
   Private Sub IOTPicture_ReleasePlotArea(ByVal nArea As enuPCDChartZone)
-    If nArea < 17 OrElse nArea > 32 Then Exit Sub
+    If nArea < enuPCDChartZone.enuChartZonePlot1 OrElse nArea > enuPCDChartZone.enuChartZonePlot16 Then Exit Sub
     matPlotInfo(nArea).nNumPlots -= 1
     If matPlotInfo(nArea).nNumPlots <= 0 Then matPlotInfo(nArea) = New TypePlotInfo
     CountFullPlots()
@@ -1249,7 +1249,7 @@ Partial Public Class CChart
       Dim oSys As OTGraphs2016.CSystemPlot = TryCast(oPlot, OTGraphs2016.CSystemPlot)
       If oSys IsNot Nothing Then oSys.ClearPaths()
       Dim nScale As Integer = mlBarScale
-      If oPlot.PlotArea >= enuPCDChartZone.enuChartZonePlot1 AndAlso oPlot.PlotArea <= 32 Then
+      If oPlot.PlotArea >= enuPCDChartZone.enuChartZonePlot1 AndAlso oPlot.PlotArea <= enuPCDChartZone.enuChartZonePlot16 Then
         If Not matPlotInfo(oPlot.PlotArea).bVisible Then Continue For
         Dim fMin As Single = Single.MaxValue, fMax As Single = Single.MinValue
         For Each oItem As CSystemPlotBase.CPlotItem In oBase.Items

@@ -344,7 +344,7 @@ Partial Public Class ctlSID
 
             moPicture.EnableBuffer(tRet.nBuffer, True)
 
-            moPicture.Text("TEST", 0, 0, 200, 15, Color.Red, Me.Font, 5)
+            moPicture.Text("TEST", 0, 0, 200, 15, Color.Red, Me.Font, enuTextFormat.enuTextFormatCenter)
 
         Catch Exp As System.Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
 
@@ -1254,7 +1254,7 @@ Partial Public Class ctlSID
         oItem.BackColor = lColor
         oItem.bPermanentHide = False
         oItem.nState = enuItemStates.enuNoSign
-        oItem.nBuffer = CreateBuffer(1, sKey & " Buffer")
+        oItem.nBuffer = CreateBuffer(enuZOrder.enuZOrderMiddle, sKey & " Buffer")
 
         'oItem.bPlotted is already initialized to nothing (false) through the constructor
         'oItem.bCapHighLight is already initialized to nothing (false) through the constructor
@@ -1338,7 +1338,7 @@ Partial Public Class ctlSID
         tItem.BackColor = lColor
         tItem.bPermanentHide = False
         tItem.nState = enuItemStates.enuNoSign
-        tItem.nBuffer = CreateBuffer(1, sKey & " Buffer")
+        tItem.nBuffer = CreateBuffer(enuZOrder.enuZOrderMiddle, sKey & " Buffer")
 
         SetItemBounds(tItem)
 
@@ -1826,7 +1826,7 @@ Partial Public Class ctlSID
                     If bFound = False Then
                         ' A block with no signal at lTBO is still listed, with signal 0.
                         asBlock(lList) = tItem.sName
-                        anSignal(lList) = 0
+                        anSignal(lList) = enuSignals.enuSignalsNone
                         lList = lList + 1
                     End If
                 End If
@@ -2716,7 +2716,7 @@ BlocksSignal_exit:
 
         With CType(oItem.Tag, SIDItem)
 
-            If (.bPermanentHide = False) And (goGlobals.Mode <> 9) Then
+            If (.bPermanentHide = False) And (goGlobals.Mode <> enuMode.REMOTE_MODE) Then
 
                 If .nState = enuItemStates.enuNoSign Then
                     Return .tBound.nCaptionWidth + (oItem.Level * 2)
@@ -2928,7 +2928,7 @@ BlocksSignal_exit:
         fY = (tRect.Top + tRect.Bottom) / 2
 
         ' Draw signals in time series order, aligned at the middle of the rectangle area
-        If goGlobals.Mode = 2 Then
+        If goGlobals.Mode = enuMode.LAB_MODE Then
             ' In mode 2 the last bar is the one at LabMarketDate, or the last record when that
             ' date is not found. Pending marks go only on that bar.
             lLast = moDP.FindRecordByDate(goGlobals.LabMarketDate)
@@ -3044,7 +3044,7 @@ BlocksSignal_exit:
         fY = (tRect.Top + tRect.Bottom) / 2
 
         ' Draw signals in time series order, aligned at the middle of the rectangle area
-        If goGlobals.Mode = 2 Then
+        If goGlobals.Mode = enuMode.LAB_MODE Then
 
             lLastBarRec = moDP.FindRecordByDate(goGlobals.LabMarketDate)
 
@@ -3515,7 +3515,7 @@ BlocksSignal_exit:
         lOldPenStyle = moPicture.LineStyle
         ' The line style is changed only for this line and restored right after, so later
         ' lines keep the caller's style.
-        moPicture.LineStyle = 1
+        moPicture.LineStyle = enuLineStyle.enuLineStyleDash
         moPicture.Line(0, lTBOEntry, fY, lTBOExit, fY, lPen)
         moPicture.LineStyle = lOldPenStyle
 
@@ -3569,12 +3569,12 @@ BlocksSignal_exit:
 
             If mbPrinting = True Then
 
-                moPicture.Text(szSig, lX - lCenterX, lY + CLng(lDif / 2 + 1), oFont.Size, CType(oFont.Height, Single), Color.Blue, oFont, 5)
+                moPicture.Text(szSig, lX - lCenterX, lY + CLng(lDif / 2 + 1), oFont.Size, CType(oFont.Height, Single), Color.Blue, oFont, enuTextFormat.enuTextFormatCenter)
 
             Else
 
                 fCenterX = lCenterX / GetFDPUX()
-                moPicture.Text(szSig, lX - fCenterX, lY + lDif, oFont.Size, CType(oFont.Height, Single), Color.Blue, oFont, 5)
+                moPicture.Text(szSig, lX - fCenterX, lY + lDif, oFont.Size, CType(oFont.Height, Single), Color.Blue, oFont, enuTextFormat.enuTextFormatCenter)
 
             End If
 
@@ -3989,12 +3989,12 @@ BlocksSignal_exit:
 
             Select Case oDP.Periodicity
 
-                Case 0
+                Case enuPeriodicity.enuPeriodTicks
                     GetConfirmTBOs = 0
 
                     Exit Function
 
-                Case 1
+                Case enuPeriodicity.enuPeriodMinutes
 
                     If nSystemPeriodicity = 2 Then
                         GetConfirmTBOs = 0
@@ -4020,7 +4020,7 @@ BlocksSignal_exit:
 
                     Exit Function
 
-                Case 2
+                Case enuPeriodicity.enuPeriodDaily
 
                     ' Sessions per trade period times the compression ratio.
                     If nSystemPeriodicity = 3 Then
@@ -4420,12 +4420,12 @@ BlocksSignal_exit:
 
                 nSignalType = SignalEnum(malSignals(mlNumSignals - 1))
 
-                If Not nSignalType = 512 And Not nSignalType = 1024 Then
+                If Not nSignalType = enuSignals.enuSignalsReinforcingLong And Not nSignalType = enuSignals.enuSignalsReinforcingShort Then
 
                     'we've got a contradiction at end of bar. If so - trip the signal to the opposite type
                     nSignalType = SignalEnum(malSignals(mlNumSignals - 2))
 
-                    If nSignalType = 1 Or nSignalType = 512 Then
+                    If nSignalType = enuSignals.enuSignalsLong Or nSignalType = enuSignals.enuSignalsReinforcingLong Then
 
                         If (malSignals(mlNumSignals - 1) And 196608) <> 0 Then
                             CurrentMaskSignal = -3
@@ -4435,7 +4435,7 @@ BlocksSignal_exit:
                             CurrentMaskSignal = -7
                         End If
 
-                    ElseIf nSignalType = 2 Or nSignalType = 1024 Then
+                    ElseIf nSignalType = enuSignals.enuSignalsShort Or nSignalType = enuSignals.enuSignalsReinforcingShort Then
 
                         If (malSignals(mlNumSignals - 1) And 196608) <> 0 Then
                             CurrentMaskSignal = -4
@@ -4447,11 +4447,11 @@ BlocksSignal_exit:
 
                     End If
 
-                ElseIf nSignalType = 512 Then
+                ElseIf nSignalType = enuSignals.enuSignalsReinforcingLong Then
 
                     CurrentMaskSignal = -5
 
-                ElseIf nSignalType = 1024 Then
+                ElseIf nSignalType = enuSignals.enuSignalsReinforcingShort Then
 
                     CurrentMaskSignal = -6
 
@@ -4730,7 +4730,7 @@ BlocksSignal_exit:
 
     Private ReadOnly Property IGraph_Type() As enuGraphType Implements DrasaDex.IOTGraph.Type
         Get
-            Return 0
+            Return enuGraphType.enuGraphTypeOther
         End Get
     End Property
 
@@ -4762,7 +4762,7 @@ BlocksSignal_exit:
         ' one.
         moPicture = oPicture
 
-        mlVoteLineBuffer = CreateBuffer(1, "VoteLine Buffer")
+        mlVoteLineBuffer = CreateBuffer(enuZOrder.enuZOrderMiddle, "VoteLine Buffer")
 
     End Sub
 

@@ -299,8 +299,8 @@ Friend Class frmHotStrategyFinderSettings
            Dim nIndex As Integer
 
            ' Run Strategies On
-           optCurrentList.Checked = tSettings.nList = 1
-           optAllLists.Checked = tSettings.nList = 2
+           optCurrentList.Checked = tSettings.nList = DrasaDex.enuListRunOptions.enuCurrentList
+           optAllLists.Checked = tSettings.nList = DrasaDex.enuListRunOptions.enuAllListsInProfile
 
            ' Evaluate these trades in:
            optBackTest.Checked = tSettings.nTestPeriod = DrasaDex.enuSimulationPeriod.enuBackTest
