@@ -36,7 +36,7 @@ Public Class frmStrategyNew
             msTemplatePath = ""
             msStrategyName = ""
             ' Overrides the designer limit of 32.
-            txtStrategyName.MaxLength = 34
+            txtStrategyName.MaxLength = MAX_STRATEGY_LEN
             InitializeComboBox()
 
             ' Load and display the dialog
