@@ -55,7 +55,7 @@ Partial Public Class CChart
   Private Const FLT_CEIL As Single = 3.4E+38F
   Private Const FLT_FLOOR As Single = -3.4E+38F
   Private Const mnFIBAREAWIDTHPX As Integer = 12
-  Private Const mnCHEVRONWIDTHPX As Integer = 30
+  Private Const mnMENUITEMSPERCOLUMN As Integer = 30
 
   Private moPicture As ctlChart
   Private moDP As CNSDPBase

@@ -377,9 +377,9 @@ Partial Public Class CChart
                         oCatMenus.Add(sKey, oParentMenu)
                     End If
                     ' The third argument is True when the category already holds a nonzero
-                    ' multiple of mnCHEVRONWIDTHPX items, counted before this add; if that
+                    ' multiple of mnMENUITEMSPERCOLUMN items, counted before this add; if that
                     ' value were 20, the 21st, 41st, ... items would get it.
-                    oIndicatorMenu = oParentMenu.AddItem("&" & oIndicator.Name, oIndicator.Name, (oParentMenu.Count > 0) And (oParentMenu.Count Mod mnCHEVRONWIDTHPX) = 0)
+                    oIndicatorMenu = oParentMenu.AddItem("&" & oIndicator.Name, oIndicator.Name, (oParentMenu.Count > 0) And (oParentMenu.Count Mod mnMENUITEMSPERCOLUMN) = 0)
                     ' The indicator and heatmap menus both use the indicator name as item id;
                     ' ParentId carries sMenuId, which is what tells the two apart.
                     oIndicatorMenu.ParentId = sMenuId
@@ -464,7 +464,7 @@ Partial Public Class CChart
                 End If
                 ' The caption shows the short name, a tab, then the full name. The item id is
                 ' the short name only.
-                oIndicatorMenu = oParentMenu.AddItem("&" & oIndicator.ShortName & " " & vbTab & oIndicator.Name, oIndicator.ShortName, (oParentMenu.Count > 0) And (oParentMenu.Count Mod mnCHEVRONWIDTHPX) = 0)
+                oIndicatorMenu = oParentMenu.AddItem("&" & oIndicator.ShortName & " " & vbTab & oIndicator.Name, oIndicator.ShortName, (oParentMenu.Count > 0) And (oParentMenu.Count Mod mnMENUITEMSPERCOLUMN) = 0)
                 oIndicatorMenu.ParentId = sMenuId
             End If
         Next i
@@ -525,14 +525,14 @@ Partial Public Class CChart
             Else
                 ' The column break counts position i in the tree, directories included, not
                 ' the number of menu items already added.
-                oMenu.AddItem(oTemplateTree.Item(i).Name, oTemplateTree.Item(i).Name, (i > 0) And (i Mod mnCHEVRONWIDTHPX) = 0)
+                oMenu.AddItem(oTemplateTree.Item(i).Name, oTemplateTree.Item(i).Name, (i > 0) And (i Mod mnMENUITEMSPERCOLUMN) = 0)
                 ' The current template is checked by a case-insensitive name match.
                 oMenu.Item(oTemplateTree.Item(i).Name).Checked = StrComp(oTemplateTree.Item(i).Name, sCurrentTemplate, CompareMethod.Text) = 0
             End If
         Next i
         ' This runs at the end of every call, recursive ones included, so the strategy
         ' template is appended to each folder level. After the loop i equals NumItems.
-        oMenu.AddItem(goChartTemplateMgr.STRATEGY_TEMPLATE, goChartTemplateMgr.STRATEGY_TEMPLATE, (i > 0) And (i Mod mnCHEVRONWIDTHPX) = 0)
+        oMenu.AddItem(goChartTemplateMgr.STRATEGY_TEMPLATE, goChartTemplateMgr.STRATEGY_TEMPLATE, (i > 0) And (i Mod mnMENUITEMSPERCOLUMN) = 0)
         oMenu.Item(goChartTemplateMgr.STRATEGY_TEMPLATE).Checked = StrComp(goChartTemplateMgr.STRATEGY_TEMPLATE, sCurrentTemplate, CompareMethod.Text) = 0
 
     End Sub
