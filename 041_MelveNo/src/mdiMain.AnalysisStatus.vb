@@ -25,7 +25,7 @@ Partial Public Class mdiMain
     'Analysis Status Interface for ProcessCallback and Analysis Server
     '*****************************************************************************
 
-    Private Sub mmdiMain_AnalyzeTime(ByVal nNumMiliSeconds As Integer) Implements DrasaDex.IOTProcessStatus.AnalyzeTime
+    Private Sub IOTProcessStatus_AnalyzeTime(ByVal nNumMiliSeconds As Integer) Implements DrasaDex.IOTProcessStatus.AnalyzeTime
         ' The ID is -1 until a status panel is assigned, and updates arriving before that are
         ' dropped.
         If mnAnalyzeTimeID >= 0 Then
@@ -36,14 +36,14 @@ Partial Public Class mdiMain
         End If
     End Sub
 
-    Private Sub mmdiMain_PatternsTime(ByVal nNumMiliSeconds As Integer) Implements DrasaDex.IOTProcessStatus.PatternsTime
+    Private Sub IOTProcessStatus_PatternsTime(ByVal nNumMiliSeconds As Integer) Implements DrasaDex.IOTProcessStatus.PatternsTime
         If mnPatternsTimeID >= 0 Then
             sbStatus.Items.Item(mnPatternsTimeID).Text = CStr(nNumMiliSeconds) & " ms"
             sbStatus.Refresh()
         End If
     End Sub
 
-    Private Sub mmdiMain_DebugStats(ByVal sStats As String) Implements DrasaDex.IOTProcessStatus.DebugStats
+    Private Sub IOTProcessStatus_DebugStats(ByVal sStats As String) Implements DrasaDex.IOTProcessStatus.DebugStats
         If mnDebugStatsID >= 0 Then
             sbStatus.Items.Item(mnDebugStatsID).Text = sStats
             sbStatus.Refresh()
@@ -94,16 +94,16 @@ Partial Public Class mdiMain
         End Set
     End Property
 
-    Private Sub mmdiMain_PauseQueue(ByVal bPause As Boolean) Implements DrasaDex.IOTProcessStatus.PauseQueue
+    Private Sub IOTProcessStatus_PauseQueue(ByVal bPause As Boolean) Implements DrasaDex.IOTProcessStatus.PauseQueue
     End Sub
 
-    Private Sub mmdiMain_DoEvents(ByVal bPauseQueue As Boolean) Implements DrasaDex.IOTProcessStatus.DoEvents
+    Private Sub IOTProcessStatus_DoEvents(ByVal bPauseQueue As Boolean) Implements DrasaDex.IOTProcessStatus.DoEvents
     End Sub
 
-    Private Sub mmdiMain_PauseDataServer(ByVal bPause As Boolean) Implements DrasaDex.IOTProcessStatus.PauseDataServer
+    Private Sub IOTProcessStatus_PauseDataServer(ByVal bPause As Boolean) Implements DrasaDex.IOTProcessStatus.PauseDataServer
     End Sub
 
-    Private Sub mmdiMain_RTTimeSinceLastUpdate(ByVal nNumSecond As Integer) Implements DrasaDex.IOTProcessStatus.RTTimeSinceLastUpdate
+    Private Sub IOTProcessStatus_RTTimeSinceLastUpdate(ByVal nNumSecond As Integer) Implements DrasaDex.IOTProcessStatus.RTTimeSinceLastUpdate
         ' The ID is -1 until a panel is assigned, and updates arriving before that are dropped.
         If mnRTTimeSinceLastUpdateID >= 0 Then
             sbStatus.Items.Item(mnRTTimeSinceLastUpdateID).Text = CStr(nNumSecond) & " sec"
