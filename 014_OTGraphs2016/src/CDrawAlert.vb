@@ -128,11 +128,11 @@ Public Class CDrawAlert
                 If moDP IsNot Nothing Then
                     ' Times are ignored while no data provider is attached, since they are
                     ' converted to bar offsets through it.
-                    mfX1 = CSng(ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression))
+                    mfX1 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                 End If
             Case enuGraphPropID.enuPointTime2
                 If moDP IsNot Nothing Then
-                    mfX2 = CSng(ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression))
+                    mfX2 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                 End If
             Case enuGraphPropID.enuPointValue1
                 mfY1 = CSng(Value)
@@ -251,8 +251,8 @@ Public Class CDrawAlert
             ' real, a data provider exists and both dates are set. Otherwise the points keep their
             ' values and Initialize converts the dates later.
             If mbRealLine And (moDP IsNot Nothing) And (CType(moSettings, CDrawSettingsTimeframeBase).dX1 <> Date.FromOADate(0)) And (CType(moSettings, CDrawSettingsTimeframeBase).dX2 <> Date.FromOADate(0)) Then
-                mfX1 = CSng(ConvertDateToTBO(CType(moSettings, CDrawSettingsTimeframeBase).dX1, moDP, CType(moSettings, CDrawSettingsTimeframeBase).bShowAcrossTimeframes, CType(moSettings, CDrawSettingsTimeframeBase).nPeriod, CType(moSettings, CDrawSettingsTimeframeBase).nCompression))
-                mfX2 = CSng(ConvertDateToTBO(CType(moSettings, CDrawSettingsTimeframeBase).dX2, moDP, CType(moSettings, CDrawSettingsTimeframeBase).bShowAcrossTimeframes, CType(moSettings, CDrawSettingsTimeframeBase).nPeriod, CType(moSettings, CDrawSettingsTimeframeBase).nCompression))
+                mfX1 = ConvertDateToTBO(CType(moSettings, CDrawSettingsTimeframeBase).dX1, moDP, CType(moSettings, CDrawSettingsTimeframeBase).bShowAcrossTimeframes, CType(moSettings, CDrawSettingsTimeframeBase).nPeriod, CType(moSettings, CDrawSettingsTimeframeBase).nCompression)
+                mfX2 = ConvertDateToTBO(CType(moSettings, CDrawSettingsTimeframeBase).dX2, moDP, CType(moSettings, CDrawSettingsTimeframeBase).bShowAcrossTimeframes, CType(moSettings, CDrawSettingsTimeframeBase).nPeriod, CType(moSettings, CDrawSettingsTimeframeBase).nCompression)
                 mfY1 = CType(moSettings, CDrawSettingsTimeframeBase).fY1
                 mfY2 = CType(moSettings, CDrawSettingsTimeframeBase).fY2
             End If
@@ -309,8 +309,8 @@ Public Class CDrawAlert
                 ' chart. If either date is unset, it falls back to a new line, so the next left
                 ' click places it again.
                 If CType(moSettings, CDrawSettingsTimeframeBase).dX1 <> Date.FromOADate(0) And CType(moSettings, CDrawSettingsTimeframeBase).dX2 <> Date.FromOADate(0) Then
-                    mfX1 = CSng(ConvertDateToTBO(CType(moSettings, CDrawSettingsTimeframeBase).dX1, moDP, CType(moSettings, CDrawSettingsTimeframeBase).bShowAcrossTimeframes, CType(moSettings, CDrawSettingsTimeframeBase).nPeriod, CType(moSettings, CDrawSettingsTimeframeBase).nCompression))
-                    mfX2 = CSng(ConvertDateToTBO(CType(moSettings, CDrawSettingsTimeframeBase).dX2, moDP, CType(moSettings, CDrawSettingsTimeframeBase).bShowAcrossTimeframes, CType(moSettings, CDrawSettingsTimeframeBase).nPeriod, CType(moSettings, CDrawSettingsTimeframeBase).nCompression))
+                    mfX1 = ConvertDateToTBO(CType(moSettings, CDrawSettingsTimeframeBase).dX1, moDP, CType(moSettings, CDrawSettingsTimeframeBase).bShowAcrossTimeframes, CType(moSettings, CDrawSettingsTimeframeBase).nPeriod, CType(moSettings, CDrawSettingsTimeframeBase).nCompression)
+                    mfX2 = ConvertDateToTBO(CType(moSettings, CDrawSettingsTimeframeBase).dX2, moDP, CType(moSettings, CDrawSettingsTimeframeBase).bShowAcrossTimeframes, CType(moSettings, CDrawSettingsTimeframeBase).nPeriod, CType(moSettings, CDrawSettingsTimeframeBase).nCompression)
                     mfY1 = CType(moSettings, CDrawSettingsTimeframeBase).fY1
                     mfY2 = CType(moSettings, CDrawSettingsTimeframeBase).fY2
                 Else

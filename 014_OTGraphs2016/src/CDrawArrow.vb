@@ -802,7 +802,7 @@ Public Class CDrawArrow
             'Arrow to the right upwards
             'BB (Belly Angle) stays in rectangle
             dAngleBB = CSng(PI * 0.5 - dAngleB - ARROW_ANGLE)
-            dAngleBA = CSng(dAngleB - ARROW_ANGLE)
+            dAngleBA = dAngleB - ARROW_ANGLE
 
             ' Example for a 45 degree shaft pointing right and up: dAngleB = 0.785, so dAngleBA
             ' and dAngleBB are both 0.436 (25 degrees). T1 = (X2 - 22.66, Y2 + 10.57) and T3 = (X2
@@ -816,7 +816,7 @@ Public Class CDrawArrow
             'Arrow to the left upwards
             'BB (Belly Angle) stays in rectangle
             dAngleBB = CSng(PI * 0.5 - dAngleB - ARROW_ANGLE)
-            dAngleBA = CSng(dAngleB - ARROW_ANGLE)
+            dAngleBA = dAngleB - ARROW_ANGLE
 
             mfDevTX1 = fDevX2 + Sin(dAngleBB) * ARROW_LEN
             mfDevTY1 = fDevY2 + Cos(dAngleBB) * ARROW_LEN
@@ -828,7 +828,7 @@ Public Class CDrawArrow
 
             'BB (Belly Angle) stays in rectangle
             dAngleBB = CSng(PI * 0.5 - dAngleB - ARROW_ANGLE)
-            dAngleBA = CSng(dAngleB - ARROW_ANGLE)
+            dAngleBA = dAngleB - ARROW_ANGLE
 
             mfDevTX1 = fDevX2 + Cos(dAngleBA) * ARROW_LEN
             mfDevTY1 = fDevY2 - Sin(dAngleBA) * ARROW_LEN
@@ -843,7 +843,7 @@ Public Class CDrawArrow
             ' Example for a level shaft pointing right: dAngleB = 0, dAngleBA = -20 degrees and
             ' dAngleBB = 70 degrees. T1 = (X2 - 23.49, Y2 - 8.55) and T3 = (X2 - 23.49, Y2 +
             ' 8.55).
-            dAngleBA = CSng(dAngleB - ARROW_ANGLE)
+            dAngleBA = dAngleB - ARROW_ANGLE
 
             mfDevTX1 = fDevX2 - Sin(dAngleBB) * ARROW_LEN
             mfDevTY1 = fDevY2 - Cos(dAngleBB) * ARROW_LEN

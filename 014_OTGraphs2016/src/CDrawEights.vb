@@ -776,7 +776,7 @@ Imports OTUtility2016
             fY2 = moPCD.YUserToDev(mfY2, mlScale)
             nDebugLabelCtr = 2
             ' The label width is measured once from the point 1 price, and every level uses it.
-            If moSettings.bPriceLabels Then fPriceWidth = moPCD.TextWidth(CStr(Format(mfY1, "0.00"))) 'Hi/Lo points should be more or less the same Width, so use Hi
+            If moSettings.bPriceLabels Then fPriceWidth = moPCD.TextWidth(Format(mfY1, "0.00")) 'Hi/Lo points should be more or less the same Width, so use Hi
             nDebugLabelCtr = 3
             fMaxX = fOri_X + fWidth
             ' The difference of two conversions turns the width in X units into pixels,

@@ -267,8 +267,8 @@ Public Overrides Sub Initialize(ByVal oPicture As DrasaDex.IOTPicture, ByVal oGr
            ' A zero OLE date on either point means there is no stored position. The drawing then
            ' falls back to unplaced, and the next left press starts it anew.
            If moSettings.dX1 <> DateTime.FromOADate(0) And moSettings.dX2 <> DateTime.FromOADate(0) Then
-               mfX1 = CType(ConvertDateToTBO(moSettings.dX1, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression), Single)
-               mfX2 = CType(ConvertDateToTBO(moSettings.dX2, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression), Single)
+               mfX1 = ConvertDateToTBO(moSettings.dX1, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression)
+               mfX2 = ConvertDateToTBO(moSettings.dX2, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression)
                mfY1 = moSettings.fY1
                mfY2 = moSettings.fY2
            Else
@@ -670,8 +670,8 @@ Public Overrides Sub SetSettings(ByVal oValue() As Byte)
            ' Unlike Initialize, missing dates here keep the current coordinates and the placed
            ' flag.
            If moSettings.dX1 <> DateTime.FromOADate(0) And moSettings.dX2 <> DateTime.FromOADate(0) Then
-               mfX1 = CType(ConvertDateToTBO(moSettings.dX1, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression), Single)
-               mfX2 = CType(ConvertDateToTBO(moSettings.dX2, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression), Single)
+               mfX1 = ConvertDateToTBO(moSettings.dX1, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression)
+               mfX2 = ConvertDateToTBO(moSettings.dX2, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression)
                mfY1 = moSettings.fY1
                mfY2 = moSettings.fY2
            End If
@@ -751,10 +751,10 @@ Private Sub DrawSelection()
     Dim nOldDrawMode As DrasaDex.enuPCDDrawMode
     Dim nOldLineStyle As DrasaDex.enuLineStyle, nOldLineWidth As Short
 
-    dX1 = CType(moPCD.XUserToDev(mfX1, mlScale), Single)
-    dY1 = CType(moPCD.YUserToDev(mfY1, mlScale), Single)
-    dX2 = CType(moPCD.XUserToDev(mfX2, mlScale), Single)
-    dY2 = CType(moPCD.YUserToDev(mfY2, mlScale), Single)
+    dX1 = moPCD.XUserToDev(mfX1, mlScale)
+    dY1 = moPCD.YUserToDev(mfY1, mlScale)
+    dX2 = moPCD.XUserToDev(mfX2, mlScale)
+    dY2 = moPCD.YUserToDev(mfY2, mlScale)
 
     nOldDrawMode = moPCD.DrawMode
     nOldLineStyle = moPCD.LineStyle
@@ -808,10 +808,10 @@ Private Function DoSelection(ByVal x As Single, ByVal y As Single, ByVal fOri_X 
     If mbRealLine = False Then
         DoSelection = enuSelect.enuSelectPoint2
     Else
-        sngSX1 = CType(moPCD.XUserToDev(mfX1, mlScale), Single)
-        sngSY1 = CType(moPCD.YUserToDev(mfY1, mlScale), Single)
-        sngSX2 = CType(moPCD.XUserToDev(mfX2, mlScale), Single)
-        sngSY2 = CType(moPCD.YUserToDev(mfY2, mlScale), Single)
+        sngSX1 = moPCD.XUserToDev(mfX1, mlScale)
+        sngSY1 = moPCD.YUserToDev(mfY1, mlScale)
+        sngSX2 = moPCD.XUserToDev(mfX2, mlScale)
+        sngSY2 = moPCD.YUserToDev(mfY2, mlScale)
 
         lLeft = fOri_X
         lTop = fOri_Y

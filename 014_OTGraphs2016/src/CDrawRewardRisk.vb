@@ -143,9 +143,9 @@ Public Class CDrawRewardRisk
         Case -9997 'Compression
           GetProperties = moSettings.nCompression
         Case -9993 'Trade period exchange
-          GetProperties = CStr(moSettings.sTPExchange)
+          GetProperties = moSettings.sTPExchange
         Case -9992 'Show across timeframes
-          GetProperties = CBool(moSettings.bShowAcrossTimeframes)
+          GetProperties = moSettings.bShowAcrossTimeframes
         Case 51 'Extended Lines
           GetProperties = moSettings.bExtendLines
         Case 52 'Price labels
@@ -848,7 +848,7 @@ Public Class CDrawRewardRisk
               ' This is the inverse of CalcRatioPoint in price units. The ratio point sits at Y1 +
               ' (Y1 - Y2) * ratio, so ratio = (YN - Y2) / (Y1 - Y2) - 1. Example: Y2 = 100, Y1 =
               ' 110 and a pointer at 140 give 3.
-              moSettings.fRatio = CSng(Math.Abs(((mfYN - mfY2) / (mfY1 - mfY2)) - 1))
+              moSettings.fRatio = Math.Abs(((mfYN - mfY2) / (mfY1 - mfY2)) - 1)
               'algorithm to most normal values when dragging to ratio point
               'first assign value to ratio, if within 0.5 then set for that value
               'otherwise step with value 0.05
@@ -1153,10 +1153,10 @@ Public Class CDrawRewardRisk
 
 
     'Get device coordinates for cursor handle drawing
-    fX1 = CSng(moPCD.XUserToDev(mfX1, mlScale))
-    fY1 = CSng(moPCD.YUserToDev(mfY1, mlScale))
-    fX2 = CSng(moPCD.XUserToDev(mfX2, mlScale))
-    fY2 = CSng(moPCD.YUserToDev(mfY2, mlScale))
+    fX1 = moPCD.XUserToDev(mfX1, mlScale)
+    fY1 = moPCD.YUserToDev(mfY1, mlScale)
+    fX2 = moPCD.XUserToDev(mfX2, mlScale)
+    fY2 = moPCD.YUserToDev(mfY2, mlScale)
 
     'Save old drawmode, line style and set new one
     nDMX = moPCD.DrawMode
@@ -1251,7 +1251,7 @@ Public Class CDrawRewardRisk
     If moSettings.bExtendLines Then
       fXRightSide = moPCD.XUserToDev(fWidth, mlScale) ' bottom line to x-axis
     Else
-      fXRightSide = moPCD.XUserToDev(Math.Max(CSng(mfXR), Math.Max(mfX1, mfX2)) + moSettings.fWidth, mlScale)
+      fXRightSide = moPCD.XUserToDev(Math.Max(mfXR, Math.Max(mfX1, mfX2)) + moSettings.fWidth, mlScale)
     End If
     'Check whether we selected width point
     If bBoxes And Math.Abs(x - fXRightSide) <= 3 And Math.Abs(y - fY) <= 3 Then
@@ -1337,11 +1337,11 @@ NOTOUCH:
 
     If X1 < X2 Then
       'Line from left->right
-      fY = CSng(Y2 + (Y2 - Y1) * fRatio)
+      fY = Y2 + (Y2 - Y1) * fRatio
       fX = CSng(X2 + (DD * (fY - Y2) / DN))
     Else
       'Line from right->left or just a dot
-      fY = CSng(Y2 + (Y2 - Y1) * fRatio)
+      fY = Y2 + (Y2 - Y1) * fRatio
       fX = CSng(X2 + (DD * (fY - Y2) / DN))
     End If
 

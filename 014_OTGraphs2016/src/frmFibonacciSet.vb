@@ -87,7 +87,7 @@ Friend Class frmFibonacciSet
         ' Masking keeps only the three colour bytes before FromOle. For example, a stored
         ' &HFF0000FF becomes &H0000FF, which reads back as red.
         Me.lblBaseLineColor.BackColor = System.Drawing.ColorTranslator.FromOle( _
-            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciBaseLineColor)) And CInt(&HFFFFFF))
+            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciBaseLineColor)) And &HFFFFFF)
 
         ' The stored style is an index into the list filled in New. Reordering those items changes
         ' which style an existing value means. A value outside 0 to 4 throws.
@@ -125,25 +125,25 @@ Friend Class frmFibonacciSet
         Me.txtLevel9.Text = CStr(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel9pct))
         Me.txtLevel10.Text = CStr(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel10pct))
         Me.lblColor1.BackColor = System.Drawing.ColorTranslator.FromOle( _
-            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel1color)) And CInt(&HFFFFFF))
+            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel1color)) And &HFFFFFF)
         Me.lblColor2.BackColor = System.Drawing.ColorTranslator.FromOle( _
-            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel2color)) And CInt(&HFFFFFF))
+            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel2color)) And &HFFFFFF)
         Me.lblColor3.BackColor = System.Drawing.ColorTranslator.FromOle( _
-            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel3color)) And CInt(&HFFFFFF))
+            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel3color)) And &HFFFFFF)
         Me.lblColor4.BackColor = System.Drawing.ColorTranslator.FromOle( _
-            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel4color)) And CInt(&HFFFFFF))
+            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel4color)) And &HFFFFFF)
         Me.lblColor5.BackColor = System.Drawing.ColorTranslator.FromOle( _
-            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel5color)) And CInt(&HFFFFFF))
+            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel5color)) And &HFFFFFF)
         Me.lblColor6.BackColor = System.Drawing.ColorTranslator.FromOle( _
-            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel6color)) And CInt(&HFFFFFF))
+            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel6color)) And &HFFFFFF)
         Me.lblColor7.BackColor = System.Drawing.ColorTranslator.FromOle( _
-            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel7color)) And CInt(&HFFFFFF))
+            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel7color)) And &HFFFFFF)
         Me.lblColor8.BackColor = System.Drawing.ColorTranslator.FromOle( _
-            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel8color)) And CInt(&HFFFFFF))
+            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel8color)) And &HFFFFFF)
         Me.lblColor9.BackColor = System.Drawing.ColorTranslator.FromOle( _
-            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel9color)) And CInt(&HFFFFFF))
+            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel9color)) And &HFFFFFF)
         Me.lblColor10.BackColor = System.Drawing.ColorTranslator.FromOle( _
-            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel10color)) And CInt(&HFFFFFF))
+            CInt(moGraph.GetProperties(DrasaDex.ePropertyID.epidFibonacciLevel10color)) And &HFFFFFF)
     End Sub
     ''' <summary>
     ''' Compares the graph's serialized settings before and after writing, so mbSettingsChanged is
