@@ -467,7 +467,7 @@ Public Class CDrawEquityCurve
 
         Dim fUserX As Single
         Dim fUserY As Single
-        Dim fLenght As Single
+        Dim fLength As Single
         Dim sCaption As String
         Dim fnt As System.Drawing.Font
 
@@ -483,13 +483,13 @@ Public Class CDrawEquityCurve
             ' The caption sits 5 device units below the top of the drawing area.
             fUserY = moPicture.YDevToUser(fOri_Y + 5, moPicture.DrawScale)
             ' The 15 units added become the gap before the next caption in all-methods mode.
-            fLenght = moPicture.TextWidthEx(sCaption, fnt) + 15
+            fLength = moPicture.TextWidthEx(sCaption, fnt) + 15
 
-            moPicture.Text(sCaption, fUserX, fUserY, fLenght, 0, moSettings.Color(nMethod), fnt, enuTextFormat.enuTextFormatNoClip)
+            moPicture.Text(sCaption, fUserX, fUserY, fLength, 0, moSettings.Color(nMethod), fnt, enuTextFormat.enuTextFormatNoClip)
 
         End With
 
-        Return fLenght
+        Return fLength
     End Function
 
     ''' <summary>

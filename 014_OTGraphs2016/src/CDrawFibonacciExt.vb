@@ -819,16 +819,16 @@ Imports DrasaDex
     ''' are left alone.
     ''' </summary>
     Private Sub SetDefaultSettings(ByRef abySettings() As Byte)
-        Dim oTmpSettigns As CDrawSettingsFibonacciExt
+        Dim oTmpSettings As CDrawSettingsFibonacciExt
 
-        oTmpSettigns = New CDrawSettingsFibonacciExt
-        oTmpSettigns.LoadFromBinary(abySettings)
+        oTmpSettings = New CDrawSettingsFibonacciExt
+        oTmpSettings.LoadFromBinary(abySettings)
 
         With moSettings
-            .lColor = oTmpSettigns.lColor
-            .lLineStyle = oTmpSettigns.lLineStyle
-            .lLineWidth = oTmpSettigns.lLineWidth
-            .bShowAcrossTimeframes = oTmpSettigns.bShowAcrossTimeframes
+            .lColor = oTmpSettings.lColor
+            .lLineStyle = oTmpSettings.lLineStyle
+            .lLineWidth = oTmpSettings.lLineWidth
+            .bShowAcrossTimeframes = oTmpSettings.bShowAcrossTimeframes
         End With
     End Sub
 

@@ -1494,11 +1494,11 @@ lblReturn:
         moPCD.PointUserToDev(fX1, fY1, fX1_Dev, fY1_Dev, False, mlScale)
         moPCD.PointUserToDev(fX2, fY2, fX2_Dev, fY2_Dev, False, mlScale)
 
-        Dim fYInterptolation As Single
+        Dim fYInterpolation As Single
         Dim fExpired_Y As Single
         ' The end of the line is placed at fExpiredTBO, with its Y found on the line in device
         ' space and converted back to price. Every caller passes mfX2.
-        moPCD.PointUserToDev(fExpiredTBO, 0.0F, fExpired_Y, fYInterptolation, False, mlScale)
+        moPCD.PointUserToDev(fExpiredTBO, 0.0F, fExpired_Y, fYInterpolation, False, mlScale)
         fExpired_Y = CalculateY(fX1_Dev, fX2_Dev, fExpired_Y, fY1_Dev, fY2_Dev)
 
         'convert back to userxy

@@ -53,7 +53,7 @@ Public Class CDrawParallelLines
         Dim nDrawMode As enuPCDDrawMode
         Dim nLineStyle As enuLineStyle
         Const cstrProcName As String = "Draw"
-        Dim strExcelInfo As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If moPCD Is Nothing Or moDP Is Nothing Then Exit Sub
@@ -104,14 +104,14 @@ Public Class CDrawParallelLines
             ' Resets the shared picture's scale and mode after drawing.
             moPCD.DrawScale = 0
             moPCD.DrawMode = nDrawMode
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Sub
 
     Public Overrides Function GetProperties(ByVal nPropId As Short) As Object
         Const cstrProcName As String = "GetProperties"
-        Dim strExcelInfo As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Select Case nPropId
@@ -158,14 +158,14 @@ Public Class CDrawParallelLines
                 Case Else
                     GetProperties = 0
             End Select
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     Public Overrides Function GetSettings() As Byte()
         Const cstrProcName As String = "GetSettings"
-        Dim strExcelInfo As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' An empty drawing saves Nothing instead of a settings blob.
@@ -189,26 +189,26 @@ Public Class CDrawParallelLines
                 moSettings.nRealLine = CByte(mbRealLine)
                 GetSettings = moSettings.WriteToBinary()
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     Public Overrides Function GetTag() As Object
         Const cstrProcName As String = "GetTag"
-        Dim strExcelInfo As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             GetTag = moSettings.lTag
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     Public Overrides Sub Initialize(ByVal oPicture As IOTPicture, ByVal oGraphManager As IOTGraphManager, ByVal oDP As COTDPBase)
         Dim abySettings() As Byte
         Const cstrProcName As String = "Initialize"
-        Dim strExcelInfo As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim oPropertyBag As Object
         Const cstrSetting As String = "Settings"
 
@@ -243,42 +243,42 @@ Public Class CDrawParallelLines
                     mbRealLine = False
                 End If
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Sub
 
     Public Overrides ReadOnly Property IsEmpty() As Boolean
         Get
             Const cstrProcName As String = "IsEmpty"
-            Dim strExcelInfo As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
                 ' A drawing counts as empty only when data is attached and it is not selected, and
                 ' an X end is at or below 0 or both ends coincide; with no data it is never empty.
                 IsEmpty = (Not (moDP Is Nothing)) And Not mbSelected And (mfX1 <= 0 Or mfX2 <= 0 Or (mfX1 = mfX2 And mfY1 = mfY2))
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     Public Overrides Function IsOutdated(ByVal oDP As COTDPBase, ByVal dMinX As Date, ByVal dMaxX As Date, ByVal fX1 As Single, ByVal fY1 As Single, ByVal fX2 As Single, ByVal fY2 As Single) As Boolean
         Const cstrProcName As String = "IsOutdated"
-        Dim strExcelInfo As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' Parallel lines never expire.
             IsOutdated = False
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     Public Overrides Function MouseDown(ByVal nButton As enuMouseButtons, ByVal nShift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single, ByVal fOri_X As Single, ByVal fOri_Y As Single, ByVal fWidth As Single, ByVal fHeight As Single) As Boolean
         Dim nSelect As enuSelect
         Const cstrProcName As String = "MouseDown"
-        Dim strExcelInfo As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' Stored before the Nothing check because MouseMove and MouseUp redraw with these
@@ -325,15 +325,15 @@ Public Class CDrawParallelLines
 
             MouseDown = Not (nSelect = enuSelect.enuSelectNone)
             Selected = Not (nSelect = enuSelect.enuSelectNone)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     Public Overrides Function MouseMove(ByVal nButton As enuMouseButtons, ByVal nShift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single, ByVal fOri_X As Single, ByVal fOri_Y As Single, ByVal fWidth As Single, ByVal fHeight As Single) As Boolean
 
         Const cstrProcName As String = "MouseMove"
-        Dim strExcelInfo As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim fX_User As Single
         Dim fY_User As Single
 
@@ -375,14 +375,14 @@ Public Class CDrawParallelLines
 
                 Draw(mfOri_X, mfOri_Y, mfWidth, mfHeight, 0, 0)
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     Public Overrides Function MouseUp(ByVal nButton As enuMouseButtons, ByVal nShift As enuKeyMasks, ByVal fX As Single, ByVal fY As Single, ByVal fOri_X As Single, ByVal fOri_Y As Single, ByVal fWidth As Single, ByVal fHeight As Single) As Boolean
         Const cstrProcName As String = "MouseUp"
-        Dim strExcelInfo As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If Not mbMouseIn Or moPCD Is Nothing Or moDP Is Nothing Then Exit Function
@@ -406,23 +406,23 @@ Public Class CDrawParallelLines
             End If
 
             MouseUp = True
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     Public Overrides ReadOnly Property Name() As String
         Get
             Const cstrProcName As String = "Name"
-            Dim strExcelInfo As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
                 Name = "CDrawParallelLines: "
                 If Not moDP Is Nothing Then
                     Name = Name & moDP.Symbol
                 End If
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
@@ -430,14 +430,14 @@ Public Class CDrawParallelLines
     Public Overrides Property Selected() As Boolean
         Get
             Const cstrProcName As String = "Selected"
-            Dim strExcelInfo As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
                 ' Reports whether a part is currently hit (mnSelect), not the value last assigned
                 ' through the setter.
                 Selected = (Not mnSelect = enuSelect.enuSelectNone)
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
         Set(ByVal Value As Boolean)
@@ -455,7 +455,7 @@ Public Class CDrawParallelLines
     Public Overrides Sub SetProperties(ByVal nPropId As Short, ByVal Value As Object)
         Dim bGraphChange As Boolean
         Const cstrProcName As String = "SetProperties"
-        Dim strExcelInfo As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Select Case nPropId
@@ -502,14 +502,14 @@ Public Class CDrawParallelLines
             If bGraphChange And Not moPCD Is Nothing Then
                 moPCD.GraphChange(Me)
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Sub
 
     Public Overrides Sub SetSettings(ByVal oValue() As Byte)
         Const cstrProcName As String = "SetSettings"
-        Dim strExcelInfo As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             moSettings.LoadFromBinary(oValue)
@@ -523,53 +523,53 @@ Public Class CDrawParallelLines
                     mfY2 = moSettings.fY2
                 End If
             End If
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Sub
 
     Public Overrides Sub SetTag(ByVal oValue As Object)
         Const cstrProcName As String = "SetTag"
-        Dim strExcelInfo As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             moSettings.lTag = CInt(oValue)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Sub
 
     Public Overrides ReadOnly Property Type() As enuGraphType
         Get
             Const cstrProcName As String = "Type"
-            Dim strExcelInfo As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
                 Type = enuGraphType.enuGraphTypeParallelLines
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     Public Overrides Function Delete(ByVal fX As Single, ByVal fY As Single, ByVal fOri_X As Single, ByVal fOri_Y As Single, ByVal fWidth As Single, ByVal fHeight As Single) As Boolean
         Const cstrProcName As String = "Delete"
-        Dim strExcelInfo As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If moPCD Is Nothing Or moDP Is Nothing Then Exit Function
             ' Passes False so that the endpoint boxes are ignored; only a hit on either line body
             ' counts for deletion.
             Delete = Not (DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight, False) = enuSelect.enuSelectNone)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     Public Overrides Function DoSettings(ByVal oParent As Object) As Boolean
         Dim frmT As frmTrendLineSet
         Const cstrProcName As String = "DoSettings"
-        Dim strExcelInfo As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             frmT = New frmTrendLineSet
@@ -578,8 +578,8 @@ Public Class CDrawParallelLines
 
             frmT.ShowDialog()
             DoSettings = frmT.SettingsChanged
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strExcelInfo)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strExcelInfo, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 

@@ -911,7 +911,7 @@ Public Class CDrawPitchfork
         Dim lLeft As Single
         Dim fMedianX As Single
         Dim fMedianY As Single
-        Dim fAPLHA As Single
+        Dim fALPHA As Single
         Dim fBETA As Single
         Dim fA As Single
 
@@ -953,14 +953,14 @@ Public Class CDrawPitchfork
         ' Each tine uses y = slope * x + intercept, with the intercept taken from the point the
         ' tine passes through. If the median is vertical (median X equals point 1 X), the slope
         ' falls back to 0 and every tine is drawn level.
-        fAPLHA = mfY2 - (fBETA * mfX2)
+        fALPHA = mfY2 - (fBETA * mfX2)
         fXH = mfLastX
-        fYH = fBETA * fXH + fAPLHA
-        fAPLHA = mfY3 - fBETA * mfX3
+        fYH = fBETA * fXH + fALPHA
+        fALPHA = mfY3 - fBETA * mfX3
         fXL = mfLastX
-        fYL = fBETA * fXL + fAPLHA
-        fAPLHA = mfY1 - (fBETA * mfX1)
-        mfLastY = (fBETA * mfLastX + fAPLHA)
+        fYL = fBETA * fXL + fALPHA
+        fALPHA = mfY1 - (fBETA * mfX1)
+        mfLastY = (fBETA * mfLastX + fALPHA)
         ' Because the tines are parallel and share one X, this midpoint lies on the median line
         ' whenever the slope is not forced to 0. Example: point 1 (10,100), point 2 (20,120),
         ' point 3 (20,100), so the median is (20,110) and the slope is 1. At edge X 50, fYH = 150

@@ -9,7 +9,7 @@ Module modGeneral
 	
 	Public goMouse As DrasaDex.INSMouse
 	Public goTZMgr As DrasaDex.INSTimeZoneMgr
-	Public goAsciiEnconding As New System.Text.ASCIIEncoding()
+	Public goAsciiEncoding As New System.Text.ASCIIEncoding()
 	
 	Public gbTestCLSNirvana As Boolean ' use this flag to test if CLS Nirvana object is not running on MT
 	
