@@ -676,7 +676,6 @@ Public Class CDrawRegressionChannel
             frm.Text = TL("Regression Channel Study Settings")
             frm.ShowDialog()
 
-            'Case #3035
             'always return SettingsChanged, because the settings have been potentially changed
             DoSettings = frm.SettingsChanged
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
