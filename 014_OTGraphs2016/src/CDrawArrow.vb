@@ -161,13 +161,13 @@ Public Class CDrawArrow
         Dim sProc As String = String.Empty
         Try
             Select Case nPropId
-                Case 100 'PRPSTYLE
+                Case enuTrendlineProp.enuLinePropStyle 'PRPSTYLE
                     GetProperties = moSettings.lLineStyle
-                Case 101 'PRPWIDTH
+                Case enuTrendlineProp.enuLinePropWidth 'PRPWIDTH
                     GetProperties = moSettings.lLineWidth
-                Case 102 'PRPCOLOR
+                Case enuTrendlineProp.enuLinePropColor 'PRPCOLOR
                     GetProperties = moSettings.lColor
-                Case 103 'PRPX1
+                Case enuTrendlineProp.enuLinePropDate1 'PRPX1
                     If Not moDP Is Nothing Then
                         GetProperties = modGraphMain.ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
@@ -175,30 +175,30 @@ Public Class CDrawArrow
                         ' date.
                         GetProperties = Now()   'if DP not set, yet
                     End If
-                Case 104 'PRPX2
+                Case enuTrendlineProp.enuLinePropDate2 'PRPX2
                     If Not moDP Is Nothing Then
                         GetProperties = modGraphMain.ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         GetProperties = Now()   'if DP not set, yet
                     End If
-                Case 105
+                Case enuTrendlineProp.enuLinePropPrice1
                     ' Raw price values, unlike the X properties, which are converted to dates.
                     GetProperties = mfY1
-                Case 106
+                Case enuTrendlineProp.enuLinePropPrice2
                     GetProperties = mfY2
-                Case 107
+                Case enuTrendlineProp.enuLinePropTag
                     GetProperties = moSettings.lTag
-                Case -9996 'PRPGRAPHTYPE
+                Case enuGraphProp.enuGraphType 'PRPGRAPHTYPE
                     GetProperties = moSettings.GraphType
-                Case -9999 'PRPCZ
+                Case enuGraphProp.enuGraphPropChartZone 'PRPCZ
                     GetProperties = moSettings.nChartZone
-                Case -9998 'PRPPERIOD
+                Case enuGraphProp.enuGraphPropDataPeriod 'PRPPERIOD
                     GetProperties = moSettings.nPeriod
-                Case -9997 'PRPCOMPRESSION
+                Case enuGraphProp.enuGraphPropDataCompression 'PRPCOMPRESSION
                     GetProperties = moSettings.nCompression
-                Case -9993 'PRPEXCHANGE
+                Case enuGraphProp.enuGraphTPExchange 'PRPEXCHANGE
                     GetProperties = moSettings.sTPExchange
-                Case -9992 'prpShowAllTF
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes 'prpShowAllTF
                     GetProperties = moSettings.bShowAcrossTimeframes
                 Case 108
                     ' Always False for an arrow.
@@ -537,39 +537,39 @@ Public Class CDrawArrow
         Dim bChange As Boolean
         Try
             Select Case nPropId
-                Case 100 'PRPSTYLE
+                Case enuTrendlineProp.enuLinePropStyle 'PRPSTYLE
                     moSettings.lLineStyle = CInt(Value)
-                Case 101 'PRPWIDTH
+                Case enuTrendlineProp.enuLinePropWidth 'PRPWIDTH
                     moSettings.lLineWidth = CInt(Value)
-                Case 102 'PRPCOLOR
+                Case enuTrendlineProp.enuLinePropColor 'PRPCOLOR
                     moSettings.lColor = CInt(Value)
-                Case 103 'PRPX1
+                Case enuTrendlineProp.enuLinePropDate1 'PRPX1
                     ' Without a data source, X dates cannot be mapped to positions and are
                     ' ignored.
                     If Not moDP Is Nothing Then
                         mfX1 = modGraphMain.ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     End If
-                Case 104 'PRPX2
+                Case enuTrendlineProp.enuLinePropDate2 'PRPX2
                     If Not moDP Is Nothing Then
                         mfX2 = modGraphMain.ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     End If
-                Case 105 'PRPY1
+                Case enuTrendlineProp.enuLinePropPrice1 'PRPY1
                     mfY1 = CSng(Value)
-                Case 106 'PRPY2
+                Case enuTrendlineProp.enuLinePropPrice2 'PRPY2
                     mfY2 = CSng(Value)
-                Case 107 'PRPTAG
+                Case enuTrendlineProp.enuLinePropTag 'PRPTAG
                     moSettings.lTag = CInt(Value)
-                Case -9996 'PRPGRAPHTYPE
+                Case enuGraphProp.enuGraphType 'PRPGRAPHTYPE
                     moSettings.GraphType = CType(Value, enuGraphType)
-                Case -9999 'PRPCZ
+                Case enuGraphProp.enuGraphPropChartZone 'PRPCZ
                     moSettings.nChartZone = CType(Value, enuPCDChartZone)
-                Case -9998 'PRPPERIOD
+                Case enuGraphProp.enuGraphPropDataPeriod 'PRPPERIOD
                     moSettings.nPeriod = CType(CInt(Value), enuPeriodicity)
-                Case -9997 'PRPCOMPRESSION
+                Case enuGraphProp.enuGraphPropDataCompression 'PRPCOMPRESSION
                     moSettings.nCompression = CShort(Value)
-                Case -9993 'PRPEXCHANGE
+                Case enuGraphProp.enuGraphTPExchange 'PRPEXCHANGE
                     moSettings.sTPExchange = CStr(Value)
-                Case -9992 'prpShowAllTF
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes 'prpShowAllTF
                     moSettings.bShowAcrossTimeframes = CBool(Value)
                     bChange = True
                 Case Else

@@ -147,42 +147,42 @@ Public Class CDrawEllipse
         Try
             Select Case nPropId
 
-                Case 100
+                Case enuTrendlineProp.enuLinePropStyle
                     GetProperties = moSettings.lLineStyle
-                Case 101
+                Case enuTrendlineProp.enuLinePropWidth
                     GetProperties = moSettings.lLineWidth
-                Case 102
+                Case enuTrendlineProp.enuLinePropColor
                     GetProperties = moSettings.lColor
-                Case 103
+                Case enuTrendlineProp.enuLinePropDate1
                     ' Without a data provider the current time is returned in place of a date.
                     If moDP IsNot Nothing Then
                         GetProperties = ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         GetProperties = Now
                     End If
-                Case 104
+                Case enuTrendlineProp.enuLinePropDate2
                     If moDP IsNot Nothing Then
                         GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         GetProperties = Now
                     End If
-                Case 105
+                Case enuTrendlineProp.enuLinePropPrice1
                     GetProperties = mfY1
-                Case 106
+                Case enuTrendlineProp.enuLinePropPrice2
                     GetProperties = mfY2
-                Case 107
+                Case enuTrendlineProp.enuLinePropTag
                     GetProperties = moSettings.lTag
-                Case -9996
+                Case CDrawSettingsBase.enuGraphPropID.enuType
                     GetProperties = moSettings.GraphType
-                Case -9999
+                Case CDrawSettingsBase.enuGraphPropID.enuChartZone
                     GetProperties = moSettings.nChartZone
-                Case -9998
+                Case CDrawSettingsBase.enuGraphPropID.enuPeriod
                     GetProperties = moSettings.nPeriod
-                Case -9997
+                Case CDrawSettingsBase.enuGraphPropID.enuCompression
                     GetProperties = moSettings.nCompression
-                Case -9993
+                Case CDrawSettingsBase.enuGraphPropID.enuTPExchange
                     GetProperties = moSettings.sTPExchange
-                Case -9992
+                Case CDrawSettingsBase.enuGraphPropID.enuShowAcrossTimeframes
                     GetProperties = moSettings.bShowAcrossTimeframes
                 ' Unknown ids return 0.
                 Case Else
@@ -634,39 +634,39 @@ Public Class CDrawEllipse
         Try
             ' Ids match GetProperties; unknown ids are ignored.
             Select Case nPropId
-                Case 100
+                Case enuTrendlineProp.enuLinePropStyle
                     moSettings.lLineStyle = CType(Value, Integer)
-                Case 101
+                Case enuTrendlineProp.enuLinePropWidth
                     moSettings.lLineWidth = CType(Value, Integer)
-                Case 102
+                Case enuTrendlineProp.enuLinePropColor
                     moSettings.lColor = CType(Value, Integer)
-                Case 103
+                Case enuTrendlineProp.enuLinePropDate1
                     ' Dates are ignored until a data provider is attached, since they are held as
                     ' bar positions.
                     If moDP IsNot Nothing Then
                         mfX1 = ConvertDateToTBO(CType(Value, Date), moDP, moSettings.bShowAcrossTimeframes, CInt(moSettings.nPeriod), moSettings.nCompression)
                     End If
-                Case 104
+                Case enuTrendlineProp.enuLinePropDate2
                     If moDP IsNot Nothing Then
                         mfX2 = ConvertDateToTBO(CType(Value, Date), moDP, moSettings.bShowAcrossTimeframes, CInt(moSettings.nPeriod), moSettings.nCompression)
                     End If
-                Case 105
+                Case enuTrendlineProp.enuLinePropPrice1
                     mfY1 = CType(Value, Single)
-                Case 106
+                Case enuTrendlineProp.enuLinePropPrice2
                     mfY2 = CType(Value, Single)
-                Case 107
+                Case enuTrendlineProp.enuLinePropTag
                     moSettings.lTag = CType(Value, Integer)
-                Case -9996
+                Case CDrawSettingsBase.enuGraphPropID.enuType
                     moSettings.GraphType = CType(Value, enuGraphType)
-                Case -9999
+                Case CDrawSettingsBase.enuGraphPropID.enuChartZone
                     moSettings.nChartZone = CType(Value, DrasaDex.enuPCDChartZone)
-                Case -9998
+                Case CDrawSettingsBase.enuGraphPropID.enuPeriod
                     moSettings.nPeriod = CType(Value, DrasaDex.enuPeriodicity)
-                Case -9997
+                Case CDrawSettingsBase.enuGraphPropID.enuCompression
                     moSettings.nCompression = CType(Value, Short)
-                Case -9993
+                Case CDrawSettingsBase.enuGraphPropID.enuTPExchange
                     moSettings.sTPExchange = CType(Value, String)
-                Case -9992
+                Case CDrawSettingsBase.enuGraphPropID.enuShowAcrossTimeframes
                     moSettings.bShowAcrossTimeframes = CType(Value, Boolean)
                     ' Changing the across-timeframes flag changes where the stored dates land, so
                     ' the picture is told to refresh.

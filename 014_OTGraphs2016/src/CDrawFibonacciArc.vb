@@ -147,13 +147,13 @@ Public Overrides Function GetProperties(ByVal nPropId As Short) As Object
    Dim sNativeInfo As String = String.Empty
    Try
       Select Case nPropId
-         Case 100
+         Case enuTrendlineProp.enuLinePropStyle
             GetProperties = moSettings.lLineStyle
-         Case 101
+         Case enuTrendlineProp.enuLinePropWidth
             GetProperties = moSettings.lLineWidth
-         Case 102
+         Case enuTrendlineProp.enuLinePropColor
             GetProperties = moSettings.lColor
-         Case 103
+         Case enuTrendlineProp.enuLinePropDate1
             ' Without a data provider the date properties report the current time rather than a
             ' converted position.
             If Not (moDP Is Nothing) Then
@@ -161,29 +161,29 @@ Public Overrides Function GetProperties(ByVal nPropId As Short) As Object
             Else
                GetProperties = Now
             End If
-         Case 104
+         Case enuTrendlineProp.enuLinePropDate2
             If Not (moDP Is Nothing) Then
                GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
             Else
                GetProperties = Now
             End If
-         Case 105
+         Case enuTrendlineProp.enuLinePropPrice1
             GetProperties = mfY1
-         Case 106
+         Case enuTrendlineProp.enuLinePropPrice2
             GetProperties = mfY2
-         Case 107
+         Case enuTrendlineProp.enuLinePropTag
             GetProperties = moSettings.lTag
-         Case -9996
+         Case CDrawSettingsBase.enuGraphPropID.enuType
             GetProperties = moSettings.GraphType
-         Case -9999
+         Case CDrawSettingsBase.enuGraphPropID.enuChartZone
             GetProperties = moSettings.nChartZone
-         Case -9998
+         Case CDrawSettingsBase.enuGraphPropID.enuPeriod
             GetProperties = moSettings.nPeriod
-         Case -9997
+         Case CDrawSettingsBase.enuGraphPropID.enuCompression
             GetProperties = moSettings.nCompression
-         Case -9993
+         Case CDrawSettingsBase.enuGraphPropID.enuTPExchange
             GetProperties = moSettings.sTPExchange
-         Case -9992
+         Case CDrawSettingsBase.enuGraphPropID.enuShowAcrossTimeframes
             GetProperties = moSettings.bShowAcrossTimeframes
          Case Else
             GetProperties = 0
@@ -611,39 +611,39 @@ Public Overrides Sub SetProperties(ByVal nPropId As Short, ByVal Value As Object
    Try
       ' Unknown ids are ignored without error.
       Select Case nPropId
-         Case 100
+         Case enuTrendlineProp.enuLinePropStyle
             moSettings.lLineStyle = CInt(Value)
-         Case 101
+         Case enuTrendlineProp.enuLinePropWidth
             moSettings.lLineWidth = CInt(Value)
-         Case 102
+         Case enuTrendlineProp.enuLinePropColor
             moSettings.lColor = CInt(Value)
-         Case 103
+         Case enuTrendlineProp.enuLinePropDate1
             ' Date properties are ignored when there is no data provider, and the value is then
             ' lost.
             If Not (moDP Is Nothing) Then
                mfX1 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression)
             End If
-         Case 104
+         Case enuTrendlineProp.enuLinePropDate2
             If Not (moDP Is Nothing) Then
                mfX2 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression)
             End If
-         Case 105
+         Case enuTrendlineProp.enuLinePropPrice1
             mfY1 = CType(Value, Single)
-         Case 106
+         Case enuTrendlineProp.enuLinePropPrice2
             mfY2 = CType(Value, Single)
-         Case 107
+         Case enuTrendlineProp.enuLinePropTag
             moSettings.lTag = CInt(Value)
-         Case -9996
+         Case CDrawSettingsBase.enuGraphPropID.enuType
             moSettings.GraphType = CType(Value, DrasaDex.enuGraphType)
-         Case -9999
+         Case CDrawSettingsBase.enuGraphPropID.enuChartZone
             moSettings.nChartZone = CType(Value, DrasaDex.enuPCDChartZone)
-         Case -9998
+         Case CDrawSettingsBase.enuGraphPropID.enuPeriod
             moSettings.nPeriod = CType(Value, DrasaDex.enuPeriodicity)
-         Case -9997
+         Case CDrawSettingsBase.enuGraphPropID.enuCompression
             moSettings.nCompression = CShort(Value)
-         Case -9993
+         Case CDrawSettingsBase.enuGraphPropID.enuTPExchange
             moSettings.sTPExchange = CStr(Value)
-         Case -9992
+         Case CDrawSettingsBase.enuGraphPropID.enuShowAcrossTimeframes
            moSettings.bShowAcrossTimeframes = CBool(Value)
            bRepaint = True
       End Select

@@ -260,18 +260,18 @@ Public Class CDrawFibonacciRetracements
                     GetProperties = mfY1
                 Case enuTrendlineProp.enuLinePropPrice2
                     GetProperties = mfY2
-                Case -9999
+                Case enuGraphProp.enuGraphPropChartZone
                     GetProperties = moSettings.nChartZone
-                Case -9998
+                Case enuGraphProp.enuGraphPropDataPeriod
                     GetProperties = moSettings.nPeriod
 
-                Case -9997
+                Case enuGraphProp.enuGraphPropDataCompression
                     GetProperties = moSettings.nCompression
 
-                Case -9993
+                Case enuGraphProp.enuGraphTPExchange
                     GetProperties = moSettings.sTPExchange
 
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     GetProperties = moSettings.bShowAcrossTimeframes
 
                 Case enuTrendlineProp.enuLinePropAlert
@@ -328,16 +328,16 @@ Public Class CDrawFibonacciRetracements
                     moSettings.bExtendLines = Value
                 Case enuFibonacciRetracementsProp.enuWidth
                     moSettings.fWidth = Value
-                Case -9999
+                Case enuGraphProp.enuGraphPropChartZone
                     moSettings.nChartZone = Value
 
-                Case -9998
+                Case enuGraphProp.enuGraphPropDataPeriod
                     moSettings.nPeriod = Value
 
-                Case -9997
+                Case enuGraphProp.enuGraphPropDataCompression
                     moSettings.nCompression = Value
 
-                Case -9993
+                Case enuGraphProp.enuGraphTPExchange
                     moSettings.sTPExchange = Value
                 Case enuTrendlineProp.enuLinePropAlert
                     ' A change notice is raised only when the alert flag actually flips, or
@@ -366,7 +366,7 @@ Public Class CDrawFibonacciRetracements
                 Case enuScaleType.enuScaleTypeAbsValue, enuScaleType.enuScaleTypePercentage
                     moSettings.nScaleType = Value
 
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     moSettings.bShowAcrossTimeframes = Value
                     bNeedNotify = True
                 Case enuFibonacciRetracementsProp.enuEnabledLine1

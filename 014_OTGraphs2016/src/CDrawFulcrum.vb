@@ -210,19 +210,19 @@ Public Class CDrawFulcrum
 
                 ' Negative IDs are the common graph properties. -9992 is always False, and -9995
                 ' reports enabled as the opposite of mbGraphDisabled.
-                Case -9996
+                Case enuGraphProp.enuGraphType
                     GetProperties = moSettings.GraphType
-                Case -9999
+                Case enuGraphProp.enuGraphPropChartZone
                     GetProperties = moSettings.nChartZone
-                Case -9998
+                Case enuGraphProp.enuGraphPropDataPeriod
                     GetProperties = moSettings.nPeriod
-                Case -9997
+                Case enuGraphProp.enuGraphPropDataCompression
                     GetProperties = moSettings.nCompression
-                Case -9993
+                Case enuGraphProp.enuGraphTPExchange
                     GetProperties = moSettings.sTPExchange
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     GetProperties = False
-                Case -9995
+                Case enuGraphProp.enuGraphActive
                     GetProperties = Not mbGraphDisabled
 
                 ' Unknown IDs return 0.
@@ -352,15 +352,15 @@ Public Class CDrawFulcrum
                         mfYMid = CalculateY(mfX1, mfX2, mfXMid, mfY1, mfY2)
                     End If
 
-                Case -9999
+                Case enuGraphProp.enuGraphPropChartZone
                     moSettings.nChartZone = Value
-                Case -9998
+                Case enuGraphProp.enuGraphPropDataPeriod
                     moSettings.nPeriod = Value
-                Case -9997
+                Case enuGraphProp.enuGraphPropDataCompression
                     moSettings.nCompression = Value
-                Case -9993
+                Case enuGraphProp.enuGraphTPExchange
                     moSettings.sTPExchange = Value
-                Case -9995
+                Case enuGraphProp.enuGraphActive
                     mbGraphDisabled = Not Value
                 Case Else
                     'not handled by this dll

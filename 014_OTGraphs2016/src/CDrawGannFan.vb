@@ -167,41 +167,41 @@ Public Class CDrawGannFan
             Select Case nPropId
                 ' Ids 103 and 104 return the anchors as dates, converted in the fan's own period
                 ' and compression. Without a data provider they return Now.
-                Case 100
+                Case enuTrendlineProp.enuLinePropStyle
                     GetProperties = moSettings.lLineStyle
-                Case 101
+                Case enuTrendlineProp.enuLinePropWidth
                     GetProperties = moSettings.lLineWidth
-                Case 102
+                Case enuTrendlineProp.enuLinePropColor
                     GetProperties = moSettings.lColor
-                Case 103
+                Case enuTrendlineProp.enuLinePropDate1
                     If Not moDP Is Nothing Then
                         GetProperties = ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         GetProperties = Now
                     End If
-                Case 104
+                Case enuTrendlineProp.enuLinePropDate2
                     If Not moDP Is Nothing Then
                         GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         GetProperties = Now
                     End If
-                Case 105
+                Case enuTrendlineProp.enuLinePropPrice1
                     GetProperties = mfY1
-                Case 106
+                Case enuTrendlineProp.enuLinePropPrice2
                     GetProperties = mfY2
-                Case 107
+                Case enuTrendlineProp.enuLinePropTag
                     GetProperties = moSettings.lTag
-                Case -9996
+                Case enuGraphProp.enuGraphType
                     GetProperties = moSettings.GraphType
-                Case -9999
+                Case enuGraphProp.enuGraphPropChartZone
                     GetProperties = moSettings.nChartZone
-                Case -9998
+                Case enuGraphProp.enuGraphPropDataPeriod
                     GetProperties = moSettings.nPeriod
-                Case -9997
+                Case enuGraphProp.enuGraphPropDataCompression
                     GetProperties = moSettings.nCompression
-                Case -9993
+                Case enuGraphProp.enuGraphTPExchange
                     GetProperties = moSettings.sTPExchange
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     GetProperties = moSettings.bShowAcrossTimeframes
                 ' Id 108 is always False, and unknown ids return 0.
                 Case 108
@@ -648,39 +648,39 @@ Public Class CDrawGannFan
             ' Only id -9992 notifies the host. The other ids update state silently, and unknown
             ' ids are ignored.
             Select Case nPropId
-                Case 100
+                Case enuTrendlineProp.enuLinePropStyle
                     moSettings.lLineStyle = CInt(Value)
-                Case 101
+                Case enuTrendlineProp.enuLinePropWidth
                     moSettings.lLineWidth = CInt(Value)
-                Case 102
+                Case enuTrendlineProp.enuLinePropColor
                     moSettings.lColor = CInt(Value)
-                Case 103
+                Case enuTrendlineProp.enuLinePropDate1
                     ' Without a data provider, anchor dates are dropped, since there is no bar
                     ' offset to convert them to.
                     If Not moDP Is Nothing Then
                         mfX1 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     End If
-                Case 104
+                Case enuTrendlineProp.enuLinePropDate2
                     If Not moDP Is Nothing Then
                         mfX2 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     End If
-                Case 105
+                Case enuTrendlineProp.enuLinePropPrice1
                     mfY1 = CSng(Value)
-                Case 106
+                Case enuTrendlineProp.enuLinePropPrice2
                     mfY2 = CSng(Value)
-                Case 107
+                Case enuTrendlineProp.enuLinePropTag
                     moSettings.lTag = CInt(Value)
-                Case -9996
+                Case enuGraphProp.enuGraphType
                     moSettings.GraphType = CType(Value, enuGraphType)
-                Case -9999
+                Case enuGraphProp.enuGraphPropChartZone
                     moSettings.nChartZone = CType(Value, enuPCDChartZone)
-                Case -9998
+                Case enuGraphProp.enuGraphPropDataPeriod
                     moSettings.nPeriod = CType(Value, enuPeriodicity)
-                Case -9997
+                Case enuGraphProp.enuGraphPropDataCompression
                     moSettings.nCompression = CType(Value, Short)
-                Case -9993
+                Case enuGraphProp.enuGraphTPExchange
                     moSettings.sTPExchange = CType(Value, String)
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     moSettings.bShowAcrossTimeframes = CType(Value, Boolean)
                     bSettingsUpdated = True
                 Case Else

@@ -115,42 +115,42 @@ Public Class CDrawParallelLines
 
         Try
             Select Case nPropId
-                Case 100
+                Case enuTrendlineProp.enuLinePropStyle
                     GetProperties = moSettings.lLineStyle
-                Case 101
+                Case enuTrendlineProp.enuLinePropWidth
                     GetProperties = moSettings.lLineWidth
-                Case 102
+                Case enuTrendlineProp.enuLinePropColor
                     GetProperties = moSettings.lColor
-                Case 103
+                Case enuTrendlineProp.enuLinePropDate1
                     ' With no data provider the current time is returned in place of the end date.
                     If Not (moDP Is Nothing) Then
                         GetProperties = ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         GetProperties = Now()
                     End If
-                Case 104
+                Case enuTrendlineProp.enuLinePropDate2
                     If Not (moDP Is Nothing) Then
                         GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         GetProperties = Now()
                     End If
-                Case 105
+                Case enuTrendlineProp.enuLinePropPrice1
                     GetProperties = mfY1
-                Case 106
+                Case enuTrendlineProp.enuLinePropPrice2
                     GetProperties = mfY2
-                Case 107
+                Case enuTrendlineProp.enuLinePropTag
                     GetProperties = moSettings.lTag
-                Case -9996
+                Case enuGraphProp.enuGraphType
                     GetProperties = moSettings.GraphType
-                Case -9999
+                Case enuGraphProp.enuGraphPropChartZone
                     GetProperties = moSettings.nChartZone
-                Case -9998
+                Case enuGraphProp.enuGraphPropDataPeriod
                     GetProperties = moSettings.nPeriod
-                Case -9997
+                Case enuGraphProp.enuGraphPropDataCompression
                     GetProperties = moSettings.nCompression
-                Case -9993
+                Case enuGraphProp.enuGraphTPExchange
                     GetProperties = moSettings.sTPExchange
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     GetProperties = moSettings.bShowAcrossTimeframes
                 Case 108
                     ' Always False for this drawing type.
@@ -459,39 +459,39 @@ Public Class CDrawParallelLines
 
         Try
             Select Case nPropId
-                Case 100
+                Case enuTrendlineProp.enuLinePropStyle
                     moSettings.lLineStyle = CInt(Value)
-                Case 101
+                Case enuTrendlineProp.enuLinePropWidth
                     moSettings.lLineWidth = CInt(Value)
-                Case 102
+                Case enuTrendlineProp.enuLinePropColor
                     moSettings.lColor = CInt(Value)
-                Case 103
+                Case enuTrendlineProp.enuLinePropDate1
                     ' Without a data provider a date cannot be mapped to an X value, so the value
                     ' is ignored.
                     If Not (moDP Is Nothing) Then
                         mfX1 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, CInt(moSettings.nPeriod), moSettings.nCompression)
                     End If
-                Case 104
+                Case enuTrendlineProp.enuLinePropDate2
                     If Not (moDP Is Nothing) Then
                         mfX2 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, CInt(moSettings.nPeriod), moSettings.nCompression)
                     End If
-                Case 105
+                Case enuTrendlineProp.enuLinePropPrice1
                     mfY1 = CSng(Value)
-                Case 106
+                Case enuTrendlineProp.enuLinePropPrice2
                     mfY2 = CSng(Value)
-                Case 107
+                Case enuTrendlineProp.enuLinePropTag
                     moSettings.lTag = CInt(Value)
-                Case -9996
+                Case enuGraphProp.enuGraphType
                     moSettings.GraphType = CInt(Value)
-                Case -9999
+                Case enuGraphProp.enuGraphPropChartZone
                     moSettings.nChartZone = CInt(Value)
-                Case -9998
+                Case enuGraphProp.enuGraphPropDataPeriod
                     moSettings.nPeriod = CInt(Value)
-                Case -9997
+                Case enuGraphProp.enuGraphPropDataCompression
                     moSettings.nCompression = CShort(Value)
-                Case -9993
+                Case enuGraphProp.enuGraphTPExchange
                     moSettings.sTPExchange = CStr(Value)
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     moSettings.bShowAcrossTimeframes = CBool(Value)
                     ' Only the across-timeframes flag raises GraphChange; the other properties
                     ' take effect on the next draw.

@@ -121,13 +121,13 @@ Public Class CDrawRegressionChannel
         Try
 
             Select Case nPropId
-                Case 100 'GRAPH_LINESTYLE
+                Case enuTrendlineProp.enuLinePropStyle 'GRAPH_LINESTYLE
                     GetProperties = moSettings.lLineStyle
-                Case 101 'GRAPH_LINEWIDTH
+                Case enuTrendlineProp.enuLinePropWidth 'GRAPH_LINEWIDTH
                     GetProperties = moSettings.lLineWidth
-                Case 102 'GRAPH_PALETTE
+                Case enuTrendlineProp.enuLinePropColor 'GRAPH_PALETTE
                     GetProperties = moSettings.lColor
-                Case 103 'GRAPH_X1
+                Case enuTrendlineProp.enuLinePropDate1 'GRAPH_X1
                     If Not moDP Is Nothing Then
                         ' X properties are returned as dates. Without a data provider Now is
                         ' returned instead.
@@ -135,29 +135,29 @@ Public Class CDrawRegressionChannel
                     Else
                         GetProperties = Now
                     End If
-                Case 104 'GRAPH_X2
+                Case enuTrendlineProp.enuLinePropDate2 'GRAPH_X2
                     If Not moDP Is Nothing Then
                         GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, enuPeriodicity), moSettings.nCompression)
                     Else
                         GetProperties = Now
                     End If
-                Case 105 'GRAPH_Y1
+                Case enuTrendlineProp.enuLinePropPrice1 'GRAPH_Y1
                     GetProperties = mfY1
-                Case 106 'GRAPH_Y2
+                Case enuTrendlineProp.enuLinePropPrice2 'GRAPH_Y2
                     GetProperties = mfY2
-                Case 107 'GRAPH_TAG
+                Case enuTrendlineProp.enuLinePropTag 'GRAPH_TAG
                     GetProperties = moSettings.lTag
-                Case -9996       'type of graph
+                Case enuGraphProp.enuGraphType       'type of graph
                     Return moSettings.GraphType
-                Case -9999       'chart zone
+                Case enuGraphProp.enuGraphPropChartZone       'chart zone
                     Return moSettings.nChartZone
-                Case -9998       'daily, weekly, etc
+                Case enuGraphProp.enuGraphPropDataPeriod       'daily, weekly, etc
                     Return moSettings.nPeriod
-                Case -9997       'number of Periodicity to skip
+                Case enuGraphProp.enuGraphPropDataCompression       'number of Periodicity to skip
                     Return moSettings.nCompression
-                Case -9993        'exchange (for trade period points)
+                Case enuGraphProp.enuGraphTPExchange        'exchange (for trade period points)
                     Return moSettings.sTPExchange
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     Return moSettings.bShowAcrossTimeframes
                 Case 108 'GRAPH_CYCLIC
                     Return False
@@ -562,35 +562,35 @@ Public Class CDrawRegressionChannel
 
         Try
             Select Case nPropId
-                Case 100 'GRAPH_LINESTYLE
+                Case enuTrendlineProp.enuLinePropStyle 'GRAPH_LINESTYLE
                     moSettings.lLineStyle = CInt(Value)
-                Case 101 'GRAPH_LINEWIDTH
+                Case enuTrendlineProp.enuLinePropWidth 'GRAPH_LINEWIDTH
                     moSettings.lLineWidth = CInt(Value)
-                Case 102 'GRAPH_PALETTE
+                Case enuTrendlineProp.enuLinePropColor 'GRAPH_PALETTE
                     moSettings.lColor = CInt(Value)
-                Case 103 'GRAPH_X1
+                Case enuTrendlineProp.enuLinePropDate1 'GRAPH_X1
                     ' Dates are converted to bar offsets; the value is ignored without a data
                     ' provider.
                     If Not moDP Is Nothing Then mfX1 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, CInt(moSettings.nPeriod), moSettings.nCompression)
-                Case 104 'GRAPH_X2
+                Case enuTrendlineProp.enuLinePropDate2 'GRAPH_X2
                     If Not moDP Is Nothing Then mfX2 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, CInt(moSettings.nPeriod), moSettings.nCompression)
-                Case 105 'GRAPH_Y1
+                Case enuTrendlineProp.enuLinePropPrice1 'GRAPH_Y1
                     mfY1 = CSng(Value)
-                Case 106 'GRAPH_Y2
+                Case enuTrendlineProp.enuLinePropPrice2 'GRAPH_Y2
                     mfY2 = CSng(Value)
-                Case 107 'GRAPH_TAG
+                Case enuTrendlineProp.enuLinePropTag 'GRAPH_TAG
                     moSettings.lTag = CInt(Value)
-                Case -9996       'type of graph
+                Case enuGraphProp.enuGraphType       'type of graph
                     moSettings.GraphType = CType(Value, enuGraphType)
-                Case -9999       'chart zone
+                Case enuGraphProp.enuGraphPropChartZone       'chart zone
                     moSettings.nChartZone = CType(Value, enuPCDChartZone)
-                Case -9998       'daily, weekly, etc
+                Case enuGraphProp.enuGraphPropDataPeriod       'daily, weekly, etc
                     moSettings.nPeriod = CType(Value, enuPeriodicity)
-                Case -9997       'number of Periodicity to skip
+                Case enuGraphProp.enuGraphPropDataCompression       'number of Periodicity to skip
                     moSettings.nCompression = CShort(Value)
-                Case -9993        'exchange (for trade period points)
+                Case enuGraphProp.enuGraphTPExchange        'exchange (for trade period points)
                     moSettings.sTPExchange = CStr(Value)
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     moSettings.bShowAcrossTimeframes = CBool(Value)
                     bSettingsChanged = True
                 Case Else

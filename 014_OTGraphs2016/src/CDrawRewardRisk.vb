@@ -111,40 +111,40 @@ Public Class CDrawRewardRisk
 
     Try
       Select Case nPropId
-        Case 100 'Line style
+        Case enuTrendlineProp.enuLinePropStyle 'Line style
           GetProperties = moSettings.lLineStyle
-        Case 101 'Line Width
+        Case enuTrendlineProp.enuLinePropWidth 'Line Width
           GetProperties = moSettings.lLineWidth
-        Case 102 'Color
+        Case enuTrendlineProp.enuLinePropColor 'Color
           GetProperties = moSettings.lColor
-        Case 107 'Tag
+        Case enuTrendlineProp.enuLinePropTag 'Tag
           GetProperties = moSettings.lTag
-        Case 103 'X1
+        Case enuTrendlineProp.enuLinePropDate1 'X1
           If moDP IsNot Nothing Then
             ' X values are returned as dates. Without a data pack the current time is returned.
             GetProperties = ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
           Else
             GetProperties = Now
           End If
-        Case 104 'X2
+        Case enuTrendlineProp.enuLinePropDate2 'X2
           If moDP IsNot Nothing Then
             GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
           Else
             GetProperties = Now
           End If
-        Case 105 'Y1
+        Case enuTrendlineProp.enuLinePropPrice1 'Y1
           GetProperties = mfY1
-        Case 106 'Y2
+        Case enuTrendlineProp.enuLinePropPrice2 'Y2
           GetProperties = mfY2
-        Case -9999 ' moPCD chartzone
+        Case CDrawSettingsBase.enuGraphPropID.enuChartZone ' moPCD chartzone
           GetProperties = moSettings.nChartZone
-        Case -9998 'Periodicity
+        Case CDrawSettingsBase.enuGraphPropID.enuPeriod 'Periodicity
           GetProperties = moSettings.nPeriod
-        Case -9997 'Compression
+        Case CDrawSettingsBase.enuGraphPropID.enuCompression 'Compression
           GetProperties = moSettings.nCompression
-        Case -9993 'Trade period exchange
+        Case CDrawSettingsBase.enuGraphPropID.enuTPExchange 'Trade period exchange
           GetProperties = moSettings.sTPExchange
-        Case -9992 'Show across timeframes
+        Case CDrawSettingsBase.enuGraphPropID.enuShowAcrossTimeframes 'Show across timeframes
           GetProperties = moSettings.bShowAcrossTimeframes
         Case 51 'Extended Lines
           GetProperties = moSettings.bExtendLines
@@ -186,30 +186,30 @@ Public Class CDrawRewardRisk
     Try
 
       Select Case nPropID
-        Case 100 'Line style
+        Case enuTrendlineProp.enuLinePropStyle 'Line style
           moSettings.lLineStyle = CInt(Value)
-        Case 101 'Line width
+        Case enuTrendlineProp.enuLinePropWidth 'Line width
           moSettings.lLineWidth = CInt(Value)
-        Case 102 'Color
+        Case enuTrendlineProp.enuLinePropColor 'Color
           moSettings.lColor = CInt(Value)
-        Case 107 'Tag
+        Case enuTrendlineProp.enuLinePropTag 'Tag
           moSettings.lTag = CInt(Value)
-        Case 103 'X1
+        Case enuTrendlineProp.enuLinePropDate1 'X1
           ' X values arrive as dates and are ignored without a data pack.
           If moDP IsNot Nothing Then mfX1 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
-        Case 104 'X2
+        Case enuTrendlineProp.enuLinePropDate2 'X2
           If moDP IsNot Nothing Then mfX2 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
-        Case 105 'Y1
+        Case enuTrendlineProp.enuLinePropPrice1 'Y1
           mfY1 = CSng(Value)
-        Case 106 'Y2
+        Case enuTrendlineProp.enuLinePropPrice2 'Y2
           mfY2 = CSng(Value)
-        Case -9999 ' moPCD.ChartZone
+        Case CDrawSettingsBase.enuGraphPropID.enuChartZone ' moPCD.ChartZone
           moSettings.nChartZone = CType(Value, enuPCDChartZone)
-        Case -9998 'Periodicity
+        Case CDrawSettingsBase.enuGraphPropID.enuPeriod 'Periodicity
           moSettings.nPeriod = CType(Value, enuPeriodicity)
-        Case -9997 'Compression
+        Case CDrawSettingsBase.enuGraphPropID.enuCompression 'Compression
           moSettings.nCompression = CShort(Value)
-        Case -9993 'Trade period exchange
+        Case CDrawSettingsBase.enuGraphPropID.enuTPExchange 'Trade period exchange
           moSettings.sTPExchange = CStr(Value)
         Case 51 'Extended Lines
           moSettings.bExtendLines = CBool(Value)
@@ -223,7 +223,7 @@ Public Class CDrawRewardRisk
           moSettings.nScaleType = CInt(Value)
         Case 12 'Forced scale type
           moSettings.nScaleType = CInt(Value)
-        Case -9992 'Show across timeframes
+        Case CDrawSettingsBase.enuGraphPropID.enuShowAcrossTimeframes 'Show across timeframes
           moSettings.bShowAcrossTimeframes = CBool(Value)
           bChanged = True
         Case Else

@@ -139,13 +139,13 @@ Public Class CDrawSineWave
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             Select Case nPropId
-                Case 100
+                Case enuTrendlineProp.enuLinePropStyle
                     Return moSettings.lLineStyle
-                Case 101
+                Case enuTrendlineProp.enuLinePropWidth
                     Return moSettings.lLineWidth
-                Case 102
+                Case enuTrendlineProp.enuLinePropColor
                     Return moSettings.lColor
-                Case 103
+                Case enuTrendlineProp.enuLinePropDate1
                     'X1 = X1 of last graph reference
                     If Not moDP Is Nothing Then
                         ' Bar positions are returned as dates in the line's timeframe. Without a
@@ -154,30 +154,30 @@ Public Class CDrawSineWave
                     Else
                         Return Now
                     End If
-                Case 104
+                Case enuTrendlineProp.enuLinePropDate2
                     If Not moDP Is Nothing Then
                         Return ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         Return Now
                     End If
-                Case 105
+                Case enuTrendlineProp.enuLinePropPrice1
                     Return mfY1
-                Case 106
+                Case enuTrendlineProp.enuLinePropPrice2
                     Return mfY2
-                Case 107
+                Case enuTrendlineProp.enuLinePropTag
                     Return moSettings.lTag
-                Case -9996
+                Case enuGraphProp.enuGraphType
                     'GraphType is now an inherited property from CDrawSettingsBase
                     Return moSettings.GraphType
-                Case -9999
+                Case enuGraphProp.enuGraphPropChartZone
                     Return moSettings.nChartZone
-                Case -9998
+                Case enuGraphProp.enuGraphPropDataPeriod
                     Return moSettings.nPeriod
-                Case -9997
+                Case enuGraphProp.enuGraphPropDataCompression
                     Return moSettings.nCompression
-                Case -9993
+                Case enuGraphProp.enuGraphTPExchange
                     Return moSettings.sTPExchange
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     Return moSettings.bShowAcrossTimeframes
                 Case Else
                     ' Unknown ids return 0. An exception returns Nothing.
@@ -604,40 +604,40 @@ Public Class CDrawSineWave
         Dim bRedraw As Boolean
         Try
             Select Case nPropId
-                Case 100
+                Case enuTrendlineProp.enuLinePropStyle
                     moSettings.lLineStyle = CInt(Value)
-                Case 101
+                Case enuTrendlineProp.enuLinePropWidth
                     moSettings.lLineWidth = CInt(Value)
-                Case 102
+                Case enuTrendlineProp.enuLinePropColor
                     moSettings.lColor = CInt(Value)
-                Case 103
+                Case enuTrendlineProp.enuLinePropDate1
                     ' Dates are ignored until a data provider is attached, since they cannot be
                     ' converted to bars without one.
                     If Not moDP Is Nothing Then
                         mfX1 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     End If
-                Case 104
+                Case enuTrendlineProp.enuLinePropDate2
                     If Not moDP Is Nothing Then
                         mfX2 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     End If
-                Case 105
+                Case enuTrendlineProp.enuLinePropPrice1
                     mfY1 = CSng(Value)
-                Case 106
+                Case enuTrendlineProp.enuLinePropPrice2
                     mfY2 = CSng(Value)
-                Case 107
+                Case enuTrendlineProp.enuLinePropTag
                     moSettings.lTag = CInt(Value)
-                Case -9996
+                Case enuGraphProp.enuGraphType
                     'GraphType is now an inherited property from CDrawSettingsBase
                     moSettings.GraphType = CType(Value, enuGraphType)
-                Case -9999
+                Case enuGraphProp.enuGraphPropChartZone
                     moSettings.nChartZone = CInt(Value)
-                Case -9998
+                Case enuGraphProp.enuGraphPropDataPeriod
                     moSettings.nPeriod = CInt(Value)
-                Case -9997
+                Case enuGraphProp.enuGraphPropDataCompression
                     moSettings.nCompression = Value
-                Case -9993
+                Case enuGraphProp.enuGraphTPExchange
                     moSettings.sTPExchange = Value
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     moSettings.bShowAcrossTimeframes = CBool(Value)
                     ' Only the across-timeframes switch asks the chart to redraw. Other property
                     ' changes wait for the caller.

@@ -64,20 +64,20 @@ Public Class CDrawText
     ' The line dialog's ids: 100 style, 101 width, 102 colour, -9992 shown on all timeframes.
     Public Overrides Function GetProperties(ByVal nPropId As Short) As Object
         Select Case nPropId
-            Case 100 : Return moSettings.lLineStyle
-            Case 101 : Return moSettings.lLineWidth
-            Case 102 : Return moSettings.lColor
-            Case -9992 : Return moSettings.bShowAcrossTimeframes
+            Case enuTrendlineProp.enuLinePropStyle : Return moSettings.lLineStyle
+            Case enuTrendlineProp.enuLinePropWidth : Return moSettings.lLineWidth
+            Case enuTrendlineProp.enuLinePropColor : Return moSettings.lColor
+            Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes : Return moSettings.bShowAcrossTimeframes
         End Select
         Return 0
     End Function
 
     Public Overrides Sub SetProperties(ByVal nPropId As Short, ByVal Value As Object)
         Select Case nPropId
-            Case 100 : moSettings.lLineStyle = CInt(Value)
-            Case 101 : moSettings.lLineWidth = CInt(Value)
-            Case 102 : moSettings.lColor = CInt(Value)
-            Case -9992 : moSettings.bShowAcrossTimeframes = Value
+            Case enuTrendlineProp.enuLinePropStyle : moSettings.lLineStyle = CInt(Value)
+            Case enuTrendlineProp.enuLinePropWidth : moSettings.lLineWidth = CInt(Value)
+            Case enuTrendlineProp.enuLinePropColor : moSettings.lColor = CInt(Value)
+            Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes : moSettings.bShowAcrossTimeframes = Value
         End Select
     End Sub
 

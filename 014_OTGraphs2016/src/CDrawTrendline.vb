@@ -94,16 +94,16 @@ Public Class CDrawTrendline
 
             Select Case nPropId
 
-                Case 100                ' get the line style that's stored in the graph's settings 
+                Case enuTrendlineProp.enuLinePropStyle                ' get the line style that's stored in the graph's settings 
                     GetProperties = moSettings.lLineStyle
 
-                Case 101                'get the line width that's stored in the graph's settings 
+                Case enuTrendlineProp.enuLinePropWidth                'get the line width that's stored in the graph's settings 
                     GetProperties = moSettings.lLineWidth
 
-                Case 102                'get the line color that's stored in the graph's settings 
+                Case enuTrendlineProp.enuLinePropColor                'get the line color that's stored in the graph's settings 
                     GetProperties = moSettings.lColor
 
-                Case 103                'get the upper-left corner point of the trend line, as a datetime value
+                Case enuTrendlineProp.enuLinePropDate1                'get the upper-left corner point of the trend line, as a datetime value
                     If moDP IsNot Nothing Then
                         GetProperties = ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
@@ -112,44 +112,44 @@ Public Class CDrawTrendline
                         GetProperties = Now
                     End If
 
-                Case 104                'get the lower-right corner point of the trend line, as a datetime value
+                Case enuTrendlineProp.enuLinePropDate2                'get the lower-right corner point of the trend line, as a datetime value
                     If moDP IsNot Nothing Then
                         GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         GetProperties = Now
                     End If
 
-                Case 105                'get the value of the upper-left corner of the trend line
+                Case enuTrendlineProp.enuLinePropPrice1                'get the value of the upper-left corner of the trend line
                     GetProperties = mfY1
 
-                Case 106                'get the value of the lower-right corner of the trend line
+                Case enuTrendlineProp.enuLinePropPrice2                'get the value of the lower-right corner of the trend line
                     GetProperties = mfY2
 
-                Case 107                'generic value
+                Case enuTrendlineProp.enuLinePropTag                'generic value
                     GetProperties = CType(moSettings.lTag, Object)
 
-                Case 108                'Does this graph have an alert associated with it?
+                Case enuTrendlineProp.enuLinePropAlert                'Does this graph have an alert associated with it?
                     GetProperties = CType(moSettings.bAlert, Object)
 
                 Case 109                'determines if the graph is enabled. Original purpose was to disable the line while leaving it on the chart
                     GetProperties = CType(moSettings.bEnabled, Object)
 
-                Case -9996              'get the type of graph this is
+                Case CDrawSettingsBase.enuGraphPropID.enuType              'get the type of graph this is
                     GetProperties = moSettings.GraphType
 
-                Case -9999              'get the chart zone that the graph is on (if drawn on a chart
+                Case CDrawSettingsBase.enuGraphPropID.enuChartZone              'get the chart zone that the graph is on (if drawn on a chart
                     GetProperties = moSettings.nChartZone
 
-                Case -9998              'get the periodicty that's associated with the graph
+                Case CDrawSettingsBase.enuGraphPropID.enuPeriod              'get the periodicty that's associated with the graph
                     GetProperties = moSettings.nPeriod
 
-                Case -9997              'get the compression that's associated with the graph
+                Case CDrawSettingsBase.enuGraphPropID.enuCompression              'get the compression that's associated with the graph
                     GetProperties = moSettings.nCompression
 
-                Case -9993              'get the exchange
+                Case CDrawSettingsBase.enuGraphPropID.enuTPExchange              'get the exchange
                     GetProperties = moSettings.sTPExchange
 
-                Case -9992              'get the showacrosstimeframes setting
+                Case CDrawSettingsBase.enuGraphPropID.enuShowAcrossTimeframes              'get the showacrosstimeframes setting
                     GetProperties = CType(moSettings.bShowAcrossTimeframes, Object)
 
                 Case Else
@@ -175,53 +175,53 @@ Public Class CDrawTrendline
 
             Select Case nPropID
 
-                Case 100                'set the line style that's saved in the graph's settings
+                Case enuTrendlineProp.enuLinePropStyle                'set the line style that's saved in the graph's settings
                     moSettings.lLineStyle = CType(Value, Int32)
 
-                Case 101                'set the line width
+                Case enuTrendlineProp.enuLinePropWidth                'set the line width
                     moSettings.lLineWidth = CType(Value, Int32)
 
-                Case 102                'set the line color
+                Case enuTrendlineProp.enuLinePropColor                'set the line color
                     moSettings.lColor = CType(Value, Int32)
 
-                Case 103                'set the first point of the trend line from a datetime value
+                Case enuTrendlineProp.enuLinePropDate1                'set the first point of the trend line from a datetime value
                     ' Without a data provider the date is ignored and mfX1 is left unchanged.
                     If moDP IsNot Nothing Then mfX1 = ConvertDateToTBO(CType(Value, DateTime), moDP, moSettings.bShowAcrossTimeframes, CInt(moSettings.nPeriod), moSettings.nCompression)
 
-                Case 104                'set the second point of the trend line from a datetime value
+                Case enuTrendlineProp.enuLinePropDate2                'set the second point of the trend line from a datetime value
                     If moDP IsNot Nothing Then mfX2 = ConvertDateToTBO(CType(Value, DateTime), moDP, moSettings.bShowAcrossTimeframes, CInt(moSettings.nPeriod), moSettings.nCompression)
 
-                Case 105
+                Case enuTrendlineProp.enuLinePropPrice1
                     mfY1 = CType(Value, Single)
 
-                Case 106
+                Case enuTrendlineProp.enuLinePropPrice2
                     mfY2 = CType(Value, Single)
 
-                Case 107
+                Case enuTrendlineProp.enuLinePropTag
                     moSettings.lTag = CType(Value, Int32)
 
-                Case 108
+                Case enuTrendlineProp.enuLinePropAlert
                     moSettings.bAlert = CType(Value, Boolean) : bCallChange = True
 
-                Case -9992
+                Case CDrawSettingsBase.enuGraphPropID.enuShowAcrossTimeframes
                     moSettings.bShowAcrossTimeframes = CType(Value, Boolean) : bCallChange = True
 
                 Case 109
                     moSettings.bEnabled = CType(Value, Boolean)
 
-                Case -9996              'set the type of graph this is
+                Case CDrawSettingsBase.enuGraphPropID.enuType              'set the type of graph this is
                     moSettings.GraphType = CType(Value, DrasaDex.enuGraphType)
 
-                Case -9999              'set the chart zone
+                Case CDrawSettingsBase.enuGraphPropID.enuChartZone              'set the chart zone
                     moSettings.nChartZone = CType(Value, Byte)
 
-                Case -9998              'set the periodicity associated with the graph
+                Case CDrawSettingsBase.enuGraphPropID.enuPeriod              'set the periodicity associated with the graph
                     moSettings.nPeriod = CType(Value, DrasaDex.enuPeriodicity)
 
-                Case -9997              'set the compression associated with the graph
+                Case CDrawSettingsBase.enuGraphPropID.enuCompression              'set the compression associated with the graph
                     moSettings.nCompression = CType(Value, Short)
 
-                Case -9993              'set the exchange
+                Case CDrawSettingsBase.enuGraphPropID.enuTPExchange              'set the exchange
                     moSettings.sTPExchange = CType(Value, String)
 
             End Select

@@ -106,13 +106,13 @@ Public Class CDrawVLine
 
         Try
             Select Case nPropId
-                Case 100
+                Case enuTrendlineProp.enuLinePropStyle
                     GetProperties = moSettings.lLineStyle
-                Case 101
+                Case enuTrendlineProp.enuLinePropWidth
                     GetProperties = moSettings.lLineWidth
-                Case 102
+                Case enuTrendlineProp.enuLinePropColor
                     GetProperties = moSettings.lColor
-                Case 103
+                Case enuTrendlineProp.enuLinePropDate1
                     ' IDs 103 and 104 both give the single X as a date; with no provider the
                     ' current time is returned.
                     If Not moDP Is Nothing Then
@@ -120,37 +120,37 @@ Public Class CDrawVLine
                     Else
                         GetProperties = Now
                     End If
-                Case 104
+                Case enuTrendlineProp.enuLinePropDate2
                     If Not moDP Is Nothing Then
                         GetProperties = ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         GetProperties = Now
                     End If
-                Case 105
+                Case enuTrendlineProp.enuLinePropPrice1
                     'non ancora abilitato
                     GetProperties = mfY1
-                Case 106
+                Case enuTrendlineProp.enuLinePropPrice2
                     'non ancora abilitato
                     GetProperties = mfY1
-                Case 107
+                Case enuTrendlineProp.enuLinePropTag
                     GetProperties = moSettings.lTag
 
-                Case -9996
+                Case enuGraphProp.enuGraphType
                     GetProperties = moSettings.GraphType
 
-                Case -9999
+                Case enuGraphProp.enuGraphPropChartZone
                     GetProperties = moSettings.nChartZone
 
-                Case -9998
+                Case enuGraphProp.enuGraphPropDataPeriod
                     GetProperties = moSettings.nPeriod
 
-                Case -9997
+                Case enuGraphProp.enuGraphPropDataCompression
                     GetProperties = moSettings.nCompression
 
-                Case -9993
+                Case enuGraphProp.enuGraphTPExchange
                     GetProperties = moSettings.sTPExchange
 
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     GetProperties = moSettings.bShowAcrossTimeframes
 
                 Case 108
@@ -443,45 +443,45 @@ Public Class CDrawVLine
             Dim bChanged As Boolean
 
             Select Case nPropId
-                Case 100
+                Case enuTrendlineProp.enuLinePropStyle
                     moSettings.lLineStyle = CInt(Value)
-                Case 101
+                Case enuTrendlineProp.enuLinePropWidth
                     moSettings.lLineWidth = CInt(Value)
-                Case 102
+                Case enuTrendlineProp.enuLinePropColor
                     moSettings.lColor = CInt(Value)
-                Case 103
+                Case enuTrendlineProp.enuLinePropDate1
                     'set X 1
                     If Not moDP Is Nothing Then
                         ' With no data provider the date is ignored and X stays as it was.
                         mfX1 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     End If
-                Case 104
+                Case enuTrendlineProp.enuLinePropDate2
                     'set X 2
-                Case 105
+                Case enuTrendlineProp.enuLinePropPrice1
                     'TBO Set Y 1
                     mfY1 = Value
-                Case 106
+                Case enuTrendlineProp.enuLinePropPrice2
                     'TBO Set Y 2
                     'not ye implemented
-                Case 107
+                Case enuTrendlineProp.enuLinePropTag
                     moSettings.lTag = CInt(Value)
 
-                Case -9996
+                Case enuGraphProp.enuGraphType
                     moSettings.GraphType = Value
 
-                Case -9999
+                Case enuGraphProp.enuGraphPropChartZone
                     moSettings.nChartZone = Value
 
-                Case -9998
+                Case enuGraphProp.enuGraphPropDataPeriod
                     moSettings.nPeriod = Value
 
-                Case -9997
+                Case enuGraphProp.enuGraphPropDataCompression
                     moSettings.nCompression = Value
 
-                Case -9993
+                Case enuGraphProp.enuGraphTPExchange
                     moSettings.sTPExchange = Value
 
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     moSettings.bShowAcrossTimeframes = Value
                     bChanged = True
 
