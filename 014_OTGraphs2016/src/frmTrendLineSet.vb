@@ -115,15 +115,15 @@ Friend Class frmTrendLineSet
             lblSlash.Visible = False
             lblDivisor.Visible = False
         Else
-            txtColor.BackColor = System.Drawing.ColorTranslator.FromOle(CInt(moGraph.GetProperties(102)) And &HFFFFFF)
-            cboStyle.SelectedIndex = moGraph.GetProperties(100)
-            UdLineWidth.Value = CDec(moGraph.GetProperties(101))
+            txtColor.BackColor = System.Drawing.ColorTranslator.FromOle(CInt(moGraph.GetProperties(enuTrendlineProp.enuLinePropColor)) And &HFFFFFF)
+            cboStyle.SelectedIndex = moGraph.GetProperties(enuTrendlineProp.enuLinePropStyle)
+            UdLineWidth.Value = CDec(moGraph.GetProperties(enuTrendlineProp.enuLinePropWidth))
             lblSlash.Visible = moGraph.Type = enuGraphType.enuGraphTypeRewardRisk
             lblDivisor.Visible = moGraph.Type = enuGraphType.enuGraphTypeRewardRisk
         End If
 
         ' Property -9992 holds whether the line is shown on all timeframes, for every type.
-        chkShowAccrossTimeframes.CheckState = IIf(CBool(moGraph.GetProperties(-9992)), CheckState.Checked, CheckState.Unchecked)
+        chkShowAccrossTimeframes.CheckState = IIf(CBool(moGraph.GetProperties(enuGraphProp.enuGraphPropShowAcrossAllTimeframes)), CheckState.Checked, CheckState.Unchecked)
 
         Select Case moGraph.Type
 
@@ -178,7 +178,7 @@ Friend Class frmTrendLineSet
                 Me.Height = (Me.Top + fraEights.Top) + 10
                 chkAlert.Visible = True
                 chkAlert.Enabled = True
-                chkAlert.CheckState = IIf(CBool(moGraph.GetProperties(108)), CheckState.Checked, CheckState.Unchecked)
+                chkAlert.CheckState = IIf(CBool(moGraph.GetProperties(enuTrendlineProp.enuLinePropAlert)), CheckState.Checked, CheckState.Unchecked)
 
             Case DrasaDex.enuGraphType.enuGraphTypeArrow, DrasaDex.enuGraphType.enuGraphTypeInsideRange, DrasaDex.enuGraphType.enuGraphTypeOutsideRange, DrasaDex.enuGraphType.enuGraphTypeTarget, DrasaDex.enuGraphType.enuGraphTypeRectangle, DrasaDex.enuGraphType.enuGraphTypeRegressionChannel, DrasaDex.enuGraphType.enuGraphTypeGannFan, DrasaDex.enuGraphType.enuGraphTypePitchfork, DrasaDex.enuGraphType.enuGraphTypeFibonacciArc, DrasaDex.enuGraphType.enuGraphTypeEllipse, DrasaDex.enuGraphType.enuGraphTypeArc, DrasaDex.enuGraphType.enuGraphTypeFibonacciExt, DrasaDex.enuGraphType.enuGraphTypeCycleLines, DrasaDex.enuGraphType.enuGraphTypeParallelLines, DrasaDex.enuGraphType.enuGraphTypeVLine, DrasaDex.enuGraphType.enuGraphTypeTironeLevels, DrasaDex.enuGraphType.enuGraphTypeSineWave
                 lblDivideBy.Visible = False
@@ -340,7 +340,7 @@ Friend Class frmTrendLineSet
                     oGraph = New CDrawTrendline
                     ' Several types share CDrawTrendline, so the edited type is set on the fresh
                     ' object before its settings are stored as the default.
-                    oGraph.SetProperties(-9996, moGraph.Type)
+                    oGraph.SetProperties(enuGraphProp.enuGraphType, moGraph.Type)
 
                 Case DrasaDex.enuGraphType.enuGraphTypeHLine
                     oGraph = New CDrawAlert
@@ -349,7 +349,7 @@ Friend Class frmTrendLineSet
                     oGraph = New CDrawEights
                     ' CDrawEights serves both eighths and square root, so the edited type is
                     ' copied the same way.
-                    oGraph.SetProperties(57, moGraph.Type)
+                    oGraph.SetProperties(CDrawEights.enuEightsProp.enuEightsPropSubtype, moGraph.Type)
 
                 Case DrasaDex.enuGraphType.enuGraphTypeRewardRisk
                     oGraph = New CDrawRewardRisk
@@ -453,9 +453,9 @@ Friend Class frmTrendLineSet
             oGraph.SetProperties(1, CShort(UdLineWidth.Value))
             oGraph.SetProperties(2, System.Drawing.ColorTranslator.ToOle(txtColor.BackColor) Or &HFF000000)
         Else
-            oGraph.SetProperties(100, cboStyle.SelectedIndex)
-            oGraph.SetProperties(101, CShort(UdLineWidth.Value))
-            oGraph.SetProperties(102, System.Drawing.ColorTranslator.ToOle(txtColor.BackColor) Or &HFF000000)
+            oGraph.SetProperties(enuTrendlineProp.enuLinePropStyle, cboStyle.SelectedIndex)
+            oGraph.SetProperties(enuTrendlineProp.enuLinePropWidth, CShort(UdLineWidth.Value))
+            oGraph.SetProperties(enuTrendlineProp.enuLinePropColor, System.Drawing.ColorTranslator.ToOle(txtColor.BackColor) Or &HFF000000)
         End If
 
         Select Case oGraph.Type
@@ -463,7 +463,7 @@ Friend Class frmTrendLineSet
                 If oGraph.Type = enuGraphType.enuGraphTypeEights Then
                     ' CheckInput has already limited this text to 1 to 16 for eighths.
                     oGraph.SetProperties(50, CShort(txtDivideBy.Text))
-                    oGraph.SetProperties(108, CBool(chkAlert.CheckState))
+                    oGraph.SetProperties(enuTrendlineProp.enuLinePropAlert, CBool(chkAlert.CheckState))
                 Else
                     If oGraph.Type = enuGraphType.enuGraphTypeRewardRisk Then
                         ' The reward/risk ratio is stored as a Single in property 1. This is the
@@ -486,12 +486,12 @@ Friend Class frmTrendLineSet
                 oGraph.SetProperties(53, CShort(txtNumExtendBars.Text))
 
             Case DrasaDex.enuGraphType.enuGraphTypeSegment, DrasaDex.enuGraphType.enuGraphTypeReturnLine, DrasaDex.enuGraphType.enuGraphTypeBranchLine
-                oGraph.SetProperties(108, CBool(chkAlert.CheckState))
+                oGraph.SetProperties(enuTrendlineProp.enuLinePropAlert, CBool(chkAlert.CheckState))
         End Select
 
         ' CBool of a CheckState is False only for Unchecked. Checked (1) and Indeterminate (2)
         ' both give True.
-        oGraph.SetProperties(-9992, CBool(chkShowAccrossTimeframes.CheckState))
+        oGraph.SetProperties(enuGraphProp.enuGraphPropShowAcrossAllTimeframes, CBool(chkShowAccrossTimeframes.CheckState))
 
     End Sub
 
