@@ -700,8 +700,8 @@ Public Class CDrawArrow
         moPCD.DrawScale = 0
 
         'DRAW VIA DEV COORDS
-        moPCD.Line(22, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, HighLightColor(moPCD.BackColor))
-        moPCD.Line(22, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, HighLightColor(moPCD.BackColor))
 
         'restore picturebox settings
         moPCD.LineStyle = nLineStyleBack

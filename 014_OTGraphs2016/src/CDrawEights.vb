@@ -728,11 +728,11 @@ Imports OTUtility2016
         moPCD.DrawScale = 0
         nColor = modGraphUtils.HighLightColor(moPCD.BackColor)
         ' Each mark spans 6 pixels centred on its point.
-        moPCD.Line(22, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, nColor) 'Draw first
-        moPCD.Line(22, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, nColor) 'Draw Second
+        moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, nColor) 'Draw first
+        moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, nColor) 'Draw Second
         If Not moSettings.bExtendLines Then
-            moPCD.Line(22, fXWidth - 3, fY1 - 3, fXWidth + 3, fY1 + 3, nColor) 'Draw Second
-            moPCD.Line(22, fXWidth - 3, fY2 - 3, fXWidth + 3, fY2 + 3, nColor) 'Draw Second
+            moPCD.Line(enuLineFlags.B, fXWidth - 3, fY1 - 3, fXWidth + 3, fY1 + 3, nColor) 'Draw Second
+            moPCD.Line(enuLineFlags.B, fXWidth - 3, fY2 - 3, fXWidth + 3, fY2 + 3, nColor) 'Draw Second
         End If
 
 

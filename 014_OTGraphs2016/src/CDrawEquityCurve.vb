@@ -542,7 +542,7 @@ Public Class CDrawEquityCurve
 
         ' The box spans 3 device units on each side of the point, and its colour is taken from the
         ' background.
-        moPicture.Line(22, _
+        moPicture.Line(enuLineFlags.B, _
                        fDevX - 3, fDevY - 3, fDevX + 3, fDevY + 3, _
                        HighLightColor(moPicture.BackColor))
         moPicture.LineStyle = nOldLineStyle

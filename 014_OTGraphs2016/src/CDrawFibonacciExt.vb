@@ -802,11 +802,11 @@ Imports DrasaDex
         ' the background color. Style, width and draw mode are put back afterwards.
         moPCD.DrawScale = 0
 
-        moPCD.Line(22, nX1 - 3, nY1 - 3, _
+        moPCD.Line(enuLineFlags.B, nX1 - 3, nY1 - 3, _
            nX1 + 3, nY1 + 3, HighLightColor(moPCD.BackColor))
-        moPCD.Line(22, nX2 - 3, nY2 - 3, _
+        moPCD.Line(enuLineFlags.B, nX2 - 3, nY2 - 3, _
            nX2 + 3, nY2 + 3, HighLightColor(moPCD.BackColor))
-        moPCD.Line(22, nX3 - 3, nY3 - 3, _
+        moPCD.Line(enuLineFlags.B, nX3 - 3, nY3 - 3, _
            nX3 + 3, nY3 + 3, HighLightColor(moPCD.BackColor))
 
         moPCD.LineStyle = nPrevLineStyle

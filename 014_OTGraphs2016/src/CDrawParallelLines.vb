@@ -616,11 +616,11 @@ Public Class CDrawParallelLines
         ' While the spacing is being dragged, the markers sit on the ends of the offset line
         ' instead of the base line.
         If mnSelect = enuSelect.enuSelectDistance Then
-            moPCD.Line(22, fX1 - 3, fY1 + fDistance - 3, fX1 + 3, fY1 + fDistance + 3, HighLightColor(moPCD.BackColor))
-            moPCD.Line(22, fX2 - 3, fY2 + fDistance - 3, fX2 + 3, fY2 + fDistance + 3, HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 + fDistance - 3, fX1 + 3, fY1 + fDistance + 3, HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 + fDistance - 3, fX2 + 3, fY2 + fDistance + 3, HighLightColor(moPCD.BackColor))
         Else
-            moPCD.Line(22, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, HighLightColor(moPCD.BackColor))
-            moPCD.Line(22, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, HighLightColor(moPCD.BackColor))
         End If
 
         ' Style, width and mode are restored so that later drawing on the shared picture is

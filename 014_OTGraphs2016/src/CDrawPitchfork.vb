@@ -796,15 +796,15 @@ Public Class CDrawPitchfork
         moPCD.DrawScale = 0
 
         'draw boxes at the endpoints
-        moPCD.Line(22, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, HighLightColor(moPCD.BackColor))
         ' Before editing, the boxes mark point 1 and the midpoint. While editing, they mark all
         ' three points.
         If Not mbEditing Then
             'only draw center point if user has not yet defined line -- ie. not in edit mode
-            moPCD.Line(22, fX - 3, fY - 3, fX + 3, fY + 3, HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, fX - 3, fY - 3, fX + 3, fY + 3, HighLightColor(moPCD.BackColor))
         Else
-            moPCD.Line(22, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, HighLightColor(moPCD.BackColor))
-            moPCD.Line(22, fX3 - 3, fY3 - 3, fX3 + 3, fY3 + 3, HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, fX3 - 3, fY3 - 3, fX3 + 3, fY3 + 3, HighLightColor(moPCD.BackColor))
         End If
         moPCD.LineStyle = nOldStyle
         moPCD.LineWidth = nOldWidth

@@ -1181,11 +1181,11 @@ Public Class CDrawRewardRisk
     End If
 
     nMouseIn = HighLightColor(moPCD.BackColor) ' make it visible against the turning-on-dots
-    moPCD.Line(22, fXN - 3, fYN - 3, fXN + 3, fYN + 3, nMouseIn)
-    moPCD.Line(22, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, nMouseIn)
-    moPCD.Line(22, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, nMouseIn)
+    moPCD.Line(enuLineFlags.B, fXN - 3, fYN - 3, fXN + 3, fYN + 3, nMouseIn)
+    moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, nMouseIn)
+    moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, nMouseIn)
     If Not moSettings.bExtendLines Then
-      moPCD.Line(22, fWidthR - 3, fY1 - 3, fWidthR + 3, fY1 + 3, nMouseIn)
+      moPCD.Line(enuLineFlags.B, fWidthR - 3, fY1 - 3, fWidthR + 3, fY1 + 3, nMouseIn)
     End If
 
     ' Restore the old drawmode

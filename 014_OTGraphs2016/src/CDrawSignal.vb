@@ -608,9 +608,9 @@ Public Class CDrawSignal
         lColor = HighLightColor(moPCD.BackColor)
         moPCD.ForeColor = lColor
         moPCD.DrawScale = 0
-        moPCD.Line(22, mfDevX1 - 3, mfDevY1 - 3, mfDevX1 + 3, mfDevY1 + 3, lColor)
-        moPCD.Line(22, mfDevX2 - 3, mfDevY2 - 3, mfDevX2 + 3, mfDevY2 + 3, lColor)
-        moPCD.Line(22, mfDevX3 - 3, mfDevY3 - 3, mfDevX3 + 3, mfDevY3 + 3, lColor)
+        moPCD.Line(enuLineFlags.B, mfDevX1 - 3, mfDevY1 - 3, mfDevX1 + 3, mfDevY1 + 3, lColor)
+        moPCD.Line(enuLineFlags.B, mfDevX2 - 3, mfDevY2 - 3, mfDevX2 + 3, mfDevY2 + 3, lColor)
+        moPCD.Line(enuLineFlags.B, mfDevX3 - 3, mfDevY3 - 3, mfDevX3 + 3, mfDevY3 + 3, lColor)
 
         moPCD.LineStyle = nOldLineStyle
         moPCD.LineWidth = nOldLineWidth

@@ -766,18 +766,18 @@ Public Class CDrawSineWave
         moPCD.ForeColor = moSettings.lColor
         moPCD.DrawScale = 0
         'selection dots are circles (elliptical type) instead of boxes
-        moPCD.Line(22, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, HighLightColor(moPCD.BackColor))
-        moPCD.Line(22, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, HighLightColor(moPCD.BackColor))
         ' fMin holds the chord's mid x and fMax the chord's y at that x. The handles are placed
         ' there.
         fMin = (fX1 + fX2) / 2
         fMax = fY1 + (fMin - fX1) * (fY2 - fY1) / (fX2 - fX1)
         ' Amplitude handles sit at amplitude times half the ends' vertical span above and below
         ' the chord midpoint. DoSelection tests the same offsets.
-        moPCD.Line(22, fMin - 3, fMax + moSettings.fAmplitude * (fY2 - fY1) / 2 - 3, fMin + 3, fMax + moSettings.fAmplitude * (fY2 - fY1) / 2 + 3, HighLightColor(moPCD.BackColor))
-        moPCD.Line(22, fMin - 3, fMax - moSettings.fAmplitude * (fY2 - fY1) / 2 - 3, fMin + 3, fMax - moSettings.fAmplitude * (fY2 - fY1) / 2 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fMin - 3, fMax + moSettings.fAmplitude * (fY2 - fY1) / 2 - 3, fMin + 3, fMax + moSettings.fAmplitude * (fY2 - fY1) / 2 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fMin - 3, fMax - moSettings.fAmplitude * (fY2 - fY1) / 2 - 3, fMin + 3, fMax - moSettings.fAmplitude * (fY2 - fY1) / 2 + 3, HighLightColor(moPCD.BackColor))
         ' Centre handle on the chord. Grabbing it selects frequency.
-        moPCD.Line(22, fMin - 3, fMax - 3, fMin + 3, fMax + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fMin - 3, fMax - 3, fMin + 3, fMax + 3, HighLightColor(moPCD.BackColor))
 
         'restore current settings
         moPCD.LineStyle = eLineStyle

@@ -891,11 +891,11 @@ Public Class CDrawTrendline
         ' The boxes are drawn in device pixels, 3 pixels either side of each endpoint.
         moPCD.DrawScale = 0
 
-        moPCD.Line(22S, (Curr_X1 - 3), (Curr_Y1 - 3), (Curr_X1 + 3), (Curr_Y1 + 3), HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, (Curr_X1 - 3), (Curr_Y1 - 3), (Curr_X1 + 3), (Curr_Y1 + 3), HighLightColor(moPCD.BackColor))
         ' A dashed horizontal line gets a box only on its first point, because its second point is
         ' pinned to the plot edge.
         If moSettings.GraphType <> enuGraphType.enuGraphTypeDashedHLine Then _
-            moPCD.Line(22S, (Curr_X2 - 3), (Curr_Y2 - 3), (Curr_X2 + 3), (Curr_Y2 + 3), HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, (Curr_X2 - 3), (Curr_Y2 - 3), (Curr_X2 + 3), (Curr_Y2 + 3), HighLightColor(moPCD.BackColor))
 
         moPCD.LineStyle = nDrawStyle
         moPCD.LineWidth = nDrawWidth

@@ -605,7 +605,7 @@ Public Class CDrawVLine
 
         ' The box spans 3 device units each side of the anchor, the same area DoSelection treats
         ' as the handle.
-        moPCD.Line(22, fXDev - 3, fYDev - 3, fXDev + 3, fYDev + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fXDev - 3, fYDev - 3, fXDev + 3, fYDev + 3, HighLightColor(moPCD.BackColor))
         moPCD.LineStyle = ls
         moPCD.LineWidth = lw
         moPCD.DrawMode = dm
