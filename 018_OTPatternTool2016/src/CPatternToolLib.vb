@@ -10,7 +10,7 @@ Public Class CPatternToolLib
 
     Public Sub InitError(ByVal sLogFileName As String)
 
-        Dim sFGEUnmanagedStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         ' The When filter runs before the stack unwinds, the only point where GetExceptionPointers
         ' still describes the fault. If the filter returns False, the exception reaches the caller
@@ -19,10 +19,10 @@ Public Class CPatternToolLib
 
             Call DrasaDex.modOTError.InitError(OTUtility2016.modAppUtils.AppPath(), sLogFileName)
 
-        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sFGEUnmanagedStack)
+        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine _
-                & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sFGEUnmanagedStack, False)
+                & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -30,17 +30,17 @@ Public Class CPatternToolLib
 
     Public Function ErrorOccurred() As Boolean
 
-        Dim sFGEUnmanagedStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
             ' If this throws and the error is logged, the function returns its default, False.
             ErrorOccurred = DrasaDex.modOTError.ErrorOccurred()
 
-        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sFGEUnmanagedStack)
+        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine _
-                & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sFGEUnmanagedStack, False)
+                & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -48,17 +48,17 @@ Public Class CPatternToolLib
 
     Public Sub TestErrorHandling(ByVal bErrorHasBeenSolved As Boolean)
 
-        Dim sFGEUnmanagedStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
             ' Raises -1 when bErrorHasBeenSolved is True, otherwise -2.
             Call Err.Raise(CInt(IIf(bErrorHasBeenSolved, -1, -2)), "CPatternToolLib.TestErrorHandling", "Testing error handling")
 
-        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sFGEUnmanagedStack)
+        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine _
-                & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sFGEUnmanagedStack, False)
+                & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
         End Try
 
