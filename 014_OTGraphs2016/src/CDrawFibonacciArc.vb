@@ -729,13 +729,13 @@ End Function
 
 Public Overrides Function DoSettings(ByVal oParent As Object) As Boolean
    Dim sNativeInfo As String = String.Empty
-   Dim fTempSet As frmTrendLineSet
+   Dim frmSettings As frmTrendLineSet
    Try
-      fTempSet = New frmTrendLineSet
-      Call fTempSet.Initialize(Me, moPCD)
-      fTempSet.Text = TL("Fibonacci Arc Study Settings")
-      fTempSet.ShowDialog()
-      DoSettings = fTempSet.SettingsChanged
+      frmSettings = New frmTrendLineSet
+      Call frmSettings.Initialize(Me, moPCD)
+      frmSettings.Text = TL("Fibonacci Arc Study Settings")
+      frmSettings.ShowDialog()
+      DoSettings = frmSettings.SettingsChanged
    Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
       Call modOTError.LogError(ex, Err.Number, Err.Description, _
                                ex.StackTrace & ControlChars.CrLf & _

@@ -1256,7 +1256,7 @@ Public Class CDrawFibonacciRetracements
         Dim fTW As Single
         Dim nLine As Short
 
-        Dim sXX As String
+        Dim sDebugInfo As String
 
         Try
             DoSelection = enuSelect.enuSelectNone
@@ -1355,8 +1355,8 @@ Public Class CDrawFibonacciRetracements
             End If
 
         Catch ex As Exception
-            sXX = "Label: " & nLine & "    NumLines: " & moSettings.nDivideBy & "; " & mlScale & "; " & dh & "; " & dx & "; " & d & "; " & mfX1 & "; " & mfX2 & fX1 & "; " & fX2 & "; " & fY & "; " & mfY1 & "; " & mfY2 & "; " & fY1 & "; " & fY2 & "; " & fX3 & "; " & fTLen & "; " & fLen
-            DrasaDex.modOTError.Log(sXX)
+            sDebugInfo = "Label: " & nLine & "    NumLines: " & moSettings.nDivideBy & "; " & mlScale & "; " & dh & "; " & dx & "; " & d & "; " & mfX1 & "; " & mfX2 & fX1 & "; " & fX2 & "; " & fY & "; " & mfY1 & "; " & mfY2 & "; " & fY1 & "; " & fY2 & "; " & fX3 & "; " & fTLen & "; " & fLen
+            DrasaDex.modOTError.Log(sDebugInfo)
             Throw ex
         End Try
 

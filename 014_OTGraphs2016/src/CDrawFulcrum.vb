@@ -89,7 +89,7 @@ Public Class CDrawFulcrum
 
     Public Overrides ReadOnly Property Name() As String
         Get
-            Dim sRV As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
 
@@ -101,18 +101,18 @@ Public Class CDrawFulcrum
 
 
             Catch ex As Exception When FilterNativeException( _
-                    Marshal.GetExceptionPointers, sRV)
+                    Marshal.GetExceptionPointers, sNativeExceptionInfo)
                 LogError(ex, Err.Number, Err.Description, _
                     ex.StackTrace & vbNewLine & _
                     vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                    vbNewLine & sRV, )
+                    vbNewLine & sNativeExceptionInfo, )
             End Try
 
         End Get
     End Property
 
     Public Overrides Function GetProperties(nPropId As Short) As Object
-        Dim sRV As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -232,17 +232,17 @@ Public Class CDrawFulcrum
             End Select
 
         Catch ex As Exception When FilterNativeException( _
-                Marshal.GetExceptionPointers, sRV)
+                Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                vbNewLine & sRV, )
+                vbNewLine & sNativeExceptionInfo, )
         End Try
 
     End Function
 
     Public Overrides Sub SetProperties(nPropID As Short, Value As Object)
-        Dim sRV As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -372,69 +372,69 @@ Public Class CDrawFulcrum
             End If
 
         Catch ex As Exception When FilterNativeException( _
-                Marshal.GetExceptionPointers, sRV)
+                Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                vbNewLine & sRV, )
+                vbNewLine & sNativeExceptionInfo, )
         End Try
     End Sub
 
     Public Overrides Function GetTag() As Object
-        Dim sRV As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
             GetTag = moSettings.lTag
 
         Catch ex As Exception When FilterNativeException( _
-                Marshal.GetExceptionPointers, sRV)
+                Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                vbNewLine & sRV, )
+                vbNewLine & sNativeExceptionInfo, )
         End Try
 
     End Function
 
     Public Overrides Sub SetTag(Value As Object)
-        Dim sRV As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
             moSettings.lTag = Value
 
         Catch ex As Exception When FilterNativeException( _
-                Marshal.GetExceptionPointers, sRV)
+                Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                vbNewLine & sRV, )
+                vbNewLine & sNativeExceptionInfo, )
         End Try
 
     End Sub
 
     Public Overrides ReadOnly Property Type() As enuGraphType
         Get
-            Dim sRV As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
 
                 Return moSettings.GraphType
 
             Catch ex As Exception When FilterNativeException( _
-                    Marshal.GetExceptionPointers, sRV)
+                    Marshal.GetExceptionPointers, sNativeExceptionInfo)
                 LogError(ex, Err.Number, Err.Description, _
                     ex.StackTrace & vbNewLine & _
                     vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                    vbNewLine & sRV, )
+                    vbNewLine & sNativeExceptionInfo, )
             End Try
         End Get
     End Property
 
     Public Overrides Property Selected() As Boolean
         Get
-            Dim sRV As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
 
@@ -443,11 +443,11 @@ Public Class CDrawFulcrum
                 Selected = (mnSelect <> enuSelect.enuSelectNone)
 
             Catch ex As Exception When FilterNativeException( _
-                    Marshal.GetExceptionPointers, sRV)
+                    Marshal.GetExceptionPointers, sNativeExceptionInfo)
                 LogError(ex, Err.Number, Err.Description, _
                     ex.StackTrace & vbNewLine & _
                     vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                    vbNewLine & sRV, )
+                    vbNewLine & sNativeExceptionInfo, )
             End Try
         End Get
         Set(ByVal Value As Boolean)
@@ -462,7 +462,7 @@ Public Class CDrawFulcrum
     End Property
 
     Public Overrides Function GetSettings() As Byte()
-        Dim sRV As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -490,17 +490,17 @@ Public Class CDrawFulcrum
             GetSettings = moSettings.WriteToBinary
 
         Catch ex As Exception When FilterNativeException( _
-                Marshal.GetExceptionPointers, sRV)
+                Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                vbNewLine & sRV, )
+                vbNewLine & sNativeExceptionInfo, )
         End Try
 
     End Function
 
     Public Overrides Sub SetSettings(Value() As Byte)
-        Dim sRV As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -522,18 +522,18 @@ Public Class CDrawFulcrum
             End If
 
         Catch ex As Exception When FilterNativeException( _
-                Marshal.GetExceptionPointers, sRV)
+                Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                vbNewLine & sRV, )
+                vbNewLine & sNativeExceptionInfo, )
         End Try
 
     End Sub
 
     Public Overrides ReadOnly Property IsEmpty() As Boolean
         Get
-            Dim sRV As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
 
@@ -546,18 +546,18 @@ Public Class CDrawFulcrum
                     ((mfX1 = mfX2) And (mfY1 = mfY2)))
 
             Catch ex As Exception When FilterNativeException( _
-                    Marshal.GetExceptionPointers, sRV)
+                    Marshal.GetExceptionPointers, sNativeExceptionInfo)
                 LogError(ex, Err.Number, Err.Description, _
                     ex.StackTrace & vbNewLine & _
                     vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                    vbNewLine & sRV, )
+                    vbNewLine & sNativeExceptionInfo, )
             End Try
 
         End Get
     End Property
 
     Public Overrides Sub Initialize(oPicture As IOTPicture, oGraphManager As IOTGraphManager, oDP As COTDPBase)
-        Dim sRV As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -601,17 +601,17 @@ Public Class CDrawFulcrum
             End If
 
         Catch ex As Exception When FilterNativeException( _
-                Marshal.GetExceptionPointers, sRV)
+                Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                vbNewLine & sRV, )
+                vbNewLine & sNativeExceptionInfo, )
         End Try
 
     End Sub
 
     Public Overrides Function Delete(fX As Single, fY As Single, fOri_X As Single, fOri_Y As Single, fWidth As Single, fHeight As Single) As Boolean
-        Dim sRV As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -622,17 +622,17 @@ Public Class CDrawFulcrum
             Delete = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight, False) <> enuSelect.enuSelectNone
 
         Catch ex As Exception When FilterNativeException( _
-                Marshal.GetExceptionPointers, sRV)
+                Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                vbNewLine & sRV, )
+                vbNewLine & sNativeExceptionInfo, )
         End Try
 
     End Function
 
     Public Overrides Sub Draw(fOri_X As Single, fOri_Y As Single, fWidth As Single, fHeight As Single, nStartRec As Integer, nEndRec As Integer)
-        Dim sRV As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -728,17 +728,17 @@ Public Class CDrawFulcrum
             moPCD.DrawMode = nRedBlueMode
 
         Catch ex As Exception When FilterNativeException( _
-                Marshal.GetExceptionPointers, sRV)
+                Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                vbNewLine & sRV, )
+                vbNewLine & sNativeExceptionInfo, )
         End Try
 
     End Sub
 
     Public Overrides Function MouseDown(nButton As enuMouseButtons, nShift As enuKeyMasks, fX As Single, fY As Single, fOri_X As Single, fOri_Y As Single, fWidth As Single, fHeight As Single) As Boolean
-        Dim sRV As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -801,18 +801,18 @@ Public Class CDrawFulcrum
             Selected = (nSelect <> enuSelect.enuSelectNone)
 
         Catch ex As Exception When FilterNativeException( _
-                Marshal.GetExceptionPointers, sRV)
+                Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                vbNewLine & sRV, )
+                vbNewLine & sNativeExceptionInfo, )
         End Try
 
     End Function
 
     Public Overrides Function MouseMove(nButton As enuMouseButtons, nShift As enuKeyMasks, fX As Single, _
         fY As Single, fOri_X As Single, fOri_Y As Single, fWidth As Single, fHeight As Single) As Boolean
-        Dim sRV As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -972,17 +972,17 @@ Public Class CDrawFulcrum
             Draw(mfOri_X, mfOri_Y, mfWidth, mfHeight, 0, 0)
 
         Catch ex As Exception When FilterNativeException( _
-                Marshal.GetExceptionPointers, sRV)
+                Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                vbNewLine & sRV, )
+                vbNewLine & sNativeExceptionInfo, )
         End Try
 
     End Function
 
     Public Overrides Function MouseUp(nButton As enuMouseButtons, nShift As enuKeyMasks, fX As Single, fY As Single, fOri_X As Single, fOri_Y As Single, fWidth As Single, fHeight As Single) As Boolean
-        Dim sRV As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -1013,17 +1013,17 @@ Public Class CDrawFulcrum
             Return True
 
         Catch ex As Exception When FilterNativeException( _
-                Marshal.GetExceptionPointers, sRV)
+                Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                vbNewLine & sRV, )
+                vbNewLine & sNativeExceptionInfo, )
         End Try
 
     End Function
 
     Public Overrides Function DoSettings(oParent As Object) As Boolean
-        Dim sRV As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' The dialog is not opened while trade parameters are being edited, and the function
@@ -1040,11 +1040,11 @@ Public Class CDrawFulcrum
             DoSettings = frmDialog.SettingsChanged
 
         Catch ex As Exception When FilterNativeException( _
-                Marshal.GetExceptionPointers, sRV)
+                Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                vbNewLine & sRV, )
+                vbNewLine & sNativeExceptionInfo, )
         End Try
 
     End Function
@@ -1055,7 +1055,7 @@ Public Class CDrawFulcrum
     ''' that rectangle.
     ''' </summary>
     Public Overrides Function IsOutdated(oDP As COTDPBase, dMinX As Date, dMaxX As Date, fX1 As Single, fY1 As Single, fX2 As Single, fY2 As Single) As Boolean
-        Dim sRV As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -1139,11 +1139,11 @@ Public Class CDrawFulcrum
             IsOutdated = False
 
         Catch ex As Exception When FilterNativeException( _
-                Marshal.GetExceptionPointers, sRV)
+                Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(ex, Err.Number, Err.Description, _
                 ex.StackTrace & vbNewLine & _
                 vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & _
-                vbNewLine & sRV, )
+                vbNewLine & sNativeExceptionInfo, )
         End Try
 
     End Function
