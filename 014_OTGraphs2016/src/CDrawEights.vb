@@ -728,11 +728,11 @@ Imports OTUtility2016
         moPCD.DrawScale = 0
         nColor = modGraphUtils.HighLightColor(moPCD.BackColor)
         ' Each mark spans 6 pixels centred on its point.
-        moPCD.Line(22, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, nColor) 'Draw first
-        moPCD.Line(22, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, nColor) 'Draw Second
+        moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, nColor) 'Draw first
+        moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, nColor) 'Draw Second
         If Not moSettings.bExtendLines Then
-            moPCD.Line(22, fXWidth - 3, fY1 - 3, fXWidth + 3, fY1 + 3, nColor) 'Draw Second
-            moPCD.Line(22, fXWidth - 3, fY2 - 3, fXWidth + 3, fY2 + 3, nColor) 'Draw Second
+            moPCD.Line(enuLineFlags.B, fXWidth - 3, fY1 - 3, fXWidth + 3, fY1 + 3, nColor) 'Draw Second
+            moPCD.Line(enuLineFlags.B, fXWidth - 3, fY2 - 3, fXWidth + 3, fY2 + 3, nColor) 'Draw Second
         End If
 
 
@@ -776,7 +776,7 @@ Imports OTUtility2016
             fY2 = moPCD.YUserToDev(mfY2, mlScale)
             nDebugLabelCtr = 2
             ' The label width is measured once from the point 1 price, and every level uses it.
-            If moSettings.bPriceLabels Then fPriceWidth = moPCD.TextWidth(CStr(Format(mfY1, "0.00"))) 'Hi/Lo points should be more or less the same Width, so use Hi
+            If moSettings.bPriceLabels Then fPriceWidth = moPCD.TextWidth(Format(mfY1, "0.00")) 'Hi/Lo points should be more or less the same Width, so use Hi
             nDebugLabelCtr = 3
             fMaxX = fOri_X + fWidth
             ' The difference of two conversions turns the width in X units into pixels,

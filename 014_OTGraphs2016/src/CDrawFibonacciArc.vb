@@ -147,13 +147,13 @@ Public Overrides Function GetProperties(ByVal nPropId As Short) As Object
    Dim sNativeInfo As String = String.Empty
    Try
       Select Case nPropId
-         Case 100
+         Case enuTrendlineProp.enuLinePropStyle
             GetProperties = moSettings.lLineStyle
-         Case 101
+         Case enuTrendlineProp.enuLinePropWidth
             GetProperties = moSettings.lLineWidth
-         Case 102
+         Case enuTrendlineProp.enuLinePropColor
             GetProperties = moSettings.lColor
-         Case 103
+         Case enuTrendlineProp.enuLinePropDate1
             ' Without a data provider the date properties report the current time rather than a
             ' converted position.
             If Not (moDP Is Nothing) Then
@@ -161,29 +161,29 @@ Public Overrides Function GetProperties(ByVal nPropId As Short) As Object
             Else
                GetProperties = Now
             End If
-         Case 104
+         Case enuTrendlineProp.enuLinePropDate2
             If Not (moDP Is Nothing) Then
                GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
             Else
                GetProperties = Now
             End If
-         Case 105
+         Case enuTrendlineProp.enuLinePropPrice1
             GetProperties = mfY1
-         Case 106
+         Case enuTrendlineProp.enuLinePropPrice2
             GetProperties = mfY2
-         Case 107
+         Case enuTrendlineProp.enuLinePropTag
             GetProperties = moSettings.lTag
-         Case -9996
+         Case CDrawSettingsBase.enuGraphPropID.enuType
             GetProperties = moSettings.GraphType
-         Case -9999
+         Case CDrawSettingsBase.enuGraphPropID.enuChartZone
             GetProperties = moSettings.nChartZone
-         Case -9998
+         Case CDrawSettingsBase.enuGraphPropID.enuPeriod
             GetProperties = moSettings.nPeriod
-         Case -9997
+         Case CDrawSettingsBase.enuGraphPropID.enuCompression
             GetProperties = moSettings.nCompression
-         Case -9993
+         Case CDrawSettingsBase.enuGraphPropID.enuTPExchange
             GetProperties = moSettings.sTPExchange
-         Case -9992
+         Case CDrawSettingsBase.enuGraphPropID.enuShowAcrossTimeframes
             GetProperties = moSettings.bShowAcrossTimeframes
          Case Else
             GetProperties = 0
@@ -267,8 +267,8 @@ Public Overrides Sub Initialize(ByVal oPicture As DrasaDex.IOTPicture, ByVal oGr
            ' A zero OLE date on either point means there is no stored position. The drawing then
            ' falls back to unplaced, and the next left press starts it anew.
            If moSettings.dX1 <> DateTime.FromOADate(0) And moSettings.dX2 <> DateTime.FromOADate(0) Then
-               mfX1 = CType(ConvertDateToTBO(moSettings.dX1, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression), Single)
-               mfX2 = CType(ConvertDateToTBO(moSettings.dX2, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression), Single)
+               mfX1 = ConvertDateToTBO(moSettings.dX1, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression)
+               mfX2 = ConvertDateToTBO(moSettings.dX2, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression)
                mfY1 = moSettings.fY1
                mfY2 = moSettings.fY2
            Else
@@ -611,39 +611,39 @@ Public Overrides Sub SetProperties(ByVal nPropId As Short, ByVal Value As Object
    Try
       ' Unknown ids are ignored without error.
       Select Case nPropId
-         Case 100
+         Case enuTrendlineProp.enuLinePropStyle
             moSettings.lLineStyle = CInt(Value)
-         Case 101
+         Case enuTrendlineProp.enuLinePropWidth
             moSettings.lLineWidth = CInt(Value)
-         Case 102
+         Case enuTrendlineProp.enuLinePropColor
             moSettings.lColor = CInt(Value)
-         Case 103
+         Case enuTrendlineProp.enuLinePropDate1
             ' Date properties are ignored when there is no data provider, and the value is then
             ' lost.
             If Not (moDP Is Nothing) Then
                mfX1 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression)
             End If
-         Case 104
+         Case enuTrendlineProp.enuLinePropDate2
             If Not (moDP Is Nothing) Then
                mfX2 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression)
             End If
-         Case 105
+         Case enuTrendlineProp.enuLinePropPrice1
             mfY1 = CType(Value, Single)
-         Case 106
+         Case enuTrendlineProp.enuLinePropPrice2
             mfY2 = CType(Value, Single)
-         Case 107
+         Case enuTrendlineProp.enuLinePropTag
             moSettings.lTag = CInt(Value)
-         Case -9996
+         Case CDrawSettingsBase.enuGraphPropID.enuType
             moSettings.GraphType = CType(Value, DrasaDex.enuGraphType)
-         Case -9999
+         Case CDrawSettingsBase.enuGraphPropID.enuChartZone
             moSettings.nChartZone = CType(Value, DrasaDex.enuPCDChartZone)
-         Case -9998
+         Case CDrawSettingsBase.enuGraphPropID.enuPeriod
             moSettings.nPeriod = CType(Value, DrasaDex.enuPeriodicity)
-         Case -9997
+         Case CDrawSettingsBase.enuGraphPropID.enuCompression
             moSettings.nCompression = CShort(Value)
-         Case -9993
+         Case CDrawSettingsBase.enuGraphPropID.enuTPExchange
             moSettings.sTPExchange = CStr(Value)
-         Case -9992
+         Case CDrawSettingsBase.enuGraphPropID.enuShowAcrossTimeframes
            moSettings.bShowAcrossTimeframes = CBool(Value)
            bRepaint = True
       End Select
@@ -670,8 +670,8 @@ Public Overrides Sub SetSettings(ByVal oValue() As Byte)
            ' Unlike Initialize, missing dates here keep the current coordinates and the placed
            ' flag.
            If moSettings.dX1 <> DateTime.FromOADate(0) And moSettings.dX2 <> DateTime.FromOADate(0) Then
-               mfX1 = CType(ConvertDateToTBO(moSettings.dX1, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression), Single)
-               mfX2 = CType(ConvertDateToTBO(moSettings.dX2, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression), Single)
+               mfX1 = ConvertDateToTBO(moSettings.dX1, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression)
+               mfX2 = ConvertDateToTBO(moSettings.dX2, moDP, moSettings.bShowAcrossTimeframes, CType(moSettings.nPeriod, Integer), moSettings.nCompression)
                mfY1 = moSettings.fY1
                mfY2 = moSettings.fY2
            End If
@@ -729,13 +729,13 @@ End Function
 
 Public Overrides Function DoSettings(ByVal oParent As Object) As Boolean
    Dim sNativeInfo As String = String.Empty
-   Dim fTempSet As frmTrendLineSet
+   Dim frmSettings As frmTrendLineSet
    Try
-      fTempSet = New frmTrendLineSet
-      Call fTempSet.Initialize(Me, moPCD)
-      fTempSet.Text = TL("Fibonacci Arc Study Settings")
-      fTempSet.ShowDialog()
-      DoSettings = fTempSet.SettingsChanged
+      frmSettings = New frmTrendLineSet
+      Call frmSettings.Initialize(Me, moPCD)
+      frmSettings.Text = TL("Fibonacci Arc Study Settings")
+      frmSettings.ShowDialog()
+      DoSettings = frmSettings.SettingsChanged
    Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
       Call modOTError.LogError(ex, Err.Number, Err.Description, _
                                ex.StackTrace & ControlChars.CrLf & _
@@ -751,10 +751,10 @@ Private Sub DrawSelection()
     Dim nOldDrawMode As DrasaDex.enuPCDDrawMode
     Dim nOldLineStyle As DrasaDex.enuLineStyle, nOldLineWidth As Short
 
-    dX1 = CType(moPCD.XUserToDev(mfX1, mlScale), Single)
-    dY1 = CType(moPCD.YUserToDev(mfY1, mlScale), Single)
-    dX2 = CType(moPCD.XUserToDev(mfX2, mlScale), Single)
-    dY2 = CType(moPCD.YUserToDev(mfY2, mlScale), Single)
+    dX1 = moPCD.XUserToDev(mfX1, mlScale)
+    dY1 = moPCD.YUserToDev(mfY1, mlScale)
+    dX2 = moPCD.XUserToDev(mfX2, mlScale)
+    dY2 = moPCD.YUserToDev(mfY2, mlScale)
 
     nOldDrawMode = moPCD.DrawMode
     nOldLineStyle = moPCD.LineStyle
@@ -808,10 +808,10 @@ Private Function DoSelection(ByVal x As Single, ByVal y As Single, ByVal fOri_X 
     If mbRealLine = False Then
         DoSelection = enuSelect.enuSelectPoint2
     Else
-        sngSX1 = CType(moPCD.XUserToDev(mfX1, mlScale), Single)
-        sngSY1 = CType(moPCD.YUserToDev(mfY1, mlScale), Single)
-        sngSX2 = CType(moPCD.XUserToDev(mfX2, mlScale), Single)
-        sngSY2 = CType(moPCD.YUserToDev(mfY2, mlScale), Single)
+        sngSX1 = moPCD.XUserToDev(mfX1, mlScale)
+        sngSY1 = moPCD.YUserToDev(mfY1, mlScale)
+        sngSX2 = moPCD.XUserToDev(mfX2, mlScale)
+        sngSY2 = moPCD.YUserToDev(mfY2, mlScale)
 
         lLeft = fOri_X
         lTop = fOri_Y

@@ -802,11 +802,11 @@ Imports DrasaDex
         ' the background color. Style, width and draw mode are put back afterwards.
         moPCD.DrawScale = 0
 
-        moPCD.Line(22, nX1 - 3, nY1 - 3, _
+        moPCD.Line(enuLineFlags.B, nX1 - 3, nY1 - 3, _
            nX1 + 3, nY1 + 3, HighLightColor(moPCD.BackColor))
-        moPCD.Line(22, nX2 - 3, nY2 - 3, _
+        moPCD.Line(enuLineFlags.B, nX2 - 3, nY2 - 3, _
            nX2 + 3, nY2 + 3, HighLightColor(moPCD.BackColor))
-        moPCD.Line(22, nX3 - 3, nY3 - 3, _
+        moPCD.Line(enuLineFlags.B, nX3 - 3, nY3 - 3, _
            nX3 + 3, nY3 + 3, HighLightColor(moPCD.BackColor))
 
         moPCD.LineStyle = nPrevLineStyle
@@ -819,16 +819,16 @@ Imports DrasaDex
     ''' are left alone.
     ''' </summary>
     Private Sub SetDefaultSettings(ByRef abySettings() As Byte)
-        Dim oTmpSettigns As CDrawSettingsFibonacciExt
+        Dim oTmpSettings As CDrawSettingsFibonacciExt
 
-        oTmpSettigns = New CDrawSettingsFibonacciExt
-        oTmpSettigns.LoadFromBinary(abySettings)
+        oTmpSettings = New CDrawSettingsFibonacciExt
+        oTmpSettings.LoadFromBinary(abySettings)
 
         With moSettings
-            .lColor = oTmpSettigns.lColor
-            .lLineStyle = oTmpSettigns.lLineStyle
-            .lLineWidth = oTmpSettigns.lLineWidth
-            .bShowAcrossTimeframes = oTmpSettigns.bShowAcrossTimeframes
+            .lColor = oTmpSettings.lColor
+            .lLineStyle = oTmpSettings.lLineStyle
+            .lLineWidth = oTmpSettings.lLineWidth
+            .bShowAcrossTimeframes = oTmpSettings.bShowAcrossTimeframes
         End With
     End Sub
 

@@ -260,18 +260,18 @@ Public Class CDrawFibonacciRetracements
                     GetProperties = mfY1
                 Case enuTrendlineProp.enuLinePropPrice2
                     GetProperties = mfY2
-                Case -9999
+                Case enuGraphProp.enuGraphPropChartZone
                     GetProperties = moSettings.nChartZone
-                Case -9998
+                Case enuGraphProp.enuGraphPropDataPeriod
                     GetProperties = moSettings.nPeriod
 
-                Case -9997
+                Case enuGraphProp.enuGraphPropDataCompression
                     GetProperties = moSettings.nCompression
 
-                Case -9993
+                Case enuGraphProp.enuGraphTPExchange
                     GetProperties = moSettings.sTPExchange
 
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     GetProperties = moSettings.bShowAcrossTimeframes
 
                 Case enuTrendlineProp.enuLinePropAlert
@@ -328,16 +328,16 @@ Public Class CDrawFibonacciRetracements
                     moSettings.bExtendLines = Value
                 Case enuFibonacciRetracementsProp.enuWidth
                     moSettings.fWidth = Value
-                Case -9999
+                Case enuGraphProp.enuGraphPropChartZone
                     moSettings.nChartZone = Value
 
-                Case -9998
+                Case enuGraphProp.enuGraphPropDataPeriod
                     moSettings.nPeriod = Value
 
-                Case -9997
+                Case enuGraphProp.enuGraphPropDataCompression
                     moSettings.nCompression = Value
 
-                Case -9993
+                Case enuGraphProp.enuGraphTPExchange
                     moSettings.sTPExchange = Value
                 Case enuTrendlineProp.enuLinePropAlert
                     ' A change notice is raised only when the alert flag actually flips, or
@@ -366,7 +366,7 @@ Public Class CDrawFibonacciRetracements
                 Case enuScaleType.enuScaleTypeAbsValue, enuScaleType.enuScaleTypePercentage
                     moSettings.nScaleType = Value
 
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     moSettings.bShowAcrossTimeframes = Value
                     bNeedNotify = True
                 Case enuFibonacciRetracementsProp.enuEnabledLine1
@@ -1256,7 +1256,7 @@ Public Class CDrawFibonacciRetracements
         Dim fTW As Single
         Dim nLine As Short
 
-        Dim sXX As String
+        Dim sDebugInfo As String
 
         Try
             DoSelection = enuSelect.enuSelectNone
@@ -1355,8 +1355,8 @@ Public Class CDrawFibonacciRetracements
             End If
 
         Catch ex As Exception
-            sXX = "Label: " & nLine & "    NumLines: " & moSettings.nDivideBy & "; " & mlScale & "; " & dh & "; " & dx & "; " & d & "; " & mfX1 & "; " & mfX2 & fX1 & "; " & fX2 & "; " & fY & "; " & mfY1 & "; " & mfY2 & "; " & fY1 & "; " & fY2 & "; " & fX3 & "; " & fTLen & "; " & fLen
-            DrasaDex.modOTError.Log(sXX)
+            sDebugInfo = "Label: " & nLine & "    NumLines: " & moSettings.nDivideBy & "; " & mlScale & "; " & dh & "; " & dx & "; " & d & "; " & mfX1 & "; " & mfX2 & fX1 & "; " & fX2 & "; " & fY & "; " & mfY1 & "; " & mfY2 & "; " & fY1 & "; " & fY2 & "; " & fX3 & "; " & fTLen & "; " & fLen
+            DrasaDex.modOTError.Log(sDebugInfo)
             Throw ex
         End Try
 

@@ -796,15 +796,15 @@ Public Class CDrawPitchfork
         moPCD.DrawScale = 0
 
         'draw boxes at the endpoints
-        moPCD.Line(22, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, HighLightColor(moPCD.BackColor))
         ' Before editing, the boxes mark point 1 and the midpoint. While editing, they mark all
         ' three points.
         If Not mbEditing Then
             'only draw center point if user has not yet defined line -- ie. not in edit mode
-            moPCD.Line(22, fX - 3, fY - 3, fX + 3, fY + 3, HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, fX - 3, fY - 3, fX + 3, fY + 3, HighLightColor(moPCD.BackColor))
         Else
-            moPCD.Line(22, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, HighLightColor(moPCD.BackColor))
-            moPCD.Line(22, fX3 - 3, fY3 - 3, fX3 + 3, fY3 + 3, HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, HighLightColor(moPCD.BackColor))
+            moPCD.Line(enuLineFlags.B, fX3 - 3, fY3 - 3, fX3 + 3, fY3 + 3, HighLightColor(moPCD.BackColor))
         End If
         moPCD.LineStyle = nOldStyle
         moPCD.LineWidth = nOldWidth
@@ -911,7 +911,7 @@ Public Class CDrawPitchfork
         Dim lLeft As Single
         Dim fMedianX As Single
         Dim fMedianY As Single
-        Dim fAPLHA As Single
+        Dim fALPHA As Single
         Dim fBETA As Single
         Dim fA As Single
 
@@ -953,14 +953,14 @@ Public Class CDrawPitchfork
         ' Each tine uses y = slope * x + intercept, with the intercept taken from the point the
         ' tine passes through. If the median is vertical (median X equals point 1 X), the slope
         ' falls back to 0 and every tine is drawn level.
-        fAPLHA = mfY2 - (fBETA * mfX2)
+        fALPHA = mfY2 - (fBETA * mfX2)
         fXH = mfLastX
-        fYH = fBETA * fXH + fAPLHA
-        fAPLHA = mfY3 - fBETA * mfX3
+        fYH = fBETA * fXH + fALPHA
+        fALPHA = mfY3 - fBETA * mfX3
         fXL = mfLastX
-        fYL = fBETA * fXL + fAPLHA
-        fAPLHA = mfY1 - (fBETA * mfX1)
-        mfLastY = (fBETA * mfLastX + fAPLHA)
+        fYL = fBETA * fXL + fALPHA
+        fALPHA = mfY1 - (fBETA * mfX1)
+        mfLastY = (fBETA * mfLastX + fALPHA)
         ' Because the tines are parallel and share one X, this midpoint lies on the median line
         ' whenever the slope is not forced to 0. Example: point 1 (10,100), point 2 (20,120),
         ' point 3 (20,100), so the median is (20,110) and the slope is 1. At edge X 50, fYH = 150

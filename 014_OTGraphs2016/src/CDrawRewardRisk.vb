@@ -111,41 +111,41 @@ Public Class CDrawRewardRisk
 
     Try
       Select Case nPropId
-        Case 100 'Line style
+        Case enuTrendlineProp.enuLinePropStyle 'Line style
           GetProperties = moSettings.lLineStyle
-        Case 101 'Line Width
+        Case enuTrendlineProp.enuLinePropWidth 'Line Width
           GetProperties = moSettings.lLineWidth
-        Case 102 'Color
+        Case enuTrendlineProp.enuLinePropColor 'Color
           GetProperties = moSettings.lColor
-        Case 107 'Tag
+        Case enuTrendlineProp.enuLinePropTag 'Tag
           GetProperties = moSettings.lTag
-        Case 103 'X1
+        Case enuTrendlineProp.enuLinePropDate1 'X1
           If moDP IsNot Nothing Then
             ' X values are returned as dates. Without a data pack the current time is returned.
             GetProperties = ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
           Else
             GetProperties = Now
           End If
-        Case 104 'X2
+        Case enuTrendlineProp.enuLinePropDate2 'X2
           If moDP IsNot Nothing Then
             GetProperties = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
           Else
             GetProperties = Now
           End If
-        Case 105 'Y1
+        Case enuTrendlineProp.enuLinePropPrice1 'Y1
           GetProperties = mfY1
-        Case 106 'Y2
+        Case enuTrendlineProp.enuLinePropPrice2 'Y2
           GetProperties = mfY2
-        Case -9999 ' moPCD chartzone
+        Case CDrawSettingsBase.enuGraphPropID.enuChartZone ' moPCD chartzone
           GetProperties = moSettings.nChartZone
-        Case -9998 'Periodicity
+        Case CDrawSettingsBase.enuGraphPropID.enuPeriod 'Periodicity
           GetProperties = moSettings.nPeriod
-        Case -9997 'Compression
+        Case CDrawSettingsBase.enuGraphPropID.enuCompression 'Compression
           GetProperties = moSettings.nCompression
-        Case -9993 'Trade period exchange
-          GetProperties = CStr(moSettings.sTPExchange)
-        Case -9992 'Show across timeframes
-          GetProperties = CBool(moSettings.bShowAcrossTimeframes)
+        Case CDrawSettingsBase.enuGraphPropID.enuTPExchange 'Trade period exchange
+          GetProperties = moSettings.sTPExchange
+        Case CDrawSettingsBase.enuGraphPropID.enuShowAcrossTimeframes 'Show across timeframes
+          GetProperties = moSettings.bShowAcrossTimeframes
         Case 51 'Extended Lines
           GetProperties = moSettings.bExtendLines
         Case 52 'Price labels
@@ -186,30 +186,30 @@ Public Class CDrawRewardRisk
     Try
 
       Select Case nPropID
-        Case 100 'Line style
+        Case enuTrendlineProp.enuLinePropStyle 'Line style
           moSettings.lLineStyle = CInt(Value)
-        Case 101 'Line width
+        Case enuTrendlineProp.enuLinePropWidth 'Line width
           moSettings.lLineWidth = CInt(Value)
-        Case 102 'Color
+        Case enuTrendlineProp.enuLinePropColor 'Color
           moSettings.lColor = CInt(Value)
-        Case 107 'Tag
+        Case enuTrendlineProp.enuLinePropTag 'Tag
           moSettings.lTag = CInt(Value)
-        Case 103 'X1
+        Case enuTrendlineProp.enuLinePropDate1 'X1
           ' X values arrive as dates and are ignored without a data pack.
           If moDP IsNot Nothing Then mfX1 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
-        Case 104 'X2
+        Case enuTrendlineProp.enuLinePropDate2 'X2
           If moDP IsNot Nothing Then mfX2 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
-        Case 105 'Y1
+        Case enuTrendlineProp.enuLinePropPrice1 'Y1
           mfY1 = CSng(Value)
-        Case 106 'Y2
+        Case enuTrendlineProp.enuLinePropPrice2 'Y2
           mfY2 = CSng(Value)
-        Case -9999 ' moPCD.ChartZone
+        Case CDrawSettingsBase.enuGraphPropID.enuChartZone ' moPCD.ChartZone
           moSettings.nChartZone = CType(Value, enuPCDChartZone)
-        Case -9998 'Periodicity
+        Case CDrawSettingsBase.enuGraphPropID.enuPeriod 'Periodicity
           moSettings.nPeriod = CType(Value, enuPeriodicity)
-        Case -9997 'Compression
+        Case CDrawSettingsBase.enuGraphPropID.enuCompression 'Compression
           moSettings.nCompression = CShort(Value)
-        Case -9993 'Trade period exchange
+        Case CDrawSettingsBase.enuGraphPropID.enuTPExchange 'Trade period exchange
           moSettings.sTPExchange = CStr(Value)
         Case 51 'Extended Lines
           moSettings.bExtendLines = CBool(Value)
@@ -223,7 +223,7 @@ Public Class CDrawRewardRisk
           moSettings.nScaleType = CInt(Value)
         Case 12 'Forced scale type
           moSettings.nScaleType = CInt(Value)
-        Case -9992 'Show across timeframes
+        Case CDrawSettingsBase.enuGraphPropID.enuShowAcrossTimeframes 'Show across timeframes
           moSettings.bShowAcrossTimeframes = CBool(Value)
           bChanged = True
         Case Else
@@ -848,7 +848,7 @@ Public Class CDrawRewardRisk
               ' This is the inverse of CalcRatioPoint in price units. The ratio point sits at Y1 +
               ' (Y1 - Y2) * ratio, so ratio = (YN - Y2) / (Y1 - Y2) - 1. Example: Y2 = 100, Y1 =
               ' 110 and a pointer at 140 give 3.
-              moSettings.fRatio = CSng(Math.Abs(((mfYN - mfY2) / (mfY1 - mfY2)) - 1))
+              moSettings.fRatio = Math.Abs(((mfYN - mfY2) / (mfY1 - mfY2)) - 1)
               'algorithm to most normal values when dragging to ratio point
               'first assign value to ratio, if within 0.5 then set for that value
               'otherwise step with value 0.05
@@ -1153,10 +1153,10 @@ Public Class CDrawRewardRisk
 
 
     'Get device coordinates for cursor handle drawing
-    fX1 = CSng(moPCD.XUserToDev(mfX1, mlScale))
-    fY1 = CSng(moPCD.YUserToDev(mfY1, mlScale))
-    fX2 = CSng(moPCD.XUserToDev(mfX2, mlScale))
-    fY2 = CSng(moPCD.YUserToDev(mfY2, mlScale))
+    fX1 = moPCD.XUserToDev(mfX1, mlScale)
+    fY1 = moPCD.YUserToDev(mfY1, mlScale)
+    fX2 = moPCD.XUserToDev(mfX2, mlScale)
+    fY2 = moPCD.YUserToDev(mfY2, mlScale)
 
     'Save old drawmode, line style and set new one
     nDMX = moPCD.DrawMode
@@ -1181,11 +1181,11 @@ Public Class CDrawRewardRisk
     End If
 
     nMouseIn = HighLightColor(moPCD.BackColor) ' make it visible against the turning-on-dots
-    moPCD.Line(22, fXN - 3, fYN - 3, fXN + 3, fYN + 3, nMouseIn)
-    moPCD.Line(22, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, nMouseIn)
-    moPCD.Line(22, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, nMouseIn)
+    moPCD.Line(enuLineFlags.B, fXN - 3, fYN - 3, fXN + 3, fYN + 3, nMouseIn)
+    moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, nMouseIn)
+    moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, nMouseIn)
     If Not moSettings.bExtendLines Then
-      moPCD.Line(22, fWidthR - 3, fY1 - 3, fWidthR + 3, fY1 + 3, nMouseIn)
+      moPCD.Line(enuLineFlags.B, fWidthR - 3, fY1 - 3, fWidthR + 3, fY1 + 3, nMouseIn)
     End If
 
     ' Restore the old drawmode
@@ -1251,7 +1251,7 @@ Public Class CDrawRewardRisk
     If moSettings.bExtendLines Then
       fXRightSide = moPCD.XUserToDev(fWidth, mlScale) ' bottom line to x-axis
     Else
-      fXRightSide = moPCD.XUserToDev(Math.Max(CSng(mfXR), Math.Max(mfX1, mfX2)) + moSettings.fWidth, mlScale)
+      fXRightSide = moPCD.XUserToDev(Math.Max(mfXR, Math.Max(mfX1, mfX2)) + moSettings.fWidth, mlScale)
     End If
     'Check whether we selected width point
     If bBoxes And Math.Abs(x - fXRightSide) <= 3 And Math.Abs(y - fY) <= 3 Then
@@ -1337,11 +1337,11 @@ NOTOUCH:
 
     If X1 < X2 Then
       'Line from left->right
-      fY = CSng(Y2 + (Y2 - Y1) * fRatio)
+      fY = Y2 + (Y2 - Y1) * fRatio
       fX = CSng(X2 + (DD * (fY - Y2) / DN))
     Else
       'Line from right->left or just a dot
-      fY = CSng(Y2 + (Y2 - Y1) * fRatio)
+      fY = Y2 + (Y2 - Y1) * fRatio
       fX = CSng(X2 + (DD * (fY - Y2) / DN))
     End If
 

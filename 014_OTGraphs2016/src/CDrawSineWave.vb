@@ -139,13 +139,13 @@ Public Class CDrawSineWave
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             Select Case nPropId
-                Case 100
+                Case enuTrendlineProp.enuLinePropStyle
                     Return moSettings.lLineStyle
-                Case 101
+                Case enuTrendlineProp.enuLinePropWidth
                     Return moSettings.lLineWidth
-                Case 102
+                Case enuTrendlineProp.enuLinePropColor
                     Return moSettings.lColor
-                Case 103
+                Case enuTrendlineProp.enuLinePropDate1
                     'X1 = X1 of last graph reference
                     If Not moDP Is Nothing Then
                         ' Bar positions are returned as dates in the line's timeframe. Without a
@@ -154,30 +154,30 @@ Public Class CDrawSineWave
                     Else
                         Return Now
                     End If
-                Case 104
+                Case enuTrendlineProp.enuLinePropDate2
                     If Not moDP Is Nothing Then
                         Return ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     Else
                         Return Now
                     End If
-                Case 105
+                Case enuTrendlineProp.enuLinePropPrice1
                     Return mfY1
-                Case 106
+                Case enuTrendlineProp.enuLinePropPrice2
                     Return mfY2
-                Case 107
+                Case enuTrendlineProp.enuLinePropTag
                     Return moSettings.lTag
-                Case -9996
+                Case enuGraphProp.enuGraphType
                     'GraphType is now an inherited property from CDrawSettingsBase
                     Return moSettings.GraphType
-                Case -9999
+                Case enuGraphProp.enuGraphPropChartZone
                     Return moSettings.nChartZone
-                Case -9998
+                Case enuGraphProp.enuGraphPropDataPeriod
                     Return moSettings.nPeriod
-                Case -9997
+                Case enuGraphProp.enuGraphPropDataCompression
                     Return moSettings.nCompression
-                Case -9993
+                Case enuGraphProp.enuGraphTPExchange
                     Return moSettings.sTPExchange
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     Return moSettings.bShowAcrossTimeframes
                 Case Else
                     ' Unknown ids return 0. An exception returns Nothing.
@@ -604,40 +604,40 @@ Public Class CDrawSineWave
         Dim bRedraw As Boolean
         Try
             Select Case nPropId
-                Case 100
+                Case enuTrendlineProp.enuLinePropStyle
                     moSettings.lLineStyle = CInt(Value)
-                Case 101
+                Case enuTrendlineProp.enuLinePropWidth
                     moSettings.lLineWidth = CInt(Value)
-                Case 102
+                Case enuTrendlineProp.enuLinePropColor
                     moSettings.lColor = CInt(Value)
-                Case 103
+                Case enuTrendlineProp.enuLinePropDate1
                     ' Dates are ignored until a data provider is attached, since they cannot be
                     ' converted to bars without one.
                     If Not moDP Is Nothing Then
                         mfX1 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     End If
-                Case 104
+                Case enuTrendlineProp.enuLinePropDate2
                     If Not moDP Is Nothing Then
                         mfX2 = ConvertDateToTBO(CDate(Value), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     End If
-                Case 105
+                Case enuTrendlineProp.enuLinePropPrice1
                     mfY1 = CSng(Value)
-                Case 106
+                Case enuTrendlineProp.enuLinePropPrice2
                     mfY2 = CSng(Value)
-                Case 107
+                Case enuTrendlineProp.enuLinePropTag
                     moSettings.lTag = CInt(Value)
-                Case -9996
+                Case enuGraphProp.enuGraphType
                     'GraphType is now an inherited property from CDrawSettingsBase
                     moSettings.GraphType = CType(Value, enuGraphType)
-                Case -9999
+                Case enuGraphProp.enuGraphPropChartZone
                     moSettings.nChartZone = CInt(Value)
-                Case -9998
+                Case enuGraphProp.enuGraphPropDataPeriod
                     moSettings.nPeriod = CInt(Value)
-                Case -9997
+                Case enuGraphProp.enuGraphPropDataCompression
                     moSettings.nCompression = Value
-                Case -9993
+                Case enuGraphProp.enuGraphTPExchange
                     moSettings.sTPExchange = Value
-                Case -9992
+                Case enuGraphProp.enuGraphPropShowAcrossAllTimeframes
                     moSettings.bShowAcrossTimeframes = CBool(Value)
                     ' Only the across-timeframes switch asks the chart to redraw. Other property
                     ' changes wait for the caller.
@@ -766,18 +766,18 @@ Public Class CDrawSineWave
         moPCD.ForeColor = moSettings.lColor
         moPCD.DrawScale = 0
         'selection dots are circles (elliptical type) instead of boxes
-        moPCD.Line(22, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, HighLightColor(moPCD.BackColor))
-        moPCD.Line(22, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fX1 - 3, fY1 - 3, fX1 + 3, fY1 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fX2 - 3, fY2 - 3, fX2 + 3, fY2 + 3, HighLightColor(moPCD.BackColor))
         ' fMin holds the chord's mid x and fMax the chord's y at that x. The handles are placed
         ' there.
         fMin = (fX1 + fX2) / 2
         fMax = fY1 + (fMin - fX1) * (fY2 - fY1) / (fX2 - fX1)
         ' Amplitude handles sit at amplitude times half the ends' vertical span above and below
         ' the chord midpoint. DoSelection tests the same offsets.
-        moPCD.Line(22, fMin - 3, fMax + moSettings.fAmplitude * (fY2 - fY1) / 2 - 3, fMin + 3, fMax + moSettings.fAmplitude * (fY2 - fY1) / 2 + 3, HighLightColor(moPCD.BackColor))
-        moPCD.Line(22, fMin - 3, fMax - moSettings.fAmplitude * (fY2 - fY1) / 2 - 3, fMin + 3, fMax - moSettings.fAmplitude * (fY2 - fY1) / 2 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fMin - 3, fMax + moSettings.fAmplitude * (fY2 - fY1) / 2 - 3, fMin + 3, fMax + moSettings.fAmplitude * (fY2 - fY1) / 2 + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fMin - 3, fMax - moSettings.fAmplitude * (fY2 - fY1) / 2 - 3, fMin + 3, fMax - moSettings.fAmplitude * (fY2 - fY1) / 2 + 3, HighLightColor(moPCD.BackColor))
         ' Centre handle on the chord. Grabbing it selects frequency.
-        moPCD.Line(22, fMin - 3, fMax - 3, fMin + 3, fMax + 3, HighLightColor(moPCD.BackColor))
+        moPCD.Line(enuLineFlags.B, fMin - 3, fMax - 3, fMin + 3, fMax + 3, HighLightColor(moPCD.BackColor))
 
         'restore current settings
         moPCD.LineStyle = eLineStyle
