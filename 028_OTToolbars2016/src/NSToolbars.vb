@@ -173,9 +173,7 @@ Public Module modMain
 
       ' Image.FromFile keeps the file open until the returned image is disposed, so dispose it
       ' before SaveImage comes back to the same slot.
-      Dim oImage As System.Drawing.Image = System.Drawing.Image.FromFile(spath)
-
-      Return oImage
+      Return System.Drawing.Image.FromFile(spath)
 
     Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)

@@ -59,12 +59,12 @@ Public Class CBlock
     End Function
 
     Public Sub Load(ByVal oIni As CIni, ByVal sSection As String, ByVal sPrefix As String)
-        sType = CStr(oIni.LoadData(sSection, sPrefix & " Type", ""))
+        sType = oIni.LoadData(sSection, sPrefix & " Type", "")
         nNumBlocks = 0
         asStrategy = New String() {}
         asUniqueID = New String() {}
         For i As Integer = 0 To CInt(oIni.LoadData(sSection, sPrefix & " NumBlocks", 0)) - 1
-            AddBlock(CStr(oIni.LoadData(sSection, sPrefix & " Strategy " & i, "")), CStr(oIni.LoadData(sSection, sPrefix & " UniqueID " & i, "")), sType)
+            AddBlock(oIni.LoadData(sSection, sPrefix & " Strategy " & i, ""), oIni.LoadData(sSection, sPrefix & " UniqueID " & i, ""), sType)
         Next
         If nNumBlocks > 0 Then
             sCurrentStrategy = asStrategy(0)

@@ -320,11 +320,9 @@ Public Class CExperiment
     ''' </summary>
     Private Function GetDataPeriods(ByVal oConn As CADOConnection) As System.Data.DataTable
         Dim sSQL As String
-        Dim dt As System.Data.DataTable
 
         sSQL = "SELECT Description, Bars, Periodicity, Compression, BasePeriodicity, BaseCompression, Parameters FROM PeriodSettings ORDER BY Periodicity ASC, Compression ASC"
-        dt = oConn.GetDataTable(sSQL, PERIOD_TABLE)
-        Return dt
+        Return oConn.GetDataTable(sSQL, PERIOD_TABLE)
     End Function
 
     ''' <summary>

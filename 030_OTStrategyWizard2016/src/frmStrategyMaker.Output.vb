@@ -287,9 +287,9 @@ Partial Friend Class frmStrategyMaker
 			End With
 
 			If tabStrategyMaker.SelectedTab Is tabGraph2D Then
-				c1cOutput2D.Draw(CType(e.Graphics, Graphics), rPrint)
+				c1cOutput2D.Draw(e.Graphics, rPrint)
 			ElseIf tabStrategyMaker.SelectedTab Is tabGraph3D Then 
-				c1cOutput3D.Draw(CType(e.Graphics, Graphics), rPrint)
+				c1cOutput3D.Draw(e.Graphics, rPrint)
 			Else
 				' With any other tab selected the page is left blank, without header or footer.
 				Exit Sub

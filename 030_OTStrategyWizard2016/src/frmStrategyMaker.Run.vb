@@ -322,7 +322,7 @@ Partial Friend Class frmStrategyMaker
         For nIndex = 0 To lstStrategies.Count - 1
             If lstStrategies.Values(nIndex) = True Then
                 If String.Compare(lstStrategies.Keys(nIndex), cmbStrategy.Text) <> 0 Then
-                    If LoadExperiment(CType(lstStrategies.Keys(nIndex), String)) = False Then
+                    If LoadExperiment(lstStrategies.Keys(nIndex)) = False Then
                         If bSucceeded = False Then GoTo ContinueOn
                     End If
                     bSucceeded = True
