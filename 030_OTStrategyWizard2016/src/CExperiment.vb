@@ -537,7 +537,7 @@ Public Class CExperiment
             End If
             FileCopy(sOrigProfileFN, sTempProfileFN)
         Else
-            If goProfile.ProfileMode <> CType(0, enuProfileMode) AndAlso Not mbSavedSetup Then
+            If goProfile.ProfileMode <> enuProfileMode.enuEOD AndAlso Not mbSavedSetup Then
                 oOTSW.CloseProfile()
                 oOTSW.OpenProfile(sProfileName, True, True) 'Bypasses CloseFLS
                 mbSavedSetup = True
@@ -1306,9 +1306,9 @@ Public Class CExperiment
                 If aoParameters(nParam).bTimeframe Then
                     sParams &= sPeriodDescription
                 Else
-                    ' Type 2 parameters are written as True or False, depending on whether the
+                    ' Boolean parameters are written as True or False, depending on whether the
                     ' value is non-zero.
-                    If aoParameters(nParam).nType = CType(2, enuFieldType) Then
+                    If aoParameters(nParam).nType = enuFieldType.enuFieldTypeBoolean Then
                         sParams &= CStr(aoParameters(nParam).fValue <> 0)
                     Else
                         sParams &= CStr(aoParameters(nParam).fValue)
@@ -1350,7 +1350,7 @@ Public Class CExperiment
         Try
             oStatistics = New DrasaDex.CEquityStatistics
 
-            tSelType = CType(3, enuTradeTypes)
+            tSelType = enuTradeTypes.enuBoth
 
             oStatistics.dblHR = oOrders.AverageHitRate("", bBackTest, tSelType) / 100.0F
             ' fROI holds the average APR here, which is why the CSV header labels this column APR
@@ -1392,11 +1392,11 @@ Public Class CExperiment
         Try
             oIni = New CIni(oOT.ProfileDBPath, "INI")
             If bBackTest Then
-                oStatistics.moEquityParameters.nTestPeriod = CType(0, DrasaDex.enuSimulationPeriod)
+                oStatistics.moEquityParameters.nTestPeriod = DrasaDex.enuSimulationPeriod.enuBackTest
             Else
-                oStatistics.moEquityParameters.nTestPeriod = CType(1, DrasaDex.enuSimulationPeriod)
+                oStatistics.moEquityParameters.nTestPeriod = DrasaDex.enuSimulationPeriod.enuForwardTest
             End If
-            oStatistics.moEquityParameters.nTradeSource = CType(1, DrasaDex.enuSymbolSource)
+            oStatistics.moEquityParameters.nTradeSource = DrasaDex.enuSymbolSource.enuSymbolList
             oStatistics.moEquityParameters.sList = oOTSW.FLList
             oEquity = New OTReportingEngine2016.CEquity(goDBResults)
             oEquity.SaveEquityParameters(oIni, "EquityParameters", oStatistics.moEquityParameters, dtParams)
