@@ -132,7 +132,7 @@ Public Module modMain
   ''' Slot counter shared by every caller of SaveImage; it starts at 0 and persists for the process
   ''' lifetime.
   ''' </summary>
-  Private j As Integer
+  Private mnImageSlot As Integer
   ''' <summary>
   ''' Writes the image to one of four rotating files under AppPath()\_NSImg\ and returns its full
   ''' path, or Nothing on a failure that the filter accepts. A returned path stays valid only until
@@ -150,13 +150,13 @@ Public Module modMain
 
       ' Steps the slot through 1, 2, 3, 0, 1, ... so the first save after load writes _NsImg1.png
       ' and only four file names ever exist.
-      If j = 3 Then j = 0 Else j = j + 1
+      If mnImageSlot = 3 Then mnImageSlot = 0 Else mnImageSlot = mnImageSlot + 1
 
       ' Any earlier file in this slot is deleted first, so the new image replaces it.
-      If File.Exists(spath & "_NsImg" & j & ".png") Then File.Delete(spath & "_NsImg" & j & ".png")
-      oImage.Save(spath & "_NsImg" & j & ".png", System.Drawing.Imaging.ImageFormat.Png)
+      If File.Exists(spath & "_NsImg" & mnImageSlot & ".png") Then File.Delete(spath & "_NsImg" & mnImageSlot & ".png")
+      oImage.Save(spath & "_NsImg" & mnImageSlot & ".png", System.Drawing.Imaging.ImageFormat.Png)
 
-      Return spath & "_NsImg" & j & ".png"
+      Return spath & "_NsImg" & mnImageSlot & ".png"
 
     Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
       ' Only exceptions for which FilterNativeException returns True reach here, where they are

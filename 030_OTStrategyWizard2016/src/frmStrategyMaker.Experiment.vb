@@ -273,7 +273,7 @@ Partial Friend Class frmStrategyMaker
 			
 			If lstTemplateBlockTypes IsNot Nothing AndAlso lstTemplateBlockTypes.Contains(sType) Then
 				' Remove block from list
-				If BLockTypeCheckedInTemplate(sType) = False Then
+				If BlockTypeCheckedInTemplate(sType) = False Then
 					lstTemplateBlockTypes.Remove(sType)
 				End If
 			End If
@@ -305,7 +305,7 @@ Partial Friend Class frmStrategyMaker
 	
 	
 	' Accepts a block type and searches for the block in the list of blocks and it's checkbox value
-	Private Function BLockTypeCheckedInTemplate(ByVal sType As String) As Boolean
+	Private Function BlockTypeCheckedInTemplate(ByVal sType As String) As Boolean
 		Dim oTree As OTVotingEngine2016.CVotingTree
 		If mcolBaseBlocks Is Nothing Then Return False
 		For Each oTree In mcolBaseBlocks.Values

@@ -389,7 +389,7 @@ Partial Friend Class frmStrategyMaker
     ''' When this window is minimized, the main window's state is saved and set to minimized too. On
     ''' any other location change, the saved state is written back, provided it is not negative.
     ''' </summary>
-    Private Sub frmStrategyFinder_LocationChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.LocationChanged
+    Private Sub frmStrategyMaker_LocationChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.LocationChanged
         Dim sNativeInfo As String = String.Empty
 
         Try

@@ -389,7 +389,7 @@ ContinueOn:
             If oBlock.BlockChecked Then
                 For nBase = 0 To oColBlocks.Count - 1
                     oBaseBlock = CType(oColBlocks.GetByIndex(nBase), CVotingTree).moBlock
-                    ' Names are compared case-sensitively here, unlike BlockTypeExitInStrategy.
+                    ' Names are compared case-sensitively here, unlike BlockTypeExistsInStrategy.
                     If String.Compare(oBlock.Name, oBaseBlock.Name) = 0 Then
                         ' In automatic mode every same-named block is paired; otherwise only
                         ' blocks checked in sStrategy.
@@ -410,7 +410,7 @@ ContinueOn:
     ''' <summary>
     ''' Compares block names ignoring case. A Nothing collection gives False.
     ''' </summary>
-    Private Function BlockTypeExitInStrategy(ByVal sType As String, ByVal oColBlocks As SortedList) As Boolean
+    Private Function BlockTypeExistsInStrategy(ByVal sType As String, ByVal oColBlocks As SortedList) As Boolean
 
         Dim sKey As String
         Dim oVoteTree As CVotingTree
@@ -462,8 +462,8 @@ ContinueOn:
             ' A removed type is only disabled if the view strategy contains it and the template
             ' does not have it checked.
             If mcolViewBlocks Is Nothing Then Exit Sub
-            If BlockTypeExitInStrategy(sType, mcolViewBlocks) Then
-                If Not BLockTypeCheckedInTemplate(sType) Then
+            If BlockTypeExistsInStrategy(sType, mcolViewBlocks) Then
+                If Not BlockTypeCheckedInTemplate(sType) Then
                     'add to the disable list if not checked in the template
                     If lstDisabled Is Nothing Then
                         lstDisabled = New List(Of String)
