@@ -122,24 +122,24 @@ Friend Class frmTBPatternPower
             Dim oPT As PointF
 
             Select Case True
-                Case CBool(sender Is Me.chkPower1)
+                Case sender Is Me.chkPower1
                     sText = "1"
                     oPT = New PointF(6, 5)
-                Case CBool(sender Is Me.chkPower2)
+                Case sender Is Me.chkPower2
                     sText = "2"
                     oPT = New PointF(6, 5)
-                Case CBool(sender Is Me.chkPower3)
+                Case sender Is Me.chkPower3
                     sText = "3"
                     oPT = New PointF(6, 5)
-                Case CBool(sender Is Me.chkPower4)
+                Case sender Is Me.chkPower4
                     sText = "4"
                     oPT = New PointF(6, 5)
-                Case CBool(sender Is Me.chkPower5)
+                Case sender Is Me.chkPower5
                     sText = "5"
                     oPT = New PointF(6, 5)
-                Case CBool(sender Is Me.chkPowerOff)
+                Case sender Is Me.chkPowerOff
                     sText = "Off"
-                    bVert = CBool((Not (moToolBar Is Nothing)) AndAlso (moToolBar.Orientation = enuTB_Orientation.TB_VERT))
+                    bVert = (Not (moToolBar Is Nothing)) AndAlso (moToolBar.Orientation = enuTB_Orientation.TB_VERT)
                     ' In vertical layouts the Off button is 2 units wide instead of 2.5, so its
                     ' text starts further left to fit.
                     oPT = New PointF(TIIf(bVert, 1.5, 5), 5)
@@ -349,16 +349,16 @@ Friend Class frmTBPatternPower
             mbUser = True
 
             ' Off is never included in the cascade, so enuPatternPowerOff leaves only Off checked.
-            chkPowerOff.Checked = CBool(nPatternPower = enuPatternPower.enuPatternPowerOff)
-            chkPower1.Checked = CBool(nPatternPower = enuPatternPower.enuPatternPower1)
+            chkPowerOff.Checked = (nPatternPower = enuPatternPower.enuPatternPowerOff)
+            chkPower1.Checked = (nPatternPower = enuPatternPower.enuPatternPower1)
 
             ' These four lines must stay in this order, since each reads the box set on the line
             ' before. For example, Power3 checks 3, 4 and 5 and clears 1, 2 and Off, while Power1
             ' checks 1 through 5.
-            chkPower2.Checked = CBool(nPatternPower = enuPatternPower.enuPatternPower2) Or chkPower1.Checked
-            chkPower3.Checked = CBool(nPatternPower = enuPatternPower.enuPatternPower3) Or chkPower2.Checked
-            chkPower4.Checked = CBool(nPatternPower = enuPatternPower.enuPatternPower4) Or chkPower3.Checked
-            chkPower5.Checked = CBool(nPatternPower = enuPatternPower.enuPatternPower5) Or chkPower4.Checked
+            chkPower2.Checked = (nPatternPower = enuPatternPower.enuPatternPower2) Or chkPower1.Checked
+            chkPower3.Checked = (nPatternPower = enuPatternPower.enuPatternPower3) Or chkPower2.Checked
+            chkPower4.Checked = (nPatternPower = enuPatternPower.enuPatternPower4) Or chkPower3.Checked
+            chkPower5.Checked = (nPatternPower = enuPatternPower.enuPatternPower5) Or chkPower4.Checked
 
         Finally
             ' In a Finally so an exception while setting a box cannot leave mbUser stuck True,
