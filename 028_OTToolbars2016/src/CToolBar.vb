@@ -626,9 +626,9 @@ Implements IDisposable
         If nOrientation = enuTB_Orientation.TB_FLOAT Then
             fCloseLeft = 3
             fCloseTop = 3
-            ' Floating toolbars draw their own caption, so controls are pushed down by 160/12 + 3,
-            ' about 16.3 pixels, to clear the title and close button.
-            fCaptionOffset = CSng(160 / 12) + fCloseTop
+            ' Floating toolbars draw their own caption, so controls are pushed down by
+            ' CAPTION_HEIGHT + 3, about 16.3 pixels, to clear the title and close button.
+            fCaptionOffset = CAPTION_HEIGHT + fCloseTop
         End If
 
         HideControls()
@@ -639,16 +639,16 @@ Implements IDisposable
         Dim fControlRatioX As Single
         Dim fControlRatioY As Single
         Dim fSpacing As Single
-        fControlRatioX = 12
-        fControlRatioY = 11.5
-        fSpacing = 1
+        fControlRatioX = TOOLSIZEX
+        fControlRatioY = TOOLSIZEY
+        fSpacing = TB_SPACE
 
         If nOrientation = enuTB_Orientation.TB_VERT Then
-            fControlIndentX = 3
+            fControlIndentX = TB_BORDER
             fControlIndentY = Get_TB_BORDER_SIDE(goToolBars.Style)
         Else
             fControlIndentX = Get_TB_BORDER_SIDE(goToolBars.Style)
-            fControlIndentY = 3
+            fControlIndentY = TB_BORDER
         End If
 
         Dim nCtrl As Integer
@@ -717,7 +717,7 @@ Implements IDisposable
                 ' sits at the right edge of the caption.
                 .cmdClose.Size = New System.Drawing.Size(CInt(.lblTitle.Height - fCloseLeft), CInt(.lblTitle.Height - fCloseTop))
                 .lblTitle.Location = New System.Drawing.Point(CInt(fCloseLeft), CInt(fCloseTop))
-                .lblTitle.Size = New System.Drawing.Size(CInt(Width - fCloseLeft * 2), 15)
+                .lblTitle.Size = New System.Drawing.Size(CInt(Width - fCloseLeft * 2), TITLEHEIGHT)
                 .lblTitle.Visible = True
                 .cmdClose.Location = New System.Drawing.Point(CInt(Width - fCloseLeft - .cmdClose.Width), CInt(fCloseTop * 1.25))
                 .cmdClose.Visible = True

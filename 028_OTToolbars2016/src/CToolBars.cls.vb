@@ -1382,7 +1382,7 @@ Public Class CToolBars
                 ' area starts at 41.
                 If foToolPad.Visible Then
                     ' If left toolpad is showing, just to right of it (+1 for border)
-                    ClientAreaLeft = GetSystemMetrics(5) + _
+                    ClientAreaLeft = GetSystemMetrics(SM_CXBORDER) + _
                                      (gaoPicToolPad(enuTB_Align.TB_ALIGN_LEFT).Left + _
                                       gaoPicToolPad(enuTB_Align.TB_ALIGN_LEFT).Width)
 
@@ -1390,11 +1390,11 @@ Public Class CToolBars
                 ElseIf mbModeBarVis Then
                     ' With the left pad hidden but the mode bar shown, a border metric of 1 gives
                     ' 1 + 53.333332 = 54.333332.
-                    ClientAreaLeft = GetSystemMetrics(5) + mfModeBarOffset
+                    ClientAreaLeft = GetSystemMetrics(SM_CXBORDER) + mfModeBarOffset
 
                 Else
                     ' Otherwise, just left (+1 for border)
-                    ClientAreaLeft = GetSystemMetrics(5)
+                    ClientAreaLeft = GetSystemMetrics(SM_CXBORDER)
 
                 End If
 
@@ -1428,12 +1428,12 @@ Public Class CToolBars
                 ' area starts at 31.
                 If foToolPad.Visible Then
                     ' If top toolpad is showing, just below it (+1 for border).
-                    ClientAreaTop = GetSystemMetrics(6) + _
+                    ClientAreaTop = GetSystemMetrics(SM_CYBORDER) + _
                                      (gaoPicToolPad(enuTB_Align.TB_ALIGN_TOP).Top + _
                                       gaoPicToolPad(enuTB_Align.TB_ALIGN_TOP).Height)
                 Else
                     ' Otherwise, just top (+1 for border).
-                    ClientAreaTop = GetSystemMetrics(6)
+                    ClientAreaTop = GetSystemMetrics(SM_CYBORDER)
                 End If
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sProcLine)
@@ -1466,10 +1466,10 @@ Public Class CToolBars
                 ' metrics of 1 and 4 and a width of 1000, that gives 994.
                 If foToolPad.Visible Then
                     ' If right toolpad is showing, just before it (+1 for border).
-                    ClientAreaRight = (-2 * GetSystemMetrics(5)) + gaoPicToolPad(enuTB_Align.TB_ALIGN_RIGHT).Left
+                    ClientAreaRight = (-2 * GetSystemMetrics(SM_CXBORDER)) + gaoPicToolPad(enuTB_Align.TB_ALIGN_RIGHT).Left
                 Else
                     ' Otherwise, just at right (+1 for border).
-                    ClientAreaRight = (-2 * GetSystemMetrics(5) + goOTCallBack.MDIWidth - (2 * GetSystemMetrics(5) + GetSystemMetrics(32))) + 2 * GetSystemMetrics(5)
+                    ClientAreaRight = (-2 * GetSystemMetrics(SM_CXBORDER) + goOTCallBack.MDIWidth - (2 * GetSystemMetrics(SM_CXBORDER) + GetSystemMetrics(SM_CXFRAME))) + 2 * GetSystemMetrics(SM_CXBORDER)
                 End If
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sProcLine)
@@ -1503,10 +1503,10 @@ Public Class CToolBars
                 ' otherwise.
                 If foToolPad.Visible Then
                     ' If bottom toolpad is showing, well just on it (-1 for border).
-                    ClientAreaBottom = (-2 * GetSystemMetrics(6)) + gaoPicToolPad(enuTB_Align.TB_ALIGN_BOTTOM).Top
+                    ClientAreaBottom = (-2 * GetSystemMetrics(SM_CYBORDER)) + gaoPicToolPad(enuTB_Align.TB_ALIGN_BOTTOM).Top
                 Else
                     ' Otherwise, just at bottom (-1 for border).
-                    ClientAreaBottom = (-2 * GetSystemMetrics(6)) + goOTCallBack.MDISTBStatusBarTop
+                    ClientAreaBottom = (-2 * GetSystemMetrics(SM_CYBORDER)) + goOTCallBack.MDISTBStatusBarTop
                 End If
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sProcLine)
@@ -1554,7 +1554,7 @@ Public Class CToolBars
 
                 ' The offset is set before Redraw so that the mode bar gets the new width and
                 ' position, and it is set before Show.
-                ModeBarOffset = 53.333332F
+                ModeBarOffset = TB_MODEBAR_SIZE_X
 
                 Redraw()
                 mfrmTBModeBar.Show()

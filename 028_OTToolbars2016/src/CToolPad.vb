@@ -507,7 +507,7 @@ Friend Class CToolPad
                     End If
                 Case enuTB_Align.TB_ALIGN_RIGHT
                     ' The right pad is placed 34 in from the inner right edge of the main window.
-                    Left = goOTCallBack.MDILeft + goOTCallBack.MDIWidth - goOTCallBack.MDIBorderWidth - 34
+                    Left = goOTCallBack.MDILeft + goOTCallBack.MDIWidth - goOTCallBack.MDIBorderWidth - TOOLPADSIZEX
             End Select
         End Get
     End Property
@@ -546,18 +546,18 @@ Friend Class CToolPad
                 Case enuTB_Align.TB_ALIGN_BOTTOM
                     ' The bottom pad sits 33 above the inner bottom edge, and also above the
                     ' status bar when that is visible.
-                    Return goOTCallBack.MDITop + goOTCallBack.MDIHeight - goOTCallBack.MDIBorderWidth - 33 - StatusHeight()
+                    Return goOTCallBack.MDITop + goOTCallBack.MDIHeight - goOTCallBack.MDIBorderWidth - TOOLPADSIZEY - StatusHeight()
                 Case enuTB_Align.TB_ALIGN_LEFT
                     Top = goOTCallBack.MDITop + goOTCallBack.MDITitleHeight
                     ' Side pads start below the top pad's fixed 33 only while the top pad is
                     ' visible; TopAbs uses the top pad's actual height instead.
                     If gaoPicToolPad(enuTB_Align.TB_ALIGN_TOP).Visible Then
-                        Top += 33
+                        Top += TOOLPADSIZEY
                     End If
                 Case enuTB_Align.TB_ALIGN_RIGHT
                     Top = goOTCallBack.MDITop + goOTCallBack.MDITitleHeight
                     If gaoPicToolPad(enuTB_Align.TB_ALIGN_TOP).Visible Then
-                        Top += 33
+                        Top += TOOLPADSIZEY
                     End If
             End Select
         End Get
@@ -615,13 +615,13 @@ Friend Class CToolPad
             Height = 0
             Select Case mnSide
                 Case enuTB_Align.TB_ALIGN_TOP
-                    Height = 33
+                    Height = TOOLPADSIZEY
                 Case enuTB_Align.TB_ALIGN_BOTTOM
-                    Height = 33
+                    Height = TOOLPADSIZEY
                 Case enuTB_Align.TB_ALIGN_LEFT
-                    Height = gaoPicToolPad(enuTB_Align.TB_ALIGN_LEFT).Height - 3
+                    Height = gaoPicToolPad(enuTB_Align.TB_ALIGN_LEFT).Height - TOOLPADBORDER
                 Case enuTB_Align.TB_ALIGN_RIGHT
-                    Height = gaoPicToolPad(enuTB_Align.TB_ALIGN_RIGHT).Height - 3
+                    Height = gaoPicToolPad(enuTB_Align.TB_ALIGN_RIGHT).Height - TOOLPADBORDER
             End Select
             ' Side pads report their box height less 3, clamped at 0 for very short boxes.
             If Height < 0 Then Height = 0

@@ -47,7 +47,7 @@ Friend Class frmTBModeBar
             'Make buttons transparent
             MakeTransparent(chkRealMode, ColorTranslator.FromWin32(0))
             MakeTransparent(chkGameMode, ColorTranslator.FromWin32(65535))
-            MakeTransparent(chkLabMode, ColorTranslator.FromWin32(16711935))
+            MakeTransparent(chkLabMode, ColorTranslator.FromWin32(vbMagenta))
             MakeTransparent(chkAutoMode, ColorTranslator.FromWin32(12632256))
             MakeTransparent(chkRemoteMode, ColorTranslator.FromWin32(65535))
             MakeTransparent(chkSimulationMode, ColorTranslator.FromWin32(12632256))
