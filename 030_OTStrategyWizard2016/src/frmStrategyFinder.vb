@@ -253,7 +253,7 @@ Partial Friend Class frmStrategyFinder
         ' Calculate3DAvg.
         oChartData = New Chart3DDataSetGrid(oParam1.fMin, oParam2.fMin, oParam1.fIncrement, oParam2.fIncrement, afZAvg)
         ' Value the grid treats as a hole (no data) rather than as a surface point.
-        oChartData.Hole = -123456.0
+        oChartData.Hole = HOLEVALUE
         c1cOutput3D.ChartGroups(0).ChartData.SetGrid = oChartData
     End Sub
 
