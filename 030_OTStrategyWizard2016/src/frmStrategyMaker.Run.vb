@@ -379,7 +379,7 @@ ContinueOn:
         If cmbStrategy.Text.Length = 0 Then Return False
 
         sFile = msStrategyRoot & cmbStrategy.Text & ".ots"
-        oStrategy = CType(moStrategyMgr.GetStrategy(sFile), CStrategyMain)
+        oStrategy = moStrategyMgr.GetStrategy(sFile)
 
         oVoteTree = oStrategy.GetVotingTree
         oColVoteTrees = oVoteTree.GetTreeCollection
@@ -537,7 +537,7 @@ ContinueOn:
 
             ' The base block collection is re-read after the change so later UpdateBlockState
             ' calls see the added or removed block.
-            Dim loStrategy As CStrategyMain = CType(moStrategyMgr.GetStrategy(msStrategyRoot & cmbStrategy.Text & ".ots"), CStrategyMain)
+            Dim loStrategy As CStrategyMain = moStrategyMgr.GetStrategy(msStrategyRoot & cmbStrategy.Text & ".ots")
             mcolBaseBlocks = loStrategy.GetVotingTree.GetTreeCollection
         Catch Exception As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNumBlockChangedStr)
             modOTError.LogError(Exception, Err.Number, Err.Description, Exception.StackTrace + ControlChars.CrLf + ControlChars.CrLf + _
