@@ -322,7 +322,7 @@ Partial Friend Class frmStrategyMaker
         For nIndex = 0 To lstStrategies.Count - 1
             If lstStrategies.Values(nIndex) = True Then
                 If String.Compare(lstStrategies.Keys(nIndex), cmbStrategy.Text) <> 0 Then
-                    If LoadExperiment(CType(lstStrategies.Keys(nIndex), String)) = False Then
+                    If LoadExperiment(lstStrategies.Keys(nIndex)) = False Then
                         If bSucceeded = False Then GoTo ContinueOn
                     End If
                     bSucceeded = True
@@ -379,7 +379,7 @@ ContinueOn:
         If cmbStrategy.Text.Length = 0 Then Return False
 
         sFile = msStrategyRoot & cmbStrategy.Text & ".ots"
-        oStrategy = CType(moStrategyMgr.GetStrategy(sFile), CStrategyMain)
+        oStrategy = moStrategyMgr.GetStrategy(sFile)
 
         oVoteTree = oStrategy.GetVotingTree
         oColVoteTrees = oVoteTree.GetTreeCollection
@@ -389,7 +389,7 @@ ContinueOn:
             If oBlock.BlockChecked Then
                 For nBase = 0 To oColBlocks.Count - 1
                     oBaseBlock = CType(oColBlocks.GetByIndex(nBase), CVotingTree).moBlock
-                    ' Names are compared case-sensitively here, unlike BlockTypeExitInStrategy.
+                    ' Names are compared case-sensitively here, unlike BlockTypeExistsInStrategy.
                     If String.Compare(oBlock.Name, oBaseBlock.Name) = 0 Then
                         ' In automatic mode every same-named block is paired; otherwise only
                         ' blocks checked in sStrategy.
@@ -410,7 +410,7 @@ ContinueOn:
     ''' <summary>
     ''' Compares block names ignoring case. A Nothing collection gives False.
     ''' </summary>
-    Private Function BlockTypeExitInStrategy(ByVal sType As String, ByVal oColBlocks As SortedList) As Boolean
+    Private Function BlockTypeExistsInStrategy(ByVal sType As String, ByVal oColBlocks As SortedList) As Boolean
 
         Dim sKey As String
         Dim oVoteTree As CVotingTree
@@ -462,8 +462,8 @@ ContinueOn:
             ' A removed type is only disabled if the view strategy contains it and the template
             ' does not have it checked.
             If mcolViewBlocks Is Nothing Then Exit Sub
-            If BlockTypeExitInStrategy(sType, mcolViewBlocks) Then
-                If Not BLockTypeCheckedInTemplate(sType) Then
+            If BlockTypeExistsInStrategy(sType, mcolViewBlocks) Then
+                If Not BlockTypeCheckedInTemplate(sType) Then
                     'add to the disable list if not checked in the template
                     If lstDisabled Is Nothing Then
                         lstDisabled = New List(Of String)
@@ -537,7 +537,7 @@ ContinueOn:
 
             ' The base block collection is re-read after the change so later UpdateBlockState
             ' calls see the added or removed block.
-            Dim loStrategy As CStrategyMain = CType(moStrategyMgr.GetStrategy(msStrategyRoot & cmbStrategy.Text & ".ots"), CStrategyMain)
+            Dim loStrategy As CStrategyMain = moStrategyMgr.GetStrategy(msStrategyRoot & cmbStrategy.Text & ".ots")
             mcolBaseBlocks = loStrategy.GetVotingTree.GetTreeCollection
         Catch Exception As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNumBlockChangedStr)
             modOTError.LogError(Exception, Err.Number, Err.Description, Exception.StackTrace + ControlChars.CrLf + ControlChars.CrLf + _

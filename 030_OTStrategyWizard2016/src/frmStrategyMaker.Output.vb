@@ -287,9 +287,9 @@ Partial Friend Class frmStrategyMaker
 			End With
 
 			If tabStrategyMaker.SelectedTab Is tabGraph2D Then
-				c1cOutput2D.Draw(CType(e.Graphics, Graphics), rPrint)
+				c1cOutput2D.Draw(e.Graphics, rPrint)
 			ElseIf tabStrategyMaker.SelectedTab Is tabGraph3D Then 
-				c1cOutput3D.Draw(CType(e.Graphics, Graphics), rPrint)
+				c1cOutput3D.Draw(e.Graphics, rPrint)
 			Else
 				' With any other tab selected the page is left blank, without header or footer.
 				Exit Sub
@@ -389,7 +389,7 @@ Partial Friend Class frmStrategyMaker
     ''' When this window is minimized, the main window's state is saved and set to minimized too. On
     ''' any other location change, the saved state is written back, provided it is not negative.
     ''' </summary>
-    Private Sub frmStrategyFinder_LocationChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.LocationChanged
+    Private Sub frmStrategyMaker_LocationChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.LocationChanged
         Dim sNativeInfo As String = String.Empty
 
         Try
