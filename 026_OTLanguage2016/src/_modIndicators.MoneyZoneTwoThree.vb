@@ -10,7 +10,7 @@ Partial Public Module _modIndicators
     ''' the flag. Upper2 and Lower2 differ only in the True/False flag and in the Long/Short
     ''' attribute value.
     ''' </summary>
-    ' MoneyZone_Upper2 stands in _modIndicators.15.vb (its repeat here was left out).
+    ' MoneyZone_Upper2 stands in _modIndicators.SeasonalityMoneyZone.vb (its repeat here was left out).
     <CProperty("MZ_Lower2", "OTMoneyZoneTwo2016.CMoneyZone", "Plugins", "", "Money Zone 2", "", Editor.CProperty.enuLongsShorts.Short), _
     Editor.COTLanguageFunctions()> _
     Public Function MoneyZone_Lower2(ByVal fSize As Single, ByVal nUnit As enuMoneyZoneUnit, ByVal nLookbackEOD As Integer, ByVal nLookbackRT As Integer, ByVal nBoundary As enuMoneyZoneBoundaries) As Single()
