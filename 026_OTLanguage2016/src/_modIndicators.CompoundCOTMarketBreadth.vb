@@ -13,7 +13,7 @@ Partial Public Module _modIndicators
     Public Function WilliamsPercentR(ByVal nPeriods As Integer) As Single()
 
         Const cAPI As String = "WillR(nPeriods As Integer) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -21,12 +21,12 @@ Partial Public Module _modIndicators
             ' passed straight back to the script.
             WilliamsPercentR = WilliamsPercentR(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrClose, nPeriods)
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
             ' The When filter runs before the stack unwinds, so Marshal.GetExceptionPointers still
             ' sees the exception in flight. If FilterNativeException returns False, the exception
             ' passes on to the caller. If it returns True, the exception is only logged: the
             ' function returns Nothing, not an array of zeros, and no failure flag is set here.
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -35,7 +35,7 @@ Partial Public Module _modIndicators
     Public Function WilliamsPercentR(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afClose() As Single, ByVal nPeriods As Integer) As Single()
 
         Const cAPI As String = "WillR(afHigh As Single(), afLow As Single(), afClose As Single(),nPeriods As Integer) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -59,8 +59,8 @@ Partial Public Module _modIndicators
 
             WilliamsPercentR = afOut
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -70,15 +70,15 @@ Partial Public Module _modIndicators
             As Single()
 
         Const cAPI As String = "Max(nDaysBack As Integer) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
             ' The one-argument form runs on ArrClose of the current symbol.
             Maximum = Maximum(SymbolData.ArrClose, nDaysBack)
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -87,7 +87,7 @@ Partial Public Module _modIndicators
     Public Function Maximum(ByVal afData() As Single, ByVal nDaysBack As Integer) As Single()
 
         Const cAPI As String = "Max(afData() As Single,nDaysBack As Integer) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -111,8 +111,8 @@ Partial Public Module _modIndicators
 
             Maximum = afOut
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -121,15 +121,15 @@ Partial Public Module _modIndicators
     Public Function Minimum(ByVal nDaysBack As Integer) As Single()
 
         Const cAPI As String = "Min(nDaysBack As Integer) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
             ' The one-argument form runs on ArrClose of the current symbol.
             Minimum = Minimum(SymbolData.ArrClose, nDaysBack)
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -138,7 +138,7 @@ Partial Public Module _modIndicators
     Public Function Minimum(ByVal afData() As Single, ByVal nDaysBack As Integer) As Single()
 
         Const cAPI As String = "Min(afData() As Single,nDaysBack As Integer) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -159,8 +159,8 @@ Partial Public Module _modIndicators
 
             Minimum = afOut
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -169,15 +169,15 @@ Partial Public Module _modIndicators
     Public Function Average(ByVal nDaysBack As Integer) As Single()
 
         Const cAPI As String = "Avg(nDaysBack As Integer) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
             ' The one-argument form averages ArrClose of the current symbol.
             Average = Average(SymbolData.ArrClose, nDaysBack)
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -186,7 +186,7 @@ Partial Public Module _modIndicators
     Public Function Average(ByVal afData() As Single, ByVal nDaysBack As Integer) As Single()
 
         Const cAPI As String = "Avg(afData() As Single,nDaysBack As Integer) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -194,8 +194,8 @@ Partial Public Module _modIndicators
             ' none.
             Average = MovingAverageSimple(afData, nDaysBack)
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -204,7 +204,7 @@ Partial Public Module _modIndicators
     Public Function SeasonalityFutures() As Single()
 
         Const cAPI As String = "SeasonalityFutures() As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -232,8 +232,8 @@ Partial Public Module _modIndicators
             ' The returned series is afHigh as filled by GetEntryFilterData.
             SeasonalityFutures = afHigh
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -245,7 +245,7 @@ Partial Public Module _modIndicators
     Public Function COTIndex(ByVal nPeriods As Integer) As Single()
 
         Const cAPI As String = "COTIndex(nPeriods As Integer ) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -276,8 +276,8 @@ Partial Public Module _modIndicators
 
             COTIndex = afHigh
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -286,7 +286,7 @@ Partial Public Module _modIndicators
     Public Function COTNetLongs() As Single()
 
         Const cAPI As String = "COTNetLongs() As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -311,8 +311,8 @@ Partial Public Module _modIndicators
 
             COTNetLongs = afHigh
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -324,7 +324,7 @@ Partial Public Module _modIndicators
     Public Function MB_AdvanceDeclineLine(ByVal nExchange As CIndicatorLibBase.enuMarketBreadthExchange) As Single()
 
         Const cAPI As String = "MBADLine(nExchange as Integer) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -353,8 +353,8 @@ Partial Public Module _modIndicators
 
             MB_AdvanceDeclineLine = afIn
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -363,7 +363,7 @@ Partial Public Module _modIndicators
     Public Function MB_Above50MA(ByVal nExchange As CIndicatorLibBase.enuMarketBreadthExchange) As Single()
 
         Const cAPI As String = "mBAbove50MA(nExchange as Integer) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -385,8 +385,8 @@ Partial Public Module _modIndicators
 
             MB_Above50MA = afIn
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -395,7 +395,7 @@ Partial Public Module _modIndicators
         Public Function MB_Above150MA(ByVal nExchange As CIndicatorLibBase.enuMarketBreadthExchange) As Single()
 
         Const cAPI As String = "MBAbove150MA(nExchange as Integer) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -417,8 +417,8 @@ Partial Public Module _modIndicators
 
             MB_Above150MA = afIn
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -427,7 +427,7 @@ Partial Public Module _modIndicators
     Public Function MB_Above200MA(ByVal nExchange As CIndicatorLibBase.enuMarketBreadthExchange) As Single()
 
         Const cAPI As String = "MBAbove200MA(nExchange as Integer) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -449,8 +449,8 @@ Partial Public Module _modIndicators
 
             MB_Above200MA = afIn
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -459,7 +459,7 @@ Partial Public Module _modIndicators
     Public Function MB_HighLowRatio2Week(ByVal nExchange As CIndicatorLibBase.enuMarketBreadthExchange) As Single()
 
         Const cAPI As String = "MBHighLowRatio2Week(nExchange as Integer) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -481,8 +481,8 @@ Partial Public Module _modIndicators
 
             MB_HighLowRatio2Week = afIn
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -491,7 +491,7 @@ Partial Public Module _modIndicators
     Public Function MB_HighLowRatio4Week(ByVal nExchange As CIndicatorLibBase.enuMarketBreadthExchange) As Single()
 
         Const cAPI As String = "MBHighLowRatio4Week(nExchange as Integer) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -513,8 +513,8 @@ Partial Public Module _modIndicators
 
             MB_HighLowRatio4Week = afIn
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -523,7 +523,7 @@ Partial Public Module _modIndicators
     Public Function MB_TradersIndex(ByVal nExchange As CIndicatorLibBase.enuMarketBreadthExchange, ByVal nPeriods As Integer) As Single()
 
         Const cAPI As String = "MBTraderIndex(nExchange as Integer) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -551,8 +551,8 @@ Partial Public Module _modIndicators
 
             MB_TradersIndex = afIn
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -561,7 +561,7 @@ Partial Public Module _modIndicators
     Public Function MB_BullishPercentIndex(ByVal nExchange As CIndicatorLibBase.enuMarketBreadthExchange) As Single()
 
         Const cAPI As String = "MBBullishPercentIndex(nExchange as Integer) As Single()"
-        Dim sContext As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -583,8 +583,8 @@ Partial Public Module _modIndicators
 
             MB_BullishPercentIndex = afIn
 
-        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sContext)
-            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sContext, False)
+        Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function

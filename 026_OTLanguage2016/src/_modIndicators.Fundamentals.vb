@@ -12,7 +12,7 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()> _
     Public Function GrossMargin() As Single()
         'OLANG_COTLanguageFunctionsARGS: fundamental()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         ' The When filter runs before the stack unwinds. That is the only point where
         ' Marshal.GetExceptionPointers still describes the faulting exception. If the filter
@@ -21,34 +21,34 @@ Partial Public Module _modIndicators
             ' The fundamental functions share the same plugin name. Only the single index in this
             ' array differs between them.
             Return PluginData("Fundamental", True, New Single() {10})
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
             ' After logging, the function ends without a Return, so the script caller receives
             ' Nothing instead of a series.
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sKey, False)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sNativeExceptionInfo, False)
         End Try
     End Function
     <COTLanguageFunctions()> _
         <CProperty("PRMRG", "OTIndi2016.CFundamental", "Fundamentals", , "Profit Margin", , CProperty.enuLongsShorts.eLong)> _
     Public Function ProfitMargin() As Single()
         'OLANG_COTLanguageFunctionsARGS: fundamental()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return PluginData("Fundamental", True, New Single() {11})
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sKey, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sNativeExceptionInfo, False)
         End Try
     End Function
     <COTLanguageFunctions()> _
        <CProperty("OPERPR", "OTIndi2016.CFundamental", "Fundamentals", , "Operating Profit", , CProperty.enuLongsShorts.eLong)> _
     Public Function OperatingProfit() As Single()
         'OLANG_COTLanguageFunctionsARGS: fundamental()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return PluginData("Fundamental", True, New Single() {8})
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sKey, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -57,12 +57,12 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()> _
     Public Function EarningsEstimate() As Single()
         'OLANG_COTLanguageFunctionsARGS: fundamental()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return PluginData("Fundamental", True, New Single() {13})
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sKey, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -70,13 +70,13 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()> _
     Public Function DaysToEarnings() As Single()
         'OLANG_COTLanguageFunctionsARGS:
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' Unlike the fundamental functions, this one passes no argument array to the plugin.
             Return PluginData("DaysToEarnings", True, Nothing)
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sKey, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbCrLf + vbCrLf + "NATIVE EXCEPTION INFO/STACK:" + vbCrLf + sNativeExceptionInfo, False)
         End Try
     End Function
 

@@ -16,7 +16,7 @@ Partial Public Module _modIndicators
     Function LinearRegressionSlope(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
         ' Declared outside the Try so the exception filter and the Catch handler work on the same
         ' variable, and its text can go into the log.
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim afOut2() As Single, afOut() As Single, nStartIndex As Integer, nNumElements As Integer
@@ -37,12 +37,12 @@ Partial Public Module _modIndicators
 
             Return afOut
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
             ' The When filter runs before the stack unwinds, which is why
             ' Marshal.GetExceptionPointers can still be read inside it. If the filter returns
             ' False, the exception goes on to the caller unhandled. When this handler runs,
             ' nothing is returned, so the caller receives Nothing rather than an array.
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -53,15 +53,15 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions()> _
     <Editor.CProperty("LNREG_HIST", "OTIndi2016.CLinearRegressionSlopeHist", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     Function LinearRegressionSlopeHistogram(ByVal nPeriods As Integer, ByVal nMAPeriods1 As Integer, ByVal nMAPeriods2 As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' Passing an array as the first argument resolves to the four-argument overload, not
             ' to this one.
             Return LinearRegressionSlopeHistogram(SymbolData.ArrClose, nPeriods, nMAPeriods1, nMAPeriods2)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -72,7 +72,7 @@ Partial Public Module _modIndicators
     <Editor.CProperty("LNREG_HIST", "OTIndi2016.CLinearRegressionSlopeHist", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     <Editor.COTLanguageFunctions()> _
     Function LinearRegressionSlopeHistogram(ByVal afData() As Single, ByVal nPeriods As Integer, ByVal nMAPeriods1 As Integer, ByVal nMAPeriods2 As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim afOut() As Single, nStartIndex As Integer, nNumElements As Integer
@@ -88,8 +88,8 @@ Partial Public Module _modIndicators
 
             Return afOut
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -100,21 +100,21 @@ Partial Public Module _modIndicators
     <Editor.CProperty("LLV", "OTIndi2016.CLowestLow", "Indicator", "", "", "L", Editor.CProperty.enuLongsShorts.Both)> _
     <Editor.COTLanguageFunctions()> _
     Function LowestLow(ByVal nPeriods As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' Resolves to the array overload because the first argument is a Single array.
             Return LowestLow(SymbolData.ArrLow, nPeriods)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.COTLanguageFunctions()> _
     <Editor.CProperty("LLV", "OTIndi2016.CLowestLow", "Indicator", "", "", "L", Editor.CProperty.enuLongsShorts.Both)> _
     Function LowestLow(ByVal afData() As Single, ByVal nPeriods As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim afOut() As Single, nStartIndex As Integer, nNumElements As Integer
@@ -130,8 +130,8 @@ Partial Public Module _modIndicators
 
             Return afOut
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -141,20 +141,20 @@ Partial Public Module _modIndicators
     <Editor.CProperty("MACD", "OTIndi2016.CMACD", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     <Editor.COTLanguageFunctions()> _
     Function MovingAverageConvergenceDivergence(ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return MovingAverageConvergenceDivergence(SymbolData.ArrClose, nPeriods1, nPeriods2)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.COTLanguageFunctions()> _
     <Editor.CProperty("MACD", "OTIndi2016.CMACD", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     Function MovingAverageConvergenceDivergence(ByVal afData() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim afOut() As Single, nStartIndex As Integer, nNumElements As Integer
@@ -172,8 +172,8 @@ Partial Public Module _modIndicators
 
             Return afOut
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -184,20 +184,20 @@ Partial Public Module _modIndicators
     <Editor.CProperty("MACD_Trigger", "", "Indicator", "12,26,9", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     <Editor.COTLanguageFunctions()> _
     Function MovingAverageConvergenceDivergenceTrigger(ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByVal nPeriods3 As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return MovingAverageConvergenceDivergenceTrigger(SymbolData.ArrClose, nPeriods1, nPeriods2, nPeriods3)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.CProperty("MACD_Trigger", "", "Indicator", "12,26,9", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     <Editor.COTLanguageFunctions()> _
     Function MovingAverageConvergenceDivergenceTrigger(ByVal afData() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByVal nPeriods3 As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim afOut1() As Single, afOut() As Single, nStartIndex As Integer, nNumElements As Integer
@@ -226,8 +226,8 @@ Partial Public Module _modIndicators
                 Return afOut
             End If
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -239,40 +239,40 @@ Partial Public Module _modIndicators
     <Editor.CProperty("MA_XOCOUNT", "", "Indicator", "14,100", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     <Editor.COTLanguageFunctions()> _
     Function MACrossOverCount(ByVal nPeriods As Integer, ByVal nLookBack As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' Calls MAXoverCount directly, so a change there affects both names.
             Return MAXoverCount(SymbolData.ArrClose, nPeriods, nLookBack)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.COTLanguageFunctions()> _
     <Editor.CProperty("MA_XOCOUNT", "", "Indicator", "14,100", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     Function MACrossOverCount(ByVal afData() As Single, ByVal nPeriods As Integer, ByVal nLookBack As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return MAXoverCount(afData, nPeriods, nLookBack)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.CProperty("MA_XOCOUNT", "", "Indicator", "14,100", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     <Editor.COTLanguageFunctions()> _
     Function MAXoverCount(ByVal nPeriods As Integer, ByVal nLookBack As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return MAXoverCount(SymbolData.ArrClose, nPeriods, nLookBack)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -283,7 +283,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions()> _
     <Editor.CProperty("MA_XOCOUNT", "", "Indicator", "14,100", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     Function MAXoverCount(ByVal afData() As Single, ByVal nPeriods As Integer, ByVal nLookBack As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim afOut() As Single, nStartIndex As Integer, nNumElements As Integer
@@ -301,8 +301,8 @@ Partial Public Module _modIndicators
 
             Return afOut
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -313,20 +313,20 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions()> _
     <Editor.CProperty("MACD_HIST", "OTIndi2016.CMACDHistogram", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     Function MovingAverageConvergenceDivergenceHistogram(ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByVal nPeriods3 As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return MovingAverageConvergenceDivergenceHistogram(SymbolData.ArrClose, nPeriods1, nPeriods2, nPeriods3)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.CProperty("MACD_HIST", "OTIndi2016.CMACDHistogram", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     <Editor.COTLanguageFunctions()> _
     Function MovingAverageConvergenceDivergenceHistogram(ByVal afData() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer, ByVal nPeriods3 As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim afOut() As Single, nStartIndex As Integer, nNumElements As Integer
@@ -342,8 +342,8 @@ Partial Public Module _modIndicators
 
             Return afOut
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -353,20 +353,20 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions()> _
     <Editor.CProperty("MAFI", "OTIndi2016.CMarketFacilitationIndex", "Indicator", "", "", "H,L,V", Editor.CProperty.enuLongsShorts.Both)> _
     Function MarketFacilitationIndex() As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return MarketFacilitationIndex(SymbolData.ArrHigh, SymbolData.ArrLow, SymbolData.ArrVolume)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.COTLanguageFunctions()> _
     <Editor.CProperty("MAFI", "OTIndi2016.CMarketFacilitationIndex", "Indicator", "", "", "H,L,V", Editor.CProperty.enuLongsShorts.Both)> _
     Function MarketFacilitationIndex(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal afVolume() As Single) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim afOut() As Single, nStartIndex As Integer, nNumElements As Integer
@@ -385,8 +385,8 @@ Partial Public Module _modIndicators
 
             Return afOut
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -396,20 +396,20 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions()> _
     <Editor.CProperty("MASSI", "OTIndi2016.CMassIndex", "Indicator", "", "", "H,L", Editor.CProperty.enuLongsShorts.Both)> _
     Function MassIndex(ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return MassIndex(SymbolData.ArrHigh, SymbolData.ArrLow, nPeriods1, nPeriods2)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.CProperty("MASSI", "OTIndi2016.CMassIndex", "Indicator", "", "", "H,L", Editor.CProperty.enuLongsShorts.Both)> _
     <Editor.COTLanguageFunctions()> _
     Function MassIndex(ByVal afHigh() As Single, ByVal afLow() As Single, ByVal nPeriods1 As Integer, ByVal nPeriods2 As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim afOut() As Single, nStartIndex As Integer, nNumElements As Integer
@@ -427,8 +427,8 @@ Partial Public Module _modIndicators
 
             Return afOut
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -438,20 +438,20 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions()> _
     <Editor.CProperty("MP", "OTIndi2016.CMedianPrice", "Indicator", "", "", "H,L", Editor.CProperty.enuLongsShorts.Both)> _
     Function MedianPrice() As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return MedianPrice(SymbolData.ArrHigh, SymbolData.ArrLow)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.COTLanguageFunctions()> _
     <Editor.CProperty("MP", "OTIndi2016.CMedianPrice", "Indicator", "", "", "H,L", Editor.CProperty.enuLongsShorts.Both)> _
     Function MedianPrice(ByVal afHigh() As Single, ByVal afLow() As Single) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim afOut() As Single, nStartIndex As Integer, nNumElements As Integer
@@ -469,8 +469,8 @@ Partial Public Module _modIndicators
 
             Return afOut
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -480,20 +480,20 @@ Partial Public Module _modIndicators
     <Editor.CProperty("MOM", "OTIndi2016.CMomentum", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     <Editor.COTLanguageFunctions()> _
     Function Momentum(ByVal nPeriods As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return Momentum(SymbolData.ArrClose, nPeriods)
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.COTLanguageFunctions()> _
     <Editor.CProperty("MOM", "OTIndi2016.CMomentum", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.Both)> _
     Function Momentum(ByVal afClose() As Single, ByVal nPeriods As Integer) As Single()
-        Dim sLastError As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim afOut() As Single, nStartIndex As Integer, nNumElements As Integer
@@ -511,8 +511,8 @@ Partial Public Module _modIndicators
 
             Return afOut
 
-        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sLastError)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sLastError, False)
+        Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 

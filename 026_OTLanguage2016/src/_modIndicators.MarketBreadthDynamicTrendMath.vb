@@ -20,7 +20,7 @@ Partial Public Module _modIndicators
     Public Function MB_McClellanOscillator(ByVal nExchange As CIndicatorLibBase.enuMarketBreadthExchange) As Single()
         ' ** Returns the McClellan Oscillator for the given exchange. Specify a
         ' ** valid exchange using and enuMarketter exchanges NYSE, Nasdaq or OTC.
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim afRet() As Single
         Dim nbRet As Integer
         Dim nPeriodsBack As Integer
@@ -46,12 +46,12 @@ Partial Public Module _modIndicators
             ' exception, the function returns Nothing instead of an array.
             MB_McClellanOscillator = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
             ' This runs only when FilterNativeException accepts the exception.
             ' Marshal.GetExceptionPointers is only meaningful inside the When filter, before the
-            ' stack unwinds, which is why the native details are gathered there into sSource.
+            ' stack unwinds, which is why the native details are gathered there into sNativeExceptionInfo.
             ' Exceptions the filter rejects pass on to the caller unlogged.
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -60,7 +60,7 @@ Partial Public Module _modIndicators
     Public Function MB_McClellanSummationIndex(ByVal nExchange As CIndicatorLibBase.enuMarketBreadthExchange) As Single()
         ' ** Returns the McClellan Summation Index for the given exchange. Specify a
         ' ** valid exchange using and enuMarketBreadth exchanges NYSE, Nasdaq or OTC.
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim afRet() As Single
         Dim nbRet As Integer
         Dim nPeriodsBack As Integer
@@ -78,8 +78,8 @@ Partial Public Module _modIndicators
             End If
             MB_McClellanSummationIndex = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -87,7 +87,7 @@ Partial Public Module _modIndicators
     <CProperty("MB_PCRE", "OTIndi2016.CMarketBreadthPCRE", "Market Breadth")> _
     Public Function MB_PutCallRatioEquities(ByVal nPeriods As Integer) As Single()
         ' ** Returns an n-Period Simple Moving Average of the Put-Call Ratio for equities.
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim afRet() As Single, afTemp() As Single
         Dim nbRet As Integer
         Dim nPeriodsBack As Integer
@@ -111,8 +111,8 @@ Partial Public Module _modIndicators
             End If
             MB_PutCallRatioEquities = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -120,7 +120,7 @@ Partial Public Module _modIndicators
     <CProperty("MB_PCRI", "OTIndi2016.CMarketBreadthPCRI", "Market Breadth")> _
     Public Function MB_PutCallRatioIndexes(ByVal nPeriods As Integer) As Single()
         ' ** Returns an n-Period Simple Moving Average of the Put-Call Ratio for indexes.
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim afRet() As Single, afTemp() As Single
         Dim nbRet As Integer
         Dim nPeriodsBack As Integer
@@ -141,8 +141,8 @@ Partial Public Module _modIndicators
             End If
             MB_PutCallRatioIndexes = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -150,7 +150,7 @@ Partial Public Module _modIndicators
     <CProperty("MB_PCRT", "OTIndi2016.CMarketBreadthPCRT", "Market Breadth")> _
     Public Function MB_PutCallRatioTotal(ByVal nPeriods As Integer) As Single()
         ' ** Returns an n-Period Simple Moving Average of the Put-Call Ratio for all put and call options.
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim afRet() As Single, afTemp() As Single
         Dim nbRet As Integer
         Dim nPeriodsBack As Integer
@@ -171,8 +171,8 @@ Partial Public Module _modIndicators
             End If
             MB_PutCallRatioTotal = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -181,7 +181,7 @@ Partial Public Module _modIndicators
     Public Function MB_VolatilityIndex() As Single()
         ' ** Returns the Chicago Board of Exchange VIX index,
         ' ** aka market volatility index!.
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim afRet() As Single
         Dim nbRet As Integer
         Dim nPeriodsBack As Integer
@@ -198,8 +198,8 @@ Partial Public Module _modIndicators
             End If
             MB_VolatilityIndex = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -215,7 +215,7 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()> _
     <CProperty("TSA", "OTIndi2016.CDynamicTrend", "Indicator", "", "", "C")> _
     Public Function TimeSegmentedAnalysis(ByVal afData() As Single, ByVal nSegmentPeriod As Integer, ByVal nPeriodsInSegments As Integer, ByVal nMethod As Integer, ByVal nSegmentsLookback As Integer, ByVal nAutomaticBars As Integer) As Single()
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim nStart As Integer, nEnd As Integer
         Dim afRet() As Single
 
@@ -235,8 +235,8 @@ Partial Public Module _modIndicators
             End If
             TimeSegmentedAnalysis = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -246,7 +246,7 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()> _
     <CProperty("TSA", "OTIndi2016.CDynamicTrend", "Indicator", "", "", "C")> _
     Public Function TimeSegmentedAnalysis(ByVal afData() As Single, ByVal nSegmentPeriod As Integer, ByVal nPeriodsInSegment As Integer, ByVal nMethod As Integer, ByVal nSegmentsLookback As Integer, ByVal fMinimumScale As Single, ByVal fMaximumScale As Single) As Single()
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim nStart As Integer, nEnd As Integer
         Dim afRet() As Single
 
@@ -263,8 +263,8 @@ Partial Public Module _modIndicators
             End If
             TimeSegmentedAnalysis = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -274,7 +274,7 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()> _
     <CProperty("TSA", "OTIndi2016.CDynamicTrend", "Indicator", "", "", "C")> _
     Public Function TimeSegmentedAnalysis(ByVal afData() As Single, ByVal nSegmentPeriod As Integer, ByVal nPeriodsInSegment As Integer, ByVal nMethod As Integer, ByVal nSegmentsLookback As Integer) As Single()
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim nStart As Integer, nEnd As Integer
         Dim afRet() As Single
 
@@ -291,8 +291,8 @@ Partial Public Module _modIndicators
             End If
             TimeSegmentedAnalysis = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -307,7 +307,7 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()> _
     <CProperty("ABS", "", "Math")> _
     Public Function Absolute(ByVal afData() As Single) As Single()
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim nStart As Integer, nEnd As Integer
         Dim afRet() As Single
         Try
@@ -323,15 +323,15 @@ Partial Public Module _modIndicators
             End If
             Absolute = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <COTLanguageFunctions()> _
     <CProperty("ACOS", "", "Math")> _
     Public Function Acosine(ByVal afData() As Single) As Single()
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim nStart As Integer, nEnd As Integer
         Dim afRet() As Single
         Try
@@ -346,15 +346,15 @@ Partial Public Module _modIndicators
             End If
             Acosine = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <COTLanguageFunctions()> _
     <CProperty("ASIN", "", "Math")> _
     Public Function Asine(ByVal afData() As Single) As Single()
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim nStart As Integer, nEnd As Integer
         Dim afRet() As Single
         Try
@@ -369,15 +369,15 @@ Partial Public Module _modIndicators
             End If
             Asine = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <COTLanguageFunctions()> _
     <CProperty("ATAN", "", "Math")> _
     Public Function Atangent(ByVal afData() As Single) As Single()
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim nStart As Integer, nEnd As Integer
         Dim afRet() As Single
         Try
@@ -391,15 +391,15 @@ Partial Public Module _modIndicators
             End If
             Atangent = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <COTLanguageFunctions()> _
     <CProperty("ATAN2", "", "Math")> _
     Public Function Atangent2(ByVal afData1() As Single, ByVal afData2() As Single) As Single()
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim nStart As Integer, nEnd As Integer
         Dim afRet() As Single
         Try
@@ -415,15 +415,15 @@ Partial Public Module _modIndicators
             End If
             Atangent2 = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <COTLanguageFunctions()> _
     <CProperty("COS", "", "Math")> _
     Public Function CoSine(ByVal afData() As Single) As Single()
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim nStart As Integer, nEnd As Integer
         Dim afRet() As Single
         Try
@@ -437,15 +437,15 @@ Partial Public Module _modIndicators
             End If
             CoSine = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <COTLanguageFunctions()> _
     <CProperty("COSH", "", "Math")> _
     Public Function CoSineH(ByVal afData() As Single) As Single()
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim nStart As Integer, nEnd As Integer
         Dim afRet() As Single
         Try
@@ -459,8 +459,8 @@ Partial Public Module _modIndicators
             End If
             CoSineH = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -472,21 +472,21 @@ Partial Public Module _modIndicators
     <CProperty("CUMSUM", "", "Math")> _
     Public Function CumulativeSum() As Single()
         ' ** Cumulative sum of the ClosePrice array.
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             ' This calls the array overload. A failure or native exception there is flagged or
             ' logged inside that call.
             CumulativeSum = CumulativeSum(SymbolData.ArrClose())
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <COTLanguageFunctions()> _
     <CProperty("CUMSUM", "", "Math")> _
     Public Function CumulativeSum(ByVal afData() As Single) As Single()
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim nStart As Integer, nEnd As Integer
         Dim afRet() As Single
         Try
@@ -500,8 +500,8 @@ Partial Public Module _modIndicators
             End If
             CumulativeSum = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -510,7 +510,7 @@ Partial Public Module _modIndicators
     Public Function Exponential(ByVal afData() As Single) As Single()
         ' ** Returns an the natural anti-log of the data. This is a simple 
         ' ** math function and  is for consistency.
-        Dim sSource As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim nStart As Integer, nEnd As Integer
         Dim afRet() As Single
         Try
@@ -526,8 +526,8 @@ Partial Public Module _modIndicators
             End If
             Exponential = afRet
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 

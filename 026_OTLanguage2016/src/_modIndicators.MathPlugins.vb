@@ -30,9 +30,9 @@ Partial Public Module _modIndicators
 		'* 07/12/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "Fraction()"
-		' sNATIVE_ERR is declared outside the Try so the exception filter can fill it and the
+		' sNativeExceptionInfo is declared outside the Try so the exception filter can fill it and the
 		' Catch can read it. A variable declared inside the Try block is not visible in the Catch.
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -68,14 +68,14 @@ Partial Public Module _modIndicators
 
 			Return afRes
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			' The filter on this Catch runs before the stack unwinds, which is why the native
 			' exception pointers can still be read here. Only exceptions the filter accepts are
 			' caught and logged; any other exception propagates to the script engine. After
 			' logging, the function ends without a Return, so the caller receives Nothing rather
 			' than an array.
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -95,7 +95,7 @@ Partial Public Module _modIndicators
 		'* 07/12/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "GetInt()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -121,9 +121,9 @@ Partial Public Module _modIndicators
 
 			Return anRes
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -143,7 +143,7 @@ Partial Public Module _modIndicators
 		'* 07/12/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "Logarithm()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -168,9 +168,9 @@ Partial Public Module _modIndicators
 
 			Return afRes
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -189,7 +189,7 @@ Partial Public Module _modIndicators
 		'* 07/12/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "Logarithm10()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -214,9 +214,9 @@ Partial Public Module _modIndicators
 
 			Return afRes
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -236,7 +236,7 @@ Partial Public Module _modIndicators
 		'* 07/13/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "MidPoint()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -245,9 +245,9 @@ Partial Public Module _modIndicators
 			' in its Catch, its Nothing result is passed straight through.
 			MidPoint = MidPoint(SymbolData.ArrClose, nPeriods)
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -267,7 +267,7 @@ Partial Public Module _modIndicators
 		'* 07/13/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "MidPoint()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -294,9 +294,9 @@ Partial Public Module _modIndicators
 
 			Return afRes
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -316,7 +316,7 @@ Partial Public Module _modIndicators
 		'* 07/15/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "Mode()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -324,9 +324,9 @@ Partial Public Module _modIndicators
 			' series. Whatever that overload returns, including Nothing, comes back unchanged.
 			Mode = Mode(SymbolData.ArrClose, nPeriods, nType)
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -346,7 +346,7 @@ Partial Public Module _modIndicators
 		'* 07/15/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "Mode()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -373,9 +373,9 @@ Partial Public Module _modIndicators
 
 			Return afRes
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -395,7 +395,7 @@ Partial Public Module _modIndicators
 		'* 07/16/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "Power()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -422,9 +422,9 @@ Partial Public Module _modIndicators
 
 			Return afRes
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -444,7 +444,7 @@ Partial Public Module _modIndicators
 		'* 07/17/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "Round()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -469,9 +469,9 @@ Partial Public Module _modIndicators
 
 			Return afRes
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -491,7 +491,7 @@ Partial Public Module _modIndicators
 		'* 07/15/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "Sine()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -516,9 +516,9 @@ Partial Public Module _modIndicators
 
 			Return afRes
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -538,7 +538,7 @@ Partial Public Module _modIndicators
 		'* 07/15/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "SineH()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -563,9 +563,9 @@ Partial Public Module _modIndicators
 
 			Return afRes
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -585,7 +585,7 @@ Partial Public Module _modIndicators
 		'* 07/15/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "SquareRoot()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -610,9 +610,9 @@ Partial Public Module _modIndicators
 
 			Return afRes
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -632,7 +632,7 @@ Partial Public Module _modIndicators
 		'* 07/13/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "Summation()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -640,9 +640,9 @@ Partial Public Module _modIndicators
 			' A Nothing result from that overload is returned unchanged.
 			Summation = Summation(SymbolData.ArrClose, nPeriods)
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -662,7 +662,7 @@ Partial Public Module _modIndicators
 		'* 07/13/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "Summation()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -689,9 +689,9 @@ Partial Public Module _modIndicators
 
 			Return afRes
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -711,7 +711,7 @@ Partial Public Module _modIndicators
 		'* 07/15/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "Tangent()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -736,9 +736,9 @@ Partial Public Module _modIndicators
 
 			Return afRes
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -758,7 +758,7 @@ Partial Public Module _modIndicators
 		'* 07/15/20		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "Tangenth()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		Try
 
@@ -783,9 +783,9 @@ Partial Public Module _modIndicators
 
 			Return afRes
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -809,7 +809,7 @@ Partial Public Module _modIndicators
 		'* 11/02/16		Created
 		'************************************************************************************
 		Const sPROCEDURE As String = "TrendBreak()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		' The plugin receives its parameters as one Single array, in this order. The Integer
 		' period is widened to Single, which is exact up to 16,777,216.
@@ -821,11 +821,11 @@ Partial Public Module _modIndicators
 			TrendBreak = PluginData("TB Indicator", True, New Single() {nPeriod})
 			'********************************************
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			' As in the math functions, a caught exception leaves the result as Nothing. The
 			' script then gets no array from the plugin.
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -845,7 +845,7 @@ Partial Public Module _modIndicators
 		'* 01/10/2017	Added to OT2016
 		'************************************************************************************
 		Const sPROCEDURE As String = "PriceRetracement()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		' The two values go to the plugin in the order point, then price type. Swapping them
 		' changes what the plugin reads.
@@ -857,9 +857,9 @@ Partial Public Module _modIndicators
 			PriceRetracement = PluginData("Price Retracement", True, New Single() {nPoint, nPriceType})
 			'********************************************
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -879,7 +879,7 @@ Partial Public Module _modIndicators
 		'* 01/10/2017	Added to OT2016
 		'************************************************************************************
 		Const sPROCEDURE As String = "Retracement()"
-		Dim sNATIVE_ERR As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 
 		' The values go to the plugin in the order term, then point. Integers are widened to
 		' Single, which is exact up to 16,777,216.
@@ -891,9 +891,9 @@ Partial Public Module _modIndicators
 			Retracement = PluginData("Retracement", True, New Single() {nTerm, nPoint})
 			'********************************************
 
-		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+		Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 			DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+				"NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 
 	End Function
@@ -912,7 +912,7 @@ Partial Public Module _modIndicators
         '08/31/17   Added to OT2016
         '************************************************************************************
         Const sPROCEDURE As String = "TradabilityIndex()"
-        Dim sNATIVE_ERR As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         ' Three Integer periods and the Single level share one Single array. The plugin reads them
         ' by position: lookback, short, long, then level.
@@ -924,9 +924,9 @@ Partial Public Module _modIndicators
             TradabilityIndex = PluginData("Tradability Index Filter", True, New Single() {nLookbackPeriod, nShortPeriod, nLongPeriod, fTILevel})
             '********************************************
 
-        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-                "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+                "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function
@@ -946,7 +946,7 @@ Partial Public Module _modIndicators
         '11/21/2015 Created
         '************************************************************************************
         Const sPROCEDURE As String = "KnowSureThing()"
-        Dim sNATIVE_ERR As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         ' The six periods go to the plugin in this fixed order: the four ROC periods first, then
         ' the two SMA periods.
@@ -956,9 +956,9 @@ Partial Public Module _modIndicators
             KnowSureThing = PluginData("Know Sure Thing", True, New Single() {nROCPeriod1, nROCPeriod2, nROCPeriod3, nROCPeriod4, nSMAPeriod1, nSMAPeriod2})
             '********************************************
 
-        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNATIVE_ERR)
+        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & _
-                "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNATIVE_ERR, False)
+                "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Function

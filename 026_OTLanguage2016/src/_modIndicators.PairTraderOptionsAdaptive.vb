@@ -20,7 +20,7 @@ Partial Public Module _modIndicators
 
         ' Declared before the Try so it is in scope both in the When filter and in the Catch
         ' body that logs it.
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         ' The When filter runs before the stack unwinds, while Marshal.GetExceptionPointers
         ' still describes the faulting exception. Moving the call into the Catch body would
@@ -29,10 +29,10 @@ Partial Public Module _modIndicators
         Try
             Return PluginData(strKey, False, Nothing)
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
             ' The Catch body does not return, so after logging the function ends with its
             ' default value and the script receives Nothing instead of a series.
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -45,13 +45,13 @@ Partial Public Module _modIndicators
     Public Function PairTraderRatio() As Single()
         Const strKey As String = "Pair Trader Ratio"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return PluginData(strKey, True, Nothing)
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -63,7 +63,7 @@ Partial Public Module _modIndicators
   Public Function PairCorrelation(ByVal nPeriod As Int32, ByVal bNormalized As Boolean) As Single()
         Const strKey As String = "Pair Correlation"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' A Boolean converts to Single as -1 for True and 0 for False, so bNormalized
@@ -72,8 +72,8 @@ Partial Public Module _modIndicators
             ' 16,777,216.
             Return PluginData(strKey, True, New Single() {nPeriod, bNormalized})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -85,7 +85,7 @@ Partial Public Module _modIndicators
     Public Function DPT_Upper(ByVal fSensitivity As Single, ByVal nATRPeriods As Int32, ByVal nCycles As Int32, ByVal bAllCycles As Boolean, ByVal fTarget As Single) As Single()
         Const strKey As String = "Pivot Target Indicator"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' The array is positional: sensitivity, ATR periods, cycles, the all-cycles flag
@@ -93,8 +93,8 @@ Partial Public Module _modIndicators
             ' the same key, so any change here must be made there too.
             Return PluginData(strKey, True, New Single() {fSensitivity, nATRPeriods, nCycles, bAllCycles, fTarget})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -106,15 +106,15 @@ Partial Public Module _modIndicators
     Public Function DPT_Lower(ByVal fSensitivity As Single, ByVal nATRPeriods As Int32, ByVal nCycles As Int32, ByVal bAllCycles As Boolean, ByVal fTarget As Single) As Single()
         Const strKey As String = "Pivot Target Indicator"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' Key and arguments match DPT_Upper. The False passed to PluginData is the only
             ' thing that separates the two functions.
             Return PluginData(strKey, False, New Single() {fSensitivity, nATRPeriods, nCycles, bAllCycles, fTarget})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -126,15 +126,15 @@ Partial Public Module _modIndicators
     Public Function DTPD(ByVal fSensitivity As Single, ByVal nATRPeriods As Int32) As Single()
         Const strKey As String = "Pivot Direction Indicator"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' Sensitivity stays fractional. The ATR period count is carried as a whole number
             ' in a Single.
             Return PluginData(strKey, True, New Single() {fSensitivity, nATRPeriods})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 #End Region
@@ -149,15 +149,15 @@ Partial Public Module _modIndicators
     Public Function CallValue(ByVal bInTheMoney As Boolean, ByVal nStrike As Int32, ByVal nExpiration As Int32, ByVal nRoll As Int32) As Single()
         Const strKey As String = "Call Value"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' bInTheMoney goes first, as -1 or 0. Strike, expiration and roll follow as whole
             ' numbers carried in Single, each exact up to 16,777,216.
             Return PluginData(strKey, True, New Single() {bInTheMoney, nStrike, nExpiration, nRoll})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -169,15 +169,15 @@ Partial Public Module _modIndicators
    Public Function TheoreticalPut(ByVal nDaysToExpiration As Int32) As Single()
         Const strKey As String = "Theoretical Put"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' One-element array. Dropping the element would change what the add-on reads at
             ' position zero.
             Return PluginData(strKey, True, New Single() {nDaysToExpiration})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -189,13 +189,13 @@ Partial Public Module _modIndicators
     Public Function TheoreticalCall(ByVal nDaysToExpiration As Int32) As Single()
         Const strKey As String = "Theoretical Call"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return PluginData(strKey, True, New Single() {nDaysToExpiration})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -207,15 +207,15 @@ Partial Public Module _modIndicators
     Public Function PutValue(ByVal bInTheMoney As Boolean, ByVal nStrike As Int32, ByVal nExpiration As Int32, ByVal nRoll As Int32) As Single()
         Const strKey As String = "Put Value"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' Keep this order identical to CallValue so the two functions read alike from
             ' scripts.
             Return PluginData(strKey, True, New Single() {bInTheMoney, nStrike, nExpiration, nRoll})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -227,15 +227,15 @@ Partial Public Module _modIndicators
     Public Function ImpliedVolatility() As Single()
         Const strKey As String = "Implied Volatility"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' These pass an empty array rather than Nothing, unlike PairTrader_2 and
             ' PairTraderRatio. The two are different values to PluginData.
             Return PluginData(strKey, True, New Single() {})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -247,13 +247,13 @@ Partial Public Module _modIndicators
     Public Function HistoricalVolatility() As Single()
         Const strKey As String = "Historical Volatility"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return PluginData(strKey, True, New Single() {})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -265,13 +265,13 @@ Partial Public Module _modIndicators
     Public Function CallVolume() As Single()
         Const strKey As String = "Call Volume"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return PluginData(strKey, True, New Single() {})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -283,13 +283,13 @@ Partial Public Module _modIndicators
     Public Function PutVolume() As Single()
         Const strKey As String = "Put Volume"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return PluginData(strKey, True, New Single() {})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -301,13 +301,13 @@ Partial Public Module _modIndicators
     Public Function CallOpenInterest() As Single()
         Const strKey As String = "Call Open Interest"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return PluginData(strKey, True, New Single() {})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -319,13 +319,13 @@ Partial Public Module _modIndicators
     Public Function PutOpenInterest() As Single()
         Const strKey As String = "Put Open Interest"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return PluginData(strKey, True, New Single() {})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -337,13 +337,13 @@ Partial Public Module _modIndicators
     Public Function PutCallRatio() As Single()
         Const strKey As String = "Put Call Ratio"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return PluginData(strKey, True, New Single() {})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -359,7 +359,7 @@ Partial Public Module _modIndicators
     Public Function AADX(ByVal nMinPeriods As Int32, ByVal nMaxPeriods As Int32) As Single()
         Const strKey As String = "Adaptive ADX"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' The minimum period goes before the maximum. Nothing here checks that nMinPeriods
@@ -367,8 +367,8 @@ Partial Public Module _modIndicators
             ' gives them.
             Return PluginData(strKey, True, New Single() {nMinPeriods, nMaxPeriods})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -380,15 +380,15 @@ Partial Public Module _modIndicators
     Public Function ABOL_Upper(ByVal nMinPeriods As Int32, ByVal nMaxPeriods As Int32, ByVal fDeviation As Single) As Single()
         Const strKey As String = "Adaptive Bollinger Bands"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' Order is minimum period, maximum period, then the fractional deviation.
             ' ABOL_Lower must keep the same order.
             Return PluginData(strKey, True, New Single() {nMinPeriods, nMaxPeriods, fDeviation})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -400,15 +400,15 @@ Partial Public Module _modIndicators
     Public Function ABOL_Lower(ByVal nMinPeriods As Int32, ByVal nMaxPeriods As Int32, ByVal fDeviation As Single) As Single()
         Const strKey As String = "Adaptive Bollinger Bands"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' Key and arguments match ABOL_Upper. Only the False flag differs, as with
             ' DPT_Lower.
             Return PluginData(strKey, False, New Single() {nMinPeriods, nMaxPeriods, fDeviation})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -420,14 +420,14 @@ Partial Public Module _modIndicators
     Public Function ACCI(ByVal nMinPeriods As Int32, ByVal nMaxPeriods As Int32) As Single()
         Const strKey As String = "Adaptive CCI"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' The period range is passed minimum first, the same as AADX.
             Return PluginData(strKey, True, New Single() {nMinPeriods, nMaxPeriods})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -439,14 +439,14 @@ Partial Public Module _modIndicators
     Public Function ARSI(ByVal nMinPeriods As Int32, ByVal nMaxPeriods As Int32) As Single()
         Const strKey As String = "Adaptive RSI"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' The period range is passed minimum first, the same as AADX.
             Return PluginData(strKey, True, New Single() {nMinPeriods, nMaxPeriods})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -458,7 +458,7 @@ Partial Public Module _modIndicators
     Public Function MMI(ByVal nMinPeriods As Int32, ByVal nMaxPeriods As Int32, ByVal fTrendLevel As Single, ByVal nSmoothing As Int32) As Single()
         Const strKey As String = "Market Mode"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' fTrendLevel is the only fractional value and sits third, between the period
@@ -466,8 +466,8 @@ Partial Public Module _modIndicators
             ' every element is a Single.
             Return PluginData(strKey, True, New Single() {nMinPeriods, nMaxPeriods, fTrendLevel, nSmoothing})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -479,15 +479,15 @@ Partial Public Module _modIndicators
     Public Function SPECTRUM(ByVal nPeriods As Int32, ByVal nMaxCycles As Int32) As Single()
         Const strKey As String = "Spectrum"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' Period count first, then the cycle limit, both carried as whole numbers in
             ' Single.
             Return PluginData(strKey, True, New Single() {nPeriods, nMaxCycles})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -499,14 +499,14 @@ Partial Public Module _modIndicators
     Public Function MFLO(ByVal nPeriods As Int32) As Single()
         Const strKey As String = "MFLO"
 
-        Dim strTrap As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' One-element array carrying nPeriods. It is exact as a Single up to 16,777,216.
             Return PluginData(strKey, True, New Single() {nPeriods})
 
-        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strTrap)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & strTrap, False)
+        Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 

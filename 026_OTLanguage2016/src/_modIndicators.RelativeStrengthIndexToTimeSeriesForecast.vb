@@ -20,7 +20,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "RelativeStrengthIndex()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Dim nLB As Integer
         Dim nUB As Integer
@@ -58,14 +58,14 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
             ' The When filter runs before the stack unwinds, which is the only point at which
             ' Marshal.GetExceptionPointers describes the fault. The filter's text is appended to
             ' the managed stack trace. If the filter returns False, the exception is not caught
             ' here and propagates to the script caller. When it is caught, the function returns
             ' Nothing, because no result was assigned.
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -79,7 +79,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "RelativeVolatilityIndex()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -92,9 +92,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -109,7 +109,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "RelativeVolatilityIndex()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Dim nLB As Integer
         Dim nUB As Integer
@@ -139,9 +139,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -156,7 +156,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "RunningAveragePrice()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -168,9 +168,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -184,7 +184,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "RunningAveragePrice()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Dim nLB As Integer
         Dim nUB As Integer
@@ -212,9 +212,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -229,7 +229,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "Correlation()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
 
         Try
@@ -242,9 +242,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -259,7 +259,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "CorrelationNormalized()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Dim nLB As Integer
         Dim nUB As Integer
@@ -288,9 +288,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -306,7 +306,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "Correlation()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Dim nLB As Integer
         Dim nUB As Integer
@@ -335,9 +335,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -353,7 +353,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "CoVariance()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Dim nLB As Integer
         Dim nUB As Integer
@@ -382,9 +382,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -399,7 +399,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "StandardDeviation()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -411,9 +411,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -427,7 +427,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "StandardDeviation()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Dim nLB As Integer
         Dim nUB As Integer
@@ -456,9 +456,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -474,7 +474,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "StandardErrorBandLower()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -487,9 +487,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -505,7 +505,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "StandardErrorBandLower()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Dim nLB As Integer
         Dim nUB As Integer
@@ -541,9 +541,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -559,7 +559,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "StandardErrorBandMid()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -571,9 +571,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -589,7 +589,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "StandardErrorBandMid()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Dim nLB As Integer
         Dim nUB As Integer
@@ -624,9 +624,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -642,7 +642,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "StandardErrorBandUpper()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -654,9 +654,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -672,7 +672,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "StandardErrorBandUpper()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Dim nLB As Integer
         Dim nUB As Integer
@@ -706,9 +706,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -724,7 +724,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "Stochastics()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -737,9 +737,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -757,7 +757,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "Stochastics()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Dim nLB As Integer
         Dim nUB As Integer
@@ -792,9 +792,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -810,7 +810,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "StochasticDPerc()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -821,9 +821,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -841,7 +841,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "StochasticDPerc()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Dim nLB As Integer
         Dim nUB As Integer
@@ -874,9 +874,9 @@ Partial Public Module _modIndicators
             Exit Function
 
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -892,7 +892,7 @@ Partial Public Module _modIndicators
 
         Const sFunctionName As String = "TimeSeriesForecast()"
 
-        Dim sMessage As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -901,9 +901,9 @@ Partial Public Module _modIndicators
 
             Exit Function
 
-        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sMessage)
+        Catch exception As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers, sNativeExceptionInfo)
 
-            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sMessage, False)
+            modOTError.LogError(exception, Err.Number, Err.Description, exception.StackTrace & ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeExceptionInfo, False)
 
         End Try
     End Function

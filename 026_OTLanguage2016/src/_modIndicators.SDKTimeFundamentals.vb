@@ -17,7 +17,7 @@ Partial Public Module _modIndicators
         Dim ErrorDescription As String = ""
         Dim InbuiltErrorDescription As String = ""
         Dim ErrorSource As String = FCT_NAME
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -79,8 +79,8 @@ Partial Public Module _modIndicators
             ' of the expected length.
             atLSArray = New Single(SymbolData.NumRec - 1) {}
             Return atLSArray
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             ' Exit Function in a function returns the default value, so after logging the caller
             ' receives Nothing rather than an array.
             Exit Function
@@ -96,7 +96,7 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()>
     <CProperty("AfterTime", "", "Time", "9, 30")>
     Public Function AfterTime(ByVal nHour As Integer, ByVal nMinutes As Integer) As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -124,8 +124,8 @@ Partial Public Module _modIndicators
 
             Return atReturn
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -138,7 +138,7 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()>
     <CProperty("BeforeTime", "", "Time", "9, 30")>
     Public Function BeforeTime(ByVal nHour As Integer, ByVal nMinutes As Integer) As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -160,8 +160,8 @@ Partial Public Module _modIndicators
 
             Return atReturn
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -180,7 +180,7 @@ Partial Public Module _modIndicators
         Dim ErrorDescription As String = ""
         Dim InbuiltErrorDescription As String = ""
         Dim ErrorSource As String = FCT_NAME
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -214,8 +214,8 @@ Partial Public Module _modIndicators
 
             Return atReturn
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -234,7 +234,7 @@ Partial Public Module _modIndicators
         Dim ErrorDescription As String = ""
         Dim InbuiltErrorDescription As String = ""
         Dim ErrorSource As String = FCT_NAME
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -262,8 +262,8 @@ Partial Public Module _modIndicators
 
             Return atReturn
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -272,7 +272,7 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()>
     <CProperty("BarYear", "", "Time")>
     Public Function BarYear() As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim i As Integer
@@ -286,8 +286,8 @@ Partial Public Module _modIndicators
                 atReturn(i) = atDate(i).Year
             Next i
             Return atReturn
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -296,7 +296,7 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()>
     <CProperty("BarMonth", "", "Time")>
     Public Function BarMonth() As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim i As Integer
@@ -308,8 +308,8 @@ Partial Public Module _modIndicators
                 atReturn(i) = atDate(i).Month
             Next i
             Return atReturn
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -318,7 +318,7 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()>
     <CProperty("BarDayOfMonth", "", "Time")>
     Public Function BarDayOfMonth() As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim i As Integer
@@ -330,8 +330,8 @@ Partial Public Module _modIndicators
                 atReturn(i) = atDate(i).Day
             Next
             Return atReturn
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -340,7 +340,7 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()>
     <CProperty("BarDayOfWeek", "", "Time")>
     Public Function BarDayOfWeek() As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim i As Integer
@@ -353,8 +353,8 @@ Partial Public Module _modIndicators
                 atReturn(i) = atDate(i).DayOfWeek
             Next
             Return atReturn
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -363,7 +363,7 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()>
     <CProperty("BarDayOfYear", "", "Time")>
     Public Function BarDayOfYear() As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim i As Integer
@@ -376,8 +376,8 @@ Partial Public Module _modIndicators
                 atReturn(i) = atDate(i).DayOfYear
             Next
             Return atReturn
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -386,7 +386,7 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()>
     <CProperty("BarHour", "", "Time")>
     Public Function BarHour() As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim i As Integer
@@ -398,8 +398,8 @@ Partial Public Module _modIndicators
                 atReturn(i) = atDate(i).Hour
             Next
             Return atReturn
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -408,7 +408,7 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()>
     <CProperty("BarMinute", "", "Time")>
     Public Function BarMinute() As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim i As Integer
@@ -420,8 +420,8 @@ Partial Public Module _modIndicators
                 atReturn(i) = atDate(i).Minute
             Next i
             Return atReturn
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -440,7 +440,7 @@ Partial Public Module _modIndicators
         Dim ErrorDescription As String = ""
         Dim InbuiltErrorDescription As String = ""
         Dim ErrorSource As String = FCT_NAME
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -476,8 +476,8 @@ Partial Public Module _modIndicators
                 End If
             Next i
             Return atReturn
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -490,7 +490,7 @@ Partial Public Module _modIndicators
     <CProperty("EPS", "OTIndi2016.CFundamental", "Fundamentals", "", "Basic EPS")>
     <COTLanguageFunctions()>
     Public Function BasicEPS() As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -498,8 +498,8 @@ Partial Public Module _modIndicators
             ' function in this group passes a different one.
             Return PluginData("Fundamental", True, New Single() {1})
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -508,14 +508,14 @@ Partial Public Module _modIndicators
     <CProperty("NETINC", "OTIndi2016.CFundamental", "Fundamentals", "", "Net Income")>
     <COTLanguageFunctions()>
     Public Function NetIncome() As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
             Return PluginData("Fundamental", True, New Single() {2})
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -524,14 +524,14 @@ Partial Public Module _modIndicators
     <COTLanguageFunctions()>
     <CProperty("OPINC", "OTIndi2016.CFundamental", "Fundamentals", "", "Operating Income")>
     Public Function OperatingIncome() As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
             Return PluginData("Fundamental", True, New Single() {3})
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -541,14 +541,14 @@ Partial Public Module _modIndicators
     <CProperty("CASHEQ", "OTIndi2016.CFundamental", "Fundamentals", "", "Cash And Equivalents")>
     <COTLanguageFunctions()>
     Public Function CashAndEquivalents() As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
             Return PluginData("Fundamental", True, New Single() {4})
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -557,14 +557,14 @@ Partial Public Module _modIndicators
     <CProperty("CASHFLW", "OTIndi2016.CFundamental", "Fundamentals", "", "Free Cash Flow")>
     <COTLanguageFunctions()>
     Public Function FreeCashFlow() As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
             Return PluginData("Fundamental", True, New Single() {5})
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -573,14 +573,14 @@ Partial Public Module _modIndicators
     <CProperty("CASHOP", "OTIndi2016.CFundamental", "Fundamentals", "", "Net Cash From Operating Activities")>
     <COTLanguageFunctions()>
     Public Function NetCashFromOperatingActivities() As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
             Return PluginData("Fundamental", True, New Single() {6})
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -589,14 +589,14 @@ Partial Public Module _modIndicators
     <CProperty("DEBTEQ", "OTIndi2016.CFundamental", "Fundamentals", "", "Total Debt Equity Ratio")>
     <COTLanguageFunctions()>
     Public Function TotalDebtEquityRatio() As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
             Return PluginData("Fundamental", True, New Single() {7})
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 
@@ -605,14 +605,14 @@ Partial Public Module _modIndicators
     <CProperty("OPINCBD", "OTIndi2016.CFundamental", "Fundamentals", "", "Operating Income Before Depreciation")>
     <COTLanguageFunctions()>
     Public Function OperatingIncomeBeforeDepreciation() As Single()
-        Dim NativeExceptionInfoStack As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
             Return PluginData("Fundamental", True, New Single() {9})
 
-        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), NativeExceptionInfoStack)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + NativeExceptionInfoStack, False)
+        Catch ex As System.Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace + ControlChars.NewLine + ControlChars.NewLine + "NATIVE EXCEPTION INFO/STACK:" + ControlChars.NewLine + sNativeExceptionInfo, False)
             Exit Function
         End Try
 

@@ -30,7 +30,7 @@ Partial Public Module _modIndicators
     Public Sub _Initialize(ByVal oIndicators As CIndicatorLibBase)
         Const sPROC As String = "_Initialize"
 
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
 
         Try
@@ -38,8 +38,8 @@ Partial Public Module _modIndicators
             moIndicators = oIndicators
 
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
             Exit Sub
 
         End Try
@@ -52,7 +52,7 @@ Partial Public Module _modIndicators
         Get
             Const sPROC As String = "ParamInfo_get"
 
-            Dim sErrKey As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
 
             Try
@@ -64,8 +64,8 @@ Partial Public Module _modIndicators
                     ParamsInfo = Nothing
                 End If
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sErrKey)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErrKey, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
                 Exit Property
 
             End Try
@@ -95,7 +95,7 @@ Partial Public Module _modIndicators
 
             Const sPROC As String = "_Engine"
 
-            Dim sKey As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
 
             Try
@@ -103,8 +103,8 @@ Partial Public Module _modIndicators
                 ' run.
                 Return moIndicators
 
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
                 Exit Property
 
             End Try
@@ -119,15 +119,15 @@ Partial Public Module _modIndicators
     <Editor.CProperty("AD", "OTIndi2016.CAccumDist", "Indicator", "", "", "H,L,C,V", Editor.CProperty.enuLongsShorts.eBoth)>
     <Editor.COTLanguageFunctions()>
     Public Function AccumulationDistribution() As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' The current symbol's bars are read on every call. Any failure in the calculation is
             ' already logged and flagged by the overload.
             Return AccumulationDistribution(_modMain.SymbolData.ArrHigh(), _modMain.SymbolData.ArrLow(), _modMain.SymbolData.ArrClose(), _modMain.SymbolData.ArrVolume())
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
@@ -138,7 +138,7 @@ Partial Public Module _modIndicators
     <Editor.COTLanguageFunctions()>
     <Editor.CProperty("AD", "OTIndi2016.CAccumDist", "Indicator", "", "", "H,L,C,V", Editor.CProperty.enuLongsShorts.eBoth)>
     Public Function AccumulationDistribution(ByVal afHigh As Single(), ByVal afLow As Single(), ByVal afClose As Single(), ByVal afVolume As Single()) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim afResult As Single() = Nothing
 
         Try
@@ -164,30 +164,30 @@ Partial Public Module _modIndicators
             End If
             Return afResult
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
             ' Once a caught exception is logged the function falls off its end, so the script
             ' receives Nothing rather than a zero array, and the failure flag is not set.
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.COTLanguageFunctions()>
     <Editor.CProperty("ASWING", "OTIndi2016.CAccumulationSwingIndex", "Indicator", "", "", "O,H,L,C", Editor.CProperty.enuLongsShorts.eBoth)>
     Public Function AccumulationSwingIndex(ByVal nPeriods As Integer, ByVal fLimitMove As Single) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return AccumulationSwingIndex(_modMain.SymbolData.ArrOpen(), _modMain.SymbolData.ArrHigh(), _modMain.SymbolData.ArrLow(), _modMain.SymbolData.ArrClose(), nPeriods, fLimitMove)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.COTLanguageFunctions()>
     <Editor.CProperty("ASWING", "OTIndi2016.CAccumulationSwingIndex", "Indicator", "", "", "O,H,L,C", Editor.CProperty.enuLongsShorts.eBoth)>
     Public Function AccumulationSwingIndex(ByVal afOpen As Single(), ByVal afHigh As Single(), ByVal afLow As Single(), ByVal afClose As Single(), ByVal nPeriods As Integer, ByVal fLimitMove As Single) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim afResult As Single() = Nothing
 
         Try
@@ -206,28 +206,28 @@ Partial Public Module _modIndicators
             End If
             Return afResult
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.CProperty("ADX", "OTIndi2016.CADX", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.eBoth)>
     <Editor.COTLanguageFunctions()>
     Public Function AverageDirectionalMovementIndex(ByVal nPeriods As Integer) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return AverageDirectionalMovementIndex(_modMain.SymbolData.ArrHigh(), _modMain.SymbolData.ArrLow(), _modMain.SymbolData.ArrClose(), nPeriods)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.CProperty("ADX", "OTIndi2016.CADX", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.eBoth)>
     <Editor.COTLanguageFunctions()>
     Public Function AverageDirectionalMovementIndex(ByVal afHigh As Single(), ByVal afLow As Single(), ByVal afClose As Single(), ByVal nPeriods As Integer) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim afADX As Single() = Nothing
         Dim afADXR As Single() = Nothing
         Dim afDIMinus As Single() = Nothing
@@ -252,28 +252,28 @@ Partial Public Module _modIndicators
             End If
             Return afADX
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.CProperty("ADX_R", "OTIndi2016.CADX", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.eNeither)>
     <Editor.COTLanguageFunctions()>
     Public Function AverageDirectionalMovementRating(ByVal nPeriods As Integer) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return AverageDirectionalMovementRating(_modMain.SymbolData.ArrHigh(), _modMain.SymbolData.ArrLow(), _modMain.SymbolData.ArrClose(), nPeriods)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.CProperty("ADX_R", "OTIndi2016.CADX", "Indicator", "", "", "H,L,C", Editor.CProperty.enuLongsShorts.eNeither)>
     <Editor.COTLanguageFunctions()>
     Public Function AverageDirectionalMovementRating(ByVal afHigh As Single(), ByVal afLow As Single(), ByVal afClose As Single(), ByVal nPeriods As Integer) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim afADX As Single() = Nothing
         Dim afADXR As Single() = Nothing
         Dim afDIMinus As Single() = Nothing
@@ -295,28 +295,28 @@ Partial Public Module _modIndicators
             End If
             Return afADXR
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.COTLanguageFunctions()>
     <Editor.CProperty("AR_DOWN", "OTIndi2016.CAroon", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.eShorts)>
     Public Function AroonDown(ByVal nPeriods As Integer) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return AroonDown(_modMain.SymbolData.ArrClose(), nPeriods)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.CProperty("AR_DOWN", "OTIndi2016.CAroon", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.eShorts)>
     <Editor.COTLanguageFunctions()>
     Public Function AroonDown(ByVal afData As Single(), ByVal nPeriods As Integer) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim afDown As Single() = Nothing
         Dim afUp As Single() = Nothing
         Dim afOsc As Single() = Nothing
@@ -338,28 +338,28 @@ Partial Public Module _modIndicators
             End If
             Return afDown
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.COTLanguageFunctions()>
     <Editor.CProperty("AR_UP", "OTIndi2016.CAroon", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.eLongs)>
     Public Function AroonUp(ByVal nPeriods As Integer) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return AroonUp(_modMain.SymbolData.ArrClose(), nPeriods)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.COTLanguageFunctions()>
     <Editor.CProperty("AR_UP", "OTIndi2016.CAroon", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.eLongs)>
     Public Function AroonUp(ByVal afData As Single(), ByVal nPeriods As Integer) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim afDown As Single() = Nothing
         Dim afUp As Single() = Nothing
         Dim afOsc As Single() = Nothing
@@ -378,28 +378,28 @@ Partial Public Module _modIndicators
             End If
             Return afUp
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.COTLanguageFunctions()>
     <Editor.CProperty("AROSC", "OTIndi2016.CAroonOscillator", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.eBoth)>
     Public Function AroonOscillator(ByVal nPeriods As Integer) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return AroonOscillator(_modMain.SymbolData.ArrClose(), nPeriods)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.COTLanguageFunctions()>
     <Editor.CProperty("AROSC", "OTIndi2016.CAroonOscillator", "Indicator", "", "", "C", Editor.CProperty.enuLongsShorts.eBoth)>
     Public Function AroonOscillator(ByVal afData As Single(), ByVal nPeriods As Integer) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim afDown As Single() = Nothing
         Dim afUp As Single() = Nothing
         Dim afOsc As Single() = Nothing
@@ -419,28 +419,28 @@ Partial Public Module _modIndicators
             End If
             Return afOsc
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.COTLanguageFunctions()>
     <Editor.CProperty("BOP", "OTIndi2016.CBalanceOfPower", "Indicator", "", "", "O,H,L,C", Editor.CProperty.enuLongsShorts.eBoth)>
     Public Function BalanceOfPower(ByVal nPeriods As Integer) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return BalanceOfPower(_modMain.SymbolData.ArrOpen(), _modMain.SymbolData.ArrHigh(), _modMain.SymbolData.ArrLow(), _modMain.SymbolData.ArrClose(), nPeriods)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.CProperty("BOP", "OTIndi2016.CBalanceOfPower", "Indicator", "", "", "O,H,L,C", Editor.CProperty.enuLongsShorts.eBoth)>
     <Editor.COTLanguageFunctions()>
     Public Function BalanceOfPower(ByVal afOpen As Single(), ByVal afHigh As Single(), ByVal afLow As Single(), ByVal afClose As Single(), ByVal nPeriods As Integer) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim afResult As Single() = Nothing
 
         Try
@@ -458,28 +458,28 @@ Partial Public Module _modIndicators
             End If
             Return afResult
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.COTLanguageFunctions()>
     <Editor.CProperty("BEAR", "OTIndi2016.CBearPower", "Indicator", "", "", "L,C", Editor.CProperty.enuLongsShorts.eBoth)>
     Public Function BearPower(ByVal nPeriods As Integer) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Return BearPower(_modMain.SymbolData.ArrLow(), _modMain.SymbolData.ArrClose(), nPeriods)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.COTLanguageFunctions()>
     <Editor.CProperty("BEAR", "OTIndi2016.CBearPower", "Indicator", "", "", "L,C", Editor.CProperty.enuLongsShorts.eBoth)>
     Public Function BearPower(ByVal afLow As Single(), ByVal afClose As Single(), ByVal nPeriods As Integer) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Dim afResult As Single() = Nothing
 
         Try
@@ -497,23 +497,23 @@ Partial Public Module _modIndicators
             End If
             Return afResult
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 
     <Editor.CProperty("BETA", "OTIndi2016.CBeta", "Indicator", "", "", "", Editor.CProperty.enuLongsShorts.eBoth)>
     <Editor.COTLanguageFunctions()>
     Public Function Beta(ByVal nPeriods As Integer, ByVal sRefSymbol As String) As Single()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' The current symbol's closes are the only bar series passed. sRefSymbol and nPeriods
             ' go through unchanged.
             Return Beta(_modMain.SymbolData.ArrClose(), nPeriods, sRefSymbol)
 
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 

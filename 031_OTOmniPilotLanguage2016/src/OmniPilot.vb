@@ -51,9 +51,9 @@ Public Class OmniPilot
     ''' </summary>
     <CLSCompliantAttribute(False)> _
     Public Shared Sub _InitializeOTSubscribe(ByVal delSubscribeOnTime As _DelegateSubscribeOnTime, ByVal delSubscribeOnEvery As _DelegateSubscribeOnEvery, ByVal delSubscribeOnNewSignal As _DelegateSubscribeOnSignal, ByVal delSubscribeOnOrder As _DelegateSubscribeOnOrder, ByVal delSubscribeOnAlert As _DelegateSubscribeOnAlert, ByVal delSubscribeOnBroker As _DelegateSubscribeOnBroker, ByVal delSubscribeOnPosition As _DelegateSubscribeOnPosition)
-        ' sKey is handed to the exception filter, and its content is appended to the logged stack
+        ' sNativeExceptionInfo is handed to the exception filter, and its content is appended to the logged stack
         ' trace. The same pattern repeats in every method below.
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             mdelSubscribeOnTime = delSubscribeOnTime
@@ -67,8 +67,8 @@ Public Class OmniPilot
 
             mdelSubscribeOnPosition = delSubscribeOnPosition
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Sub
     ''' <summary>
@@ -77,7 +77,7 @@ Public Class OmniPilot
     ''' </summary>
     <CLSCompliantAttribute(False)> _
     Public Shared Sub _TerminateOTSubscribe()
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             mdelSubscribeOnTime = Nothing
@@ -91,8 +91,8 @@ Public Class OmniPilot
 
             mdelSubscribeOnPosition = Nothing
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Sub
 
@@ -103,7 +103,7 @@ Public Class OmniPilot
     <COTLanguageFunctions(), _
     CProperty("OnEvery", "", "OmniPilot", "Hour, Minute, Second, AddressOf MyOnEvery", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot")> _
     Public Shared Sub OnEvery(ByVal nHour As Integer, ByVal nMinute As Integer, ByVal nSecond As Integer, ByVal delCallback As DelegateOnEvery)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' Each component may be negative or overflow its unit, since only the total counts.
@@ -128,8 +128,8 @@ Public Class OmniPilot
             ' values it subscribed with.
             mdelSubscribeOnEvery.Invoke(True, dInterval, delCallback)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
@@ -137,7 +137,7 @@ Public Class OmniPilot
     <CProperty("RemoveOnEvery", "", "OmniPilot", "Hour, Minute, Second, AddressOf MyOnEvery", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot"), _
     COTLanguageFunctions()> _
     Public Shared Sub RemoveOnEvery(ByVal nHour As Integer, ByVal nMinute As Integer, ByVal nSecond As Integer, ByVal delCallback As DelegateOnEvery)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' Built the same way as in OnEvery, so an interval rejected or overflowing there is
@@ -150,8 +150,8 @@ Public Class OmniPilot
 
             mdelSubscribeOnEvery.Invoke(False, dInterval, delCallback)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
@@ -163,7 +163,7 @@ Public Class OmniPilot
     <CProperty("OnTime", "", "OmniPilot", "time, AddressOf MyOnTime", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot"), _
     COTLanguageFunctions()> _
     Public Shared Sub OnTime(ByVal sTime As String, ByVal delCallback As DelegateOnTime)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim dTime As Date
@@ -187,8 +187,8 @@ Public Class OmniPilot
 
             mdelSubscribeOnTime.Invoke(True, dTime, delCallback)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
@@ -197,7 +197,7 @@ Public Class OmniPilot
     <CProperty("RemoveOnTime", "", "OmniPilot", "time, AddressOf MyOnTime", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot"), _
 COTLanguageFunctions()> _
     Public Shared Sub RemoveOnTime(ByVal sTime As String, ByVal delCallback As DelegateOnTime)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             Dim dTime As Date
@@ -216,8 +216,8 @@ COTLanguageFunctions()> _
 
             mdelSubscribeOnTime.Invoke(False, dTime, delCallback)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
@@ -229,7 +229,7 @@ COTLanguageFunctions()> _
     <COTLanguageFunctions(), _
     CProperty("OnTime", "", "OmniPilot", "time, AddressOf MyOnTime", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot")> _
     Public Shared Sub OnTime(ByVal dTime As Date, ByVal delCallback As DelegateOnTime)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If mdelSubscribeOnTime Is Nothing Then Exit Sub
@@ -237,15 +237,15 @@ COTLanguageFunctions()> _
 
             mdelSubscribeOnTime.Invoke(True, dTime, delCallback)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
     <CProperty("RemoveOnTime", "", "OmniPilot", "time, AddressOf MyOnTime", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot"), _
      COTLanguageFunctions()> _
     Public Shared Sub RemoveOnTime(ByVal dTime As Date, ByVal delCallback As DelegateOnTime)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             ' Same order as the string overload, without the parse step. A Date needs no format
             ' check.
@@ -254,8 +254,8 @@ COTLanguageFunctions()> _
 
             mdelSubscribeOnTime.Invoke(False, dTime, delCallback)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
@@ -263,7 +263,7 @@ COTLanguageFunctions()> _
     <CProperty("OnSignal", "", "OmniPilot", "AddressOf MyOnSignal", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot"), _
  COTLanguageFunctions()> _
     Public Shared Sub OnSignal(ByVal delCallback As DelegateOnSignal)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' No input beyond the callback, so Nothing is the only rejected case.
@@ -272,15 +272,15 @@ COTLanguageFunctions()> _
 
             mdelSubscribeOnNewSignal.Invoke(True, delCallback)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
     <CProperty("RemoveOnSignal", "", "OmniPilot", "AddressOf MyOnSignal", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot"), _
 COTLanguageFunctions()> _
     Public Shared Sub RemoveOnSignal(ByVal delCallback As DelegateOnSignal)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             ' The same callback instance must be passed that was used in OnSignal for the host to
@@ -290,8 +290,8 @@ COTLanguageFunctions()> _
 
             mdelSubscribeOnNewSignal.Invoke(False, delCallback)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
@@ -299,7 +299,7 @@ COTLanguageFunctions()> _
     <COTLanguageFunctions(), _
     CProperty("OnOrderExecuted", "", "OmniPilot", "AddressOf MyOnOrderExecuted", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot")> _
     Public Shared Sub OnOrderExecuted(ByVal delCallback As DelegateOnOrder)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If mdelSubscribeOnOrder Is Nothing Then Exit Sub
@@ -309,15 +309,15 @@ COTLanguageFunctions()> _
             ' the only thing that tells them apart.
             mdelSubscribeOnOrder.Invoke(True, delCallback, _enumOrderEventType._OrderExecuted)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
     <COTLanguageFunctions(), _
     CProperty("RemoveOnOrderExecuted", "", "OmniPilot", "AddressOf MyOnOrderExecuted", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot")> _
     Public Shared Sub RemoveOnOrderExecuted(ByVal delCallback As DelegateOnOrder)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If mdelSubscribeOnOrder Is Nothing Then Exit Sub
@@ -327,8 +327,8 @@ COTLanguageFunctions()> _
             ' _OrderSubmitted, so each Remove matches only its own On.
             mdelSubscribeOnOrder.Invoke(False, delCallback, _enumOrderEventType._OrderExecuted)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
@@ -336,7 +336,7 @@ COTLanguageFunctions()> _
     <CProperty("OnOrderSubmitted", "", "OmniPilot", "AddressOf MyOnOrderSubmitted", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot"), _
 COTLanguageFunctions()> _
     Public Shared Sub OnOrderSubmitted(ByVal delCallback As DelegateOnOrder)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If mdelSubscribeOnOrder Is Nothing Then Exit Sub
@@ -345,15 +345,15 @@ COTLanguageFunctions()> _
             ' Same host delegate as OnOrderExecuted, with _OrderSubmitted as the event type.
             mdelSubscribeOnOrder.Invoke(True, delCallback, _enumOrderEventType._OrderSubmitted)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
     <CProperty("RemoveOnOrderSubmitted", "", "OmniPilot", "AddressOf MyOnOrderSubmitted", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot"), _
 COTLanguageFunctions()> _
     Public Shared Sub RemoveOnOrderSubmitted(ByVal delCallback As DelegateOnOrder)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If mdelSubscribeOnOrder Is Nothing Then Exit Sub
@@ -361,8 +361,8 @@ COTLanguageFunctions()> _
 
             mdelSubscribeOnOrder.Invoke(False, delCallback, _enumOrderEventType._OrderSubmitted)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
@@ -370,7 +370,7 @@ COTLanguageFunctions()> _
     <COTLanguageFunctions(), _
     CProperty("OnAlert", "", "OmniPilot", "AddressOf MyOnAlert", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot")> _
     Public Shared Sub OnAlert(ByVal delCallback As DelegateOnAlert)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If mdelSubscribeOnAlert Is Nothing Then Exit Sub
@@ -378,15 +378,15 @@ COTLanguageFunctions()> _
 
             mdelSubscribeOnAlert.Invoke(True, delCallback)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
     <COTLanguageFunctions(), _
     CProperty("RemoveOnAlert", "", "OmniPilot", "AddressOf MyOnAlert", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot")> _
     Public Shared Sub RemoveOnAlert(ByVal delCallback As DelegateOnAlert)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If mdelSubscribeOnAlert Is Nothing Then Exit Sub
@@ -394,8 +394,8 @@ COTLanguageFunctions()> _
 
             mdelSubscribeOnAlert.Invoke(False, delCallback)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
@@ -403,7 +403,7 @@ COTLanguageFunctions()> _
     <CProperty("OnBrokerConnected", "", "OmniPilot", "AddressOf MyOnBrokerConnected", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot"), _
   COTLanguageFunctions()> _
     Public Shared Sub OnBrokerConnected(ByVal delCallback As DelegateOnBroker)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If mdelSubscribeOnBroker Is Nothing Then Exit Sub
@@ -413,15 +413,15 @@ COTLanguageFunctions()> _
             ' _BrokerDisconnected in OnBrokerDisconnected, keeps them apart.
             mdelSubscribeOnBroker.Invoke(True, delCallback, _enumBrokerEventType._BrokerConnected)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
     <CProperty("RemoveOnBrokerConnected", "", "OmniPilot", "AddressOf MyOnBrokerConnected", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot"), _
     COTLanguageFunctions()> _
     Public Shared Sub RemoveOnBrokerConnected(ByVal delCallback As DelegateOnBroker)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If mdelSubscribeOnBroker Is Nothing Then Exit Sub
@@ -429,8 +429,8 @@ COTLanguageFunctions()> _
 
             mdelSubscribeOnBroker.Invoke(False, delCallback, _enumBrokerEventType._BrokerConnected)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
@@ -438,7 +438,7 @@ COTLanguageFunctions()> _
     <CProperty("OnBrokerDisconnected", "", "OmniPilot", "AddressOf MyOnBrokerDisconnected", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot"), _
   COTLanguageFunctions()> _
     Public Shared Sub OnBrokerDisconnected(ByVal delCallback As DelegateOnBroker)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If mdelSubscribeOnBroker Is Nothing Then Exit Sub
@@ -448,15 +448,15 @@ COTLanguageFunctions()> _
             ' type.
             mdelSubscribeOnBroker.Invoke(True, delCallback, _enumBrokerEventType._BrokerDisconnected)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
     <COTLanguageFunctions(), _
         CProperty("RemoveOnBrokerDisconnected", "", "OmniPilot", "AddressOf MyOnBrokerDisconnected", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot")> _
     Public Shared Sub RemoveOnBrokerDisconnected(ByVal delCallback As DelegateOnBroker)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If mdelSubscribeOnBroker Is Nothing Then Exit Sub
@@ -464,8 +464,8 @@ COTLanguageFunctions()> _
 
             mdelSubscribeOnBroker.Invoke(False, delCallback, _enumBrokerEventType._BrokerDisconnected)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
@@ -473,7 +473,7 @@ COTLanguageFunctions()> _
     <CProperty("OnPositionOpened", "", "OmniPilot", "AddressOf MyOnPositionOpened", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot"), _
   COTLanguageFunctions()> _
     Public Shared Sub OnPositionOpened(ByVal delCallback As DelegateOnPosition)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If mdelSubscribeOnPosition Is Nothing Then Exit Sub
@@ -482,15 +482,15 @@ COTLanguageFunctions()> _
             ' "Opened" is sent to the host as _PositionAdded.
             mdelSubscribeOnPosition.Invoke(True, delCallback, _enumPositionEventType._PositionAdded)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
     <CProperty("RemoveOnPositionOpened", "", "OmniPilot", "AddressOf MyOnPositionOpened", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot"), _
     COTLanguageFunctions()> _
     Public Shared Sub RemoveOnPositionOpened(ByVal delCallback As DelegateOnPosition)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If mdelSubscribeOnPosition Is Nothing Then Exit Sub
@@ -498,8 +498,8 @@ COTLanguageFunctions()> _
 
             mdelSubscribeOnPosition.Invoke(False, delCallback, _enumPositionEventType._PositionAdded)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
@@ -507,7 +507,7 @@ COTLanguageFunctions()> _
     <COTLanguageFunctions(), _
     CProperty("OnPositionClosed", "", "OmniPilot", "AddressOf MyOnPositionClosed", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot")> _
     Public Shared Sub OnPositionClosed(ByVal delCallback As DelegateOnPosition)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If mdelSubscribeOnPosition Is Nothing Then Exit Sub
@@ -516,15 +516,15 @@ COTLanguageFunctions()> _
             ' "Closed" is sent to the host as _PositionRemoved.
             mdelSubscribeOnPosition.Invoke(True, delCallback, _enumPositionEventType._PositionRemoved)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub
     <CProperty("RemoveOnPositionClosed", "", "OmniPilot", "AddressOf MyOnPositionClosed", "", "", CProperty.enuLongsShorts.LongOnly, "OmniPilot"), _
     COTLanguageFunctions()> _
     Public Shared Sub RemoveOnPositionClosed(ByVal delCallback As DelegateOnPosition)
-        Dim sKey As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If mdelSubscribeOnPosition Is Nothing Then Exit Sub
@@ -532,8 +532,8 @@ COTLanguageFunctions()> _
 
             mdelSubscribeOnPosition.Invoke(False, delCallback, _enumPositionEventType._PositionRemoved)
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sKey)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sKey, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
 
     End Sub

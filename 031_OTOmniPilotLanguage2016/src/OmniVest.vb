@@ -36,7 +36,7 @@ Public Class OmniVest
     <Editor.CProperty("PublishStrategyStarted", "", _NAMESPACE, "", "", "", Editor.CProperty.enuLongsShorts.enuShort, _NAMESPACE)>
     Public Shared Function PublishStrategyStarted(ByVal sStrategy As String, ByRef sErrors As String) As Boolean
         Const sPROCEDURE As String = "PublishStrategyStarted"
-        Dim sProject As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If OTStarted() = False Then
@@ -64,11 +64,11 @@ Public Class OmniVest
             PublishStrategyStarted = bResult
 
             Exit Function
-        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sProject)
+        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
             ' This runs only when the filter accepts the exception, and the function then
-            ' returns its default, False. sProject, passed to the filter, is added to the log
+            ' returns its default, False. sNativeExceptionInfo, passed to the filter, is added to the log
             ' under the native-exception heading.
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProject, False)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 #End Region
@@ -85,7 +85,7 @@ Public Class OmniVest
     <Editor.CProperty("PublishStrategyFinished", "", _NAMESPACE, "", "", "", Editor.CProperty.enuLongsShorts.enuShort, _NAMESPACE)>
     Public Shared Function PublishStrategyFinished(ByVal sStrategy As String, ByVal sClientErrors As String, ByRef sServerErrors As String) As Boolean
         Const sPROCEDURE As String = "PublishStrategyFinished"
-        Dim sProject As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
             If OTStarted() = False Then
@@ -109,8 +109,8 @@ Public Class OmniVest
             PublishStrategyFinished = bResult
 
             Exit Function
-        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sProject)
-            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProject, False)
+        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Function
 #End Region

@@ -36,7 +36,7 @@ Public Class OrderObject
     ''' </summary>
     <CProperty("Symbol", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE), COTLanguageFunctions()> Public ReadOnly Property Symbol() As String
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 ' The started check sits inside the Try, so an exception raised by OTStarted
                 ' itself also passes through the native-exception filter and is logged. When
@@ -46,42 +46,42 @@ Public Class OrderObject
                     Return ""
                 End If
                 Return moOrder.Symbol
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
                 ' After logging, execution falls off the end of the getter, so the property
                 ' returns the default of its type. For a String that is Nothing, not "". This
                 ' differs from the "" returned when the platform is not started. The same
                 ' applies to every getter below.
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <COTLanguageFunctions(), CProperty("Country", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE)> Public ReadOnly Property Country() As String
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return ""
                 End If
                 Return moOrder.Country
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <COTLanguageFunctions(), CProperty("Exchange", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE)> Public ReadOnly Property Exchange() As String
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return ""
                 End If
                 Return moOrder.Exchange
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
@@ -106,22 +106,22 @@ Public Class OrderObject
 
     <CProperty("OrderNumber", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE), COTLanguageFunctions()> Public ReadOnly Property OrderNumber() As String
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return ""
                 End If
                 Return moOrder.OrderNumber
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <CProperty("Shares", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE), COTLanguageFunctions()> Public ReadOnly Property Shares() As Single
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
@@ -132,15 +132,15 @@ Public Class OrderObject
                 End If
                 ' abs because Shares could be negative here
                 Return Math.Abs(moOrder.Quantity)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <COTLanguageFunctions(), CProperty("IsBuyOrder", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE)> Public ReadOnly Property IsBuyOrder() As Boolean
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
@@ -150,60 +150,60 @@ Public Class OrderObject
                 ' IsBuyOrder, IsSellOrder, IsSellShortOrder and IsCoverOrder can be True, and
                 ' all four are False for any other action.
                 Return (moOrder.OrderAction = IOrder.enuOrderAction.enuBuy)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <CProperty("IsSellOrder", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE), COTLanguageFunctions()> Public ReadOnly Property IsSellOrder() As Boolean
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
                 Return (moOrder.OrderAction = IOrder.enuOrderAction.enuSell)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <CProperty("IsSellShortOrder", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE), COTLanguageFunctions()> Public ReadOnly Property IsSellShortOrder() As Boolean
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
                 Return (moOrder.OrderAction = IOrder.enuOrderAction.enuSellShort)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <CProperty("IsCoverOrder", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE), COTLanguageFunctions()> Public ReadOnly Property IsCoverOrder() As Boolean
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
                 Return (moOrder.OrderAction = IOrder.enuOrderAction.enuCover)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <CProperty("IsLimitOrder", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE), COTLanguageFunctions()> Public ReadOnly Property IsLimitOrder() As Boolean
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
@@ -213,105 +213,105 @@ Public Class OrderObject
                 ' one of the seven type flags is True, and all are False for a type not listed
                 ' here.
                 Return (moOrder.OrderType = IOrder.enuOrderType.enuLimit)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <CProperty("IsLimitOnOpenOrder", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE), COTLanguageFunctions()> Public ReadOnly Property IsLimitOnOpenOrder() As Boolean
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
                 Return (moOrder.OrderType = IOrder.enuOrderType.enuLimitOpen)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <CProperty("IsStopMarketOrder", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE), COTLanguageFunctions()> Public ReadOnly Property IsStopMarketOrder() As Boolean
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
                 Return (moOrder.OrderType = IOrder.enuOrderType.enuStopMarket)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <CProperty("IsStopLimitOrder", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE), COTLanguageFunctions()> Public ReadOnly Property IsStopLimitOrder() As Boolean
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
                 Return (moOrder.OrderType = IOrder.enuOrderType.enuStopLimit)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <COTLanguageFunctions(), CProperty("IsMarketOrder", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE)> Public ReadOnly Property IsMarketOrder() As Boolean
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
                 Return (moOrder.OrderType = IOrder.enuOrderType.enuMarket)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <CProperty("IsMarketOnOpenOrder", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE), COTLanguageFunctions()> Public ReadOnly Property IsMarketOnOpenOrder() As Boolean
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
                 Return (moOrder.OrderType = IOrder.enuOrderType.enuMarketOpen)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <COTLanguageFunctions(), CProperty("IsMarketOnCloseOrder", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE)> Public ReadOnly Property IsMarketOnCloseOrder() As Boolean
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
                 Return (moOrder.OrderType = IOrder.enuOrderType.enuMarketClose)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <CProperty("IsGTCTIF", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE), COTLanguageFunctions()> Public ReadOnly Property IsGTCTIF() As Boolean
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
@@ -320,60 +320,60 @@ Public Class OrderObject
                 ' Each time-in-force flag compares TimeInForce with a single enum value. At
                 ' most one of IsGTCTIF, IsDayTIF, IsDayPlusTIF and IsIOCTIF is True.
                 Return (moOrder.TimeInForce = IOrder.enuTimeInForce.enuGTC)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <COTLanguageFunctions(), CProperty("IsDayTIF", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE)> Public ReadOnly Property IsDayTIF() As Boolean
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
                 Return (moOrder.TimeInForce = IOrder.enuTimeInForce.enuDay)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <COTLanguageFunctions(), CProperty("IsDayPlusTIF", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE)> Public ReadOnly Property IsDayPlusTIF() As Boolean
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
                 Return (moOrder.TimeInForce = IOrder.enuTimeInForce.enuDayPlus)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <CProperty("IsIOCTIF", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE), COTLanguageFunctions()> Public ReadOnly Property IsIOCTIF() As Boolean
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return False
                 End If
                 Return (moOrder.TimeInForce = IOrder.enuTimeInForce.enuIOC)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <CProperty("OrderDate", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE), COTLanguageFunctions()> Public ReadOnly Property OrderDate() As Date
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
@@ -385,15 +385,15 @@ Public Class OrderObject
                 ' OrderDate is returned without the 12/30/1899 mapping that ExecutionDate
                 ' applies, so an unset order date reaches the script as that raw date.
                 Return moOrder.OrderDate
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <CProperty("ExecutionDate", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE), COTLanguageFunctions()> Public ReadOnly Property ExecutionDate() As Date
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
@@ -406,15 +406,15 @@ Public Class OrderObject
                 ' cannot tell the two apart. Any other date passes through unchanged.
                 If moOrder.ExecutionDate = #12/30/1899# Then Return #1/1/1970#
                 Return moOrder.ExecutionDate
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <COTLanguageFunctions(), CProperty("Price", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE)> Public ReadOnly Property Price() As Single
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
@@ -425,15 +425,15 @@ Public Class OrderObject
                 ' 1234.56789 becomes roughly 1234.568. The same narrowing applies to
                 ' ExecutionPrice, LimitPrice, StopPrice and Commission.
                 Return CSng(moOrder.LastPrice)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <COTLanguageFunctions(), CProperty("ExecutionPrice", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE)> Public ReadOnly Property ExecutionPrice() As Single
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
@@ -442,15 +442,15 @@ Public Class OrderObject
                 ' The value passes through without any check that the order was executed.
                 ' Whatever ExecutionPrice holds on an unfilled order is returned as is.
                 Return CSng(moOrder.ExecutionPrice)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <COTLanguageFunctions(), CProperty("PeriodsInForce", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE)> Public ReadOnly Property PeriodsInForce() As Integer
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
@@ -459,53 +459,53 @@ Public Class OrderObject
                 ' The script name PeriodsInForce maps to TimeLimit on the order. 0 is returned
                 ' when the platform is not started.
                 Return moOrder.TimeLimit
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <COTLanguageFunctions(), CProperty("LimitPrice", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE)> Public ReadOnly Property LimitPrice() As Single
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return 0
                 End If
                 Return CSng(moOrder.LimitPrice)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <COTLanguageFunctions(), CProperty("StopPrice", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE)> Public ReadOnly Property StopPrice() As Single
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return 0
                 End If
                 Return CSng(moOrder.StopPrice)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
 
     <CProperty("Commission", "", _CATEGORY, "", "", "", CProperty.enuLongsShorts.ltProperty_Short, _NAMESPACE), COTLanguageFunctions()> Public ReadOnly Property Commission() As Single
         Get
-            Dim sParams As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
             Try
                 If Not OTStarted() Then
                     _LogActionOP(TL("Cannot use OrderObject, without starting OT!. Call StartOT() first!"), _CMisc.enuLogImportance.enuCritical)
                     Return 0
                 End If
                 Return CSng(moOrder.Commission)
-            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
             End Try
         End Get
     End Property
@@ -515,7 +515,7 @@ Public Class OrderObject
     ''' after another.
     ''' </summary>
     <CLSCompliant(False)> Public Function _Dump() As String
-        Dim sParams As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
 
             ' Each property read here repeats the started check and writes its own log entry.
@@ -533,10 +533,10 @@ Public Class OrderObject
                 ", " & IsSellOrder() & ", " & Price & ", " & StopPrice & ", " & PeriodsInForce & ", TIF (G, D, D+, I): " & IsGTCTIF() & ", " & IsDayTIF() & _
                 ", " & IsDayPlusTIF() & ", " & IsIOCTIF() & ", OrderType(M, MO, L, LO, SM, SL): " & IsMarketOrder() & ", " & IsMarketOnOpenOrder() & ", " & _
                 IsLimitOrder() & ", " & IsLimitOnOpenOrder() & ", " & IsStopMarketOrder() & ", " & IsStopLimitOrder() & ", "
-        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sParams)
+        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
             ' If the filter accepts the exception, the function returns Nothing rather than a
             ' partial summary.
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sParams, False)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try
     End Function
 

@@ -154,7 +154,7 @@ Public Class PositionObject
     <Editor.CProperty("Shares", , _CATEGORY, , , , Editor.CProperty.enuLongsShorts.MediumDescription, _NAMESPACE)> _
     Public ReadOnly Property Shares() As Single
         Get
-            Dim _strNativeExceptionInfo As String = String.Empty
+            Dim strNativeExceptionInfo As String = String.Empty
 
             Try
 
@@ -178,9 +178,9 @@ Public Class PositionObject
                 Return Math.Abs(moPosition.CloseableQuantity) 'abs() will only have effect for short 'open' positions
 
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), _strNativeExceptionInfo)
+            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strNativeExceptionInfo)
                 ' On a caught exception the getter falls through and returns 0 as a Single.
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & _strNativeExceptionInfo, False)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeExceptionInfo, False)
             End Try
 
         End Get
@@ -192,7 +192,7 @@ Public Class PositionObject
     <Editor.CProperty("IsLong", , _CATEGORY, , , , Editor.CProperty.enuLongsShorts.MediumDescription, _NAMESPACE)> _
     Public ReadOnly Property IsLong() As Boolean
         Get
-            Dim _strNativeExceptionInfo As String = String.Empty
+            Dim strNativeExceptionInfo As String = String.Empty
 
             Try
 
@@ -213,8 +213,8 @@ Public Class PositionObject
                 ' are False.
                 Return (moPosition.AggregateQuantity > 0.0F) OrElse (moPosition.CloseableQuantity > 0.0F)
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), _strNativeExceptionInfo)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & _strNativeExceptionInfo, False)
+            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeExceptionInfo, False)
             End Try
 
         End Get
@@ -226,7 +226,7 @@ Public Class PositionObject
        <Editor.CProperty("IsShort", , _CATEGORY, , , , Editor.CProperty.enuLongsShorts.MediumDescription, _NAMESPACE)> _
     Public ReadOnly Property IsShort() As Boolean
         Get
-            Dim _strNativeExceptionInfo As String = String.Empty
+            Dim strNativeExceptionInfo As String = String.Empty
 
             Try
 
@@ -246,8 +246,8 @@ Public Class PositionObject
                 Return (moPosition.AggregateQuantity < 0) OrElse (moPosition.CloseableQuantity < 0)
 
 
-            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), _strNativeExceptionInfo)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & _strNativeExceptionInfo, False)
+            Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strNativeExceptionInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strNativeExceptionInfo, False)
             End Try
 
         End Get

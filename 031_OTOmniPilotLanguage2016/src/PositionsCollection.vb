@@ -60,7 +60,7 @@ Public Class PositionsCollection
             'SERVICE:COT9000
             '! JobName "OTOmniPilotLanguage_Service"
         '! ProcName "Count"
-            Dim sSTACK_TRACE As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             ' If the filter accepts the exception, it is logged and the getter falls through and
             ' returns 0. Otherwise the exception reaches the script. Every member below follows
@@ -69,9 +69,9 @@ Public Class PositionsCollection
 
                 Return mcolPositions.Count
 
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK_TRACE)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
-                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSTACK_TRACE, False)
+                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
             End Try
 
@@ -90,7 +90,7 @@ Public Class PositionsCollection
             'SERVICE:COT9000
             '! JobName "OTOmniPilotLanguage_Service"
         '! ProcName "Contains"
-            Dim sSTACK_TRACE As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
 
@@ -101,9 +101,9 @@ Public Class PositionsCollection
 
                 Return mcolPositions.ContainsKey(Key(sSymbol, sCountry))
 
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK_TRACE)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
-                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSTACK_TRACE, False)
+                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
             End Try
 
@@ -122,7 +122,7 @@ Public Class PositionsCollection
             'SERVICE:COT9000
             '! JobName "OTOmniPilotLanguage_Service"
         '! ProcName "Contains"
-            Dim sSTACK_TRACE As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
 
@@ -131,9 +131,9 @@ Public Class PositionsCollection
 
                 Return mcolPositions.ContainsKey(Key(oSymbol.Symbol, oSymbol.Country))
 
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK_TRACE)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
-                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSTACK_TRACE, False)
+                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
             End Try
 
@@ -152,7 +152,7 @@ Public Class PositionsCollection
         'SERVICE:COT9000
         '! JobName "OTOmniPilotLanguage_Service"
         '! ProcName "GetPositionObject"
-        Dim sSTACK_TRACE As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -162,9 +162,9 @@ Public Class PositionsCollection
             ' test the result.
             Return mcolPositions.Item(Key(oSymbol.Symbol, oSymbol.Country))
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK_TRACE)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
-            Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSTACK_TRACE, False)
+            Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -182,7 +182,7 @@ Public Class PositionsCollection
         'SERVICE:COT9000
         '! JobName "OTOmniPilotLanguage_Service"
         '! ProcName "GetPositionObject"
-        Dim sSTACK_TRACE As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -190,9 +190,9 @@ Public Class PositionsCollection
             ' without a separate guard.
             Return mcolPositions.Item(Key(sSymbol, sCountry))
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK_TRACE)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
-            Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSTACK_TRACE, False)
+            Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
         End Try
 
@@ -208,7 +208,7 @@ Public Class PositionsCollection
         'SERVICE:COT9000
         '! JobName "OTOmniPilotLanguage_Service"
         '! ProcName "GetEnumerator"
-        Dim sSTACK_TRACE As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
 
         Try
 
@@ -216,9 +216,9 @@ Public Class PositionsCollection
             ' order. Adding a position during a loop makes the enumerator throw on its next step.
             Return mcolPositions.Values.GetEnumerator()
 
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK_TRACE)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
-            Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSTACK_TRACE, False)
+            Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
         End Try
 

@@ -63,7 +63,7 @@ Public Class SignalObject
             'SERVICE:COT9000
             '! JobName "OTOmniPilotLanguage_Service"
             '! ProcName "Strategy"
-            Dim sSTACK_TRACE As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             ' Every getter in this class logs any exception the filter accepts and then returns
             ' the default for its type: Nothing for strings, 0 for numbers and the periodicity
@@ -72,9 +72,9 @@ Public Class SignalObject
 
                 Return msStrategy
 
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK_TRACE)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
-                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSTACK_TRACE, False)
+                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
             End Try
 
@@ -89,15 +89,15 @@ Public Class SignalObject
             'SERVICE:COT9000
             '! JobName "OTOmniPilotLanguage_Service"
             '! ProcName "Profile"
-            Dim sSTACK_TRACE As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
 
                 Return msProfile
 
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK_TRACE)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
-                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSTACK_TRACE, False)
+                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
             End Try
 
@@ -112,15 +112,15 @@ Public Class SignalObject
             'SERVICE:COT9000
             '! JobName "OTOmniPilotLanguage_Service"
             '! ProcName "PreviousSignal"
-            Dim sSTACK_TRACE As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
 
                 Return mnPreviousSignal
 
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK_TRACE)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
-                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSTACK_TRACE, False)
+                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
             End Try
 
@@ -135,15 +135,15 @@ Public Class SignalObject
             'SERVICE:COT9000
             '! JobName "OTOmniPilotLanguage_Service"
             '! ProcName "PreviousAdv"
-            Dim sSTACK_TRACE As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
 
                 Return mnPreviousAdv
 
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK_TRACE)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
-                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSTACK_TRACE, False)
+                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
             End Try
 
@@ -158,15 +158,15 @@ Public Class SignalObject
             'SERVICE:COT9000
             '! JobName "OTOmniPilotLanguage_Service"
             '! ProcName "CurrentSignal"
-            Dim sSTACK_TRACE As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
 
                 Return mnCurrentSignal
 
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK_TRACE)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
-                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSTACK_TRACE, False)
+                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
             End Try
 
@@ -181,15 +181,15 @@ Public Class SignalObject
             'SERVICE:COT9000
             '! JobName "OTOmniPilotLanguage_Service"
             '! ProcName "CurrentAdv"
-            Dim sSTACK_TRACE As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
 
                 Return mnCurrentAdv
 
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK_TRACE)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
-                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSTACK_TRACE, False)
+                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
             End Try
 
@@ -204,7 +204,7 @@ Public Class SignalObject
             'SERVICE:COT9000
             '! JobName "OTOmniPilotLanguage_Service"
             '! ProcName "TimeFrame"
-            Dim sSTACK_TRACE As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
 
@@ -220,9 +220,9 @@ Public Class SignalObject
                 If oPeriod Is Nothing Then Return ""
                 Return oPeriod.DescriptionTL
 
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK_TRACE)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
-                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSTACK_TRACE, False)
+                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
             End Try
 
@@ -240,15 +240,15 @@ Public Class SignalObject
             'SERVICE:COT9000
             '! JobName "OTOmniPilotLanguage_Service"
         '! ProcName "_Periodicity"
-            Dim sSTACK_TRACE As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
 
                 Return mnPeriodicity
 
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK_TRACE)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
-                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSTACK_TRACE, False)
+                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
             End Try
 
@@ -263,7 +263,7 @@ Public Class SignalObject
             'SERVICE:COT9000
             '! JobName "OTOmniPilotLanguage_Service"
         '! ProcName "Periodicity"
-            Dim sSTACK_TRACE As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
 
@@ -271,9 +271,9 @@ Public Class SignalObject
                 ' returns.
                 Return mnPeriodicity
 
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK_TRACE)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
-                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSTACK_TRACE, False)
+                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
             End Try
 
@@ -288,16 +288,16 @@ Public Class SignalObject
             'SERVICE:COT9000
             '! JobName "OTOmniPilotLanguage_Service"
         '! ProcName "Compression"
-            Dim sSTACK_TRACE As String = String.Empty
+            Dim sNativeExceptionInfo As String = String.Empty
 
             Try
 
                 ' Returned unchanged; the Short narrowing happens only inside TimeFrame.
                 Return mnCompression
 
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sSTACK_TRACE)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
 
-                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSTACK_TRACE, False)
+                Call LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
 
             End Try
 

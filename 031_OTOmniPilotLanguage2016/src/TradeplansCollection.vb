@@ -27,12 +27,12 @@ Public Class TradeplansCollection
 	<COTLanguageFunctions()> <CProperty("Count", "", _CATEGORY, "", "", "", , _NAMESPACE)> _
 	Public ReadOnly Property Count() As Integer
 		Get
-			Dim sProcName As String = String.Empty
+			Dim sNativeExceptionInfo As String = String.Empty
 			Try
 				Count = mcolTradeplans.Count
 				Exit Property
-			Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sProcName)
-				LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
+			Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+				LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 			End Try
 		End Get
 	End Property
@@ -40,14 +40,14 @@ Public Class TradeplansCollection
 	<COTLanguageFunctions()> <CProperty("Contains", "", _CATEGORY, "Symbol, Country", "", "", , _NAMESPACE)> _
 	Public ReadOnly Property Contains(ByVal sSymbol As String, ByVal sCountry As String) As Boolean
 		Get
-			Dim sProcName As String = String.Empty
+			Dim sNativeExceptionInfo As String = String.Empty
 			Try
 				If sSymbol Is Nothing Then sSymbol = ""
 				If sCountry Is Nothing Then sCountry = ""
 				Contains = mcolTradeplans.ContainsKey(Key(sSymbol, sCountry))
 				Exit Property
-			Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sProcName)
-				LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
+			Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+				LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 			End Try
 		End Get
 	End Property
@@ -55,7 +55,7 @@ Public Class TradeplansCollection
 	<COTLanguageFunctions()> <CProperty("Contains", "", _CATEGORY, "SymbolObject", "", "", , _NAMESPACE)> _
 	Public ReadOnly Property Contains(ByVal oSymbol As SymbolObject) As Boolean
 		Get
-			Dim sProcName As String = String.Empty
+			Dim sNativeExceptionInfo As String = String.Empty
 			Try
 				If oSymbol Is Nothing Then
 					Contains = False
@@ -65,15 +65,15 @@ Public Class TradeplansCollection
                        Exit Property
                    End If
 
-			Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sProcName)
-				LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
+			Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+				LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 			End Try
 		End Get
 	End Property
 
 	<COTLanguageFunctions()> <CProperty("GetTradeplanObject", "", _CATEGORY, "SymbolObject", "", "", , _NAMESPACE)> _
 	Public Function GetTradeplanObject(ByVal oSymbol As SymbolObject) As TradeplanObject
-		Dim sProcName As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 		Try
 			If oSymbol Is Nothing Then
                    GetTradeplanObject = Nothing
@@ -82,33 +82,33 @@ Public Class TradeplansCollection
                    GetTradeplanObject = mcolTradeplans.Item(Key(oSymbol.Symbol, oSymbol.Country))
 			End If
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sProcName)
-			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
+		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 	End Function
 
 	<COTLanguageFunctions()> <CProperty("GetTradeplanObject", "", _CATEGORY, "Symbol, Country", "", "", , _NAMESPACE)> _
 	Public Function GetTradeplanObject(ByVal sSymbol As String, ByVal sCountry As String) As TradeplanObject
-		Dim sProcName As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 		Try
 			' The non-generic SortedList indexer returns Nothing for a missing key rather than
 			' throwing.
 			GetTradeplanObject = mcolTradeplans.Item(Key(sSymbol, sCountry))
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sProcName)
-               LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
+		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+               LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 	End Function
 
 	Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-		Dim sProcName As String = String.Empty
+		Dim sNativeExceptionInfo As String = String.Empty
 		Try
 			' Values are returned in sorted key order. Calling Add during enumeration makes
 			' the enumerator throw InvalidOperationException.
 			GetEnumerator = mcolTradeplans.Values.GetEnumerator
 
-		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sProcName)
-               LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sProcName, False)
+		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+               LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
 		End Try
 	End Function
 

@@ -15,14 +15,14 @@ Public Class frmUI
     Private Const _NAMESPACE As String = "moFrm"
 
     Private Sub HelpClicked(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Dim b As System.Windows.Forms.Button = sender
             ' The sender is always a button built by AddHelpButton, so its Tag holds the topic ID
             ' string. The manual path is fixed relative to AppPath.
             CHTMLHelp.DisplayTopic(Me, AppPath & "\Manuals\OmniPilot_Help.chm", CType(b.Tag, String))
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, True)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, True)
         End Try
     End Sub
 
@@ -32,7 +32,7 @@ Public Class frmUI
     ''' </summary>
     <CProperty("AddControl", "", _CATEGORY, "Control, Left, Top, Width, Height", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()>
     Public Sub AddControl(ByVal oControl As System.Windows.Forms.Control, ByVal nLeft As Int32, ByVal nTop As Int32, ByVal nWidth As Int32, ByVal nHeight As Int32)
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Me.Controls.Add(oControl)
             ' The control is added first and then placed, so Location is relative to the form's
@@ -40,8 +40,8 @@ Public Class frmUI
             ' advanced.
             oControl.Location = New Point(nLeft, nTop)
             oControl.Size = New Size(nWidth, nHeight)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
     End Sub
 
@@ -51,17 +51,17 @@ Public Class frmUI
     ''' </summary>
     <CProperty("AddLabel", "", _CATEGORY, "ParentControl, Left, Top, Width, Text, ", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
         Public Function AddLabel(ByVal nLeft As Integer, ByRef nTop As Integer, ByVal nWidth As Integer, ByVal sText As String) As Label
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Return AddLabel(Me, nLeft, nTop, nWidth, sText)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
     <CProperty("AddLabel", "", _CATEGORY, "ParentControl, Left, Top, Width, Text, ", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
     Public Function AddLabel(ByVal oParent As Control, ByVal nLeft As Integer, ByRef nTop As Integer, ByVal nWidth As Integer, ByVal sText As String) As Label
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Dim l As New System.Windows.Forms.Label
             oParent.Controls.Add(l)
@@ -73,25 +73,25 @@ Public Class frmUI
             ' top and is 16 high: a row top of 10 draws the label at 12 and leaves nTop at 32.
             nTop = nTop + 22
             Return l
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
 
     <CProperty("AddTextBox", "", _CATEGORY, "ParentControl, Left, Top, Width, Text, ", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
     Public Function AddTextBox(ByVal nLeft As Integer, ByRef nTop As Integer, ByVal nWidth As Integer, ByVal sText As String) As TextBox
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Return AddTextBox(Me, nLeft, nTop, nWidth, sText)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
     <CProperty("AddTextBox", "", _CATEGORY, "ParentControl, Left, Top, Width, Text, ", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
     Public Function AddTextBox(ByVal oParent As Control, ByVal nLeft As Integer, ByRef nTop As Integer, ByVal nWidth As Integer, ByVal sText As String) As TextBox
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Dim tb As New TextBox
             oParent.Controls.Add(tb)
@@ -100,25 +100,25 @@ Public Class frmUI
             tb.Text = sText
             nTop = nTop + 22
             Return tb
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
 
     <CProperty("AddCheckBox", "", _CATEGORY, "LabelLeft, Left, Top, Width, Text, Checked", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
     Public Function AddCheckBox(ByVal nLeft As Integer, ByRef nTop As Integer, ByVal nWidth As Integer, ByVal sText As String, ByVal bChecked As Boolean) As CheckBox
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Return AddCheckBox(Me, nLeft, nTop, nWidth, sText, bChecked)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
     <CProperty("AddCheckBox", "", _CATEGORY, "ParentControl, Left, Top, Width, Text, Checked", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
     Public Function AddCheckBox(ByVal oParent As Control, ByVal nLeft As Integer, ByRef nTop As Integer, ByVal nWidth As Integer, ByVal sText As String, ByVal bChecked As Boolean) As CheckBox
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Dim cb As New CheckBox
             oParent.Controls.Add(cb)
@@ -131,25 +131,25 @@ Public Class frmUI
             cb.Checked = bChecked
             nTop = nTop + 22
             Return cb
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
 
     <CProperty("AddRadioButton", "", _CATEGORY, "Left, Top, Width, Text, Checked", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
         Public Function AddRadioButton(ByVal nLeft As Integer, ByRef nTop As Integer, ByVal nWidth As Integer, ByVal sText As String, ByVal bChecked As Boolean) As RadioButton
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Return AddRadioButton(Me, nLeft, nTop, nWidth, sText, bChecked)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
     <CProperty("AddRadioButton", "", _CATEGORY, "ParentControl, Left, Top, Width, Text, Checked", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
         Public Function AddRadioButton(ByVal oParent As Control, ByVal nLeft As Integer, ByRef nTop As Integer, ByVal nWidth As Integer, ByVal sText As String, ByVal bChecked As Boolean) As RadioButton
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Dim rb As New RadioButton
             oParent.Controls.Add(rb)
@@ -159,8 +159,8 @@ Public Class frmUI
             rb.Checked = bChecked
             nTop = nTop + 22
             Return rb
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
@@ -186,17 +186,17 @@ Public Class frmUI
 
     <CProperty("AddHelpButton", "", _CATEGORY, "Left, Top, Width, Height, HelpTopicID", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
         Public Function AddHelpButton(ByVal nLeft As Integer, ByVal nTop As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal sHelpID As String) As Button
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Return AddHelpButton(Me, nLeft, nTop, nWidth, nHeight, sHelpID)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
     <CProperty("AddHelpButton", "", _CATEGORY, "ParentControl, Left, Top, Width, Height, HelpTopicID", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
         Public Function AddHelpButton(ByVal oParent As Control, ByVal nLeft As Integer, ByVal nTop As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal sHelpID As String) As Button
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Dim b As New Button
             oParent.Controls.Add(b)
@@ -208,25 +208,25 @@ Public Class frmUI
             b.Tag = sHelpID
             AddHandler b.Click, AddressOf HelpClicked
             Return b
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
 
     <CProperty("AddComboBox", "", _CATEGORY, "Left, Top, Width, Items, Text", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
     Public Function AddComboBox(ByVal nLeft As Integer, ByRef nTop As Integer, ByVal nWidth As Integer, ByVal asList() As String, ByVal sText As String) As ComboBox
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Return AddComboBox(Me, nLeft, nTop, nWidth, asList, sText)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
     <CProperty("AddComboBox", "", _CATEGORY, "ParentControl, Left, Top, Width, Items, Text", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
     Public Function AddComboBox(ByVal oParent As Control, ByVal nLeft As Integer, ByRef nTop As Integer, ByVal nWidth As Integer, ByVal asList() As String, ByVal sText As String) As ComboBox
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Dim cb As New ComboBox
             oParent.Controls.Add(cb)
@@ -241,25 +241,25 @@ Public Class frmUI
             cb.DropDownStyle = ComboBoxStyle.DropDownList
             nTop = nTop + 22
             Return cb
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
 
     <CProperty("AddCheckedListBox", "", _CATEGORY, "ParentControl, Left, Width, Top, Items, Text", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
         Public Function AddCheckedListBox(ByVal nLeft As Integer, ByRef nTop As Integer, ByVal nWidth As Integer, ByVal asList() As String, ByVal sText As String) As CheckedListBox
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Return AddCheckedListBox(Me, nLeft, nTop, nWidth, asList, sText)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
     <CProperty("AddCheckedListBox", "", _CATEGORY, "ParentControl, Left, Width, Top, Items, Text", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
         Public Function AddCheckedListBox(ByVal oParent As Control, ByVal nLeft As Integer, ByRef nTop As Integer, ByVal nWidth As Integer, ByVal asList() As String, ByVal sText As String) As CheckedListBox
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Dim clb As New CheckedListBox
             oParent.Controls.Add(clb)
@@ -276,25 +276,25 @@ Public Class frmUI
             ' height before this line changes the step for every later row.
             nTop = nTop + clb.Height
             Return clb
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
 
     <CProperty("AddDateTimePicker", "", _CATEGORY, "ParentControl, Left, Width, Top, Date/Time", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
     Public Function AddDateTimePicker(ByVal nLeft As Integer, ByRef nTop As Integer, ByVal nWidth As Integer, ByVal dDate As Date) As DateTimePicker
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Return AddDateTimePicker(Me, nLeft, nTop, nWidth, dDate)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
     <CProperty("AddDateTimePicker", "", _CATEGORY, "ParentControl, Left, Width, Top, Date/Time", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
     Public Function AddDateTimePicker(ByVal oParent As Control, ByVal nLeft As Integer, ByRef nTop As Integer, ByVal nWidth As Integer, ByVal dDate As Date) As DateTimePicker
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Dim dtp As New DateTimePicker
             oParent.Controls.Add(dtp)
@@ -306,25 +306,25 @@ Public Class frmUI
             dtp.Value = dDate
             nTop = nTop + 22
             Return dtp
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
 
     <CProperty("AddTab", "", _CATEGORY, "ParentControl, Left, Top Width, Height", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
     Public Function AddTab(ByVal nLeft As Integer, ByRef nTop As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer) As TabControl
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Return AddTab(Me, nLeft, nTop, nWidth, nHeight)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
     <CProperty("AddTab", "", _CATEGORY, "ParentControl, Left, Top, Width, Height", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
     Public Function AddTab(ByVal oParent As Control, ByVal nLeft As Integer, ByRef nTop As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer) As TabControl
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Dim ctl As New TabControl
             oParent.Controls.Add(ctl)
@@ -333,38 +333,38 @@ Public Class frmUI
             ' nTop is ByRef here but is left unchanged. Whatever follows must be positioned by the
             ' caller using the tab height it passed in.
             Return ctl
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
     <CProperty("AddTabPage", "", _CATEGORY, "ParentControl, Text", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
     Public Function AddTabPage(ByVal oTabControl As TabControl, ByVal sText As String) As TabPage
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Dim pg As New TabPage
             oTabControl.Controls.Add(pg)
             pg.Text = sText
             Return pg
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
 
     <CProperty("AddLabelTextBox", "", _CATEGORY, "LabelLeft, TextLeft, Top, TextWidth, LabelText, TextboxText", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
     Public Function AddLabelTextBox(ByVal nLblLeft As Integer, ByVal nTxtLeft As Integer, ByRef nTop As Integer, ByVal nTxtWidth As Integer, ByVal sLabelText As String, ByVal sTextboxText As String) As TextBox
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Return AddLabelTextBox(Me, nLblLeft, nTxtLeft, nTop, nTxtWidth, sLabelText, sTextboxText)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
     <CProperty("AddLabelTextBox", "", _CATEGORY, "ParentControl, LabelLeft, TextLeft, TextWidth, Top, LabelText, TextboxText", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
     Public Function AddLabelTextBox(ByVal oParent As Control, ByVal nLblLeft As Integer, ByVal nTxtLeft As Integer, ByRef nTop As Integer, ByVal nTxtWidth As Integer, ByVal sLabelText As String, ByVal sTextboxText As String) As TextBox
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             ' The top is passed in parentheses so AddLabel gets a copy and its own 22-pixel step
             ' is thrown away. Only AddTextBox advances the caller's nTop, so the pair takes one
@@ -373,33 +373,33 @@ Public Class frmUI
             ' is more than 4 past nLblLeft.
             AddLabel(oParent, nLblLeft, (nTop), nTxtLeft - nLblLeft - 4, sLabelText)
             Return AddTextBox(oParent, nTxtLeft, nTop, nTxtWidth, sTextboxText)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
 
     <CProperty("AddLabelComboBox", "", _CATEGORY, "LabelLeft, ComboBoxLeft, Top, ComboBoxWidth, LabelText, ComboItems, ComboText", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
     Public Function AddLabelComboBox(ByVal nLblLeft As Integer, ByVal nCmbLeft As Integer, ByRef nTop As Integer, ByVal nCmbWidth As Integer, ByVal sLabelText As String, ByVal asList() As String, ByVal sText As String) As ComboBox
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             Return AddLabelComboBox(Me, nLblLeft, nCmbLeft, nTop, nCmbWidth, sLabelText, asList, sText)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
     <CProperty("AddLabelComboBox", "", _CATEGORY, "ParentControl, LabelLeft, ComboBoxLeft, Top, ComboBoxWidth, LabelText, ComboItems, ComboText", "", "", CProperty.enuLongsShorts.eGlobal, _NAMESPACE), COTLanguageFunctions()> _
     Public Function AddLabelComboBox(ByVal oParent As Control, ByVal nLblLeft As Integer, ByVal nCmbLeft As Integer, ByRef nTop As Integer, ByVal nCmbWidth As Integer, ByVal sLabelText As String, ByVal asList() As String, ByVal sText As String) As ComboBox
-        Dim sName As String = String.Empty
+        Dim sNativeExceptionInfo As String = String.Empty
         Try
             ' The same copy-of-top rule as AddLabelTextBox applies here, so only AddComboBox moves
             ' nTop down by 22. For example, a label at 10 and a combo box at 150 give a label
             ' width of 136.
             AddLabel(oParent, nLblLeft, (nTop), nCmbLeft - nLblLeft - 4, sLabelText)
             Return AddComboBox(oParent, nCmbLeft, nTop, nCmbWidth, asList, sText)
-        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sName)
-            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sName, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
         End Try
         Return Nothing
     End Function
