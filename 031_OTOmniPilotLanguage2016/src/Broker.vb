@@ -109,11 +109,11 @@ Public Class Broker
 
     ''' <summary>
     ''' This stores the host callbacks for later use. Calling it again replaces every stored
-    ''' delegate. delClosePosition becomes the tradeplan-closing callback used by all
+    ''' delegate. delCloseTradeplan becomes the tradeplan-closing callback used by all
     ''' CloseTradeplan overloads and by CloseAllTradeplans.
     ''' </summary>
     <CLSCompliant(False)>
-    Public Shared Sub _InitializeBrokerage(ByVal delBrokerName As _DelegateBrokerName, ByVal delAccountName As _DelegateAccountName, ByVal delSetBroker As _DelegateSetBroker, ByVal delResetAccount As _DelegateResetAccount, ByVal delDisplayBroker As _DelegateDisplayBroker, ByVal delAccounts As _DelegateAccounts, ByVal delAddAccount As _DelegateAddAccount, ByVal delDeleteAccount As _DelegateDeleteAccount, ByVal delExecuteTradePlan As _DelegateExecuteTradePlan, ByVal delTradeplanState As _DelegateTradeplanState, ByVal delOpenPositions As _DelegateOpenPositions, ByVal delOrders As _DelegateOrders, ByVal delActiveTradeplans As _DelegateActiveTradeplans, ByVal delMargin As _DelegateMargin, ByVal delTheoreticalBuyingPower As _DelegateTheoreticalBuyingPower, ByVal delBuyingPower As _DelegateBuyingPower, ByVal delEquity As _DelegateEquity, ByVal delCash As _DelegateCash, ByVal delClosePosition As _DelegateCloseTradeplan)
+    Public Shared Sub _InitializeBrokerage(ByVal delBrokerName As _DelegateBrokerName, ByVal delAccountName As _DelegateAccountName, ByVal delSetBroker As _DelegateSetBroker, ByVal delResetAccount As _DelegateResetAccount, ByVal delDisplayBroker As _DelegateDisplayBroker, ByVal delAccounts As _DelegateAccounts, ByVal delAddAccount As _DelegateAddAccount, ByVal delDeleteAccount As _DelegateDeleteAccount, ByVal delExecuteTradePlan As _DelegateExecuteTradePlan, ByVal delTradeplanState As _DelegateTradeplanState, ByVal delOpenPositions As _DelegateOpenPositions, ByVal delOrders As _DelegateOrders, ByVal delActiveTradeplans As _DelegateActiveTradeplans, ByVal delMargin As _DelegateMargin, ByVal delTheoreticalBuyingPower As _DelegateTheoreticalBuyingPower, ByVal delBuyingPower As _DelegateBuyingPower, ByVal delEquity As _DelegateEquity, ByVal delCash As _DelegateCash, ByVal delCloseTradeplan As _DelegateCloseTradeplan)
         ' FilterNativeException fills this from inside the Catch filter, before the stack
         ' unwinds, so native crash details are still reachable. Exceptions the filter rejects
         ' propagate to the caller. When the filter accepts one, the error is logged and the
@@ -143,7 +143,7 @@ Public Class Broker
             mdelMargin = delMargin
             mdelEquity = delEquity
             mdelCash = delCash
-            mdelCloseTradeplan = delClosePosition
+            mdelCloseTradeplan = delCloseTradeplan
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeStack)
