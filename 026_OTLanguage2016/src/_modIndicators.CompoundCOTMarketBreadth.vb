@@ -208,29 +208,29 @@ Partial Public Module _modIndicators
 
         Try
 
-            Dim afOut() As Single, afHigh() As Single
-            Dim afLow() As Single, abIsSeasonal As Boolean
+            Dim afOut() As Single, afLong() As Single
+            Dim afShort() As Single, bSeparateArrays As Boolean
 
             If SymbolData.SymbolType = enuSymbolType.enuSymbolTypeFuture Then
                 '   Have Futures array, propagate
-                If moSeasonality.GetEntryFilterData(SymbolData, moIndicators, afHigh, afLow, abIsSeasonal) Then
+                If moSeasonality.GetEntryFilterData(SymbolData, moIndicators, afLong, afShort, bSeparateArrays) Then
                     ' A False from CleanData does not set the failure flag here, as it does in
                     ' WilliamsPercentR and COTIndex. Only a failed fetch or a wrong symbol type
                     ' flags the script.
-                    CIndicatorLib.CleanData(afHigh)
+                    CIndicatorLib.CleanData(afLong)
                 Else
                     _SetVBAFailure(True)
                     ' The zero array is sized to ArrHigh so it matches the current symbol's bar
                     ' count.
-                    ReDim afHigh(SymbolData.ArrHigh.Length - 1)
+                    ReDim afLong(SymbolData.ArrHigh.Length - 1)
                 End If
             Else
                 _SetVBAFailure(True)
-                ReDim afHigh(SymbolData.ArrHigh.Length - 1)
+                ReDim afLong(SymbolData.ArrHigh.Length - 1)
             End If
 
-            ' The returned series is afHigh as filled by GetEntryFilterData.
-            SeasonalityFutures = afHigh
+            ' The returned series is afLong as filled by GetEntryFilterData.
+            SeasonalityFutures = afLong
 
         Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
@@ -249,8 +249,8 @@ Partial Public Module _modIndicators
 
         Try
 
-            Dim afOut() As Single, afHigh() As Single
-            Dim afLow() As Single, abIsSeasonal As Boolean
+            Dim afOut() As Single, afLong() As Single
+            Dim afShort() As Single, bSeparateArrays As Boolean
 
             ' This is set before GetEntryFilterData so the calculation below runs with this call's
             ' nPeriods. moCOTIndex is shared module state, so the value stays until the next
@@ -262,19 +262,19 @@ Partial Public Module _modIndicators
             ' ArrHigh, with the failure flag set.
             If SymbolData.SymbolType = enuSymbolType.enuSymbolTypeCommodity Then
                 '   Have Futures array, propagate
-                If moCOTIndex.GetEntryFilterData(SymbolData, moIndicators, afHigh, afLow, abIsSeasonal) Then
-                    If Not CIndicatorLib.CleanData(afHigh) Then _SetVBAFailure(True)
+                If moCOTIndex.GetEntryFilterData(SymbolData, moIndicators, afLong, afShort, bSeparateArrays) Then
+                    If Not CIndicatorLib.CleanData(afLong) Then _SetVBAFailure(True)
                 Else
                     _SetVBAFailure(True)
-                    ReDim afHigh(SymbolData.ArrHigh.Length - 1)
+                    ReDim afLong(SymbolData.ArrHigh.Length - 1)
                 End If
             Else
                 _SetVBAFailure(True)
                 ' The zero array is sized to ArrHigh, as in the other futures-only indicators.
-                ReDim afHigh(SymbolData.ArrHigh.Length - 1)
+                ReDim afLong(SymbolData.ArrHigh.Length - 1)
             End If
 
-            COTIndex = afHigh
+            COTIndex = afLong
 
         Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
@@ -290,26 +290,26 @@ Partial Public Module _modIndicators
 
         Try
 
-            Dim afOut() As Single, afHigh() As Single
-            Dim afLow() As Single, abIsSeasonal As Boolean
+            Dim afOut() As Single, afLong() As Single
+            Dim afShort() As Single, bSeparateArrays As Boolean
 
             If SymbolData.SymbolType = enuSymbolType.enuSymbolTypeFuture Then
                 '   Have Futures array, propagate
-                If moNetLongs.GetEntryFilterData(SymbolData, moIndicators, afHigh, afLow, abIsSeasonal) Then
+                If moNetLongs.GetEntryFilterData(SymbolData, moIndicators, afLong, afShort, bSeparateArrays) Then
                     ' As in SeasonalityFutures, the CleanData result is not checked here, so only
                     ' a failed fetch or a wrong symbol type flags the script.
-                    CIndicatorLib.CleanData(afHigh)
+                    CIndicatorLib.CleanData(afLong)
                 Else
                     _SetVBAFailure(True)
-                    ReDim afHigh(SymbolData.ArrHigh.Length - 1)
+                    ReDim afLong(SymbolData.ArrHigh.Length - 1)
                 End If
             Else
                 _SetVBAFailure(True)
                 ' Symbols other than continuous futures get a zero array and the failure flag.
-                ReDim afHigh(SymbolData.ArrHigh.Length - 1)
+                ReDim afLong(SymbolData.ArrHigh.Length - 1)
             End If
 
-            COTNetLongs = afHigh
+            COTNetLongs = afLong
 
         Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)

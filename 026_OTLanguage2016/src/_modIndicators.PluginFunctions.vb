@@ -261,7 +261,7 @@ Partial Public Module _modIndicators
     ''' cleaned plug-in output or a zero-filled series of SymbolData.NumRec elements.
     ''' </summary>
     Private Function PluginAIScore(ByVal sIndicatorName As String, ByVal nScoreID As Integer, ByVal sStrategy As String, ByVal bLong As Boolean) As Single()
-        Dim delIndi As CIndicatorBase, afParameters() As Single
+        Dim oIndicator As CIndicatorBase, afParameters() As Single
 
         Dim afOutLong() As Single, afOutShort() As Single, bHasShorts As Boolean
 
@@ -276,22 +276,22 @@ Partial Public Module _modIndicators
         ' path.
         If CLanguageLib.mcolIndicators.Contains(sIndicatorName) Then
             Dim sTypename As String = CStr(CLanguageLib.mcolIndicators(sIndicatorName))
-            delIndi = gdelCreatePlottable(sTypename)
+            oIndicator = gdelCreatePlottable(sTypename)
             ' The loop bound comes from the created indicator, not from this array. NumParameters
             ' must therefore be at most 2, or the loop indexes past afParameters and throws.
-            For nIndex As Integer = 0 To delIndi.NumParameters - 1
-                delIndi.ParameterValue(nIndex) = afParameters(nIndex)
+            For nIndex As Integer = 0 To oIndicator.NumParameters - 1
+                oIndicator.ParameterValue(nIndex) = afParameters(nIndex)
             Next
 
             ' Set after the loop, which has already written 0 into index 1.
-            delIndi.ParameterValueString(1) = sStrategy
-            ' The loader's return value replaces delIndi, so GetEntryFilterData runs on whatever
+            oIndicator.ParameterValueString(1) = sStrategy
+            ' The loader's return value replaces oIndicator, so GetEntryFilterData runs on whatever
             ' object the loader hands back.
-            delIndi = gdelLoadPlottableStrategyBlock(delIndi)
+            oIndicator = gdelLoadPlottableStrategyBlock(oIndicator)
 
             ' One call fills both the long and the short arrays. Only the side named by bLong is
             ' cleaned and returned. A False result falls through to the failure path.
-            If delIndi.GetEntryFilterData(SymbolData, New OTIndi2016.CIndicatorLib, afOutLong, afOutShort, bHasShorts) Then
+            If oIndicator.GetEntryFilterData(SymbolData, New OTIndi2016.CIndicatorLib, afOutLong, afOutShort, bHasShorts) Then
                 If bLong Then
                     OTIndi2016.CIndicatorLib.CleanData(afOutLong)
                     Return afOutLong
@@ -322,7 +322,7 @@ Partial Public Module _modIndicators
     ''' inside afParameters.
     ''' </summary>
     Private Function PluginGAValue(ByVal sIndicatorName As String, ByVal nStat As Integer, ByVal nRule As Integer, ByVal nScoreID As Integer, ByVal sStrategy As String, ByVal bLong As Boolean) As Single()
-        Dim delIndi As CIndicatorBase, afParameters() As Single
+        Dim oIndicator As CIndicatorBase, afParameters() As Single
 
         Dim afOutLong() As Single, afOutShort() As Single, bHasShorts As Boolean
 
@@ -335,19 +335,19 @@ Partial Public Module _modIndicators
 
         If CLanguageLib.mcolIndicators.Contains(sIndicatorName) Then
             Dim sTypename As String = CStr(CLanguageLib.mcolIndicators(sIndicatorName))
-            delIndi = gdelCreatePlottable(sTypename)
-            For nIndex As Integer = 0 To delIndi.NumParameters - 1
-                delIndi.ParameterValue(nIndex) = afParameters(nIndex)
+            oIndicator = gdelCreatePlottable(sTypename)
+            For nIndex As Integer = 0 To oIndicator.NumParameters - 1
+                oIndicator.ParameterValue(nIndex) = afParameters(nIndex)
             Next
 
             ' The index must stay equal to the placeholder slot above. If the parameter layout
             ' changes, both move together.
-            delIndi.ParameterValueString(3) = sStrategy
-            delIndi = gdelLoadPlottableStrategyBlock(delIndi)
+            oIndicator.ParameterValueString(3) = sStrategy
+            oIndicator = gdelLoadPlottableStrategyBlock(oIndicator)
 
             ' Both sides are produced. A False result leads to the zero-filled series and the
             ' failure flag below.
-            If delIndi.GetEntryFilterData(SymbolData, New OTIndi2016.CIndicatorLib, afOutLong, afOutShort, bHasShorts) Then
+            If oIndicator.GetEntryFilterData(SymbolData, New OTIndi2016.CIndicatorLib, afOutLong, afOutShort, bHasShorts) Then
                 If bLong Then
                     OTIndi2016.CIndicatorLib.CleanData(afOutLong)
                     Return afOutLong

@@ -338,7 +338,7 @@ Partial Public Module _modIndicators
         Dim fDataInverse() As Single
         Dim fParam() As Single = {nPeriod, 0}
         ' This is never assigned, so it stays False when passed to GetEntryFilterData.
-        Dim bLong As Boolean
+        Dim bSeparateArrays As Boolean
 
         If CLanguageLib.mcolIndicators.Contains(sIndicatorName) = True Then
             Dim sProgIDString As String = CType(CLanguageLib.mcolIndicators(sIndicatorName), String)
@@ -354,7 +354,7 @@ Partial Public Module _modIndicators
             ' indicPlugin and is the one whose data is read.
             indicPlugin = gdelLoadPlottableStrategyBlock(indicPlugin)
 
-            If (indicPlugin.GetEntryFilterData(SymbolData, New OTIndi2016.CIndicatorLib, fData, fDataInverse, bLong) = True) Then
+            If (indicPlugin.GetEntryFilterData(SymbolData, New OTIndi2016.CIndicatorLib, fData, fDataInverse, bSeparateArrays) = True) Then
                 OTIndi2016.CIndicatorLib.CleanData(fData)
                 Return fData
             End If

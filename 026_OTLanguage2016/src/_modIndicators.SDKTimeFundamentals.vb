@@ -23,9 +23,9 @@ Partial Public Module _modIndicators
 
 
             Dim atLSArray() As Single
-            Dim atLongDate() As Single
-            Dim atShortDate() As Single
-            Dim bLongCrossover As Boolean
+            Dim afLong() As Single
+            Dim afShort() As Single
+            Dim bSeparateArrays As Boolean
 
 
             ' When the name is not registered, the block is skipped and the failure path below
@@ -57,16 +57,16 @@ Partial Public Module _modIndicators
                 Next
 
                 ' Both arrays are filled by this one call. The one that bLong does not pick is
-                ' discarded, along with bLongCrossover.
-                If oSDKIndi.GetEntryFilterData(SymbolData, New OTIndi2016.CIndicatorLib, atLongDate, atShortDate, bLongCrossover) Then
+                ' discarded, along with bSeparateArrays.
+                If oSDKIndi.GetEntryFilterData(SymbolData, New OTIndi2016.CIndicatorLib, afLong, afShort, bSeparateArrays) Then
                     If bLong Then
                         ' Only the array being returned goes through CleanData. The other array is
                         ' left as it came back.
-                        OTIndi2016.CIndicatorLib.CleanData(atLongDate)
-                        Return atLongDate
+                        OTIndi2016.CIndicatorLib.CleanData(afLong)
+                        Return afLong
                     Else
-                        OTIndi2016.CIndicatorLib.CleanData(atShortDate)
-                        Return atShortDate
+                        OTIndi2016.CIndicatorLib.CleanData(afShort)
+                        Return afShort
                     End If
                 End If
 

@@ -39,10 +39,10 @@ Partial Public Module _modIndicators
     ''' </summary>
     Private Function PluginDataSeasonality(ByVal sIndicatorName As String, ByVal nYearStart As Integer, _
         ByVal nYearEnd As Integer, ByVal bMarketRelative As Boolean, ByVal sRefSymbol As String) As Single()
-        Dim afRefData() As Single
-        Dim afContext() As Single
+        Dim afLongData() As Single
+        Dim afShortData() As Single
         Dim bObtained As Boolean
-        Dim bIsBar As Boolean
+        Dim bSeparateArrays As Boolean
         Dim afParams() As Single
         Dim nParam As Integer
         ' In VB, CInt(True) is -1, so negating gives 1 for True and 0 for False. For example,
@@ -64,12 +64,12 @@ Partial Public Module _modIndicators
                 Next nParam
                 ' Setting reference symbol
                 .ParameterValueString(3) = sRefSymbol
-                If .GetEntryFilterData(SymbolData, New OTIndi2016.CIndicatorLib(), afRefData, afContext, bIsBar) Then
+                If .GetEntryFilterData(SymbolData, New OTIndi2016.CIndicatorLib(), afLongData, afShortData, bSeparateArrays) Then
                     ' CleanData is applied only to data the plugin reports as obtained. The
                     ' failure path below returns raw zeros.
-                    OTIndi2016.CIndicatorLib.CleanData(afRefData)
+                    OTIndi2016.CIndicatorLib.CleanData(afLongData)
 
-                    Return afRefData
+                    Return afLongData
 
                 End If
             End With
@@ -79,8 +79,8 @@ Partial Public Module _modIndicators
         ' returns False. The caller still gets one zero per bar, so array lengths match
         ' SymbolData. If NumRec is 0, ReDim to -1 yields an empty array rather than an error.
         _SetVBAFailure(True)
-        ReDim afRefData(SymbolData.NumRec - 1)
-        Return afRefData
+        ReDim afLongData(SymbolData.NumRec - 1)
+        Return afLongData
 
     End Function
 
@@ -157,9 +157,9 @@ Partial Public Module _modIndicators
     ''' </summary>
     Private Function PluginDataSeasonalityTwo(ByVal sIndicatorName As String, ByVal nSeasonality As Single, ByVal nSeasonalLookback As Integer, _
                                       ByVal bMarketRelative As Boolean, ByVal sRefSymbol As String) As Single()
-        Dim afContext() As Single
-        Dim afRefData() As Single
-        Dim bIsBar As Boolean
+        Dim afShortData() As Single
+        Dim afLongData() As Single
+        Dim bSeparateArrays As Boolean
         Dim afParams() As Single
         Dim nParam As Integer
         ' Same layout as the year-based version: seasonality, lookback, 1 or 0 for
@@ -175,10 +175,10 @@ Partial Public Module _modIndicators
                 Next nParam
                 ' Setting reference symbol
                 .ParameterValueString(3) = sRefSymbol
-                If .GetEntryFilterData(SymbolData, New OTIndi2016.CIndicatorLib(), afRefData, afContext, bIsBar) Then
-                    OTIndi2016.CIndicatorLib.CleanData(afRefData)
+                If .GetEntryFilterData(SymbolData, New OTIndi2016.CIndicatorLib(), afLongData, afShortData, bSeparateArrays) Then
+                    OTIndi2016.CIndicatorLib.CleanData(afLongData)
 
-                    Return afRefData
+                    Return afLongData
 
                 End If
             End With
@@ -186,8 +186,8 @@ Partial Public Module _modIndicators
 
         _SetVBAFailure(True)
         ' One zero per bar. An empty array results when NumRec is 0.
-        ReDim afRefData(SymbolData.NumRec - 1)
-        Return afRefData
+        ReDim afLongData(SymbolData.NumRec - 1)
+        Return afLongData
 
     End Function
 
@@ -196,9 +196,9 @@ Partial Public Module _modIndicators
     ''' through ParameterValueString.
     ''' </summary>
     Private Function PluginDataSeasonalCorrelationTwo(ByVal sIndicatorName As String, ByVal nSeasonality As enuSeasonalityFloatingPeriod, ByVal nSeasonalLookback As Integer, ByVal nCorrelationPeriods As Integer) As Single()
-        Dim afContext() As Single
-        Dim afRefData() As Single
-        Dim bIsBar As Boolean
+        Dim afShortData() As Single
+        Dim afLongData() As Single
+        Dim bSeparateArrays As Boolean
         Dim afParams() As Single
         Dim nParam As Integer
         ' The enum is converted explicitly to its integer value before being stored as Single.
@@ -213,10 +213,10 @@ Partial Public Module _modIndicators
                     .ParameterValue(nParam) = afParams(nParam)
                 Next nParam
 
-                If .GetEntryFilterData(SymbolData, New OTIndi2016.CIndicatorLib(), afRefData, afContext, bIsBar) Then
-                    OTIndi2016.CIndicatorLib.CleanData(afRefData)
+                If .GetEntryFilterData(SymbolData, New OTIndi2016.CIndicatorLib(), afLongData, afShortData, bSeparateArrays) Then
+                    OTIndi2016.CIndicatorLib.CleanData(afLongData)
 
-                    Return afRefData
+                    Return afLongData
 
                 End If
             End With
@@ -224,8 +224,8 @@ Partial Public Module _modIndicators
 
         _SetVBAFailure(True)
         ' Zero-filled, NumRec long, returned after the failure flag is set.
-        ReDim afRefData(SymbolData.NumRec - 1)
-        Return afRefData
+        ReDim afLongData(SymbolData.NumRec - 1)
+        Return afLongData
 
     End Function
 
