@@ -27,7 +27,7 @@ Partial Public Module _modIndicators
         Try
             ' nPeriodsBack and nbRet are filled by the call but are not used further in this
             ' function.
-            If moIndicators.indMarketBreadth(8, nExchange, SymbolData, afRet, nPeriodsBack, nbRet) Then
+            If moIndicators.indMarketBreadth(CIndicatorLibBase.enuMarketBreadthIndicator.enuMCO, nExchange, SymbolData, afRet, nPeriodsBack, nbRet) Then
                 CIndicatorLib.CleanData(afRet)
                 ' A result shorter than the bar count is padded, never trimmed. For example, with
                 ' NumRec 250 and 200 returned values, indices 0 to 199 are kept and 200 to 249 are
@@ -67,7 +67,7 @@ Partial Public Module _modIndicators
 
         Try
             ' Same flow as the McClellan Oscillator, with a different selector.
-            If moIndicators.indMarketBreadth(9, nExchange, SymbolData, afRet, nPeriodsBack, nbRet) Then
+            If moIndicators.indMarketBreadth(CIndicatorLibBase.enuMarketBreadthIndicator.enuMSI, nExchange, SymbolData, afRet, nPeriodsBack, nbRet) Then
                 CIndicatorLib.CleanData(afRet)
                 If afRet.Length < SymbolData.NumRec Then
                     ReDim Preserve afRet(SymbolData.NumRec - 1)
@@ -96,7 +96,7 @@ Partial Public Module _modIndicators
             ' AndAlso makes the moving average run only if the breadth fetch succeeded. The SMA
             ' takes nPeriodsBack and nbRet from that first call, so the two calls must stay in
             ' this order. No exchange applies here, so 0 is passed.
-            If moIndicators.indMarketBreadth(10, 0, SymbolData, afTemp, nPeriodsBack, _
+            If moIndicators.indMarketBreadth(CIndicatorLibBase.enuMarketBreadthIndicator.enuPCRE, 0, SymbolData, afTemp, nPeriodsBack, _
                 nbRet) AndAlso moIndicators.indSimpleMovAvg(nPeriodsBack, nbRet, afTemp, _
                 nPeriods, afRet) Then
                 ' Only the smoothed array afRet is cleaned and padded. afTemp holds the raw
@@ -128,7 +128,7 @@ Partial Public Module _modIndicators
         Try
             ' Same two-step fetch and smoothing as MB_PutCallRatioEquities, with a different
             ' selector.
-            If moIndicators.indMarketBreadth(11, 0, SymbolData, afTemp, nPeriodsBack, _
+            If moIndicators.indMarketBreadth(CIndicatorLibBase.enuMarketBreadthIndicator.enuPCRI, 0, SymbolData, afTemp, nPeriodsBack, _
                 nbRet) AndAlso moIndicators.indSimpleMovAvg(nPeriodsBack, nbRet, afTemp, _
                 nPeriods, afRet) Then
                 CIndicatorLib.CleanData(afRet)
@@ -158,7 +158,7 @@ Partial Public Module _modIndicators
         Try
             ' Same two-step fetch and smoothing as MB_PutCallRatioEquities, with a different
             ' selector.
-            If moIndicators.indMarketBreadth(12, 0, SymbolData, afTemp, nPeriodsBack, _
+            If moIndicators.indMarketBreadth(CIndicatorLibBase.enuMarketBreadthIndicator.enuPCRT, 0, SymbolData, afTemp, nPeriodsBack, _
                 nbRet) AndAlso moIndicators.indSimpleMovAvg(nPeriodsBack, nbRet, afTemp, _
                 nPeriods, afRet) Then
                 CIndicatorLib.CleanData(afRet)
@@ -187,7 +187,7 @@ Partial Public Module _modIndicators
         Dim nPeriodsBack As Integer
         Try
             ' Same flow as the McClellan Oscillator, but no exchange applies, so 0 is passed.
-            If moIndicators.indMarketBreadth(13, 0, SymbolData, afRet, nPeriodsBack, nbRet) Then
+            If moIndicators.indMarketBreadth(CIndicatorLibBase.enuMarketBreadthIndicator.enuVIX, 0, SymbolData, afRet, nPeriodsBack, nbRet) Then
                 CIndicatorLib.CleanData(afRet)
                 If afRet.Length < SymbolData.NumRec Then
                     ReDim Preserve afRet(SymbolData.NumRec - 1)

@@ -20,7 +20,6 @@ Public Class CIndicatorLibBase
         enuOTC = 2
     End Enum
 
-    ' 8 to 13 are passed as numbers by the script functions.
     Public Enum enuMarketBreadthIndicator
         enuLineAdvDeclVol = 0
         enuOB50 = 1
