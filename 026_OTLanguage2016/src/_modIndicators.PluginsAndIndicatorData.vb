@@ -18,8 +18,8 @@ Partial Public Module _modIndicators
 		' all others propagate to the script caller.
 		Try
             Return PluginData("Focused RSI", True, New Single() {nMinPeriods, nMaxPeriods})
-		Catch exCOM As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
-			LogError(exCOM, Err.Number, Err.Description, exCOM.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
+			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
 		End Try
 	End Function
 	<COTLanguageFunctions(), CProperty("OSF", "OTAdvancedCycleTraderTwo2016.COptiSmooth", "Plugins", "", "", "", CProperty.enuLongsShorts.Longs)>
@@ -27,8 +27,8 @@ Partial Public Module _modIndicators
 		Dim sNativeError As String = String.Empty
 		Try
             Return PluginData("OptiSmooth Filter", True, New Single() {nPeriods})
-		Catch exCOM As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
-			LogError(exCOM, Err.Number, Err.Description, exCOM.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
+			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
 		End Try
 	End Function
 	<COTLanguageFunctions(), CProperty("SmoothD", "OTAdvancedCycleTraderTwo2016.CSmoothD", "Plugins", "", "", "", CProperty.enuLongsShorts.Longs)>
@@ -36,8 +36,8 @@ Partial Public Module _modIndicators
 		Dim sNativeError As String = String.Empty
 		Try
             Return PluginData("SmoothD", True, New Single() {nShortPeriods, nMaxPeriods, nTriggerPeriods})
-		Catch exCOM As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
-			LogError(exCOM, Err.Number, Err.Description, exCOM.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
+			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
 		End Try
 	End Function
 	''' <summary>
@@ -49,8 +49,8 @@ Partial Public Module _modIndicators
         Dim sNativeError As String = String.Empty
         Try
             Return PluginDataRS1("RS1 Smooth Strength", nPeriods, nSmoothingPeriods, nUnits, sRefSymbol)
-        Catch exCOM As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
-            LogError(exCOM, Err.Number, Err.Description, exCOM.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
         End Try
     End Function
     Private Function PluginDataRS1(ByVal sIndicatorName As String, ByVal nPeriods As Integer, ByVal nSmoothingPeriods As Integer, ByVal nUnits As Integer, ByVal sRefSymbol As String) As Single()
@@ -97,8 +97,8 @@ Partial Public Module _modIndicators
 		Dim sNativeError As String = String.Empty
 		Try
             Return PluginData("Money Flow", True, New Single() {nPeriods})
-		Catch exCOM As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
-			LogError(exCOM, Err.Number, Err.Description, exCOM.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
+			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
 		End Try
 	End Function
 	<COTLanguageFunctions(), CProperty("RelMom", "OTIndi2016.CIndRelativeMomentum", "Indicator", "", "", "", CProperty.enuLongsShorts.Longs)>
@@ -106,8 +106,8 @@ Partial Public Module _modIndicators
         Dim sNativeError As String = String.Empty
         Try
             Return PluginDataRelMom("Relative Momentum", nPeriods, sRefSymbol)
-        Catch exCOM As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
-            LogError(exCOM, Err.Number, Err.Description, exCOM.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
         End Try
     End Function
 
@@ -150,8 +150,8 @@ Partial Public Module _modIndicators
 		Dim sNativeError As String = String.Empty
 		Try
             Return PluginTradeScopeBias("TradeScope Bias", bSymbol, sTradeScopeName)
-		Catch exCOM As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
-			LogError(exCOM, Err.Number, Err.Description, exCOM.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
+			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
 		End Try
 	End Function
 	<COTLanguageFunctions()>
@@ -160,8 +160,8 @@ Partial Public Module _modIndicators
 		Dim sNativeError As String = String.Empty
 		Try
             Return PluginTradeScopeProbability("TradeScope Probability", bSymbol, nSegment, sTradeScopeName, True)
-		Catch exCOM As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
-			LogError(exCOM, Err.Number, Err.Description, exCOM.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
+			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
 		End Try
 	End Function
 	''' <summary>
@@ -173,8 +173,8 @@ Partial Public Module _modIndicators
 		Dim sNativeError As String = String.Empty
 		Try
             Return PluginTradeScopeProbability("TradeScope Probability", bSymbol, nSegment, sTradeScopeName, False)
-		Catch exCOM As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
-			LogError(exCOM, Err.Number, Err.Description, exCOM.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
+			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
 		End Try
 	End Function
 
@@ -264,8 +264,8 @@ Partial Public Module _modIndicators
 		Dim sNativeError As String = String.Empty
 		Try
             Return PluginData("Fibonacci Level", True, New Single() {fSensitivity, nATRPeriods, fLevel})
-		Catch exCOM As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
-			LogError(exCOM, Err.Number, Err.Description, exCOM.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
+			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
 		End Try
 	End Function
 	<COTLanguageFunctions(), CProperty("HRI", "OTFibonacciTrader2016.CIndHarmonicRetracement", "Plugins", "", "", "", CProperty.enuLongsShorts.Longs)>
@@ -275,8 +275,8 @@ Partial Public Module _modIndicators
             ' CType(True, Single) is -1, so the minor-levels flag arrives as -1.0 or 0.0. The
             ' trailing 0 is only used if the plugin has a fourth parameter.
             Return PluginData("Harmonic Retracement", True, New Single() {fSensitivity, nATRPeriods, CType(bUseMinorLevels, Single), 0})
-		Catch exCOM As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
-			LogError(exCOM, Err.Number, Err.Description, exCOM.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
+			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
 		End Try
 	End Function
 	<CProperty("MVX15", "OTMVX152016.CMVX15Indicator", "Plugins", "", "", "", CProperty.enuLongsShorts.Longs), COTLanguageFunctions()>
@@ -284,8 +284,8 @@ Partial Public Module _modIndicators
 		Dim sNativeError As String = String.Empty
 		Try
 			Return PluginData("MVX-15 Indicator", True, New Single() {fSensitivity})
-		Catch exCOM As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
-			LogError(exCOM, Err.Number, Err.Description, exCOM.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
+			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
 		End Try
 	End Function
 	''' <summary>
@@ -297,8 +297,8 @@ Partial Public Module _modIndicators
 		Dim sNativeError As String = String.Empty
 		Try
 			Return PluginData("Double Stochastic", True, New Single() {nRangePeriods, nEMAPeriods})
-		Catch exCOM As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
-			LogError(exCOM, Err.Number, Err.Description, exCOM.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
+			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
 		End Try
 	End Function
 	''' <summary>
@@ -310,8 +310,8 @@ Partial Public Module _modIndicators
 		Dim sNativeError As String = String.Empty
 		Try
 			Return PluginData("Double Stochastic", False, New Single() {nRangePeriods, nEMAPeriods})
-		Catch exCOM As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
-			LogError(exCOM, Err.Number, Err.Description, exCOM.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
+			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
 		End Try
 	End Function
 	<CProperty("HullMA", "OTUltimateIndicatorSuite2016.CIndicatorHullMA", "Plugins", "", "", "", CProperty.enuLongsShorts.Longs), COTLanguageFunctions()>
@@ -319,8 +319,8 @@ Partial Public Module _modIndicators
 		Dim sNativeError As String = String.Empty
 		Try
 			Return PluginData("Hull Moving Average", True, New Single() {nPeriods})
-		Catch exCOM As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
-			LogError(exCOM, Err.Number, Err.Description, exCOM.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
+			LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
 		End Try
 	End Function
 	<COTLanguageFunctions(), CProperty("MRPS", "OTUltimateIndicatorSuite2016.CIndicatorMansfieldRelPerf", "Plugins", "", "", "", CProperty.enuLongsShorts.Longs)>
@@ -328,8 +328,8 @@ Partial Public Module _modIndicators
         Dim sNativeError As String = String.Empty
         Try
             Return PluginMRS("Mansfield Relative Strength", nPeriod, sRefSymbol)
-        Catch exCOM As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
-            LogError(exCOM, Err.Number, Err.Description, exCOM.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
+        Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeError) = True
+            LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, False)
         End Try
     End Function
 
