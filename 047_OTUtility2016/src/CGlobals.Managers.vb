@@ -6,8 +6,6 @@ Imports DrasaDex
 
 Partial Public Class CGlobals
 	
-	'DEFECT #362 - Let user Batch Download OmniViewer historical data
-	'SCR #114 - Option to Download only FL Symbols
 	
 	''' <summary>
 	''' These manager properties hold no state in this class. Both get and set go to modUtilityMain,
@@ -350,7 +348,7 @@ Partial Public Class CGlobals
 		End Try
 	End Sub
 	
-	'DEFECT #362 - Let user Batch Download OmniViewer historical data
+	'Let user Batch Download OmniViewer historical data
 	Public Property BatchDownload() As Boolean
 		Get
 			Dim nativeExceptionInfo As String = String.Empty
@@ -378,7 +376,7 @@ Partial Public Class CGlobals
 		End Set
 	End Property
 	
-	'SCR #114 - Option to Download only FL Symbols
+	'Option to Download only FL Symbols
 	Public Property DownloadFLSymbolsOnly() As Boolean
 		Get
 			Dim nativeExceptionInfo As String = String.Empty
