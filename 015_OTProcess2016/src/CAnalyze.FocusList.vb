@@ -398,7 +398,7 @@ Partial Public Class CAnalyze
                         End If
                     ElseIf colStats.ContainsKey(sStrategy) = True Then
                         If (oMasterStrategyQuery Is Nothing) = False Then
-                            tStats = CType(colStats.Item(sStrategy), DrasaDex.TSTATS)
+                            tStats = colStats.Item(sStrategy)
                             ' Unchanged strategies skip the field update but still get their par
                             ' parameter set from the cached statistics before the master query
                             ' runs.

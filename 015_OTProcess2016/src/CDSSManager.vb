@@ -338,7 +338,7 @@ Public Class CDSSManager
                 If oData Is Nothing Then Continue For
 
                 oSymbolObj = New CSymbol()
-                oSymbolObj.SymType = CType(atSymbols(nCount).nSymbolType, enuSymbolType)
+                oSymbolObj.SymType = atSymbols(nCount).nSymbolType
                 oSymbolObj.SetSymbol(atSymbols(nCount).sSymbol, "CDSSManager.RunAnalysisForList")
                 Try
                     oData.LoadData(oSymbolObj.PathName(), oSymbolObj.PathIndex())
@@ -933,9 +933,9 @@ Public Class CDSSManager
                 If oRank.ShortsFunctionInstance.GetEntryFilterData(oDP, New CIndicatorLib, adRankData2, adRankData2, False) Then
                     For nCount = 0 To nNumOrders - 1
                         If aoOrders(nCount).bLong Then
-                            aoOrders(nCount).fEntrySignalRank = CType(adRankData1(aoOrders(nCount).nSigEntryRec), Single)
+                            aoOrders(nCount).fEntrySignalRank = adRankData1(aoOrders(nCount).nSigEntryRec)
                         Else
-                            aoOrders(nCount).fEntrySignalRank = CType(adRankData2(aoOrders(nCount).nSigEntryRec), Single)
+                            aoOrders(nCount).fEntrySignalRank = adRankData2(aoOrders(nCount).nSigEntryRec)
                         End If
                     Next
                 End If

@@ -117,7 +117,7 @@ Public Class CDataServer
     ' The feed logs on as the data service's user (the password is kept nowhere).
     Public Sub InitializeRT(ByVal oFeed As IOTDownload)
         moFeed = oFeed
-        moFeed.Initialize(CStr(goGlobals.goIni.LoadData("Data Service", "UserName", "")), "", 0, 0, 0)
+        moFeed.Initialize(goGlobals.goIni.LoadData("Data Service", "UserName", ""), "", 0, 0, 0)
         moFeed.Connect()
     End Sub
 

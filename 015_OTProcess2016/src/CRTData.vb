@@ -453,7 +453,7 @@ Imports OTVotingEngine2016
 				If (.oDP Is Nothing) Then
 					.oDP = New CDP
 					.oDP.Initialize(msSymbol, msCountry, msExchange, _
-					   mnSymbolType, nTickSize, CType(.oPeriod, DrasaDex.IPeriod), .oTradePeriodPC, New CDPMgr, Nothing, Nothing, True)
+					   mnSymbolType, nTickSize, .oPeriod, .oTradePeriodPC, New CDPMgr, Nothing, Nothing, True)
 				End If
 				If (.oDP.NumRec = 0) Then
 					SetWeeklyDPByDPW(.oDP)

@@ -1566,10 +1566,10 @@ Partial Public Class CSymbol
             End If
             ' The value is rounded to 6 decimals through Single, so only about 7 significant
             ' digits survive.
-            If Not rsFutures.EOF Then mdCurrencyRate = CDbl(System.Math.Round(CSng(ScreenForNull(rsFutures.Fields("Close").Value, 0)), 6))
+            If Not rsFutures.EOF Then mdCurrencyRate = System.Math.Round(CSng(ScreenForNull(rsFutures.Fields("Close").Value, 0)), 6)
             If bCloseFutures Then rsFutures.Close()
             'Use typical price if no close available for commodity.
-            If mdCurrencyRate = 0 Then mdCurrencyRate = CDbl(System.Math.Round(mfTypicalPrice, 6))
+            If mdCurrencyRate = 0 Then mdCurrencyRate = System.Math.Round(mfTypicalPrice, 6)
         Else
             ' A cross pair such as EURJPY against USD needs a separate rate. It is set to 0 here
             ' so that SetExchangeRate runs below.
@@ -2460,7 +2460,7 @@ Partial Public Class CSymbol
         'Get exchange rate from 864X: crossquotes.
         sQuery = sGlobalCurrency & sCommodity.Substring(3, 3)
         rsCurrency = dbSymbols.OpenRecordset("SELECT [Close] FROM [Futures] WHERE [Commodity]='" & SQLFixup(sQuery) & "'", dao.RecordsetTypeEnum.dbOpenForwardOnly, dao.RecordsetOptionEnum.dbReadOnly)
-        If Not (rsCurrency.EOF) Then mdCurrencyRate = CDbl(System.Math.Round(CSng(ScreenForNull(rsCurrency.Fields("Close").Value, 0)), 6))
+        If Not (rsCurrency.EOF) Then mdCurrencyRate = System.Math.Round(CSng(ScreenForNull(rsCurrency.Fields("Close").Value, 0)), 6)
 
         'Get reverse exchange rate if not found.
         If mdCurrencyRate = 0 Then
@@ -2468,7 +2468,7 @@ Partial Public Class CSymbol
             sQuery = sCommodity.Substring(3, 3) & sGlobalCurrency
             rsCurrency = dbSymbols.OpenRecordset("SELECT [Close] FROM [Futures] WHERE [Commodity]='" & SQLFixup(sQuery) & "'", dao.RecordsetTypeEnum.dbOpenForwardOnly, dao.RecordsetOptionEnum.dbReadOnly)
             If Not rsCurrency.EOF Then
-                mdCurrencyRate = CDbl(System.Math.Round(CSng(ScreenForNull(rsCurrency.Fields("Close").Value, 0)), 6))
+                mdCurrencyRate = System.Math.Round(CSng(ScreenForNull(rsCurrency.Fields("Close").Value, 0)), 6)
                 ' The inverse is taken only for a nonzero close, so a zero price cannot cause a
                 ' division by zero. The result is rounded to 6 decimals.
                 If mdCurrencyRate <> 0 Then mdCurrencyRate = System.Math.Round(1 / mdCurrencyRate, 6)
@@ -2484,7 +2484,7 @@ Partial Public Class CSymbol
         If mdCurrencyRate = 0 Then
             sQuery = sGlobalCurrency & sCommodity.Substring(3, 3)
             rsCurrency = dbSymbols.OpenRecordset("SELECT [Typical] FROM [Commodities] WHERE [Commodity]='" & SQLFixup(sQuery) & "'", dao.RecordsetTypeEnum.dbOpenForwardOnly, dao.RecordsetOptionEnum.dbReadOnly)
-            If Not rsCurrency.EOF Then mdCurrencyRate = CDbl(System.Math.Round(CSng(ScreenForNull(rsCurrency.Fields("Typical").Value, 0)), 6))
+            If Not rsCurrency.EOF Then mdCurrencyRate = System.Math.Round(CSng(ScreenForNull(rsCurrency.Fields("Typical").Value, 0)), 6)
             If mdCurrencyRate = 0 Then
 
                 'Get reverse exchange rate again if not found.
@@ -2492,7 +2492,7 @@ Partial Public Class CSymbol
                 sQuery = sCommodity.Substring(3, 3) & sGlobalCurrency
                 rsCurrency = dbSymbols.OpenRecordset("SELECT [Typical] FROM [Commodities] WHERE [Commodity]='" & SQLFixup(sQuery) & "'", dao.RecordsetTypeEnum.dbOpenForwardOnly, dao.RecordsetOptionEnum.dbReadOnly)
                 If Not rsCurrency.EOF Then
-                    mdCurrencyRate = CDbl(System.Math.Round(CSng(ScreenForNull(rsCurrency.Fields("Typical").Value, 0)), 6))
+                    mdCurrencyRate = System.Math.Round(CSng(ScreenForNull(rsCurrency.Fields("Typical").Value, 0)), 6)
                     If mdCurrencyRate <> 0 Then mdCurrencyRate = System.Math.Round(1 / mdCurrencyRate, 6)
                 End If
             End If
