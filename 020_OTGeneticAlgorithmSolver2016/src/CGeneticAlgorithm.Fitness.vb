@@ -173,7 +173,7 @@ Partial Public Class CGeneticAlgorithm
                         ' 0.25 / 4) = 1.8125. The divisor stays 4 or 5 even when some
                         ' constraints are disabled. Shortfalls averaging above 2/3 make the
                         ' factor negative.
-                        Select Case CType(mnFitnessType, enuFitnessType)
+                        Select Case mnFitnessType
                             Case enuFitnessType.enuProfit
                                 .Fitness = .Profit * (1 - 1.5 * (nMinAPRWeight + nMinHitsWeight + nMinHitRateWeight + nMinUniquenessWeight) / 4.0)
                                 nAlternateFitness = .Profit

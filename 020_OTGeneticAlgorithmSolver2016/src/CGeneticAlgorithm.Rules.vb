@@ -440,7 +440,7 @@ Partial Public Class CGeneticAlgorithm
         sSQL = "SELECT COUNT (*) FROM [" & sDataTable & "]"
 
         ' enuBoth is not enuLongs, so it windows on the short target date.
-        If Not bGetAllSamples Then sSQL &= AddWhereStatement(dStartDate, dEndDate, True, CBool(nRunFor = enuRunFor.enuLongs))
+        If Not bGetAllSamples Then sSQL &= AddWhereStatement(dStartDate, dEndDate, True, nRunFor = enuRunFor.enuLongs)
 
         ' enuBoth counts every signal type. A single side counts its own signals plus those marked
         ' 0.

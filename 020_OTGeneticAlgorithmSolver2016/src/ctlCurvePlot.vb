@@ -47,7 +47,7 @@ Public Class ctlCurvePlot
                 Dim oPen As Pen = If(nKind = 0, Pens.SteelBlue, If(nSide = 0, Pens.Green, Pens.Red))
                 Dim ptPrev As PointF = PointF.Empty
                 For i As Integer = 0 To af.Length - 1
-                    Dim pt As New PointF(rcPlot.Left + CSng(rcPlot.Width * (nOffset + i) / nTotal), rcPlot.Bottom - CSng(rcPlot.Height * af(i) / fMax))
+                    Dim pt As New PointF(rcPlot.Left + CSng(rcPlot.Width * (nOffset + i) / nTotal), rcPlot.Bottom - rcPlot.Height * af(i) / fMax)
                     If nKind = 0 Then
                         g.DrawLine(oPen, pt.X, rcPlot.Bottom, pt.X, pt.Y)
                     ElseIf i > 0 Then
