@@ -44,7 +44,7 @@ Partial Public Class CGlobals
                 ' example, release 4 with build 26 gives 4026. This ordering holds only while
                 ' BUILD_NUMBER stays between 0 and 999. At 1000 or above it carries into the
                 ' release part, and the revision can equal that of a later release.
-                REVISION = CInt(PRODUCT_VERSION_RELEASE) * 1000 + CInt(BUILD_NUMBER)
+                REVISION = CInt(PRODUCT_VERSION_RELEASE) * 1000 + BUILD_NUMBER
             Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sEH)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sEH, False)
             End Try

@@ -253,7 +253,7 @@ Public Class CIni
 
     ' A form's position and size in section "FormPosition", item = form name.
     Public Sub RestoreFormPosition(ByVal oForm As Form, ByVal ptDefault As Point, ByVal szDefault As Size)
-        Dim asValues() As String = CStr(LoadData("FormPosition", oForm.Name, "")).Split(","c)
+        Dim asValues() As String = LoadData("FormPosition", oForm.Name, "").Split(","c)
         Dim an(3) As Integer
         If asValues.Length = 4 AndAlso Integer.TryParse(asValues(0), an(0)) AndAlso Integer.TryParse(asValues(1), an(1)) AndAlso Integer.TryParse(asValues(2), an(2)) AndAlso Integer.TryParse(asValues(3), an(3)) Then
             oForm.SetBounds(an(0), an(1), an(2), an(3))

@@ -44,7 +44,7 @@ Public Class CProfileDSSSettings
         Dim sFilters As String = oIni.LoadData(SECTION, "MarketFilters", "")
         mcolMarketFilters = New List(Of String)(sFilters.Split({"|"c}, StringSplitOptions.RemoveEmptyEntries))
         mcolPriorities.Clear()
-        For Each sPair As String In CStr(oIni.LoadData(SECTION, "MarketFilterPriorities", "")).Split({"|"c}, StringSplitOptions.RemoveEmptyEntries)
+        For Each sPair As String In oIni.LoadData(SECTION, "MarketFilterPriorities", "").Split({"|"c}, StringSplitOptions.RemoveEmptyEntries)
             Dim nPos As Integer = sPair.LastIndexOf("="c)
             mcolPriorities(sPair.Substring(0, nPos)) = CInt(sPair.Substring(nPos + 1))
         Next

@@ -41,7 +41,7 @@ Public Class CUtility
         If Not IO.Directory.Exists(sSource) Then Exit Sub
         Dim sVersion As String = Application.ProductVersion
         Using oIni As New CIni(sDB, sTable)
-            If CStr(oIni.LoadData("Version", sVersionItem, "")) = sVersion Then Exit Sub
+            If oIni.LoadData("Version", sVersionItem, "") = sVersion Then Exit Sub
             Dim colReplaced As New List(Of String)
             For Each sFile As String In IO.Directory.GetFiles(sSource, "*" & sExt)
                 IO.File.Copy(sFile, IO.Path.Combine(sDir, IO.Path.GetFileName(sFile)), True)
