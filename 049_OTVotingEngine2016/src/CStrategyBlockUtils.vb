@@ -13,7 +13,7 @@ Public Class CStrategyBlockUtils
         Dim nIndex As Integer = colPeriods.IndexOfKey(oPeriod)
         If nIndex < 0 OrElse nIndex + nTimeframe < 0 OrElse nIndex + nTimeframe >= colPeriods.Count Then Return False
         Dim oTarget As CPeriod = CType(colPeriods.GetByIndex(nIndex + nTimeframe), CPeriod)
-        Dim oNew As CNSDPBase = CType(oDP.GetDPEx(oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType, oTarget.Periodicity, oTarget.Compression), CNSDPBase)
+        Dim oNew As CNSDPBase = oDP.GetDPEx(oDP.Symbol, oDP.Country, oDP.Exchange, oDP.SymbolType, oTarget.Periodicity, oTarget.Compression)
         If oNew Is Nothing Then Return False
         oDPOut = oNew
         Return True
