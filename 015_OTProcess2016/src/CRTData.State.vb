@@ -294,7 +294,7 @@ Partial Public Class CRTData
 			InitializeDP(oDP, CProfile.GetPeriod(nPeriodicity, nCompression))
 		End If
 		If nNumRec <= 0 Then Exit Sub
-		oDP.AddBarsToDP(nNumRec, afOpen, afHigh, afLow, afClose, afVolume, adDate, If(afOpenInt, New Single(nNumRec - 1) {}), mnSymbolType <> 11)
+		oDP.AddBarsToDP(nNumRec, afOpen, afHigh, afLow, afClose, afVolume, adDate, If(afOpenInt, New Single(nNumRec - 1) {}), mnSymbolType <> enuSymbolType.enuSymbolTypeForex)
 		dLastSaved = adDate(nNumRec - 1)
 		bDataIsOld = oTP IsNot Nothing AndAlso dLastSaved < oTP.PrevTradeDate(oTP.MakeTradeDate(DataNow()))
 	End Sub

@@ -56,7 +56,7 @@ Imports OTVotingEngine2016
 				' For daily and longer bars (and any symbol type but 11), the first incoming bar
 				' is mapped to its trade date before it is compared with the last stored bar, so a
 				' different time zone on the incoming bars does not stop the match.
-				If Not (OTUtility2016.CPeriod.IsIntradayPeriodicity(.oPeriod.BasePeriodicity) Or (mnSymbolType = 11)) Then
+				If Not (OTUtility2016.CPeriod.IsIntradayPeriodicity(.oPeriod.BasePeriodicity) Or (mnSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeForex)) Then
 					If .oTradePeriodPC.HasOvernightSessions Then
 						' With overnight sessions, the lookup uses midnight of the bar's day plus
 						' 1443 minutes (24 h 3 min), which is 00:03 of the following day.
@@ -81,8 +81,8 @@ Imports OTVotingEngine2016
 				.InitialDataLoaded = True
 			End If
 
-			' Symbol type 11 does not let zero-volume bars be reused.
-			Dim bAllowReuseOfVolumeZeroBars As Boolean = (Me.mnSymbolType <> 11)
+			' A forex symbol does not let zero-volume bars be reused.
+			Dim bAllowReuseOfVolumeZeroBars As Boolean = (Me.mnSymbolType <> DrasaDex.enuSymbolType.enuSymbolTypeForex)
 			nIndexOrig = .oDP.AddBarsToDP(nNumRecs, afOpen, afHigh, afLow, afClose, afVolume, adDateTime, afOpenInt, bAllowReuseOfVolumeZeroBars)
 			' Date.MaxValue means there is no upper date limit.
 			If (dMaxDate <> Date.MaxValue) Then
@@ -109,8 +109,8 @@ Imports OTVotingEngine2016
 		Dim nNumBarsSaveCheck As Integer
 		Dim oLoadSave As DrasaDex.INSLoadSave
 
-		' Symbol type 9 is never saved.
-		If (mnSymbolType = 9) Then
+		' A composite symbol is never saved.
+		If (mnSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeComposite) Then
 			Return
 		End If
 		'Never save fewer bars than the max # of bars to be saved,
@@ -238,7 +238,7 @@ Imports OTVotingEngine2016
 			End If
 
 
-			If (Me.mnSymbolType = 10) Then
+			If (Me.mnSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeOption) Then
 				'Set to not call again.
 				.DataLoadIsPending = False
 
@@ -350,7 +350,7 @@ Imports OTVotingEngine2016
 		goDataSymbolObject.SetSymbol(msSymbol, "CRTData.CreateDP_EOD")
 		' A CSymbol is built only for these symbol types. For other types oSymbol stays Nothing
 		' and nTickSize stays 0.
-		If ((mnSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeIndex) Or (mnSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeStockSpread) Or (mnSymbolType = 11) Or (mnSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeOptionSpreadIndex)) Then
+		If ((mnSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeIndex) Or (mnSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeStockSpread) Or (mnSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeForex) Or (mnSymbolType = DrasaDex.enuSymbolType.enuSymbolTypeOptionSpreadIndex)) Then
 			oSymbol = New CSymbol
 			oSymbol.Initialize(msSymbol, msCountry, msExchange, mnSymbolType, "CRTData.CreateDP_EOD")
 			nTickSize = oSymbol.TickSize
@@ -537,7 +537,7 @@ Imports OTVotingEngine2016
 		With oDPD
 			' An empty daily DP leaves the weekly DP unchanged.
 			If .NumRec > 0 Then
-				oDPW.AddBarsToDP(oDPD.NumRec, oDPD.ArrOpen, oDPD.ArrHigh, oDPD.ArrLow, oDPD.ArrClose, oDPD.ArrVolume, oDPD.ArrDate, oDPD.ArrOpenInt, Me.mnSymbolType <> 11)
+				oDPW.AddBarsToDP(oDPD.NumRec, oDPD.ArrOpen, oDPD.ArrHigh, oDPD.ArrLow, oDPD.ArrClose, oDPD.ArrVolume, oDPD.ArrDate, oDPD.ArrOpenInt, Me.mnSymbolType <> DrasaDex.enuSymbolType.enuSymbolTypeForex)
 				oDPW.SetSeasonalityData(oDPD.SeasonalityData)
 				oDPW.SetCOTCmdtyData(oDPD.COTCmdtyData)
 				oDPW.OptionData = oDPD.OptionData
