@@ -481,7 +481,7 @@ Partial Public Class CAnalyze
                                              ByVal nPeriodIndex As Integer, _
                                              ByVal aoPeriods() As CPeriod) As CNSDPBase
         Dim oPeriod As CPeriod
-        Dim nPerodicity As enuPeriodicity
+        Dim nPeriodicity As enuPeriodicity
         Dim nCompression As Short
 
         '  Get the data
@@ -494,7 +494,7 @@ Partial Public Class CAnalyze
         sSymbol = IIf(bSymbol AndAlso sSymbol.Length > 0, sSymbol, oDP.Symbol)
 
         If nTimeframe = 0 Then
-            nPerodicity = oDP.Periodicity
+            nPeriodicity = oDP.Periodicity
             nCompression = oDP.Compression
         Else
             ' Timeframes 1 to 3 count forward from the current period in aoPeriods. For example,
@@ -533,13 +533,13 @@ Partial Public Class CAnalyze
             End If
 
             '  Pull out the periodicity and compression
-            nPerodicity = oPeriod.Periodicity
+            nPeriodicity = oPeriod.Periodicity
             nCompression = oPeriod.Compression
 
         End If
 
         '  Return the value back from the desired timeframe
-        Return oDP.GetDPEx(sSymbol, , , , nPerodicity, nCompression)
+        Return oDP.GetDPEx(sSymbol, , , , nPeriodicity, nCompression)
 
     End Function
 

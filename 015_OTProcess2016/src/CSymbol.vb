@@ -404,9 +404,9 @@ Partial Public Class CSymbol
             ' disturbed during the lookup. On a hit, LookupDBSymbol writes the type, country and
             ' exchange straight into mnSymbolType, msCountry and msExchange through its ByRef
             ' arguments. No name is wanted, so Nothing is passed for it.
-            Dim oSymbolCritea As New CSymbol
+            Dim oSymbolCriteria As New CSymbol
 
-            If oSymbolCritea.LookupDBSymbol(msSymbol, msCountry, msExchange, mnSymbolType, Nothing, True) Then
+            If oSymbolCriteria.LookupDBSymbol(msSymbol, msCountry, msExchange, mnSymbolType, Nothing, True) Then
 
                 'Found in the symbols32 db.  set symbols table and reset recordsets
                 '(everything else is left as is)
@@ -420,7 +420,7 @@ Partial Public Class CSymbol
                 SetField("ExchangeName", msExchange)
                 SetField("Type", mnSymbolType)
             End If
-            oSymbolCritea.Dispose()
+            oSymbolCriteria.Dispose()
         End If
 
         If mbInDatabase Or mbInFocusList Then
