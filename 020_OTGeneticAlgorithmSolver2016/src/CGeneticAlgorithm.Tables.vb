@@ -100,8 +100,8 @@ Partial Public Class CGeneticAlgorithm
         ' Skips the side the analysis is not running for. A long lookup returns at once when
         ' running shorts only, and a short lookup returns when running longs only. In both cases
         ' adDates is left as passed in.
-        Dim bFor As Boolean = IIf(bLong, mnRunFor = enuRunFor.enuShorts, mnRunFor = enuRunFor.enuLongs)
-        If (bFor) Then Return
+        Dim bOtherSideOnly As Boolean = IIf(bLong, mnRunFor = enuRunFor.enuShorts, mnRunFor = enuRunFor.enuLongs)
+        If (bOtherSideOnly) Then Return
 
         oConn.Open()
 

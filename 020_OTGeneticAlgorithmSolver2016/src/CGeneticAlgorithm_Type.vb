@@ -19,7 +19,7 @@ Partial Public Class CGeneticAlgorithm
     Public Property DataPeriod As Boolean
         Get
             'mbDataPeriod
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             ' The When filter runs before the stack unwinds, and that is the only point where
             ' Marshal.GetExceptionPointers still describes the current exception. Moving the call
             ' into the Catch body would lose that information. When FilterNativeException returns
@@ -29,11 +29,11 @@ Partial Public Class CGeneticAlgorithm
                 ' not call the setter or recurse. If this line were skipped, the getter would
                 ' return the type's default value.
                 DataPeriod = mbDataPeriod
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 ' Err.Number and Err.Description are filled from ex on entering the Catch block.
                 ' After logging, the getter does not rethrow; it returns the default value, False
-                ' here. strINELong is added to the logged text after the managed stack trace.
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+                ' here. sNativeInfo is added to the logged text after the managed stack trace.
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Boolean)
@@ -44,12 +44,12 @@ Partial Public Class CGeneticAlgorithm
     Public Property BarsPriorTo As Integer
         Get
             'mnBarsPriorTo
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ' On the Catch path BarsPriorTo returns 0, the same value as a field never set.
                 BarsPriorTo = mnBarsPriorTo
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Integer)
@@ -61,13 +61,13 @@ Partial Public Class CGeneticAlgorithm
     Public Property LastDate As Date
         Get
             'mdLastDate
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ' On the Catch path LastDate returns Date.MinValue, which a caller cannot tell
                 ' apart from a date never set.
                 LastDate = mdLastDate
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Date)
@@ -78,12 +78,12 @@ Partial Public Class CGeneticAlgorithm
     Public Property MutationRate As Int16
         Get
             'mnMutationRate
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ' On the Catch path MutationRate returns 0.
                 MutationRate = mnMutationRate
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Int16)
@@ -96,11 +96,11 @@ Partial Public Class CGeneticAlgorithm
         Get
             ' This is a fresh local on each call, so native info captured during one failed read
             ' never appears in the log entry of another.
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ConstraintMinProfit = mfConstraintMinProfit
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Single)
@@ -110,11 +110,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property ConstraintMinProfitEnabled As Boolean
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ConstraintMinProfitEnabled = mbConstraintMinProfitEnabled
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Boolean)
@@ -124,11 +124,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property ConstraintMinAPR As Single
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ConstraintMinAPR = mfConstraintMinAPR
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Single)
@@ -138,11 +138,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property ConstraintMinHRProfit As Single
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ConstraintMinHRProfit = mfConstraintMinHRProfit
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Single)
@@ -152,11 +152,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property ConstraintMinAPREnabled As Boolean
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ConstraintMinAPREnabled = mbConstraintMinAPREnabled
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Boolean)
@@ -166,11 +166,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property ConstraintMinRewardRisk As Single
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ConstraintMinRewardRisk = mfConstraintMinRewardRisk
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Single)
@@ -180,11 +180,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property ConstraintMinHits As Integer
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ConstraintMinHits = mnConstraintMinHits
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Integer)
@@ -194,11 +194,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property ConstraintMinHitsEnabled As Boolean
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ConstraintMinHitsEnabled = mbConstraintMinHitsEnabled
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Boolean)
@@ -208,11 +208,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property ConstraintMinUniqueness As Single
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ConstraintMinUniqueness = mfConstraintMinUniqueness
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Single)
@@ -222,11 +222,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property ConstraintMinUniquenessEnabled As Boolean
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ConstraintMinUniquenessEnabled = mbConstraintMinUniquenessEnabled
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Boolean)
@@ -236,11 +236,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property ConstraintMinHitRate As Single
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ConstraintMinHitRate = mfConstraintMinHitRate
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Single)
@@ -250,11 +250,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property ConstraintMinHitRateEnabled As Boolean
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ConstraintMinHitRateEnabled = mbConstraintMinHitRateEnabled
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Boolean)
@@ -264,11 +264,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property ConstraintMaxExcursion As Single
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ConstraintMaxExcursion = mfConstraintMaxExcursion
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Single)
@@ -278,11 +278,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property ConstraintMaxExcursionEnabled As Boolean
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ConstraintMaxExcursionEnabled = mbConstraintMaxExcursionEnabled
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Boolean)
@@ -293,11 +293,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property ConstraintMinNumActiveGenes As Integer
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ConstraintMinNumActiveGenes = mnConstraintMinNumActiveGenes
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Integer)
@@ -309,13 +309,13 @@ Partial Public Class CGeneticAlgorithm
     Public Property FitnessType As enuFitnessType
         Get
             'from enum enuFitnessType, FitnessType
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ' On the Catch path FitnessType returns the value-0 member, the same as when it
                 ' was never set.
                 FitnessType = mnFitnessType
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As enuFitnessType)
@@ -326,12 +326,12 @@ Partial Public Class CGeneticAlgorithm
     Public Property ReRun As Boolean
         Get
             'mbRerun
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 ' On the Catch path ReRun returns False, the same as when the flag is off.
                 ReRun = mbRerun
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Boolean)
@@ -341,11 +341,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property FilterProfit As Single
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 FilterProfit = mfFilterProfit
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Single)
@@ -355,11 +355,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property FilterProfitEnabled As Boolean
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 FilterProfitEnabled = mbFilterProfitEnabled
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Boolean)
@@ -369,11 +369,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property FilterAPR As Single
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 FilterAPR = mfFilterAPR
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Single)
@@ -383,11 +383,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property FilterAPREnabled As Boolean
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 FilterAPREnabled = mbFilterAPREnabled
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Boolean)
@@ -397,11 +397,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property FilterStdDev As Single
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 FilterStdDev = mfFilterStdDev
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Single)
@@ -411,11 +411,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property FilterStdDevEnabled As Boolean
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 FilterStdDevEnabled = mbFilterStdDevEnabled
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Boolean)
@@ -426,11 +426,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property FilterHits As Integer
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 FilterHits = mnFilterHits
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Integer)
@@ -440,11 +440,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property FilterHitsEnabled As Boolean
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 FilterHitsEnabled = mbFilterHitsEnabled
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Boolean)
@@ -454,11 +454,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property FilterHitRate As Single
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 FilterHitRate = mfFilterHitRate
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Single)
@@ -468,11 +468,11 @@ Partial Public Class CGeneticAlgorithm
 
     Public Property FilterHitRateEnabled As Boolean
         Get
-            Dim strINELong As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 FilterHitRateEnabled = mbFilterHitRateEnabled
-            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), strINELong)
-                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strINELong, False)
+            Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
+                LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
         End Get
         Set(value As Boolean)
