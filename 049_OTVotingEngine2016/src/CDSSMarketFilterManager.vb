@@ -35,14 +35,14 @@ Public Class CDSSMarketFilterManager
 
         Dim vErrorInfo As String = ""
 
-        Dim oMarkerFilter As CDSSMarketFilter
+        Dim oMarketFilter As CDSSMarketFilter
 
         Try
 
             ' Each filter is disposed, but the dictionary itself is left filled.
-            For Each oMarkerFilter In mcolMarketFilters.Values
-                oMarkerFilter.Dispose()
-            Next oMarkerFilter
+            For Each oMarketFilter In mcolMarketFilters.Values
+                oMarketFilter.Dispose()
+            Next oMarketFilter
 
 
         Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), vErrorInfo)

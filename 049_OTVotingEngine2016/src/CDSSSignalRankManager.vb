@@ -283,7 +283,7 @@ Public Class CDSSSignalRankManager
 
     Public Function Compile() As Boolean
         Dim sEventDetails As String = ""
-        Dim sCompleResult As String
+        Dim sCompileErrors As String
         Dim dtLastModifiedDate As Date
 
         Try
@@ -304,8 +304,8 @@ Public Class CDSSSignalRankManager
 
             ' On failure the errors are shown to the user and False is returned without updating
             ' the delegates.
-            If Not OTVBA2016.CIDE.GetInstance.Compile(Global.DrasaDex.enuVBACompileProject.enuCompileDSSSignalRanks, "", False, False, False, False, dtLastModifiedDate, sCompleResult) Then
-                MsgBox("Compile error: " + vbNewLine + sCompleResult, vbExclamation + vbOKOnly, "Signal Ranks Compile Errors")
+            If Not OTVBA2016.CIDE.GetInstance.Compile(Global.DrasaDex.enuVBACompileProject.enuCompileDSSSignalRanks, "", False, False, False, False, dtLastModifiedDate, sCompileErrors) Then
+                MsgBox("Compile error: " + vbNewLine + sCompileErrors, vbExclamation + vbOKOnly, "Signal Ranks Compile Errors")
                 Return False
             End If
 

@@ -894,7 +894,7 @@ Done_Error:
     ''' filter and passes.
     ''' </summary>
     Private Function ValidateFilterFormula(ByVal bLong As Boolean) As Boolean
-        Dim sIYPError, sMsg As String
+        Dim sCompileErrors, sMsg As String
         Dim sType As String = IIf(bLong, "Long", "Short")
         Dim sScriptName As String
         Dim sFormula As String
@@ -911,11 +911,11 @@ Done_Error:
         ' For example, "Close > Open" compiles as "Return Close > Open" under the name
         ' msVBABaseName & "FilterLong".
         sFunctionBody = OTVBA2016.CIDE.SaveScript(DrasaDex.enumVBAScriptType.enuBoolFunc, sScriptName, msVBABaseName & "Filter" & sType, "Return " & sFormula, True)
-        OTVBA2016.CIDE.GetInstance.Compile(DrasaDex.enuVBACompileProject.enuCompileStrategies, sScriptName, False, False, False, True, Date.MinValue, sIYPError)
+        OTVBA2016.CIDE.GetInstance.Compile(DrasaDex.enuVBACompileProject.enuCompileStrategies, sScriptName, False, False, False, True, Date.MinValue, sCompileErrors)
         ' Non-empty error text from the compile means failure. The failed scripts are removed
         ' before the message is shown.
-        If Not sIYPError Is Nothing AndAlso sIYPError.Trim.Length > 0 Then
-            Dim errors() As OTVBA2016.CIDE.VBAErrorMsg = OTVBA2016.CIDE.GetFailedFileVBAErrorMsg(sIYPError)
+        If Not sCompileErrors Is Nothing AndAlso sCompileErrors.Trim.Length > 0 Then
+            Dim errors() As OTVBA2016.CIDE.VBAErrorMsg = OTVBA2016.CIDE.GetFailedFileVBAErrorMsg(sCompileErrors)
             OTVBA2016.CIDE.DeleteFailedScripts(errors, DrasaDex.enumVBAScriptType.enuBoolFunc, sScriptName)
             sMsg = OTVBA2016.CIDE.ConvertErrorMsgIntoString(errors, False, True, "AI")
             MsgBox(DrasaDex.modLocalize.TL("The " & sType & " filter has compiling errors: %1", New [String]() {vbCrLf & sMsg & vbCrLf}), MsgBoxStyle.Exclamation, DrasaDex.modLocalize.TL("Compile error", New [String]() {}))
