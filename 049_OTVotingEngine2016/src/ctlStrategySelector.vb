@@ -215,7 +215,7 @@ Public Class ctlStrategySelector
     End Sub
 
     Private Sub EditStrategy(ByVal sStrategy As String)
-        Dim oStrategy_Renamed As CStrategyBlockBase
+        Dim oStrategy As CStrategyBlockBase
         Dim bDirty As Boolean
         Dim sStrategyFilePath As String
 
@@ -226,11 +226,11 @@ Public Class ctlStrategySelector
         Else
 
             If moVote.StrategyLoaded(sStrategy) Then
-                oStrategy_Renamed = moVote.Strategy(sStrategy)
+                oStrategy = moVote.Strategy(sStrategy)
                 sStrategyFilePath = AppPath() & "\Strategies\" & sStrategy & ".ots"
                 Dim sTimeFrameString As String = moVote.GetTimeFrameDescription(sStrategy)
-                bDirty = oStrategy_Renamed.EditSettings(msProfileName, sStrategyFilePath, Nothing)
-                moVote.SaveStrategyTimeFrames(oStrategy_Renamed)
+                bDirty = oStrategy.EditSettings(msProfileName, sStrategyFilePath, Nothing)
+                moVote.SaveStrategyTimeFrames(oStrategy)
 
                 ' Changing the time frames makes the queued signal queries stale, so they are
                 ' stopped and the settings date is stamped so new signals are fetched.
@@ -243,14 +243,14 @@ Public Class ctlStrategySelector
                     bDirty = True
                 End If
             Else
-                oStrategy_Renamed = New CStrategyMain
+                oStrategy = New CStrategyMain
                 sStrategyFilePath = AppPath() & "\Strategies\" & sStrategy & ".ots"
-                moVote.InitStrategy(oStrategy_Renamed, sStrategyFilePath)
-                bDirty = oStrategy_Renamed.EditSettings(msProfileName, sStrategyFilePath, Nothing)
-                moVote.SaveStrategyTimeFrames(oStrategy_Renamed)
+                moVote.InitStrategy(oStrategy, sStrategyFilePath)
+                bDirty = oStrategy.EditSettings(msProfileName, sStrategyFilePath, Nothing)
+                moVote.SaveStrategyTimeFrames(oStrategy)
                 ' A strategy that is not loaded is only built temporarily for editing and is
                 ' disposed here without being added to the manager.
-                CType(oStrategy_Renamed, CStrategyMain).Dispose()
+                CType(oStrategy, CStrategyMain).Dispose()
             End If
 
             If sStrategy <> "" Then
@@ -386,10 +386,10 @@ Public Class ctlStrategySelector
             ' A newly enabled strategy is added, enabled and compiled; a strategy that is already
             ' loaded and still enabled is left untouched.
             If Not bLoaded And bEnabled Then
-                Dim objStrategy_Renamed As CStrategyMain
-                objStrategy_Renamed = moVote.AddStrategy(sStrategyFilePath)
+                Dim objStrategy As CStrategyMain
+                objStrategy = moVote.AddStrategy(sStrategyFilePath)
                 moVote.EnableStrategy(sStrategy)
-                objStrategy_Renamed.CompileStrategy(sStrategy, False)
+                objStrategy.CompileStrategy(sStrategy, False)
             End If
 
             ' Unchecking a loaded strategy unloads it and removes its generated scripts.
