@@ -279,7 +279,7 @@ Module modTradePeriodUtils
         Do Until GetDateZero.DayOfWeek = DayOfWeek.Sunday
             ' Steps back at most six days to the Sunday at midnight. A date already on a Sunday
             ' only loses its time of day.
-            GetDateZero = CDate(GetDateZero).AddDays(-1.0)
+            GetDateZero = GetDateZero.AddDays(-1.0)
         Loop
         ' The offset from that Sunday is returned as ticks from day one. Example: Wednesday 10:30
         ' gives 3 days 10:30, shown as 1/4/0001 10:30:00.

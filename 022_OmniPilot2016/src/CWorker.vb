@@ -243,7 +243,7 @@ Friend Class CWorker
         If (nWindowStyle And WS_BORDER) = 0 Then Return True
         If Not IsWindowVisible(hWnd.ToInt32) Then Return True
         If oCloseData.bPopupOnly = True And (nWindowStyle And WS_POPUP) = 0 Then Return True
-        If hWnd.ToInt32 = CType(oCloseData.hWndIgnore, IntPtr).ToInt32 Then Return True
+        If hWnd.ToInt32 = oCloseData.hWndIgnore.ToInt32 Then Return True
 
         ' The buffer is 128 characters, and WM_GETTEXT may write 127 including the terminator, so
         ' captions longer than 126 characters are cut. An untitled window is skipped.
