@@ -517,13 +517,12 @@ Public Class COmniScans
     ''' <summary>
     ''' Looks up by name and returns the manager's own list object.
     ''' </summary>
-    Public Function FindListByName(ByVal sListId As String) As CSymbolList
+    Public Function FindListByName(ByVal sListName As String) As CSymbolList
 
         Dim sNativeInfo As String = String.Empty
 
         Try
-            Dim oList As CSymbolList = goSymbolListManager.FindListByName(sListId)
-            Return oList
+            Return goSymbolListManager.FindListByName(sListName)
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
