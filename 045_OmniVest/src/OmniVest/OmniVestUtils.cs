@@ -27,14 +27,14 @@ namespace OmniVest
                     long[] crcTable = new long[0x100 + 1];
                     long hwPolynomial = 0xEDB88320;
                     long crc = 0;
-                    long tempVar = 0;
+                    long tableIndex = 0;
 
                     try
                     {
                         // create crc hash table
                         crc = CreateCRC32Table(crcTable, (uint)hwPolynomial, crc);
 
-                        return CalculateCRCHashValue(stream, ref result, buffer, readSize, ref cnt, crcTable, ref tempVar);
+                        return CalculateCRCHashValue(stream, ref result, buffer, readSize, ref cnt, crcTable, ref tableIndex);
                     }
                     catch (Exception ex)
                     {
@@ -49,17 +49,17 @@ namespace OmniVest
             }
         }
 
-        private static string CalculateCRCHashValue(FileStream stream, ref long result, byte[] buffer, int readSize, ref int cnt, long[] crcTable, ref long tempVar)
+        private static string CalculateCRCHashValue(FileStream stream, ref long result, byte[] buffer, int readSize, ref int cnt, long[] crcTable, ref long tableIndex)
         {
             while (cnt > 0)
             {
                 for (int i = 0; i <= cnt - 1; i++)
                 {
-                    tempVar = (result & 0xFF) ^ buffer[i];
+                    tableIndex = (result & 0xFF) ^ buffer[i];
                     // Shifts right by one byte; dividing by 0x100 on a non-negative long equals an
                     // unsigned shift.
                     result = ((result & 0xFFFFFF00) / 0x100) & 0xffffff;
-                    result = result ^ crcTable[tempVar];
+                    result = result ^ crcTable[tableIndex];
                 }
 
                 cnt = stream.Read(buffer, 0, readSize);
