@@ -11,8 +11,8 @@ Public Class COTUtility
 	Public ReadOnly CustNum As Integer
 	Private ReadOnly moOther() As Object
 
-	Public Sub New(oSignalWatch As IOTSignalWatch, oAlertNotify As IAlertNotify, o3 As Object, oOrderNotify As IOrderEventsNotify, o5 As Object, oOrderNotificationNotify As IOrderNotificationEventsNotify, o7 As Object, o8 As Object, nCustNum As Integer)
+	Public Sub New(oSignalWatch As IOTSignalWatch, oAlertNotify As IAlertNotify, oFulcrumNotify As Object, oOrderNotify As IOrderEventsNotify, oPositionNotify As Object, oOrderNotificationNotify As IOrderNotificationEventsNotify, oBrokerNotify As Object, oDPManager As Object, nCustNum As Integer)
 		SignalWatch = oSignalWatch : AlertNotify = oAlertNotify : OrderNotify = oOrderNotify : OrderNotificationNotify = oOrderNotificationNotify : CustNum = nCustNum
-		moOther = {o3, o5, o7, o8}
+		moOther = {oFulcrumNotify, oPositionNotify, oBrokerNotify, oDPManager}
 	End Sub
 End Class
