@@ -9,25 +9,25 @@ Public MustInherit Class CExceptionBase
 
 	Public ReadOnly Property ErrorCode() As Int32
 		Get
-            Dim nError As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 Return mnErrorCode
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), nError) = True
-                Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & nError, False)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo) = True
+                Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
             End Try
         End Get
 	End Property
 
 	Public Shared Function GetInnerException(ByVal e As Exception) As Exception
-        Dim nError As String = String.Empty
+        Dim sNativeInfo As String = String.Empty
         Try
             If e.InnerException Is Nothing Then
                 Return e
             Else
                 Return GetInnerException(e.InnerException)
             End If
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), nError) = True
-            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & nError, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo) = True
+            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
     End Function
 

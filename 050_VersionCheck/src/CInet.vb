@@ -34,19 +34,19 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Dim nError As String = String.Empty
+        Dim sNativeInfo As String = String.Empty
         Try
             moCookies = Nothing
             moResetEvent = Nothing
             mcolParamValues = Nothing
             GC.SuppressFinalize(Me)
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), nError) = True
-            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & nError, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo) = True
+            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
     End Sub
 
     Public Function ReadURL(ByVal sURL As String, ByRef bError As Boolean) As String
-        Dim nError As String = String.Empty
+        Dim sNativeInfo As String = String.Empty
         Try
             Dim wc As New System.Net.WebClient
             Dim dtStartdate As DateTime = Now()
@@ -84,13 +84,13 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
                 msResponse = ""
             End If
             Return msResponse
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), nError) = True
-            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & nError, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo) = True
+            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
     End Function
 
     Private Sub DownloadStringAsyncCallback(ByVal sender As Object, ByVal e As System.Net.DownloadStringCompletedEventArgs)
-        Dim nError As String = String.Empty
+        Dim sNativeInfo As String = String.Empty
         Try
             If e.Cancelled Then
                 msResponse = ""
@@ -105,13 +105,13 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
                 Return
             End If
             msResponse = e.Result
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), nError) = True
-            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & nError, True)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo) = True
+            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, True)
         End Try
     End Sub
 
     Public Function PostData(ByVal sURL As String, ByVal colParamValues As NameValueCollection) As String
-        Dim nError As String = String.Empty
+        Dim sNativeInfo As String = String.Empty
         Try
             Dim oURI As Uri
             Dim oReq As HttpWebRequest
@@ -158,8 +158,8 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
                     Throw oException
                 End If
             End Try
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), nError) = True
-            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & nError, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo) = True
+            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
     End Function
 
@@ -286,20 +286,20 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
     End Function
 
     Public Shared Function UrlEncode(ByVal sUrl As String) As String
-        Dim nError As String = String.Empty
+        Dim sNativeInfo As String = String.Empty
         Try
             Return HttpUtility.UrlEncode(sUrl)
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), nError) = True
-            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & nError, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo) = True
+            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
     End Function
 
     Public Sub ClearCookies()
-        Dim nError As String = String.Empty
+        Dim sNativeInfo As String = String.Empty
         Try
             moCookies = New CookieContainer()
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), nError) = True
-            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & nError, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo) = True
+            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
     End Sub
 
@@ -315,11 +315,11 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
 
     Public Property DisableDSLCertificate() As Boolean
         Get
-            Dim nError As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 Return mbDisableDSLCertificate
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), nError) = True
-                Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & nError, False)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo) = True
+                Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
             End Try
         End Get
         Set(ByVal Value As Boolean)
@@ -329,11 +329,11 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
 
     Public Property ConnectionError() As Boolean
         Get
-            Dim nError As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 Return mbErrorsOccurred
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), nError) = True
-                Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & nError, False)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo) = True
+                Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
             End Try
         End Get
         Set(ByVal Value As Boolean)
@@ -343,11 +343,11 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
 
     Public Property ConnectionTimeout() As Int32
         Get
-            Dim nError As String = String.Empty
+            Dim sNativeInfo As String = String.Empty
             Try
                 Return mnTimeout
-            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), nError) = True
-                Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & nError, False)
+            Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo) = True
+                Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
             End Try
         End Get
         Set(ByVal Value As Int32)
@@ -357,7 +357,7 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
 
 
     Public Function FileDownLoad(ByVal sFileURL As String, ByVal sLocalFile As String, ByRef bNotFound As Boolean) As Boolean
-        Dim nError As String = String.Empty
+        Dim sNativeInfo As String = String.Empty
         Try
             Dim bDownloaded As Boolean
             Dim wc As New WebClient
@@ -378,8 +378,8 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
             End Try
 
             Return bDownloaded
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), nError) = True
-            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & nError, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo) = True
+            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
     End Function
 
@@ -397,7 +397,7 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
     End Function
 
     Public Shared Function RemoteFileSize(ByVal sURL As String, ByVal nTimeout As Int32) As Int64
-        Dim nError As String = String.Empty
+        Dim sNativeInfo As String = String.Empty
         Try
             Dim nFileSize As Int64 = 0
             Dim wr As WebRequest = WebRequest.Create(sURL)
@@ -413,8 +413,8 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
             Finally
                 wd.Close()
             End Try
-        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), nError) = True
-            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & nError, False)
+        Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo) = True
+            Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
     End Function
 

@@ -409,7 +409,7 @@ Public Module modMain
   Public Sub CheckDotNetVersions()
 
     Dim sStr As String = ""
-    Dim sVersion As CDotNetVersionInfo.FrameworkVersion
+    Dim nVersion As CDotNetVersionInfo.FrameworkVersion
     Dim oList As SortedList
     Dim sProc As String = String.Empty
 
@@ -428,14 +428,14 @@ Public Module modMain
       eLog(New String("-"c, 40) & "Checking .NET Installs" & New String("-"c, 40))
       eLog(" ")
 
-      For Each sVersion In oVersions
-        sStr = CDotNetVersionInfo.GetFrameworkName(sVersion) & "  -  "
-        If CDotNetVersionInfo.IsInstalled(sVersion) Then
+      For Each nVersion In oVersions
+        sStr = CDotNetVersionInfo.GetFrameworkName(nVersion) & "  -  "
+        If CDotNetVersionInfo.IsInstalled(nVersion) Then
           sStr = sStr & "Installed"
           ' A service pack level of 0 or -1 is reported as no service pack. So is an installed
           ' version that has no entry in the list.
-          If oList.ContainsKey(sVersion) AndAlso CType(oList(sVersion), Int32) <> 0 AndAlso CType(oList(sVersion), Int32) <> -1 Then
-            sStr = sStr & ", SP " & oList(sVersion).ToString
+          If oList.ContainsKey(nVersion) AndAlso CType(oList(nVersion), Int32) <> 0 AndAlso CType(oList(nVersion), Int32) <> -1 Then
+            sStr = sStr & ", SP " & oList(nVersion).ToString
           Else
             sStr = sStr & " (No service pack installed)"
           End If
