@@ -112,7 +112,7 @@ Public Class CShortTurtleInd
         ' Starting after the largest lookback means every channel and ATR value read is already
         ' formed. With periods of at least 2, lRec - 1 never goes below zero.
         Dim nMaxRequiredPeriods As Integer   'maximum of the entry/exit periods. used to make sure the TRUE is not set for these first few bars
-        Dim fExitPrice As Single 'profit/loss of the last completed trade
+        Dim fLastTradeProfit As Single 'profit/loss of the last completed trade
         Dim fEntryPrice As Single 'entry price for current trade
         Dim fRiskExitLevel As Single 'Level at which the risk exit will get hit
 
@@ -181,13 +181,12 @@ Public Class CShortTurtleInd
                     If afClose(lRec) < afLoExit(lRec - 1) Or afClose(lRec) <= fRiskExitLevel Then 'If trade is already on
                         'Exit active trade
                         bCurTradeActive = False
-                        ' Holds a profit, not a price. It stays zero until the first exit and
-                        ' carries forward between exits.
-                        fExitPrice = fCurRoundTurnsProfit
+                        ' It stays zero until the first exit and carries forward between exits.
+                        fLastTradeProfit = fCurRoundTurnsProfit
                     End If
                 End If
                 'Store the profit at each point
-                afIndicator(lRec) = fExitPrice
+                afIndicator(lRec) = fLastTradeProfit
             Next
         Else
             'Main Body
@@ -209,12 +208,12 @@ Public Class CShortTurtleInd
                     If afClose(lRec) > afExitChan(lRec - 1) Or afClose(lRec) >= fRiskExitLevel Then 'If trade is already on
                         'Exit active trade
                         bCurTradeActive = False
-                        ' Holds a profit, not a price, and carries forward until the next exit.
-                        fExitPrice = fCurRoundTurnsProfit
+                        ' Carries forward until the next exit.
+                        fLastTradeProfit = fCurRoundTurnsProfit
                     End If
                 End If
                 'Store the profit at each point
-                afIndicator(lRec) = fExitPrice
+                afIndicator(lRec) = fLastTradeProfit
             Next
         End If
         ' Reached only after all five indicator calls succeed.

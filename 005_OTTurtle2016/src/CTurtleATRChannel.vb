@@ -89,10 +89,10 @@ Public Class CTurtleATRChannel
         Const sFUNC_NAME As String = "CTurtleATRChannel.RunSignals"
         Dim lTerm As Integer
         Dim lRec As Integer
-        Dim alWVolatility() As Single
-        Dim alSMA() As Single
-        Dim alUATRC() As Single
-        Dim alLATRC() As Single
+        Dim afWVolatility() As Single
+        Dim afSMA() As Single
+        Dim afUATRC() As Single
+        Dim afLATRC() As Single
         Dim lWarmupPeriod As Integer
 
         ' lTerm counts both endpoints, so records 0 to 99 give 100.
@@ -106,21 +106,21 @@ Public Class CTurtleATRChannel
         End If
 
         ' at least 1 element in each array
-        ReDim alSMA(nEndRec + 1)
-        ReDim alUATRC(nEndRec + 1)
-        ReDim alWVolatility(nEndRec + 1)
-        ReDim alLATRC(nEndRec + 1)
+        ReDim afSMA(nEndRec + 1)
+        ReDim afUATRC(nEndRec + 1)
+        ReDim afWVolatility(nEndRec + 1)
+        ReDim afLATRC(nEndRec + 1)
 
 
         ' Get the ATR values
         If oIndicators.indWildersVolatility(nStartRec, lTerm, oDP.ArrHigh(), oDP.ArrLow(), oDP.ArrClose(),
-                                            nATRPeriods, alWVolatility) = False Then
+                                            nATRPeriods, afWVolatility) = False Then
             ' If volatility fails, the run ends with no signals and no plot. The same happens if
             ' the SMA fails below.
             Exit Sub
         End If
         ' Get the SMA of the closing price
-        If oIndicators.indSimpleMovAvg(nStartRec, lTerm, oDP.ArrClose(), nPeriods, alSMA) = False Then
+        If oIndicators.indSimpleMovAvg(nStartRec, lTerm, oDP.ArrClose(), nPeriods, afSMA) = False Then
             Exit Sub
         End If
 
@@ -128,18 +128,18 @@ Public Class CTurtleATRChannel
         For lRec = lWarmupPeriod To nEndRec
             ' Example: SMA 100, volatility 2, fUpper 1.5 and fLower 1 give an upper band of 103
             ' and a lower band of 98.
-            alUATRC(lRec) = alSMA(lRec) + (fUpper * alWVolatility(lRec))
-            alLATRC(lRec) = alSMA(lRec) - (fLower * alWVolatility(lRec))
+            afUATRC(lRec) = afSMA(lRec) + (fUpper * afWVolatility(lRec))
+            afLATRC(lRec) = afSMA(lRec) - (fLower * afWVolatility(lRec))
 
             ' The previous close must sit at or inside the band. This makes one crossing give one
             ' signal rather than one signal per bar spent outside.
-            If (oDP.ArrClose()(lRec) > alUATRC(lRec)) And
-               (oDP.ArrClose()(lRec - 1) <= alUATRC(lRec - 1)) Then
+            If (oDP.ArrClose()(lRec) > afUATRC(lRec)) And
+               (oDP.ArrClose()(lRec - 1) <= afUATRC(lRec - 1)) Then
                 ' A new long entry
                 oSignals.AddSignal(enuSignals.enuSignalsLong, lRec)
 
-            ElseIf (oDP.ArrClose()(lRec) < alLATRC(lRec)) _
-                        And (oDP.ArrClose()(lRec - 1) >= alLATRC(lRec - 1)) Then
+            ElseIf (oDP.ArrClose()(lRec) < afLATRC(lRec)) _
+                        And (oDP.ArrClose()(lRec - 1) >= afLATRC(lRec - 1)) Then
                 ' A new short entry
                 oSignals.AddSignal(enuSignals.enuSignalsShort, lRec)
             Else
@@ -150,11 +150,11 @@ Public Class CTurtleATRChannel
         ' Plot the SMA
         If bPlot Then
             ' Plot the sma of the closing price
-            oPlot.PlotPriceIndicator(lWarmupPeriod, nEndRec, alSMA, anColor(0), anStyle(0), anWidth(0))
+            oPlot.PlotPriceIndicator(lWarmupPeriod, nEndRec, afSMA, anColor(0), anStyle(0), anWidth(0))
             ' Plot the upper ATR channel line
-            oPlot.PlotPriceIndicator(lWarmupPeriod, nEndRec, alUATRC, anColor(1), anStyle(1), anWidth(1))
+            oPlot.PlotPriceIndicator(lWarmupPeriod, nEndRec, afUATRC, anColor(1), anStyle(1), anWidth(1))
             ' Plot the lower ATR channel line
-            oPlot.PlotPriceIndicator(lWarmupPeriod, nEndRec, alLATRC, anColor(2), anStyle(2), anWidth(2))
+            oPlot.PlotPriceIndicator(lWarmupPeriod, nEndRec, afLATRC, anColor(2), anStyle(2), anWidth(2))
         End If
 
         Exit Sub

@@ -78,10 +78,10 @@ Public Class CTurtleBollingerBreak
         Const sFUNC_NAME As String = "CTurtleBollingerBreak.RunSignals"
         Dim lTerm As Integer
         Dim lRec As Integer
-        Dim alSMA() As Single
-        Dim alSTDV() As Single
-        Dim alUBand() As Single
-        Dim alLBand() As Single
+        Dim afSMA() As Single
+        Dim afSTDV() As Single
+        Dim afUBand() As Single
+        Dim afLBand() As Single
         Dim lWarmupPeriod As Integer
 
         lTerm = nEndRec - nStartRec + 1
@@ -93,19 +93,19 @@ Public Class CTurtleBollingerBreak
         End If
 
         ' at least 1 element in each array
-        ReDim alSMA(nEndRec + 1)
-        ReDim alSTDV(nEndRec + 1)
-        ReDim alUBand(nEndRec + 1)
-        ReDim alLBand(nEndRec + 1)
+        ReDim afSMA(nEndRec + 1)
+        ReDim afSTDV(nEndRec + 1)
+        ReDim afUBand(nEndRec + 1)
+        ReDim afLBand(nEndRec + 1)
 
 
         ' Get the Standard Deviation
-        If oIndicators.indStdDev(nStartRec, lTerm, oDP.ArrClose(), nPeriods, alSTDV) = False Then
+        If oIndicators.indStdDev(nStartRec, lTerm, oDP.ArrClose(), nPeriods, afSTDV) = False Then
             ' If the deviation or the SMA fails, the run ends with no signals and no plot.
             Exit Sub
         End If
         ' Get the SMA
-        If oIndicators.indSimpleMovAvg(nStartRec, lTerm, oDP.ArrClose(), nPeriods, alSMA) = False Then
+        If oIndicators.indSimpleMovAvg(nStartRec, lTerm, oDP.ArrClose(), nPeriods, afSMA) = False Then
             Exit Sub
         End If
 
@@ -113,18 +113,18 @@ Public Class CTurtleBollingerBreak
         For lRec = lWarmupPeriod To nEndRec
             ' Example: SMA 50, standard deviation 2 and band width 2 give an upper band of 54 and
             ' a lower band of 46.
-            alUBand(lRec) = alSMA(lRec) + (fBandWidth * alSTDV(lRec))
-            alLBand(lRec) = alSMA(lRec) - (fBandWidth * alSTDV(lRec))
+            afUBand(lRec) = afSMA(lRec) + (fBandWidth * afSTDV(lRec))
+            afLBand(lRec) = afSMA(lRec) - (fBandWidth * afSTDV(lRec))
 
             ' The previous close must sit at or inside the band. This makes one crossing give one
             ' signal, and a close exactly on the band gives none.
-            If (oDP.ArrClose()(lRec) > alUBand(lRec)) And
-               (oDP.ArrClose()(lRec - 1) <= alUBand(lRec - 1)) Then
+            If (oDP.ArrClose()(lRec) > afUBand(lRec)) And
+               (oDP.ArrClose()(lRec - 1) <= afUBand(lRec - 1)) Then
                 ' A new long entry
                 oSignals.AddSignal(enuSignals.enuSignalsLong, lRec)
 
-            ElseIf (oDP.ArrClose()(lRec) < alLBand(lRec)) _
-                        And (oDP.ArrClose()(lRec - 1) >= alLBand(lRec - 1)) Then
+            ElseIf (oDP.ArrClose()(lRec) < afLBand(lRec)) _
+                        And (oDP.ArrClose()(lRec - 1) >= afLBand(lRec - 1)) Then
                 ' A new short entry
                 oSignals.AddSignal(enuSignals.enuSignalsShort, lRec)
             Else
@@ -135,11 +135,11 @@ Public Class CTurtleBollingerBreak
         ' Plot the SMA
         If bPlot Then
             ' Plot the sma of the closing price
-            oPlot.PlotPriceIndicator(lWarmupPeriod, nEndRec, alSMA, anColor(0), anStyle(0), anWidth(0))
+            oPlot.PlotPriceIndicator(lWarmupPeriod, nEndRec, afSMA, anColor(0), anStyle(0), anWidth(0))
             ' Plot the upper Band
-            oPlot.PlotPriceIndicator(lWarmupPeriod, nEndRec, alUBand, anColor(1), anStyle(1), anWidth(1))
+            oPlot.PlotPriceIndicator(lWarmupPeriod, nEndRec, afUBand, anColor(1), anStyle(1), anWidth(1))
             ' Plot the lower Band
-            oPlot.PlotPriceIndicator(lWarmupPeriod, nEndRec, alLBand, anColor(2), anStyle(2), anWidth(2))
+            oPlot.PlotPriceIndicator(lWarmupPeriod, nEndRec, afLBand, anColor(2), anStyle(2), anWidth(2))
         End If
 
         Exit Sub

@@ -83,8 +83,8 @@ Public Class CTurtleDualSMA
         Dim lTerm As Integer = nEndRec - nStartRec + 1
         Dim lRec As Integer
         Dim lWarmupPeriod As Integer
-        Dim alFastSMA() As Single
-        Dim alSlowSMA() As Single
+        Dim afFastSMA() As Single
+        Dim afSlowSMA() As Single
         Dim bRetVal As Boolean
 
         ' Warmup Period is driven by the slow SMA
@@ -94,15 +94,15 @@ Public Class CTurtleDualSMA
         If lTerm < lWarmupPeriod Then Exit Sub
 
         ' Both arrays get one slot past nEndRec, so indexes up to nEndRec stay in bounds.
-        ReDim alFastSMA(nEndRec + 1)
-        ReDim alSlowSMA(nEndRec + 1)
+        ReDim afFastSMA(nEndRec + 1)
+        ReDim afSlowSMA(nEndRec + 1)
 
-        bRetVal = oIndicators.indSimpleMovAvg(nStartRec, lTerm, oDP.ArrClose(), nFPeriods, alFastSMA)
+        bRetVal = oIndicators.indSimpleMovAvg(nStartRec, lTerm, oDP.ArrClose(), nFPeriods, afFastSMA)
         ' If either average fails, the run ends quietly with no signals and no plot.
         If bRetVal = False Then
             Exit Sub
         End If
-        bRetVal = oIndicators.indSimpleMovAvg(nStartRec, lTerm, oDP.ArrClose(), nSPeriods, alSlowSMA)
+        bRetVal = oIndicators.indSimpleMovAvg(nStartRec, lTerm, oDP.ArrClose(), nSPeriods, afSlowSMA)
         If bRetVal = False Then
             Exit Sub
         End If
@@ -113,10 +113,10 @@ Public Class CTurtleDualSMA
             ' A cross needs the previous bar on or below the other line and the current bar
             ' strictly past it. Equal averages on the current bar give no signal, and one crossing
             ' gives exactly one signal. Both sides of each And are always evaluated.
-            If alFastSMA(lRec) > alSlowSMA(lRec) And alFastSMA(lRec - 1) <= alSlowSMA(lRec - 1) Then
+            If afFastSMA(lRec) > afSlowSMA(lRec) And afFastSMA(lRec - 1) <= afSlowSMA(lRec - 1) Then
                 ' PLace the long signal
                 oSignals.AddSignal(enuSignals.enuSignalsLong, lRec)
-            ElseIf alFastSMA(lRec) < alSlowSMA(lRec) And alFastSMA(lRec - 1) >= alSlowSMA(lRec - 1) Then
+            ElseIf afFastSMA(lRec) < afSlowSMA(lRec) And afFastSMA(lRec - 1) >= afSlowSMA(lRec - 1) Then
                 oSignals.AddSignal(enuSignals.enuSignalsShort, lRec)
             Else
                 ' Not a signal - do nothing
@@ -126,9 +126,9 @@ Public Class CTurtleDualSMA
         ' Plot the fast and slow SMA
         If bPlot Then
             ' Plot the fast SMA
-            oPlot.PlotPriceIndicator(lWarmupPeriod, nEndRec, alFastSMA, anColor(0), anStyle(0), anWidth(0))
+            oPlot.PlotPriceIndicator(lWarmupPeriod, nEndRec, afFastSMA, anColor(0), anStyle(0), anWidth(0))
             ' Plot the slow SMA
-            oPlot.PlotPriceIndicator(lWarmupPeriod, nEndRec, alSlowSMA, anColor(1), anStyle(1), anWidth(1))
+            oPlot.PlotPriceIndicator(lWarmupPeriod, nEndRec, afSlowSMA, anColor(1), anStyle(1), anWidth(1))
         End If
         Exit Sub
 

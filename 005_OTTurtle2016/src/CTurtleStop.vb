@@ -27,15 +27,15 @@ Public Class CTurtleStop
         Dim sErr As String = String.Empty
         Dim lRec As Integer
         Dim lTerm As Integer
-        Dim alHighs() As Single
-        Dim alLows() As Single
-        Dim alControl() As Single
+        Dim afHighs() As Single
+        Dim afLows() As Single
+        Dim afControl() As Single
         Dim lWarmupPeriod As Integer
 
         Try
             'Calculate the StopLoss for the end of the look back
-            ReDim alHighs(oDP.NumRec - 1)
-            ReDim alLows(oDP.NumRec - 1)
+            ReDim afHighs(oDP.NumRec - 1)
+            ReDim afLows(oDP.NumRec - 1)
 
             ' On entry, nExitBar holds the last bar to scan. It is overwritten only when a stop is
             ' hit on or before that bar.
@@ -54,10 +54,10 @@ Public Class CTurtleStop
                 Exit Sub
             End If
             'Get the HH and LL
-            If oIndicators.indHighestHigh(0, oDP.NumRec, oDP.ArrHigh(), CInt(MyBase.ParameterValue(0)), alHighs) = False Then
+            If oIndicators.indHighestHigh(0, oDP.NumRec, oDP.ArrHigh(), CInt(MyBase.ParameterValue(0)), afHighs) = False Then
                 Exit Sub
             End If
-            If oIndicators.indLowestLow(0, oDP.NumRec, oDP.ArrLow(), CInt(MyBase.ParameterValue(0)), alLows) = False Then
+            If oIndicators.indLowestLow(0, oDP.NumRec, oDP.ArrLow(), CInt(MyBase.ParameterValue(0)), afLows) = False Then
                 Exit Sub
             End If
             If bLong Then
@@ -65,19 +65,19 @@ Public Class CTurtleStop
                 If bCloseThruStop Then
                     ' With bCloseThruStop only a close through the level exits. Otherwise the
                     ' bar's low is tested, so an intrabar touch is enough.
-                    alControl = oDP.ArrClose
+                    afControl = oDP.ArrClose
                 Else
-                    alControl = oDP.ArrLow
+                    afControl = oDP.ArrLow
                 End If
                 'Set the current and next loss level for entry bar
-                tExitInfo.fCurrentLossLevel = alLows(lEntryRec - 1)
-                tExitInfo.fNextLossLevel = alLows(lEntryRec - 1)
+                tExitInfo.fCurrentLossLevel = afLows(lEntryRec - 1)
+                tExitInfo.fNextLossLevel = afLows(lEntryRec - 1)
                 For lRec = lEntryRec To lTerm
                     'Next loss level becomes current level. LLV at this bar becomes next loss level
                     tExitInfo.fCurrentLossLevel = RoundLevel(tExitInfo.fNextLossLevel, oDP.TickSize)
-                    tExitInfo.fNextLossLevel = RoundLevel(alLows(lRec), oDP.TickSize)
+                    tExitInfo.fNextLossLevel = RoundLevel(afLows(lRec), oDP.TickSize)
                     'Check to see if there is a stoploss exit at this bar
-                    If alControl(lRec) <= tExitInfo.fCurrentLossLevel Then
+                    If afControl(lRec) <= tExitInfo.fCurrentLossLevel Then
                         'This is an exit bar
                         tExitInfo.nExitBar = lRec
                         ' The exit reason tells the host that this stop closed the trade.
@@ -89,20 +89,20 @@ Public Class CTurtleStop
             Else
                 ' This is a short
                 If bCloseThruStop Then
-                    alControl = oDP.ArrClose
+                    afControl = oDP.ArrClose
                 Else
                     ' Without bCloseThruStop a short is tested against the bar's high.
-                    alControl = oDP.ArrHigh
+                    afControl = oDP.ArrHigh
                 End If
                 'Set the current and next loss level for entry bar
-                tExitInfo.fCurrentLossLevel = alHighs(lEntryRec - 1)
-                tExitInfo.fNextLossLevel = alHighs(lEntryRec - 1)
+                tExitInfo.fCurrentLossLevel = afHighs(lEntryRec - 1)
+                tExitInfo.fNextLossLevel = afHighs(lEntryRec - 1)
                 For lRec = lEntryRec To lTerm
                     'Next loss level becomes current level. HHV at this bar becomes next loss level
                     tExitInfo.fCurrentLossLevel = RoundLevel(tExitInfo.fNextLossLevel, oDP.TickSize)
-                    tExitInfo.fNextLossLevel = RoundLevel(alHighs(lRec), oDP.TickSize)
+                    tExitInfo.fNextLossLevel = RoundLevel(afHighs(lRec), oDP.TickSize)
                     'Check to see if there is a stoploss exit at this bar
-                    If alControl(lRec) >= tExitInfo.fCurrentLossLevel Then
+                    If afControl(lRec) >= tExitInfo.fCurrentLossLevel Then
                         'This is an exit bar
                         tExitInfo.nExitBar = lRec
                         tExitInfo.nSigExit = enuStops.enuStopSystemDefined
@@ -129,10 +129,10 @@ Public Class CTurtleStop
              ByVal oPlot As CSystemPlotBase, ByVal anLongAdvisor() As Short, ByVal anShortAdvisor() As Short)
         Const sFUNC_NAME As String = "CTurtleStop.Plot"
         Dim sErr As String = String.Empty
-        Dim alHighs() As Single
-        Dim alLows() As Single
-        Dim alLongStops() As Single
-        Dim alShortStops() As Single
+        Dim afHighs() As Single
+        Dim afLows() As Single
+        Dim afLongStops() As Single
+        Dim afShortStops() As Single
         Dim bReverse As Boolean
         Dim bGotTrade As Boolean
         Dim fExitPrice As Single
@@ -145,10 +145,10 @@ Public Class CTurtleStop
 
         Try
             'Calculate the StopLoss for the end of the look back
-            ReDim alHighs(oDP.NumRec - 1)
-            ReDim alLows(oDP.NumRec - 1)
-            ReDim alLongStops(oDP.NumRec - 1)
-            ReDim alShortStops(oDP.NumRec - 1)
+            ReDim afHighs(oDP.NumRec - 1)
+            ReDim afLows(oDP.NumRec - 1)
+            ReDim afLongStops(oDP.NumRec - 1)
+            ReDim afShortStops(oDP.NumRec - 1)
 
             ' Warmup Period is driven by the max period variable
             lWarmupPeriod = CInt(MyBase.ParameterValue(0))
@@ -164,26 +164,26 @@ Public Class CTurtleStop
             End If
 
             'Get the HH and LL
-            If oIndicators.indHighestHigh(0, oDP.NumRec, oDP.ArrHigh(), CInt(MyBase.ParameterValue(0)), alHighs) = False Then
+            If oIndicators.indHighestHigh(0, oDP.NumRec, oDP.ArrHigh(), CInt(MyBase.ParameterValue(0)), afHighs) = False Then
                 Exit Sub
             End If
-            If oIndicators.indLowestLow(0, oDP.NumRec, oDP.ArrLow(), CInt(MyBase.ParameterValue(0)), alLows) = False Then
+            If oIndicators.indLowestLow(0, oDP.NumRec, oDP.ArrLow(), CInt(MyBase.ParameterValue(0)), afLows) = False Then
                 Exit Sub
             End If
             'Now Set the Stop Arrays
             For lRec = 1 To oDP.NumRec - 1
-                alLongStops(lRec) = RoundLevel(alLows(lRec - 1), oDP.TickSize)
-                alShortStops(lRec) = RoundLevel(alHighs(lRec - 1), oDP.TickSize)
+                afLongStops(lRec) = RoundLevel(afLows(lRec - 1), oDP.TickSize)
+                afShortStops(lRec) = RoundLevel(afHighs(lRec - 1), oDP.TickSize)
             Next lRec
 
             While bGotTrade
                 'Plot the trade
                 If bReverse Then
                     'If the Trade was reversed, simply extend the liine out to the end of the trade
-                    oPlot.PlotPriceIndicator(nEntryBar, nLastEnd, alLongStops, manLineColor(0),
+                    oPlot.PlotPriceIndicator(nEntryBar, nLastEnd, afLongStops, manLineColor(0),
                                              MyBase.LineStyle(0), MyBase.LineWidth(0))
                 Else
-                    oPlot.PlotPriceIndicator(nEntryBar, nLastEnd, alShortStops, manLineColor(0),
+                    oPlot.PlotPriceIndicator(nEntryBar, nLastEnd, afShortStops, manLineColor(0),
                                              manLineStyle(0), manLineWidth(0))
                 End If
 
@@ -202,12 +202,12 @@ Public Class CTurtleStop
     Public Overrides ReadOnly Property Summary() As String
         Get
             Const sFUNC_NAME As String = "CTurtleStop.Summary"
-            Dim fMaxLoss As Single
+            Dim fLookback As Single
             Dim sErr As String = String.Empty
             Try
-                fMaxLoss = MyBase.ParameterValue(0)
+                fLookback = MyBase.ParameterValue(0)
                 ' Shows the lookback parameter, formatted with an empty format string.
-                Summary = "Turtle stop with a Lookback of " & Format(fMaxLoss, "") & " points."
+                Summary = "Turtle stop with a Lookback of " & Format(fLookback, "") & " points."
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErr)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine &
                     "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErr, False)
