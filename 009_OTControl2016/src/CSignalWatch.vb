@@ -136,7 +136,7 @@ Public Class CSignalWatch
     Public Property IniFile(ByVal sFile As String, ByVal sSection As String, ByVal sItem As String) As String Implements IOTSignalWatch.IniFile
         Get
             Using oIni As New CIni(sFile, "INI")
-                Return CStr(oIni.LoadData(sSection, sItem, ""))
+                Return oIni.LoadData(sSection, sItem, "")
             End Using
         End Get
         Set(ByVal value As String)
