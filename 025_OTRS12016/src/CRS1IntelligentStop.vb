@@ -27,10 +27,10 @@ Public Class CRS1IntelligentStop
     ''' stop starts at 97 and the arming level is 105.
     ''' </summary>
     Public Overrides Sub CalculateExit(ByVal bLong As Boolean, ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal lEntryRec As Integer, ByVal fEntryValue As Single, ByVal bCloseThruStop As Boolean, ByVal anLongAdvisor() As Short, ByVal anShortAdvisor() As Short, ByRef tExitInfo As INSStops.TypeExitInfo)
-        Dim msTrace As String = String.Empty
+        Dim sNativeStackInfo As String = String.Empty
         Try
 
-            Dim afClose() As Single = Nothing
+            Dim afTrendIntensity() As Single = Nothing
             Dim afLowerBand() As Single
             Dim afUpperBand() As Single
             Dim bHaveEntry As Boolean
@@ -40,9 +40,9 @@ Public Class CRS1IntelligentStop
             Dim fTrailingStopValue As Single
             Dim i As Integer
             Dim j As Integer
-            Dim fStopValue As Single
+            Dim fArmingLevel As Single
 
-            afClose = Nothing
+            afTrendIntensity = Nothing
             bHaveEntry = False
 
             'Valid entry record?
@@ -74,11 +74,11 @@ Public Class CRS1IntelligentStop
             End If
 
 
-            ' afClose receives trend intensity values, not closes. They run from 90 bars before
-            ' entry (or bar 0) through the last bar scanned (j), with periods 60 and 30. Example:
+            ' The trend intensity values run from 90 bars before entry (or bar 0) through the last
+            ' bar scanned (j), with periods 60 and 30. Example:
             ' entry 200 and j 300 give start 110 and count 191. On failure the stop stays
             ' active but no exit is set.
-            If oIndicators.indTrendIntensityIndex(System.Math.Max(0, lEntryRec - 90), j - System.Math.Max(0, lEntryRec - 90) + 1, oDP.ArrClose(), 60, 30, afClose) = False Then Exit Sub
+            If oIndicators.indTrendIntensityIndex(System.Math.Max(0, lEntryRec - 90), j - System.Math.Max(0, lEntryRec - 90) + 1, oDP.ArrClose(), 60, 30, afTrendIntensity) = False Then Exit Sub
 
 
             'Look for exit
@@ -115,7 +115,7 @@ Public Class CRS1IntelligentStop
                         fTrailingStopValue = fEntryValue - fStop
 
                         're-compute sig's value
-                        fStopValue = fEntryValue + GetStop(oDP, i, fEntryValue, mafParamValue(0))
+                        fArmingLevel = fEntryValue + GetStop(oDP, i, fEntryValue, mafParamValue(0))
 
                         ' The trailing stop is ignored until the high trades above the arming
                         ' level. Once armed, it stays armed until the next re-anchor.
@@ -125,7 +125,7 @@ Public Class CRS1IntelligentStop
                         'Update trailing stop value
                         fTrailingStopValue = System.Math.Max(fTrailingStopValue, afLowerBand(i) - fStop)
 
-                        If afUpperBand(i) > fStopValue Then
+                        If afUpperBand(i) > fArmingLevel Then
                             bSignal = True
                         End If
 
@@ -141,7 +141,7 @@ Public Class CRS1IntelligentStop
                             Exit Sub
                         ElseIf bSignal And afLowerBand(i) < fTrailingStopValue Then
                             'trend strength
-                            If afClose(i) > 80 Then
+                            If afTrendIntensity(i) > 80 Then
                                 ' A strong uptrend (intensity above 80) does not exit. The levels
                                 ' are rebuilt from the next bar instead.
                                 bHaveEntry = False
@@ -185,14 +185,14 @@ Public Class CRS1IntelligentStop
 
 
                         're-compute sig's value
-                        fStopValue = fEntryValue - GetStop(oDP, i, fEntryValue, mafParamValue(0))
+                        fArmingLevel = fEntryValue - GetStop(oDP, i, fEntryValue, mafParamValue(0))
                         bSignal = False
                         bHaveEntry = True
                     Else
                         'Update trailing stop value
                         fTrailingStopValue = System.Math.Min(fTrailingStopValue, afUpperBand(i) + fStop)
 
-                        If afLowerBand(i) < fStopValue Then
+                        If afLowerBand(i) < fArmingLevel Then
                             bSignal = True
                         End If
 
@@ -207,7 +207,7 @@ Public Class CRS1IntelligentStop
                         ElseIf bSignal And afUpperBand(i) > fTrailingStopValue Then
                             ' A strong downtrend (intensity below 20) re-anchors from the next bar
                             ' instead of exiting.
-                            If afClose(i) < 20 Then
+                            If afTrendIntensity(i) < 20 Then
                                 bHaveEntry = False
                             Else
                                 tExitInfo.nSigExit = enuStops.enuStopSystemDefined
@@ -220,10 +220,10 @@ Public Class CRS1IntelligentStop
             End If
 
 
-        Catch exc As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), msTrace)
+        Catch exc As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStackInfo)
             ' Only exceptions accepted by the native filter are logged and swallowed, with the
             ' native trace. Others reach the caller.
-            modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace + ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & msTrace, False)
+            modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace + ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStackInfo, False)
         End Try
     End Sub
 
@@ -265,14 +265,14 @@ Public Class CRS1IntelligentStop
     ''' slot 1, armed segments slot 0, and the fixed threshold is a flat line in slot 2.
     ''' </summary>
     Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotBase, ByVal anLongAdvisor() As Short, ByVal anShortAdvisor() As Short)
-        Dim msTrace As String = String.Empty
+        Dim sNativeStackInfo As String = String.Empty
         Try
 
             Dim af2DPolyLinex()() As Single = Nothing
             Dim af2DPolyLiney()() As Single = Nothing
             Dim afHigh() As Single
             Dim afLow() As Single
-            Dim afClose() As Single = Nothing
+            Dim afTrendIntensity() As Single = Nothing
             Dim afStopValue() As Single
             Dim an2DPolyPoints() As Integer = Nothing
             Dim an2DPolyType() As Short = Nothing
@@ -282,8 +282,8 @@ Public Class CRS1IntelligentStop
             Dim bSignal As Boolean
             Dim fEntryValue As Single
             Dim fStop As Single
-            Dim fStopValue As Single
-            Dim fTrailingStop As Single
+            Dim fThresholdValue As Single
+            Dim fArmingLevel As Single
             Dim fTrailingStopValue As Single
             Dim n2DPolyNum As Integer
             Dim nEntryBar As Integer
@@ -314,7 +314,7 @@ Public Class CRS1IntelligentStop
 
             ' Unlike CalculateExit, intensity here covers the whole series, so any trade bar can
             ' be indexed.
-            If oIndicators.indTrendIntensityIndex(0, oDP.NumRec, oDP.ArrClose(), 60, 30, afClose) = False Then Exit Sub
+            If oIndicators.indTrendIntensityIndex(0, oDP.NumRec, oDP.ArrClose(), 60, 30, afTrendIntensity) = False Then Exit Sub
 
 
             ' One trailing level per bar, read by the polyline builder by bar index.
@@ -346,13 +346,10 @@ Public Class CRS1IntelligentStop
                             ' lines start.
                             nTrailingStopTradeBar = 0
                             nTrailingStopBar = nTrade
-                            ' The names are swapped against CalculateExit. fStopValue holds the
-                            ' fixed threshold (parameter 2), and fTrailingStop the arming level
-                            ' (parameter 0).
-                            fStopValue = fEntryValue - GetStop(oDP, nTrade, fEntryValue, mafParamValue(2))
+                            fThresholdValue = fEntryValue - GetStop(oDP, nTrade, fEntryValue, mafParamValue(2))
                             fStop = GetStop(oDP, nTrade, fEntryValue, mafParamValue(1))
                             fTrailingStopValue = fEntryValue - fStop
-                            fTrailingStop = fEntryValue + GetStop(oDP, nTrade, fEntryValue, mafParamValue(0))
+                            fArmingLevel = fEntryValue + GetStop(oDP, nTrade, fEntryValue, mafParamValue(0))
                             bSignal = False
                             bHaveEntry = True
 
@@ -360,7 +357,7 @@ Public Class CRS1IntelligentStop
                         Else
                             fTrailingStopValue = System.Math.Max(fTrailingStopValue, afLow(nTrade) - fStop)
 
-                            If afHigh(nTrade) > fTrailingStop Then
+                            If afHigh(nTrade) > fArmingLevel Then
                                 bSignal = True
                             End If
 
@@ -374,10 +371,10 @@ Public Class CRS1IntelligentStop
                             ' Before arming, the fixed threshold is tested; after arming, the
                             ' trailing level. The last data bar always closes the segment so the
                             ' lines reach the chart end.
-                            If afLow(nTrade) < CSng(IIf(bSignal, fTrailingStopValue, fStopValue)) Or nTrade = oDP.NumRec - 1 Then
+                            If afLow(nTrade) < CSng(IIf(bSignal, fTrailingStopValue, fThresholdValue)) Or nTrade = oDP.NumRec - 1 Then
                                 ' Only a strong trend re-anchors. Otherwise the current levels
                                 ' carry on through the trade.
-                                If afClose(nTrade) > 80 Then
+                                If afTrendIntensity(nTrade) > 80 Then
                                     bHaveEntry = False
                                 End If
                                 'Record to full trade exit length if no stop signals after last exit signal (only when there is a valid trade signal)
@@ -398,7 +395,7 @@ Public Class CRS1IntelligentStop
 
                                 ' The fixed threshold is flat from the anchor bar to the breaking
                                 ' bar.
-                                oPlot.PlotPriceLine(nTrailingStopBar, fStopValue, nTrade, fStopValue, manLineColor(2), manLineStyle(2), manLineWidth(2))
+                                oPlot.PlotPriceLine(nTrailingStopBar, fThresholdValue, nTrade, fThresholdValue, manLineColor(2), manLineStyle(2), manLineWidth(2))
 
                             End If
                         End If
@@ -423,10 +420,10 @@ Public Class CRS1IntelligentStop
 
                             nTrailingStopTradeBar = 0
                             nTrailingStopBar = nTrade
-                            fStopValue = fEntryValue + GetStop(oDP, nTrade, fEntryValue, mafParamValue(2))
+                            fThresholdValue = fEntryValue + GetStop(oDP, nTrade, fEntryValue, mafParamValue(2))
                             fStop = GetStop(oDP, nTrade, fEntryValue, mafParamValue(1))
                             fTrailingStopValue = fEntryValue + fStop
-                            fTrailingStop = fEntryValue - GetStop(oDP, nTrade, fEntryValue, mafParamValue(0))
+                            fArmingLevel = fEntryValue - GetStop(oDP, nTrade, fEntryValue, mafParamValue(0))
                             bSignal = False
                             bHaveEntry = True
 
@@ -436,7 +433,7 @@ Public Class CRS1IntelligentStop
                             ' distance.
                             fTrailingStopValue = System.Math.Min(fTrailingStopValue, afHigh(nTrade) + fStop)
 
-                            If afLow(nTrade) < fTrailingStop Then
+                            If afLow(nTrade) < fArmingLevel Then
                                 bSignal = True
                             End If
 
@@ -446,9 +443,9 @@ Public Class CRS1IntelligentStop
 
                             afStopValue(nTrade) = fTrailingStopValue
 
-                            If afHigh(nTrade) > CSng(IIf(bSignal, fTrailingStopValue, fStopValue)) Or nTrade = oDP.NumRec - 1 Then
+                            If afHigh(nTrade) > CSng(IIf(bSignal, fTrailingStopValue, fThresholdValue)) Or nTrade = oDP.NumRec - 1 Then
                                 ' Mirror of the long test: intensity below 20 re-anchors.
-                                If afClose(nTrade) < 20 Then
+                                If afTrendIntensity(nTrade) < 20 Then
                                     bHaveEntry = False
                                 End If
                                 If nTrailingStopTradeBar = 0 Then nTrailingStopTradeBar = nExitTradeBar
@@ -463,7 +460,7 @@ Public Class CRS1IntelligentStop
                                     PlotPolyLine(nTrailingStopTradeBar, nTrade, afStopValue, 0, af2DPolyLinex, af2DPolyLiney, an2DPolyPoints, an2DPolyType, n2DPolyNum)
                                 End If
 
-                                oPlot.PlotPriceLine(nTrailingStopBar, fStopValue, nTrade, fStopValue, manLineColor(2), manLineStyle(2), manLineWidth(2))
+                                oPlot.PlotPriceLine(nTrailingStopBar, fThresholdValue, nTrade, fThresholdValue, manLineColor(2), manLineStyle(2), manLineWidth(2))
 
                             End If
                         End If
@@ -478,8 +475,8 @@ Public Class CRS1IntelligentStop
 
             PlotPriceMultiPolyLine(oPlot, 0, oDP.NumRec - 1, af2DPolyLinex, af2DPolyLiney, an2DPolyPoints, an2DPolyType, n2DPolyNum, manLineColor, manLineStyle, manLineWidth)
 
-        Catch exc As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), msTrace)
-            modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace + ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & msTrace, False)
+        Catch exc As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStackInfo)
+            modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace + ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStackInfo, False)
         End Try
     End Sub
 
@@ -488,7 +485,7 @@ Public Class CRS1IntelligentStop
     ''' </summary>
     Public Overrides ReadOnly Property Summary() As String
         Get
-            Dim msTrace As String = String.Empty
+            Dim sNativeStackInfo As String = String.Empty
             Try
                 Select Case mnUnit
                     Case enuPriceUnit.enuPriceUnitPoints
@@ -503,9 +500,9 @@ Public Class CRS1IntelligentStop
                         Return "RS1I Stop with a threshold of " & mafParamValue(0).ToString() & ", a Trailing stop of " & mafParamValue(1).ToString() & ", and a Fixed stop of " & mafParamValue(2).ToString() & "."
                 End Select
 
-            Catch exc As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), msTrace)
+            Catch exc As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStackInfo)
                 ' After a logged exception the property returns Nothing.
-                modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace + ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & msTrace, False)
+                modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace + ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStackInfo, False)
             End Try
         End Get
     End Property

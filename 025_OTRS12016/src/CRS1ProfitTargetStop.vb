@@ -18,7 +18,7 @@ Public Class CRS1ProfitTargetStop
     ''' average of parameter 0 bars: above it for longs, below it for shorts.
     ''' </summary>
     Public Overrides Sub CalculateExit(ByVal bLong As Boolean, ByVal oDP As CNSDPBase, ByVal oIndicators As CIndicatorLibBase, ByVal lEntryRec As Integer, ByVal fEntryPrice As Single, ByVal bCloseThruStop As Boolean, ByVal anLongAdvisor() As Short, ByVal anShortAdvisor() As Short, ByRef tExitInfo As INSStops.TypeExitInfo)
-        Dim msTrace As String = String.Empty
+        Dim sNativeStackInfo As String = String.Empty
         Try
 
             Dim afClose() As Single
@@ -67,8 +67,8 @@ Public Class CRS1ProfitTargetStop
                 Next i
             End If
 
-        Catch exc As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), msTrace)
-            modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace + ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & msTrace, False)
+        Catch exc As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStackInfo)
+            modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace + ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStackInfo, False)
         End Try
     End Sub
 
@@ -83,23 +83,23 @@ Public Class CRS1ProfitTargetStop
 
     End Sub
     Public Overrides Sub Plot(ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotBase, ByVal anLongAdvisor() As Short, ByVal anShortAdvisor() As Short)
-        Dim msTrace As String = String.Empty
+        Dim sNativeStackInfo As String = String.Empty
         Try
 
 
-        Catch exc As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), msTrace)
-            modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace + ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & msTrace, False)
+        Catch exc As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStackInfo)
+            modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace + ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStackInfo, False)
         End Try
     End Sub
 
 
     Public Overrides ReadOnly Property Summary() As String
         Get
-            Dim msTrace As String = String.Empty
+            Dim sNativeStackInfo As String = String.Empty
             Try
                 Return "RS1PT Stop"
-            Catch exc As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), msTrace)
-                modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace + ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & msTrace, False)
+            Catch exc As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStackInfo)
+                modOTError.LogError(exc, Err.Number, Err.Description, exc.StackTrace + ControlChars.NewLine & ControlChars.NewLine & "NATIVE EXCEPTION INFO/STACK:" & ControlChars.NewLine & sNativeStackInfo, False)
             End Try
         End Get
     End Property

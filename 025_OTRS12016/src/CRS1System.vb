@@ -61,12 +61,12 @@ Public Class CRS1System
     , ByVal oDP As CNSDPBase, ByVal oSignals As CSignalsBase, ByVal oIndicators As CIndicatorLibBase, ByVal oPlot As CSystemPlotBase _
     , ByVal bPlot As Boolean, ByVal anColor() As Integer, ByVal anStyle() As enuLineStyle, ByVal anWidth() As Short)
 
-        Dim atPercentRes() As Single = Nothing
+        Dim afTrendIntensity() As Single = Nothing
         Dim nCount As Integer
         Dim nRecCount As Integer = nEndRec - nStartRec + 1
 
         ' If the calculation fails, no signals are added.
-        If Not oIndicators.indTrendIntensityIndex(nStartRec, nRecCount, oDP.ArrClose, 60, 30, atPercentRes) Then
+        If Not oIndicators.indTrendIntensityIndex(nStartRec, nRecCount, oDP.ArrClose, 60, 30, afTrendIntensity) Then
             Exit Sub
         End If
 
@@ -79,9 +79,9 @@ Public Class CRS1System
         For nCount = Math.Max(nStart, 1) To nEndRec
             ' A value exactly equal to the previous one counts as continuing, but a value of
             ' exactly 80 does not trigger. The same applies to 20 for shorts.
-            If atPercentRes(nCount) > 80 And atPercentRes(nCount) >= atPercentRes(nCount - 1) Then
+            If afTrendIntensity(nCount) > 80 And afTrendIntensity(nCount) >= afTrendIntensity(nCount - 1) Then
                 oSignals.AddSignal(enuSignals.enuSignalsLong, nCount)
-            ElseIf atPercentRes(nCount) < 20 And atPercentRes(nCount) <= atPercentRes(nCount - 1) Then
+            ElseIf afTrendIntensity(nCount) < 20 And afTrendIntensity(nCount) <= afTrendIntensity(nCount - 1) Then
                 oSignals.AddSignal(enuSignals.enuSignalsShort, nCount)
             End If
         Next nCount
