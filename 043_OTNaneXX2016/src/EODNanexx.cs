@@ -469,10 +469,10 @@ namespace OTNaneXX2016
 				mbProcessIsPending = false;
 				// The format string has no {1}, so the code text is ignored in this branch and the
 				// next one.
-				if ((int)nErrCode == -23)	// NANO_SYMBOL_NOT_FOUND
+				if (nErrCode == enuErrorCode.enuErrorInvalidSymbol)	// NANO_SYMBOL_NOT_FOUND
 					msProcessStatus = string.Format("{0}: Invalid symbol.", msSymbol, nErrCode.ToString().Substring(8));
 				else
-					if ((int)nErrCode == -9)
+					if (nErrCode == enuErrorCode.enuErrorNotEntitled)
 						msProcessStatus = string.Format("{0}: Not entited.", msSymbol, nErrCode.ToString().Substring(8));
 					else
 						msProcessStatus = string.Format("{0}: Errors occured ({1}).", msSymbol, nErrCode.ToString().Substring(8));
@@ -545,7 +545,7 @@ namespace OTNaneXX2016
 		{
 			try
 			{
-				var x = DateTime.Now;
+				var dStart = DateTime.Now;
 
 				// Wait for OnDataChange() to be called.
 				try
@@ -570,7 +570,7 @@ namespace OTNaneXX2016
 					{
 						// The timeout is measured from the start of the whole call. The limit in
 						// ticks is seconds × 10,000,000, so 15 s is 150,000,000 ticks.
-						if (DateTime.Now.Subtract(x).Ticks > mnTimeout * 10000000L)
+						if (DateTime.Now.Subtract(dStart).Ticks > mnTimeout * TimeSpan.TicksPerSecond)
 						{
 							mbProcessIsPending = false;
 							msProcessStatus = "Timeout";
