@@ -2,7 +2,7 @@
 ''' Values run 0 to 2 in declared order, so reordering renumbers them.
 ''' </summary>
 Public Enum enumErrorFlag
-    DuplicatdLineName
+    DuplicateLineName
     MissingLineName
     InvalidInStop
 End Enum
