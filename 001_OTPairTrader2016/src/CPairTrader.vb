@@ -74,7 +74,7 @@ Public Class CPairTrader
             'Verify data to calculate indicator
             If oDP.PairDP1.NumRec = 0 OrElse oDP.PairDP2.NumRec = 0 Then Exit Sub
 
-            Dim dMaxClose As Single, dMinClose As Single
+            Dim fMaxClose As Single, fMinClose As Single
             Dim iEndBar As Integer
 
             'NOTE: Paint the indicator up to the end of the data range(LastRefBar--oDP.NumRec-1)
@@ -161,8 +161,8 @@ Public Class CPairTrader
             Dim afMax() As Single = oIndicators.indMaxArray(0, iEndBar, afStock1, afStock2)
 
             ' The overall minimum is the y position of the symbol labels.
-            dMinClose = oIndicators.indMin(0, iEndBar, afMin)
-            dMaxClose = oIndicators.indMax(0, iEndBar, afMax)
+            fMinClose = oIndicators.indMin(0, iEndBar, afMin)
+            fMaxClose = oIndicators.indMax(0, iEndBar, afMax)
 
 
             'Plot the chart
@@ -178,22 +178,22 @@ Public Class CPairTrader
 
                 'PlotText    1 based
                 'Write name for the first stock
-                .PlotFullText(1, dMinClose, "-" & oDP.PairDP1.Symbol, afMin, afMax, oGraph.TextWidth("-" & oDP.PairDP1.Symbol), oGraph.TextHeight("-" & oDP.PairDP1.Symbol), manLineColor(0), , enuTextFormat.enuTextFormatLeftBottom)
+                .PlotFullText(1, fMinClose, "-" & oDP.PairDP1.Symbol, afMin, afMax, oGraph.TextWidth("-" & oDP.PairDP1.Symbol), oGraph.TextHeight("-" & oDP.PairDP1.Symbol), manLineColor(0), , enuTextFormat.enuTextFormatLeftBottom)
 
                 'Write name for the second stock
                 If CInt(1 + oGraph.TextWidth("-" & oDP.PairDP1.Symbol)) < iEndBar - 1 Then
                     ' The second label starts right after the first label's width, at the same y.
-                    .PlotFullText(CInt(1 + oGraph.TextWidth("-" & oDP.PairDP1.Symbol)), dMinClose, "-" & oDP.PairDP2.Symbol, afMin, afMax, oGraph.TextWidth("-" & oDP.PairDP2.Symbol), oGraph.TextHeight("-" & oDP.PairDP2.Symbol), manLineColor(1), , enuTextFormat.enuTextFormatLeftBottom)
+                    .PlotFullText(CInt(1 + oGraph.TextWidth("-" & oDP.PairDP1.Symbol)), fMinClose, "-" & oDP.PairDP2.Symbol, afMin, afMax, oGraph.TextWidth("-" & oDP.PairDP2.Symbol), oGraph.TextHeight("-" & oDP.PairDP2.Symbol), manLineColor(1), , enuTextFormat.enuTextFormatLeftBottom)
 
                 Else
                     'Manual fix.  In case that the text is longer than the data range.
-                    Dim dDeltaX As Single = oGraph.XDevToUser(oGraph.TextWidth("-" & oDP.PairDP1.Symbol), oGraph.GetScale(enuPCDChartZone.enuChartZonePricePlot)) - oGraph.XDevToUser(1, oGraph.GetScale(enuPCDChartZone.enuChartZonePricePlot)) + 1
+                    Dim fDeltaX As Single = oGraph.XDevToUser(oGraph.TextWidth("-" & oDP.PairDP1.Symbol), oGraph.GetScale(enuPCDChartZone.enuChartZonePricePlot)) - oGraph.XDevToUser(1, oGraph.GetScale(enuPCDChartZone.enuChartZonePricePlot)) + 1
                     ' The first label's width is converted from device to user units before being
                     ' used as the x offset. The label is drawn only if it still starts inside the
                     ' plotted bars.
-                    If CInt(1 + dDeltaX) <= iEndBar - 1 Then
+                    If CInt(1 + fDeltaX) <= iEndBar - 1 Then
 
-                        .PlotFullText(CInt(1 + dDeltaX), dMinClose, "-" & oDP.PairDP2.Symbol, afMin, afMax, oGraph.TextWidth("-" & oDP.PairDP2.Symbol), oGraph.TextHeight("-" & oDP.PairDP2.Symbol), manLineColor(1), , enuTextFormat.enuTextFormatLeftBottom)
+                        .PlotFullText(CInt(1 + fDeltaX), fMinClose, "-" & oDP.PairDP2.Symbol, afMin, afMax, oGraph.TextWidth("-" & oDP.PairDP2.Symbol), oGraph.TextHeight("-" & oDP.PairDP2.Symbol), manLineColor(1), , enuTextFormat.enuTextFormatLeftBottom)
 
                     End If
                 End If

@@ -31,15 +31,15 @@ Public Class CPairTraderRatio
             End If
 
             'Get the ratio values
-            Dim afRationValues() As Single = oDP.ArrPairRatio
-            If afRationValues Is Nothing OrElse afRationValues.Length = 0 Then
+            Dim afRatioValues() As Single = oDP.ArrPairRatio
+            If afRatioValues Is Nothing OrElse afRatioValues.Length = 0 Then
                 GetEntryFilterData = False
                 Exit Function
             End If
 
             ' The same array instance is returned for both outputs.
-            afLongIndicator = afRationValues
-            afShortIndicator = afRationValues
+            afLongIndicator = afRatioValues
+            afShortIndicator = afRatioValues
             bSeperateArrays = False
             Return True
         Catch e As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeStackTrace)

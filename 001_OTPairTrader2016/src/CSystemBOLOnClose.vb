@@ -23,9 +23,7 @@ Public Class CSystemBOLOnClose
         Try
 
             ' Math.Round uses banker's rounding, so 2.5 becomes 2 and 3.5 becomes 4.
-            Dim nLength As Integer = Math.Round(ParameterValue(0))
-
-            Return nLength
+            Return Math.Round(ParameterValue(0))
 
         Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sErr)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sErr, False)
