@@ -22,7 +22,7 @@ Public Class CCOT
     End Function
 
     ' Gives each listed symbol its report table when it has none yet.
-    Public Sub ModifymCOTDB()
+    Public Sub AddMissingReportTables()
         For Each oRow As DataRow In gdtSymbolsDataTable.Rows
             Dim sSymbol As String = CStr(oRow(0))
             If InStr(sSymbol, "]") = 0 AndAlso Not gcnnADO.TableExists(sSymbol) Then gcnnADO.ExecuteNonQuery("CREATE TABLE [" & sSymbol & "] (" & REPORT_FIELDS & ")")
@@ -33,7 +33,7 @@ Public Class CCOT
     ' symbol's table lacks.
     Public Sub Update()
         Dim sFolder As String = IO.Path.Combine(IO.Path.GetDirectoryName(msPath), "COT")
-        ModifymCOTDB()
+        AddMissingReportTables()
         For Each oRow As DataRow In gdtSymbolsDataTable.Rows
             Dim sSymbol As String = CStr(oRow(0))
             Dim sFile As String = IO.Path.Combine(sFolder, sSymbol & ".csv")

@@ -28,18 +28,18 @@ Public Class frmMain
             ' LogError below write to Logs\COT.log.
             OTUtility2016.modUtility.InitError(AppPath, "Logs\COT.log")
             goUtility.SetDBEngine(goDBEngine)
-            ' This is set just above, so the If block always runs. frmMain_Closed disposes moCot
+            ' This is set just above, so the If block always runs. frmMain_Closed disposes goCOT
             ' and goMouse only under the same flag.
             gbStandALone = True
             LogHeader(strSource)
             'Initialize stuff
             If gbStandALone Then
-                If moCot.Initialize(AppPath + "\Database\cot32.otd") Then
+                If goCOT.Initialize(AppPath + "\Database\cot32.otd") Then
                     ' The symbols must be bound first, because LoadCOTGrid reads the current row
                     ' of dbgSymbols.
                     LoadSymbolsGrid()
                     LoadCOTGrid()
-                    Call moCot.ModifymCOTDB()
+                    Call goCOT.AddMissingReportTables()
                 Else
                     MsgBox("Unable to initialize cot database, File is either missing or is Readonly. ", MsgBoxStyle.Critical, "COT")
                 End If
@@ -196,7 +196,7 @@ Public Class frmMain
         strStack = String.Empty
         Try
             If gbStandALone Then
-                Call moCot.Dispose()
+                Call goCOT.Dispose()
                 Call goMouse.dispose()
                 goMouse = Nothing
             End If
@@ -227,7 +227,7 @@ Public Class frmMain
         strSource = "mnuAutoUpd_Click"
         strStack = String.Empty
         Try
-            Call moCot.Update()
+            Call goCOT.Update()
         Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), strStack)
             LogError(ex, Err().Number, Err().Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & strStack, True)
         End Try
@@ -262,7 +262,7 @@ Public Class frmMain
             ' The match is case-insensitive and can be anywhere in the full path, so a folder name
             ' containing "cot" also passes.
             If InStr(dlgGetFile.FileName, "COT", CompareMethod.Text) Then
-                If moCot.Initialize(dlgGetFile.FileName) Then
+                If goCOT.Initialize(dlgGetFile.FileName) Then
                     ' Only the symbol list is rebound here. The history grid keeps its old rows
                     ' until the selection changes.
                     LoadSymbolsGrid()

@@ -1,9 +1,9 @@
 Option Explicit On
 
-' The COT program's start and globals: the database (moCot), its connection and symbol list.
+' The COT program's start and globals: the database (goCOT), its connection and symbol list.
 Public Module modMain
 
-    Public moCot As New CCOT
+    Public goCOT As New CCOT
     Public gcnnADO As CADOConnection
     Public gdtSymbolsDataTable As DataTable
     Public goUtility As New CUtility
