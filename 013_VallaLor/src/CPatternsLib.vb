@@ -9,50 +9,50 @@ Option Explicit On
 Public Class CPatternsLib
 
     Public Sub InitError(ByVal sPath As String, sLogFileName As String)
-        Dim myLastDllError As String
-        myLastDllError = String.Empty
+        Dim sNativeInfo As String
+        sNativeInfo = String.Empty
 
         Try
             Call DrasaDex.modOTError.InitError(sPath, sLogFileName)
-        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), myLastDllError)
-            Call DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & myLastDllError, False)
+        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
+            Call DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
     End Sub
 
     Public Function ErrorOccurred() As Boolean
-        Dim myLastDllError As String
-        myLastDllError = String.Empty
+        Dim sNativeInfo As String
+        sNativeInfo = String.Empty
 
         Try
             ' If the call throws and is logged, the function returns its default False.
             ErrorOccurred = DrasaDex.modOTError.ErrorOccurred()
-        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), myLastDllError)
-            Call DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & myLastDllError, False)
+        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
+            Call DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
     End Function
 
     Public Sub ResetError()
-        Dim myLastDllError As String
-        myLastDllError = String.Empty
+        Dim sNativeInfo As String
+        sNativeInfo = String.Empty
 
         Try
             Call DrasaDex.modOTError.ResetError()
-        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), myLastDllError)
-            Call DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & myLastDllError, False)
+        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
+            Call DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
     End Sub
 
 
     Public Sub TestErrorHandling(ByVal bErrorHasBeenSolved As Boolean)
         Const ThisMethod As String = "CPatternsLib.TestErrorHandling"
-        Dim myLastDllError As String
-        myLastDllError = String.Empty
+        Dim sNativeInfo As String
+        sNativeInfo = String.Empty
 
         Try
             ' IIf returns Object, so CInt is needed. It raises -1 when solved and -2 otherwise.
             Call Err.Raise(CInt(IIf(bErrorHasBeenSolved, -1, -2)), ThisMethod, "Testing error handling")
-        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), myLastDllError)
-            Call DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & myLastDllError, False)
+        Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
+            Call DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
     End Sub
 
