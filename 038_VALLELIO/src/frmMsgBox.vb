@@ -39,8 +39,8 @@ Friend Class frmMsgBox
 
             sz = g.MeasureString(sCaption, Font)
 
-            Dim nCharHeight As Single = g.MeasureString("A", Font).Height
-            Dim nBarHeight As Single = System.Windows.Forms.SystemInformation.CaptionHeight
+            Dim fCharHeight As Single = g.MeasureString("A", Font).Height
+            Dim fBarHeight As Single = System.Windows.Forms.SystemInformation.CaptionHeight
 
             ' Starting at two leaves spare height even for a one-line message.
             Dim nNumLines As Integer = 2
@@ -65,7 +65,7 @@ Friend Class frmMsgBox
             End If
 
             lblMessage.Text = sCaption
-            lblMessage.Height = nNumLines * nCharHeight
+            lblMessage.Height = nNumLines * fCharHeight
 
             ' The label only ever narrows, and never below two button widths (2 × 97 = 194 as
             ' designed).
@@ -81,7 +81,7 @@ Friend Class frmMsgBox
             cmdOK.Left = (ClientRectangle.Width - cmdOK.Width) / 2
             cmdOK.Top = lblMessage.Top + lblMessage.Height + cmdOK.Height
             ' Adds 20 percent spare; a 23 bar, top 150 and height 25 give 198 × 1.2 = 237.6.
-            Height = (nBarHeight + cmdOK.Top + cmdOK.Height) * 1.2
+            Height = (fBarHeight + cmdOK.Top + cmdOK.Height) * 1.2
 
             ' Room for a three-digit count in the bottom right corner.
             sz = g.MeasureString("000", Font)
