@@ -108,7 +108,7 @@ namespace OTSeasonalityModuleTwo2016
             
             // Periodicity and period count come in as floats and are rounded before the cast, so
             // 2.6 selects 3, not 2.
-            PlotIndicatorRet = MelveNo.CSeasonalityModule.indMonthlySeasonality2(oDP, MelveNo.CSeasonalityModule.enuSeasonalityStats.enuObservations, oDP.get_Date(0), oDP.get_Date((int)(oDP.NumRec - 1)), 
+            PlotIndicatorRet = MelveNo.CSeasonalityModule.indMonthlySeasonality2(oDP, MelveNo.CSeasonalityModule.enuSeasonalityStats.enuObservations, oDP.get_Date(0), oDP.get_Date(oDP.NumRec - 1), 
             mafParamValue[2] != 0f, masParamValueString[3], (DrasaDex.enuSeasonalityPeriodicity)System.Math.Round((double)mafParamValue[0]), (int)System.Math.Round((double)mafParamValue[1]), ref afSeasonality);
             
             if (PlotIndicatorRet) {
@@ -158,7 +158,7 @@ namespace OTSeasonalityModuleTwo2016
             if (bPlot) {
                 // The same array is passed for all three series arguments, and the scale is set
                 // from its range alone.
-                oPlot.PlotFullIndicator(0, (int)(oDP.NumRec - 1), afSeasonality, manLineColor[0], manLineStyle[0], manLineWidth[0], afSeasonality, afSeasonality);
+                oPlot.PlotFullIndicator(0, oDP.NumRec - 1, afSeasonality, manLineColor[0], manLineStyle[0], manLineWidth[0], afSeasonality, afSeasonality);
                 oPlot.PlotFullScaleAuto(afSeasonality, afSeasonality);
             }
             return PlotIndicatorRet;
