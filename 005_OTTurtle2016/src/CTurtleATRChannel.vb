@@ -33,7 +33,7 @@ Public Class CTurtleATRChannel
         Try
             ' Parameters 1 and 2 are passed as Single multiples, without the CInt rounding used
             ' for the periods.
-            RunSignals(0, CInt(oDP.NumRec - 1), oDP, oSignals, oIndicators, oPlot, True, MyBase.manLineColor,
+            RunSignals(0, oDP.NumRec - 1, oDP, oSignals, oIndicators, oPlot, True, MyBase.manLineColor,
                        MyBase.manLineStyle, MyBase.manLineWidth, CInt(MyBase.ParameterValue(0)), MyBase.ParameterValue(1),
                        MyBase.ParameterValue(2), CInt(MyBase.ParameterValue(3)))
 

@@ -29,7 +29,7 @@ Public Class CTurtleBollingerBreak
         Dim sErr As String = String.Empty
         Try
 
-            RunSignals(0, CInt(oDP.NumRec - 1), oDP, oSignals, oIndicators, oPlot, True, MyBase.manLineColor,
+            RunSignals(0, oDP.NumRec - 1, oDP, oSignals, oIndicators, oPlot, True, MyBase.manLineColor,
                        MyBase.manLineStyle, MyBase.manLineWidth, CInt(MyBase.ParameterValue(0)),
                        MyBase.ParameterValue(1))
 

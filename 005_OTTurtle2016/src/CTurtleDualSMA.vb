@@ -28,7 +28,7 @@ Public Class CTurtleDualSMA
         Dim sErr As String = String.Empty
         Try
             ' The plot always covers the whole series, from record 0 to NumRec - 1.
-            RunSignals(0, CInt(oDP.NumRec - 1), oDP, oSignals, oIndicators, oPlot, True, MyBase.manLineColor,
+            RunSignals(0, oDP.NumRec - 1, oDP, oSignals, oIndicators, oPlot, True, MyBase.manLineColor,
                        MyBase.manLineStyle, MyBase.manLineWidth, CInt(MyBase.ParameterValue(0)),
                        CInt(MyBase.ParameterValue(1)))
 
