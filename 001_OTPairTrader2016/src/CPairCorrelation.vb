@@ -20,7 +20,7 @@ Public NotInheritable Class CPairCorrelation
     ''' rejected. The early exit returns the default False along with the message.
     ''' </summary>
     Public Overrides Function ValidParameters(ByRef sErrorDescription As String) As Boolean
-        Const sPROC_NAME As String = "ValidationCheck"
+        Const sPROC_NAME As String = "ValidParameters"
         Dim sNativeStackTrace As String = String.Empty
 
         Try

@@ -82,7 +82,7 @@ Public Class frmMain
     Private Sub dbgSymbols_RowColChange(ByVal sender As Object, ByVal e As C1.Win.C1TrueDBGrid.RowColChangeEventArgs) Handles dbgSymbols.RowColChange
         Dim strSource, strStack As String
 
-        strSource = "dbgCOT_RowColChange"
+        strSource = "dbgSymbols_RowColChange"
         strStack = String.Empty
         Try
             ' A column change within the same row also fires this event and requeries the table.
