@@ -135,7 +135,7 @@ Public Class CTurtleStop
         Dim afShortStops() As Single
         Dim bReverse As Boolean
         Dim bGotTrade As Boolean
-        Dim fExitPrice As Single
+        Dim fEntryPrice As Single
         Dim nLastStart As Integer
         Dim nLastEnd As Integer
         Dim nEntryBar As Integer
@@ -158,7 +158,7 @@ Public Class CTurtleStop
             End If
 
             'Get the first Trade before we begin
-            bGotTrade = oSignals.GetNextTrade(0, nEntryBar, nLastEnd, nExitBar, nLastStart, fExitPrice, bReverse)
+            bGotTrade = oSignals.GetNextTrade(0, nEntryBar, nLastEnd, nExitBar, nLastStart, fEntryPrice, bReverse)
             If nEntryBar <= 0 Then
                 Exit Sub
             End If
@@ -188,7 +188,7 @@ Public Class CTurtleStop
                 End If
 
                 'Get the next trade
-                bGotTrade = oSignals.GetNextTrade(nLastEnd, nEntryBar, nLastEnd, nExitBar, nLastStart, fExitPrice, bReverse)
+                bGotTrade = oSignals.GetNextTrade(nLastEnd, nEntryBar, nLastEnd, nExitBar, nLastStart, fEntryPrice, bReverse)
             End While
             Exit Sub
         Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sErr)
