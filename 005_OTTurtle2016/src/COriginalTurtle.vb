@@ -67,10 +67,10 @@ Public Class COriginalTurtle
             Exit Sub
         End If
 
-        ' Starting at nPeriods + 1 keeps lRec - 2 at nPeriods - 1 or above. A signal fires only on
+        ' Starting at nStartRec + nPeriods + 1 keeps lRec - 2 at nStartRec + nPeriods - 1 or above. A signal fires only on
         ' the crossing bar: the close must beat the prior channel today but not yesterday, so a
         ' run of closes above the channel signals once.
-        For lRec = nPeriods + 1 To nEndRec
+        For lRec = nStartRec + nPeriods + 1 To nEndRec
             'Rule 1: Enter long when N1 (number of days for breakout) days high is reached. Long signal if price closes above then day before closed below.
             If oDP.ArrClose(lRec) > afHigh(lRec - 1) And oDP.ArrClose(lRec - 1) <= afHigh(lRec - 2) Then
                 oSignals.AddSignal(enuSignals.enuSignalsLong, lRec)
