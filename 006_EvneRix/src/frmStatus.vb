@@ -101,13 +101,19 @@ Partial Public Class frmStatus
     End Sub
 
     ''' <summary>
-    ''' When message 22 arrives, mbClosing is set before Close, so the Closing handler disposes the
-    ''' tray icon instead of cancelling. The message still goes on to the base handler afterwards.
+    ''' Message 17 is answered yes here without raising Closing, so the session may end and nothing
+    ''' is released yet. Message 22 sets mbClosing and closes only when the session is ending. That
+    ''' message still goes on to the base handler afterwards.
     ''' </summary>
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
-        If m.Msg = 22 Then
-            mbClosing = True
-            Me.Close()
+        If m.Msg = 17 Then
+            m.Result = New IntPtr(1)
+            Return
+        ElseIf m.Msg = 22 Then
+            If m.WParam <> IntPtr.Zero Then
+                mbClosing = True
+                Me.Close()
+            End If
         End If
 
         MyBase.WndProc(m)
@@ -185,7 +191,7 @@ Partial Public Class frmStatus
     End Sub
 
     ''' <summary>
-    ''' This toggles on WindowState rather than visibility. A Minimized form is restored and shown,
+    ''' This toggles on WindowState and visibility. A Minimized or hidden form is restored and shown,
     ''' and any other state is minimized.
     ''' </summary>
     Private Sub mnuShow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuShow.Click
@@ -196,7 +202,7 @@ Partial Public Class frmStatus
 
         Try
 
-            If WindowState = FormWindowState.Minimized Then
+            If WindowState = FormWindowState.Minimized OrElse Not Me.Visible Then
                 WindowState = FormWindowState.Normal
                 Me.Activate()
                 CenterToScreen()
