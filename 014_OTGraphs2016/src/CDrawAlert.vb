@@ -196,7 +196,7 @@ Public Class CDrawAlert
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                Selected = (mnSelect <> enuSelect.enuSelectNone)
+                Selected = mbSelected
             Catch ex As Exception When FilterNativeException(GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
@@ -550,6 +550,7 @@ Public Class CDrawAlert
             CType(nWndForm, Form).ShowDialog()
 
             DoSettings = nWndForm.SettingsChanged
+            nWndForm.Dispose()
         Catch ex As Exception When FilterNativeException(GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
         End Try
@@ -580,7 +581,7 @@ Public Class CDrawAlert
             With CType(moSettings, CDrawSettingsAlert)
 
                 '' Conventional check for performance if whole picture is not visible
-                If (.dX1 < dMinX) Or (.dX1 > dMaxX) Or (.dX2 < dMinX) Or (.dX2 > dMaxX) Then
+                If ((.dX1 < dMinX) And (.dX2 < dMinX)) Or ((.dX1 > dMaxX) And (.dX2 > dMaxX)) Then
                     IsOutdated = True
                     Exit Function
                 End If
