@@ -510,14 +510,14 @@ Public Class CDrawArrow
     End Property
 
     ''' <summary>
-    ''' Get reads mnSelect, which MouseUp resets to none. Set stores mbSelected, which Draw and
+    ''' Get reads mbSelected. Set stores mbSelected, which Draw and
     ''' IsEmpty use, and redraws the markers only on a real change.
     ''' </summary>
     Public Overrides Property Selected() As Boolean
         Get
             Dim sProc As String = String.Empty
             Try
-                Selected = (mnSelect <> enuSelect.enuSelectNone)
+                Selected = mbSelected
             Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProc)
                 ' Error trapping. This module uses standard VBA 
                 ' error trapping in VBA events, and OTError for
@@ -661,11 +661,12 @@ Public Class CDrawArrow
     Public Overrides Function DoSettings(ByVal oParent As Object) As Boolean
         Dim sProc As String = String.Empty
         Try
-            Dim dlgTrendLine As New frmTrendLineSet
-            dlgTrendLine.Initialize(Me, moPCD)
-            dlgTrendLine.Text = TL("Arrow Settings")
-            dlgTrendLine.ShowDialog()
-            DoSettings = dlgTrendLine.SettingsChanged()
+            Using dlgTrendLine As New frmTrendLineSet
+                dlgTrendLine.Initialize(Me, moPCD)
+                dlgTrendLine.Text = TL("Arrow Settings")
+                dlgTrendLine.ShowDialog()
+                DoSettings = dlgTrendLine.SettingsChanged()
+            End Using
 
         Catch ex As Exception When modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sProc)
             ' Error trapping. This module uses standard VBA 
