@@ -90,7 +90,11 @@ Imports DrasaDex
 			' draw cycle lines
 			CalculateCycleLines()
 			' Both points fall on the same record; a step of zero would never end the loops below.
-			If mfDistance = 0 Then Exit Sub
+			If mfDistance = 0 Then
+				moPCD.DrawScale = 0
+				moPCD.DrawMode = nDrawModeOrig
+				Exit Sub
+			End If
 			fY = moPCD.YDevToUser(10, mlScale)
 			nRecEnd = CInt(mfDistance)
 			' Lines go rightward from point 2's record every mfDistance records, e.g. records 10
@@ -114,9 +118,9 @@ Imports DrasaDex
 			' draw cycle lines
 			fX = mfX1
 			nStepWidth = CInt(-mfDistance)
-			' Negative step walks left from point 1's record down to record 0, e.g. records 10 and
-			' 15 give 10, 5, 0.
-			For nRec = CInt(mfRec1) To 0 Step nStepWidth
+			' Negative step walks left from one cycle before point 2's record down to record 0,
+			' e.g. records 10 and 15 give 10, 5, 0.
+			For nRec = CInt(mfRec2 - mfDistance) To 0 Step nStepWidth
 				fX = ConvertDateToTBO(moDP.Date(nRec), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
 				moPCD.Line(0, fX, 0, fX, fY, moSettings.lColor)
 			Next
@@ -399,7 +403,7 @@ Imports DrasaDex
 		Get
 			Dim sSource As String = String.Empty
 			Try
-				Selected = (mnSelect <> enuSelect.enuSelectNone)
+				Selected = mbSelected
 			Catch xException As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
 				LogError(xException, Err.Number, Err.Description, xException.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sSource, False)
 			End Try
@@ -598,7 +602,7 @@ Imports DrasaDex
 				DoSelection = enuSelect.enuSelectPoint2
 			Else
 				' right cycle lines
-				fYDevTop = moPCD.YDevToUser(0, mlScale)
+				fYDevTop = moPCD.YUserToDev(0, mlScale)
 				nRecEnd = CInt(mfDistance)
 				For nRec = CInt(mfRec2) To moDP.NumRec - 1 Step nRecEnd
 					fX2 = ConvertDateToTBO(moDP.Date(nRec), moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
