@@ -191,14 +191,14 @@ Imports OTUtility2016
     End Property
 
     ''' <summary>
-    ''' The getter reports whether a part is picked for dragging (mnSelect). The setter stores
+    ''' The getter reads mbSelected. The setter stores
     ''' mbSelected, which Draw and IsEmpty read, and redraws the marks only when that flag changes.
     ''' </summary>
     Public Overrides Property Selected() As Boolean
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                Selected = mnSelect <> enuSelect.enuSelectNone
+                Selected = mbSelected
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
@@ -760,6 +760,7 @@ Imports OTUtility2016
         Dim fPriceWidth As Single
         Dim oEx As Exception
         Dim nDebugLabelCtr As Short
+        Dim lLine As Integer
         Try
 
             DoSelection = enuSelect.enuSelectNone
@@ -804,7 +805,8 @@ Imports OTUtility2016
                     ' The step takes whichever sign walks from fY2 toward fY1, so this works
                     ' whichever point is higher on screen. nLabel must stay in step with Draw's
                     ' level numbering.
-                    For fYNew = fY2 To fY1 Step -fDeltaY
+                    For lLine = 0 To moSettings.nDivideBy
+                        If lLine = moSettings.nDivideBy Then fYNew = fY1 Else fYNew = fY2 - lLine * fDeltaY
                         If IsValidLine(fY2, fY1, nLabel) Then
                             nDebugLabelCtr = 8
                             dDeltaY = dDeltaX * (fYNew - fY2) / dDeltaAll
@@ -836,7 +838,7 @@ Imports OTUtility2016
                             End If
                         End If
                         nLabel = nLabel - 1
-                    Next fYNew
+                    Next lLine
                 End If
             End If
         Catch oEx
