@@ -605,9 +605,8 @@ Public Class CDrawEllipse
             Dim sFn As String = String.Empty
 
             Try
-                ' The getter reads mnSelect, which MouseUp resets to none; the setter writes
-                ' mbSelected.
-                Selected = (mnSelect <> OTGraphs2016.CDrawEllipse.enuSelect.enuSelectNone)
+                ' The getter reads mbSelected, which the setter writes.
+                Selected = mbSelected
 
             Catch ex As Exception When FilterNativeException(GetExceptionPointers, sFn)
                 LogError(ex, Err.Number, Err.Description, _
@@ -778,6 +777,7 @@ Public Class CDrawEllipse
 
             ' Return if it has been chosen to save current settings as defaults for all ellipse/arcs
             DoSettings = frmTLS.SettingsChanged
+            frmTLS.Dispose()
 
         Catch ex As Exception When FilterNativeException(GetExceptionPointers, sFn)
             LogError(ex, Err.Number, Err.Description, _
