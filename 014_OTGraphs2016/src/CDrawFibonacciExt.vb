@@ -475,9 +475,7 @@ Imports DrasaDex
             Dim sProcName As String = String.Empty
 
             Try
-                ' The getter reports whether a part is being dragged, not the stored mbSelected
-                ' flag.
-                Selected = (mnSelect <> enuSelect.enuSelectNone)
+                Selected = mbSelected
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sProcName)
                 Call LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + sProcName)
@@ -639,6 +637,7 @@ Imports DrasaDex
                 .ShowDialog()
 
                 bRet = .SettingsChanged
+                .Dispose()
 
             End With
 
@@ -746,20 +745,8 @@ Imports DrasaDex
 
                         End If
                     Else
-                        ' On a crossing, the dates and prices of points 1 and 2 are replaced by
-                        ' the two clip points, and the study counts as current.
-                        With oSettings
-                            If .bShowAcrossTimeframes Then
-                                .dX1 = oDP.ConvertTBOToDate(oIn1.dX, oDP.Periodicity, oDP.Compression)
-                                .dX2 = oDP.ConvertTBOToDate(oIn2.dX, oDP.Periodicity, oDP.Compression)
-                            Else
-                                .dX1 = oDP.ConvertTBOToDate(oIn1.dX, .nPeriod, .nCompression)
-                                .dX2 = oDP.ConvertTBOToDate(oIn2.dX, .nPeriod, .nCompression)
-                            End If
-                            .fY1 = oIn1.dY
-                            .fY2 = oIn2.dY
-                        End With
-
+                        ' On a crossing the study counts as current; its saved points stay as
+                        ' they are.
                         bRet = False
                     End If
                 End If
