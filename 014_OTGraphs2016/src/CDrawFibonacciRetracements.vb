@@ -520,9 +520,9 @@ Public Class CDrawFibonacciRetracements
             Dim sNativeInfo As String = String.Empty
 
             Try
-                ' Reads the drag target rather than mbSelected. It is not None only between a left
-                ' MouseDown on the object and the following MouseUp.
-                Selected = (mnSelect <> enuSelect.enuSelectNone)
+                ' Reads mbSelected, the same flag the setter writes and Draw uses for the
+                ' selection boxes.
+                Selected = mbSelected
 
             Catch ex As Exception When modOTError.FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
