@@ -619,9 +619,7 @@ Public Class CDrawGannFan
         Get
             Dim sExInfo As String = String.Empty
             Try
-                ' True only between a press that hit the fan and the following MouseUp,
-                ' independent of mbSelected.
-                Selected = (mnSelect <> enuSelect.enuSelectNone)
+                Selected = mbSelected
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sExInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sExInfo, False)
@@ -788,6 +786,7 @@ Public Class CDrawGannFan
             frm.Text = TL("Gann Fan Study Settings")
             frm.ShowDialog()
             DoSettings = frm.SettingsChanged
+            frm.Dispose()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sExInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sExInfo, False)
