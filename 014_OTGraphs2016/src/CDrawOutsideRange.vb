@@ -287,6 +287,7 @@ Public Class CDrawOutsideRange
                     mfY2 = moSettings.fY2
                     mfYR1 = moSettings.fYR1
                     mfYR2 = moSettings.fYR2
+                    mbInit = True
                 Else
                     mbRealLine = False
                 End If
@@ -394,26 +395,26 @@ Public Class CDrawOutsideRange
                 Case enuSelect.enuSelectPointTopLeft
                     ' The top-left corner carries YR1 by the same delta. The move is refused if
                     ' YR1 would come within fMinHeight of YR2.
-                    If mfYR1 + (fYs - mfY) < mfYR2 + fMinHeight Then Exit Function
+                    If mfYR1 + (fYs - mfY) < mfYR2 + fMinHeight Then Draw(mfOri_X, mfOri_Y, mfWidth, mfHeight, 0, 0) : Exit Function
                     mfX1 = fXs
                     mfY1 = fYs
                     mfYR1 = mfYR1 + (fYs - mfY)
                 Case enuSelect.enuSelectPointBottomRight
                     ' The bottom-right corner carries YR2 by the same delta. The move is refused
                     ' if YR2 would come within fMinHeight of YR1.
-                    If mfYR2 + (fYs - mfY) >= mfYR1 - fMinHeight Then Exit Function
+                    If mfYR2 + (fYs - mfY) >= mfYR1 - fMinHeight Then Draw(mfOri_X, mfOri_Y, mfWidth, mfHeight, 0, 0) : Exit Function
                     mfX2 = fXs
                     mfY2 = fYs
                     mfYR2 = mfYR2 + (fYs - mfY)
                 Case enuSelect.enuSelectPointRange1
                     ' Range handle 1 must stay at least fMinHeight under Y1 and over YR2.
-                    If fYs > mfY1 - fMinHeight Then Exit Function
-                    If fYs < mfYR2 + fMinHeight Then Exit Function
+                    If fYs > mfY1 - fMinHeight Then Draw(mfOri_X, mfOri_Y, mfWidth, mfHeight, 0, 0) : Exit Function
+                    If fYs < mfYR2 + fMinHeight Then Draw(mfOri_X, mfOri_Y, mfWidth, mfHeight, 0, 0) : Exit Function
                     mfYR1 = fYs
                 Case enuSelect.enuSelectPointRange2
                     ' Range handle 2 must stay at least fMinHeight over Y2 and under YR1.
-                    If fYs < mfY2 + fMinHeight Then Exit Function
-                    If fYs > mfYR1 - fMinHeight Then Exit Function
+                    If fYs < mfY2 + fMinHeight Then Draw(mfOri_X, mfOri_Y, mfWidth, mfHeight, 0, 0) : Exit Function
+                    If fYs > mfYR1 - fMinHeight Then Draw(mfOri_X, mfOri_Y, mfWidth, mfHeight, 0, 0) : Exit Function
                     mfYR2 = fYs
                 ' A whole-box move shifts all six coordinates by the same delta, so the gaps
                 ' between the lines do not change.
@@ -589,6 +590,7 @@ Public Class CDrawOutsideRange
                 mfY2 = moSettings.fY2
                 mfYR1 = moSettings.fYR1
                 mfYR2 = moSettings.fYR2
+                mbInit = True
             End If
         Catch ex As Exception When modOTError.FilterNativeException(GetExceptionPointers(), sStackTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace)
@@ -621,7 +623,6 @@ Public Class CDrawOutsideRange
 
     Public Overrides Function IsOutdated(ByVal oDP As COTDPBase, ByVal dMinX As Date, ByVal dMaxX As Date, ByVal fX1 As Single, ByVal fY1 As Single, ByVal fX2 As Single, ByVal fY2 As Single) As Boolean
         Dim sStackTrace As String = String.Empty
-        Dim ptA As TypePoint
         Dim ptB As TypePoint
         Dim ptC As TypePoint
         Try
@@ -680,7 +681,7 @@ Public Class CDrawOutsideRange
                 End If
             End With
 
-            If Not OTUtility2016.modGraphUtils.IntersectLineRect(pt2, ptA, ptRectMin, ptRectMax, ptB, ptC) Then
+            If Not OTUtility2016.modGraphUtils.IntersectLineRect(pt1, pt2, ptRectMin, ptRectMax, ptB, ptC) Then
                 ' When there is no crossing, the tool is kept if it was drawn in a timeframe other
                 ' than the chart's, and is outdated otherwise.
                 If moSettings.nPeriod <> oDP.Periodicity OrElse moSettings.nCompression <> oDP.Compression Then
@@ -738,6 +739,7 @@ Public Class CDrawOutsideRange
                 .Text = TL("Outside Range Settings")
                 .ShowDialog()
                 DoSettings = .SettingsChanged
+                .Dispose()
             End With
         Catch ex As Exception When modOTError.FilterNativeException(GetExceptionPointers(), sStackTrace)
             modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace)

@@ -63,4 +63,26 @@ Public Class DrawToolTests
         Assert.Equal(&HFF00, CInt(oLoaded.GetProperties(enuTrendlineProp.enuLinePropColor)))
     End Sub
 
+    ' A drawing kept with the chart comes back as the chart loads it: a new tool, initialized, then given its settings.
+    Private Shared Sub Load(oSaved As IOTGraph, oNew As IOTGraph, oCanvas As CCanvas, oDP As COTDPBase)
+        oNew.GraphScale = 1
+        oNew.Initialize(oCanvas, Nothing, oDP)
+        oNew.SetSettings(oSaved.GetSettings())
+        oNew.Draw(0, 0, 400, 200, 0, 39)
+    End Sub
+
+    <Fact>
+    Public Sub OutsideRange_MovedRangeLineSavedAndLoaded()
+        Dim oDP As COTDPBase = MakeDP()
+        ' box from bar 5 / price 70 to bar 25 / price 50; range lines at first 0.45 of its height in: 61 and 59
+        Dim oSaved As IOTGraph = Place(New CDrawOutsideRange, New CCanvas, oDP, 50, 60, 250, 100)
+        ' the upper range handle (right end, price 61) dragged to price 64
+        Assert.True(oSaved.MouseDown(L, 0, 250, 78, 0, 0, 400, 200))
+        oSaved.MouseMove(L, 0, 250, 72, 0, 0, 400, 200)
+        oSaved.MouseUp(L, 0, 250, 72, 0, 0, 400, 200)
+        Dim oCanvas As New CCanvas
+        Load(oSaved, New CDrawOutsideRange, oCanvas, oDP)
+        Assert.Contains(oCanvas.Solid(), Function(l) l.fX1 = 5 AndAlso l.fX2 = 25 AndAlso l.fY1 = 64 AndAlso l.fY2 = 64)
+    End Sub
+
 End Class
