@@ -36,6 +36,7 @@ Public Class CDrawParallelLines
     Private mfX2Orig As Single
     Private mfY1Orig As Single
     Private mfY2Orig As Single
+    Private mfDistanceOrig As Single
     ''' <summary>
     ''' Last mouse position in user units during a drag.
     ''' </summary>
@@ -182,6 +183,7 @@ Public Class CDrawParallelLines
                     End If
                     moSettings.fY1 = mfY1
                     moSettings.fY2 = mfY2
+                    moSettings.fDistance = mfDistance
                 End If
 
                 ' CByte(True) stores 255 and CByte(False) stores 0; SetSettings reads the value
@@ -305,6 +307,7 @@ Public Class CDrawParallelLines
                 mfX2Orig = mfX2
                 mfY1Orig = mfY1
                 mfY2Orig = mfY2
+                mfDistanceOrig = mfDistance
 
                 mnSelect = nSelect
                 ' A drag only starts on a left-button press that hits a part of the drawing.
@@ -399,9 +402,9 @@ Public Class CDrawParallelLines
 
             mnSelect = enuSelect.enuSelectNone
 
-            ' Only the four end coordinates are compared, so a change in distance alone does not
-            ' raise GraphChange.
-            If mfX1Orig <> mfX1 Or mfX2Orig <> mfX2 Or mfY1Orig <> mfY1 Or mfY2Orig <> mfY2 Then
+            ' The four end coordinates and the distance are compared, so any of them changing
+            ' raises GraphChange.
+            If mfX1Orig <> mfX1 Or mfX2Orig <> mfX2 Or mfY1Orig <> mfY1 Or mfY2Orig <> mfY2 Or mfDistanceOrig <> mfDistance Then
                 moPCD.GraphChange(Me)
             End If
 
@@ -521,6 +524,7 @@ Public Class CDrawParallelLines
                     mfX2 = ConvertDateToTBO(moSettings.dX2, moDP, moSettings.bShowAcrossTimeframes, CInt(moSettings.nPeriod), moSettings.nCompression)
                     mfY1 = moSettings.fY1
                     mfY2 = moSettings.fY2
+                    mfDistance = moSettings.fDistance
                 End If
             End If
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
@@ -578,6 +582,7 @@ Public Class CDrawParallelLines
 
             frmT.ShowDialog()
             DoSettings = frmT.SettingsChanged
+            frmT.Dispose()
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeExceptionInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeExceptionInfo, False)
         End Try

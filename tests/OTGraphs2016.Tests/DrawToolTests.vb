@@ -85,4 +85,18 @@ Public Class DrawToolTests
         Assert.Contains(oCanvas.Solid(), Function(l) l.fX1 = 5 AndAlso l.fX2 = 25 AndAlso l.fY1 = 64 AndAlso l.fY2 = 64)
     End Sub
 
+    <Fact>
+    Public Sub ParallelLines_DraggedSpacingSavedAndLoaded()
+        Dim oDP As COTDPBase = MakeDP()
+        ' second line at first 25 points (50 pixels) below: bar 5 / price 25 to bar 25 / price 45
+        Dim oSaved As IOTGraph = Place(New CDrawParallelLines, New CCanvas, oDP, 50, 100, 250, 60)
+        ' its middle dragged 10 pixels up leaves it 20 points below
+        Assert.True(oSaved.MouseDown(L, 0, 150, 130, 0, 0, 400, 200))
+        oSaved.MouseMove(L, 0, 150, 120, 0, 0, 400, 200)
+        oSaved.MouseUp(L, 0, 150, 120, 0, 0, 400, 200)
+        Dim oCanvas As New CCanvas
+        Load(oSaved, New CDrawParallelLines, oCanvas, oDP)
+        AssertLine(oCanvas.Solid().Last(), 5, 30, 25, 50)
+    End Sub
+
 End Class
