@@ -484,7 +484,7 @@ Public Class CDrawPitchfork
             Dim sNSErrText As String = String.Empty
 
             Try
-                Selected = (mnSelect <> enuSelect.enuSelectNone)
+                Selected = mbSelected
 
             Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNSErrText)
                 ' Handle all graceful errors here
@@ -556,6 +556,7 @@ Public Class CDrawPitchfork
                     mfY1 = moSettings.fCenterY
                     mfY2 = moSettings.fHighY
                     mfY3 = moSettings.fLowY
+                    mbEditing = True
                 End If
             End If
 
@@ -617,6 +618,7 @@ Public Class CDrawPitchfork
             fset.Text = TL("Andrew's Pitchfork Study Settings")
             fset.ShowDialog()
             DoSettings = fset.SettingsChanged
+            fset.Dispose()
 
         Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNSErrText)
             ' Handle all graceful errors here
