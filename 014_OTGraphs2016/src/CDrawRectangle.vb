@@ -477,7 +477,7 @@ Inherits CGraphBase
       Dim sNativeStack As String = String.Empty
 
       Try
-        Selected = mnSelect <> enuSelect.enuSelectNone
+        Selected = mbSelected
 
         Exit Property
 
@@ -654,6 +654,7 @@ Inherits CGraphBase
 
       ' The return value reports whether the dialog changed any settings.
       DoSettings = oForm.SettingsChanged
+      oForm.Dispose()
 
       Exit Function
 
