@@ -95,7 +95,10 @@ Public Class CDrawRegressionChannel
             moPCD.LineStyle = nLineStyle
             moPCD.LineWidth = CType(moSettings.lLineWidth, Short)
             ' Recomputes the channel from the data on every draw and overwrites mfY1/mfY2, so any
-            ' Y set by dragging or SetProperties is replaced by the fitted value on the next draw.
+            ' Y set by dragging or SetProperties is replaced by the fitted value on the next draw,
+            ' unless both ends map to one record.
+            fY1 = mfY1
+            fY2 = mfY2
             Call CalculateRegressionLines(fY1, fY2, fHighVal, fLowVal)
             mfY1 = fY1
             mfY2 = fY2
@@ -538,9 +541,8 @@ Public Class CDrawRegressionChannel
             Dim sSource As String = ""
 
             Try
-                ' Get reports whether the last hit-test or drag found a part (mnSelect), not the
-                ' flag written by Set.
-                Selected = mnSelect <> enuSelect.enuSelectNone
+                ' Get reports the flag written by Set.
+                Selected = mbSelected
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
                 ' For a native exception, the log info goes in the extra info param
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
@@ -678,6 +680,7 @@ Public Class CDrawRegressionChannel
 
             'always return SettingsChanged, because the settings have been potentially changed
             DoSettings = frm.SettingsChanged
+            frm.Dispose()
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sSource)
             ' For a native exception, the log info goes in the extra info param
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sSource, False)
@@ -829,10 +832,15 @@ Public Class CDrawRegressionChannel
         ' When both ends map to the same record this returns without writing the ByRef outputs, so
         ' the caller keeps whatever it passed in.
         If iX1 = iX2 Then Exit Sub
-        If iX1 >= moDP.NumRec Then iX1 = moDP.NumRec
-        If iX2 >= moDP.NumRec Then iX2 = moDP.NumRec
-        ' Ends given right to left collapse to a single record here, so iTemp becomes 1.
-        If iX1 > iX2 Then iX2 = iX1
+        If iX1 >= moDP.NumRec Then iX1 = moDP.NumRec - 1
+        If iX2 >= moDP.NumRec Then iX2 = moDP.NumRec - 1
+        ' Ends given right to left are put in order here; the outputs are swapped back at the end.
+        Dim bSwapped As Boolean = iX1 > iX2
+        If bSwapped Then
+            iTemp = iX1
+            iX1 = iX2
+            iX2 = iTemp
+        End If
 
         iTemp = iX2 - iX1 + 1
         For lrecIdx = 1 To iTemp
@@ -846,7 +854,7 @@ Public Class CDrawRegressionChannel
         fAxy = IIf(iTemp <> 0, Axy - Sx * Sy / iTemp, 0)
         fAx2 = IIf(iTemp <> 0, Ax2 - Sx * Sx / iTemp, 0)
         Ay = TIIf(fAx2 <> 0, fAxy / fAx2, 0)
-        By = IIf(Ay <> 0, (Sy - Ay * Sx) / iTemp, 0)
+        By = IIf(iTemp <> 0, (Sy - Ay * Sx) / iTemp, 0)
 
         fY1 = 1 * Ay + By
         fY2 = iTemp * Ay + By
@@ -870,6 +878,12 @@ Public Class CDrawRegressionChannel
             If Math.Abs(moDP.High(iTemp) - fCurr) > fMax Then fMax = Math.Abs(moDP.High(iTemp) - fCurr)
             If Math.Abs(fCurr - moDP.Low(iTemp)) > fMax Then fMax = Math.Abs(fCurr - moDP.Low(iTemp))
         Next
+
+        If bSwapped Then
+            fCurr = fY1
+            fY1 = fY2
+            fY2 = fCurr
+        End If
 
         fHighVal = fMax
         fLowVal = fMax

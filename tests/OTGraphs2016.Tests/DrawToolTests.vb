@@ -99,4 +99,16 @@ Public Class DrawToolTests
         AssertLine(oCanvas.Solid().Last(), 5, 30, 25, 50)
     End Sub
 
+    ' A regression channel dragged right to left is fitted over the closes between its ends, 50 + bar; highs and
+    ' lows equal the closes, so its three lines lie on the fitted one.
+    <Fact>
+    Public Sub RegressionChannel_DraggedRightToLeftFitsTheCloses()
+        Dim oCanvas As New CCanvas
+        ' pressed at bar 25 / price 70, released at bar 5 / price 50
+        Place(New CDrawRegressionChannel, oCanvas, MakeDP(), 250, 60, 50, 100)
+        For Each l As CCanvas.TLine In oCanvas.Solid().Skip(oCanvas.Solid().Count - 3)
+            AssertLine(l, 25, 75, 5, 55)
+        Next
+    End Sub
+
 End Class
