@@ -829,16 +829,11 @@ Public Class CDrawRewardRisk
           mfY2 = mfYN
         Case enuSelect.enuSelectPointEnd
 
-          ' Width is measured from the ratio point's X when it lies above point 2 in price,
-          ' otherwise from point 2. Widths of 1 or less are ignored, so the lines keep some
+          ' Width is measured from the rightmost of the ratio point and the two points, as in
+          ' Draw. Widths of 1 or less are ignored, so the lines keep some
           ' length.
-          If mfYR > mfY2 Then
-            nWidth = mfXN - mfXR
-            If nWidth > 1 Then moSettings.fWidth = nWidth
-          Else
-            nWidth = mfXN - mfX2
-            If nWidth > 1 Then moSettings.fWidth = nWidth
-          End If
+          nWidth = mfXN - Math.Max(mfXR, Math.Max(mfX1, mfX2))
+          If nWidth > 1 Then moSettings.fWidth = nWidth
 
         Case enuSelect.enuSelectRatioPoint
           If Not mfY2 - mfY1 = 0 Then
@@ -966,6 +961,7 @@ Public Class CDrawRewardRisk
       frmT.Text = TL("Reward Risk Settings")
       frmT.ShowDialog()
       DoSettings = frmT.SettingsChanged
+      frmT.Dispose()
     Catch ex As Exception
       'Filter exception
 
