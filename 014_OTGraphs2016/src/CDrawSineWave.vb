@@ -62,6 +62,7 @@ Public Class CDrawSineWave
 	''' MouseMove calls do not compound.
 	''' </summary>
 	Private mfFreqOrig As Single
+	Private mfAmpOrig As Single
 
     ''' <summary>
     ''' Last mouse position in user units. A whole-wave drag shifts the ends by the difference from
@@ -199,9 +200,9 @@ Public Class CDrawSineWave
             If IsEmpty Then Return Nothing
 
             If Not moDP Is Nothing Then ' If moDP is Nothing then every property is already Ok !
-                ' Dates are rebuilt from the bar positions only when the chart timeframe differs
-                ' from the line's own. Y values are copied whenever a data provider exists.
-                If moDP.Periodicity <> moSettings.nPeriod Or moDP.Compression <> moSettings.nCompression Then
+                ' Dates are rebuilt from the bar positions only when the chart shows the line's own
+                ' timeframe. Y values are copied whenever a data provider exists.
+                If moDP.Periodicity = moSettings.nPeriod And moDP.Compression = moSettings.nCompression Then
 
                     moSettings.dX1 = ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                     moSettings.dX2 = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
@@ -418,12 +419,13 @@ Public Class CDrawSineWave
 
             'check which mouse button is pressed
             If (nButton And enuMouseButtons.enuLeftButton) <> 0 Then
-                ' Snapshot of the ends and frequency, taken before anything moves.
+                ' Snapshot of the ends, amplitude and frequency, taken before anything moves.
                 mfX1Orig = mfX1
                 mfX2Orig = mfX2
                 mfY1Orig = mfY1
                 mfY2Orig = mfY2
                 mfFreqOrig = moSettings.fFrequency
+                mfAmpOrig = moSettings.fAmplitude
 
                 mnSelect = nSelect
                 ' A drag starts only when something was hit.
@@ -550,7 +552,8 @@ Public Class CDrawSineWave
             mnSelect = enuSelect.enuSelectNone
             'and check if line has been modified compared to the original line
             If mfX1Orig <> mfX1 Or mfX2Orig <> mfX2 Or _
-               mfY1Orig <> mfY1 Or mfY2Orig <> mfY2 Then _
+               mfY1Orig <> mfY1 Or mfY2Orig <> mfY2 Or _
+               mfAmpOrig <> moSettings.fAmplitude Or mfFreqOrig <> moSettings.fFrequency Then _
                moPCD.GraphChange(Me)
             Return True
 
@@ -709,8 +712,8 @@ Public Class CDrawSineWave
             'just test if the mouse is on the selected line
             If moPCD Is Nothing Or moDP Is Nothing Then Exit Function
             Dim nSelect As enuSelect
-            ' Delete passes bBoxes False, which skips every hit test in DoSelection.
-            nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight, False)
+            ' Delete passes bBoxes True, so DoSelection runs its hit tests.
+            nSelect = DoSelection(fX, fY, fOri_X, fOri_Y, fWidth, fHeight, True)
             Delete = Not (nSelect = enuSelect.enuSelectNone)
 
         Catch oExc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
@@ -723,13 +726,14 @@ Public Class CDrawSineWave
         Dim sNativeExceptionInfo As String = String.Empty
         Try
             'show the dialog
-            Dim oDlg As New frmTrendLineSet
+            Using oDlg As New frmTrendLineSet
             ' The trend line settings dialog is reused with its own title. The return value
             ' reports whether the user changed anything.
             oDlg.Initialize(Me, moPCD)
             oDlg.Text = TL("Sine Wave Line Settings")
             oDlg.ShowDialog()
             Return oDlg.SettingsChanged
+            End Using
 
         Catch oExc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
             LogError(oExc, Err().Number, Err().Description, oExc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)

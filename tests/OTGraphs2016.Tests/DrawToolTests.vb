@@ -111,4 +111,12 @@ Public Class DrawToolTests
         Next
     End Sub
 
+    ' A placed sine wave is hit for deleting on its middle, as a trend line is, and missed beside it.
+    <Fact>
+    Public Sub SineWave_HitForDeleteOnItsMiddle()
+        Dim oGraph As IOTGraph = Place(New CDrawSineWave, New CCanvas, MakeDP(), 50, 100, 250, 60)
+        Assert.True(oGraph.Delete(150, 80, 0, 0, 400, 200))
+        Assert.False(oGraph.Delete(350, 80, 0, 0, 400, 200))
+    End Sub
+
 End Class
