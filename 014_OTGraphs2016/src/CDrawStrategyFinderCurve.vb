@@ -192,7 +192,7 @@ Public Class CDrawStrategyFinderCurve
         fY_User = moPicture.YDevToUser(fY, lScale)
 
         If Not moPicture.PointVisible(fX_User, fY_User, lScale) Then
-            Exit Function
+            Return -1
         End If
 
         For lStrategy = 0 To mnNumStrategies - 1
