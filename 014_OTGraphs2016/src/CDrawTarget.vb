@@ -584,7 +584,7 @@ Public Class CDrawTarget
       Get
          Dim sNativeErrInfo As String = String.Empty
          Try
-            Selected = (mnSelect <> enuSelect.enuSelectNone)
+            Selected = mbSelected
          Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeErrInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeErrInfo, False)
          End Try
@@ -763,11 +763,12 @@ Public Class CDrawTarget
       Dim sNativeErrInfo As String = String.Empty
       Try
          ' The trend line settings dialog is reused here, with its title changed for the target.
-         Dim oSet As New frmTrendLineSet
-         Call oSet.Initialize(Me, moPCD)
-         oSet.Text = TL("Target Line Settings")
-         Call oSet.ShowDialog()
-         DoSettings = oSet.SettingsChanged
+         Using oSet As New frmTrendLineSet
+            Call oSet.Initialize(Me, moPCD)
+            oSet.Text = TL("Target Line Settings")
+            Call oSet.ShowDialog()
+            DoSettings = oSet.SettingsChanged
+         End Using
       Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeErrInfo)
          LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeErrInfo, False)
       End Try
