@@ -67,12 +67,11 @@ Public Class CDrawTironeLevels
             mfWidth = fWidth
             mfHeight = fHeight
 
-            If mbSelected Then
-                DrawSelection()
-            End If
-
             ' A zero-size tool draws only its selection markers.
             If mfX1 = mfX2 And mfY1 = mfY2 Then
+                If mbSelected Then
+                    DrawSelection()
+                End If
                 Exit Sub
             End If
 
@@ -110,6 +109,10 @@ Public Class CDrawTironeLevels
 
             moPCD.DrawScale = 0
             moPCD.DrawMode = nDrawMode
+
+            If mbSelected Then
+                DrawSelection()
+            End If
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
         End Try
@@ -529,9 +532,7 @@ Public Class CDrawTironeLevels
         Get
             Dim sNativeStack As String = String.Empty
             Try
-                ' The getter reports an active drag target (mnSelect), not mbSelected. After
-                ' MouseUp it returns False even while the markers are still shown.
-                Selected = mnSelect <> enuSelect.enuSelectNone
+                Selected = mbSelected
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
             End Try
@@ -679,6 +680,7 @@ Public Class CDrawTironeLevels
             thisForm.Text = TL("Tirone Levels Study Settings")
             thisForm.ShowDialog()
             DoSettings = thisForm.SettingsChanged
+            thisForm.Dispose()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, False)
@@ -814,9 +816,13 @@ Public Class CDrawTironeLevels
         If lFirstRec >= moDP.NumRec Then lFirstRec = moDP.NumRec - 1
         If lEndRec >= moDP.NumRec Then lEndRec = moDP.NumRec - 1
 
-        ' When both ends land on the same bar the ByRef outputs are left as the caller passed
-        ' them.
+        ' When both ends land on the same bar the levels come from that bar alone.
         If lFirstRec = lEndRec Then
+            fMaxPrice = moDP.High(lFirstRec)
+            fMinPrice = moDP.Low(lFirstRec)
+            fY1 = fMaxPrice - ((fMaxPrice - fMinPrice) / 3)
+            fY2 = fMinPrice + ((fMaxPrice - fMinPrice) / 2)
+            fY3 = fMinPrice + ((fMaxPrice - fMinPrice) / 3)
             Exit Sub
         End If
 
