@@ -417,7 +417,7 @@ Public Class CDrawVLine
             Dim sNativeInfo As String = String.Empty
 
             Try
-                Selected = mnSelect <> enuSelect.enuSelectNone
+                Selected = mbSelected
 
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -573,6 +573,7 @@ Public Class CDrawVLine
             ' This returns whatever the dialog reports as changed; closing it without changes
             ' gives False.
             DoSettings = oFrmSet.SettingsChanged
+            oFrmSet.Dispose()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
