@@ -198,6 +198,7 @@ Friend Class frmFibonacciSet
 
             With moPicture
                 With moGraph
+                    If CheckInput() = False Then Exit Sub
                     Call WriteSettings()
                     ' The form closes before the picture is refreshed. mbSettingsChanged is still
                     ' readable afterwards because it is a field of this instance.
@@ -407,7 +408,7 @@ Friend Class frmFibonacciSet
         oGraph.SetProperties(DrasaDex.ePropertyID.epidFibonacciBaseLineColor, System.Drawing.ColorTranslator.ToOle(Me.lblBaseLineColor.BackColor) Or &HFF000000)
 
         oGraph.SetProperties(DrasaDex.ePropertyID.epidFibonacciExtendLineToLastBar, Me.optExtendLinesToLastBar.Checked)
-        ' CheckInput only guarantees numeric text with a value of at least 1. CShort rounds, so
+        ' CheckInput only guarantees numeric text with a value from 1 to Short.MaxValue. CShort rounds, so
         ' "2.5" is stored as 2.
         oGraph.SetProperties(DrasaDex.ePropertyID.epidFibonacciExtendLineBardCount, CShort(Me.txtNumExtendBars.Text))
         ' CBool of CheckState turns Unchecked into False and any other state, including
@@ -456,7 +457,7 @@ Friend Class frmFibonacciSet
     Private Function CheckInput() As Boolean
         ' OrElse keeps CInt from running on non-numeric text. "abc", "0" and "-3" are all rejected
         ' with a message instead of an exception.
-        If IsNumeric(Me.txtNumExtendBars.Text) = False OrElse CInt(Me.txtNumExtendBars.Text) < 1 Then
+        If IsNumeric(Me.txtNumExtendBars.Text) = False OrElse CInt(Me.txtNumExtendBars.Text) < 1 OrElse CInt(Me.txtNumExtendBars.Text) > Short.MaxValue Then
             MsgBox("Number of bars to Extend Lines must be a positive number.", MsgBoxStyle.Exclamation, Me.Text)
             Return False
         End If
