@@ -283,6 +283,7 @@ Friend Class frmTrendLineSet
         Dim sStacktrace As String = String.Empty
 
         Try
+            If Not CheckInput() Then Exit Sub
             WriteSettings()
             Me.Close()
             ' The picture is notified and redrawn only if the written bytes differ from the old
@@ -500,7 +501,7 @@ Friend Class frmTrendLineSet
         CheckInput = False
 
         ' Only eighths, square root and reward lines have numeric fields to check. For reward
-        ' lines only the bar count is checked here.
+        ' lines the bar count and the ratio are checked here.
         If moGraph.Type = enuGraphType.enuGraphTypeEights Or moGraph.Type = enuGraphType.enuGraphTypeSquareRoot Or moGraph.Type = enuGraphType.enuGraphTypeRewardRisk Then
             If Not CheckInteger(CType(txtNumExtendBars, Control), 1, 32000) Then
                 Exit Function
@@ -508,6 +509,12 @@ Friend Class frmTrendLineSet
 
             If moGraph.Type = enuGraphType.enuGraphTypeEights Then
                 If Not CheckInteger(CType(txtDivideBy, Control), 1, 16) Then
+                    Exit Function
+                End If
+            End If
+
+            If moGraph.Type = enuGraphType.enuGraphTypeRewardRisk Then
+                If Not CheckSingle(CType(txtDivideBy, Control), Single.MinValue, Single.MaxValue) Then
                     Exit Function
                 End If
             End If
