@@ -120,6 +120,8 @@ Partial Public Class CAnalyze
             Else
                 oIndicator.AdjustDP(oDP)
                 fValues = moIndicatorColObjects(sSymbol)
+                fSetup = fValues
+                fProfitCount = fValues
             End If
             DumpLabIndicatorColumns(sColNameWithNOPrefix, sOriginalSymbol, oDP, fValues, tSettings, oTP)
         Else
@@ -438,6 +440,7 @@ Partial Public Class CAnalyze
             oSDP = GetDTSymbolAndTimeframe(oDPBar, oStratManTrend.UseSymbol, oStratManTrend.Symbol, oStratManTrend.Timeframe, i, aoPeriods)
             oDPSeg = GetDTSymbolAndTimeframe(oDPBar, oStratManTrend.UseSymbol, oStratManTrend.Symbol, oStratManTrend.SegmentTimeframe, i, aoPeriods)
             sSortData = ""
+            sSplitData = ""
             ' A period is skipped entirely unless the trend data has at least one bar and the
             ' segment data has at least two. Skipped periods add nothing to the string.
             If Not oSDP Is Nothing AndAlso Not oDPSeg Is Nothing AndAlso oSDP.NumRec > 0 AndAlso oDPSeg.NumRec > 1 Then
@@ -623,6 +626,7 @@ Partial Public Class CAnalyze
                         sSortValue = "5"
                         sColorIndex = ""
                         sRuleTrigComputed = ""
+                        nRuleTriggered = 5
                     End If
                     sSetups &= oColumn.Ordinal & "/" & goEasySetupManager.CodeTimeframe(oPeriod.Periodicity, oPeriod.Compression) & "/" & sSortValue & "/" & sColorIndex & "/" & sRuleTrigComputed & ":"
                     sSortTot &= sSortValue
