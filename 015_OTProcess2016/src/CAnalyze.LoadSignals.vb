@@ -427,13 +427,13 @@ Partial Public Class CAnalyze
         End If
 
         ' Floating backtests cover the backtest end date up to the lab data end date.
-        ' Otherwise the range runs from the lab start date to the backtest end date.
+        ' Otherwise the range runs from the lab start date to the lab data end date.
         If tSettings.bFloatingBacktest Then
             dCurDate = tSettings.dBTEndDate
             dEndDate = goGlobals.LabModeEndDataDate
         Else
             dCurDate = goGlobals.LabModeStartDate
-            dEndDate = tSettings.dBTEndDate
+            dEndDate = goGlobals.LabModeEndDataDate
         End If
 
         bTimeBased = CPeriod.IsTimeBased(oDP.Periodicity)
