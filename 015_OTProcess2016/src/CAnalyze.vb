@@ -152,8 +152,8 @@ Imports OTUtility2016
             nPCIndex = PCRecord(nPeriodicity, nCompression, False)
             If (nPCIndex < 0) Then Exit Sub
 
-            ' The set chosen here also supplies the voted signal arrays below, while the
-            ' statistics come from the BestStrategy subset.
+            ' The set chosen here supplies the BestStrategy subset, which provides both the
+            ' statistics and the voted signal arrays below.
             If (bDSS) Then
                 oSignals = matPCS(nPCIndex).oSignalsDSS
             Else
@@ -192,7 +192,7 @@ Imports OTUtility2016
             If oNSDP.NumRec <= 0 Then Exit Sub
             ' The code treats the last entry of alSignal and alIndex as the newest signal and the
             ' entry before it as the previous bar's signal. alIndex holds bar positions in oNSDP.
-            lSignalCount = oSignals.VotedSignals(nPeriodicity, nCompression, alSignal, alIndex)
+            lSignalCount = oCloseSignals.VotedSignals(nPeriodicity, nCompression, alSignal, alIndex)
 
             If (lSignalCount > 0) Then
                 ' *******************************************
