@@ -53,6 +53,8 @@ Imports OTUtility2016
                 Case "NYSE"
                     sSymbol = "$NYA"
                 Case Else
+                    If Not oSymbol Is Nothing Then oSymbol.Dispose()
+                    If Not oSymbol2 Is Nothing Then oSymbol2.Dispose()
                     Exit Sub
                 End Select
 
@@ -85,6 +87,8 @@ Imports OTUtility2016
 
         ' For unknown confirmation types the ByRef outputs keep the values passed in.
         Case Else
+            If Not oSymbol Is Nothing Then oSymbol.Dispose()
+            If Not oSymbol2 Is Nothing Then oSymbol2.Dispose()
             Exit Sub
         End Select
 
@@ -101,13 +105,13 @@ Imports OTUtility2016
     End Function
 
     ''' <summary>
-    ''' Uses no kept reference. oData is Nothing when GetDP returned no data object.
+    ''' Keeps the reference; the caller releases it through FreeDataReference. oData is Nothing when GetDP returned no data object.
     ''' </summary>
     Private Function IOTDPMgr_GetDataReference(ByVal sSymbol As String, ByVal sCountry As String, ByVal sExchange As String, ByVal nSymbolType As DrasaDex.enuSymbolType, ByRef tDPSymbol As DrasaDex.tSymbol, ByVal nPeriodicity As DrasaDex.enuPeriodicity, ByVal nCompression As Short, ByVal bUselDP As Boolean, ByRef oData As DrasaDex.IOTRTData) As DrasaDex.IOTDP Implements DrasaDex.IOTDPMgr.GetDataReference
         Dim oDP As DrasaDex.IOTDP
         Dim vData As CRTData
 
-        oDP = GetDP(sSymbol, sCountry, sExchange, nSymbolType, tDPSymbol, nPeriodicity, nCompression, bUselDP, False, vData)
+        oDP = GetDP(sSymbol, sCountry, sExchange, nSymbolType, tDPSymbol, nPeriodicity, nCompression, bUselDP, True, vData)
         If vData Is Nothing Then
             oData = Nothing
         Else
@@ -248,7 +252,10 @@ Imports OTUtility2016
         ' Data requests must run on the thread that owns gfrmThreadSynch. Calls from other threads
         ' are re-entered through Invoke with the same arguments, and the result is returned as is.
         If gfrmThreadSynch.InvokeRequired Then
-            Dim vRet As Object = gfrmThreadSynch.Invoke(mdelGetDP, sSymbol, sCountry, sExchange, nSymbolType, tDPSymbol, nPeriodicity, nCompression, bUselDP, bKeepReference, oData)
+            Dim vArgs() As Object = New Object() {sSymbol, sCountry, sExchange, nSymbolType, tDPSymbol, nPeriodicity, nCompression, bUselDP, bKeepReference, oData}
+            Dim vRet As Object = gfrmThreadSynch.Invoke(mdelGetDP, vArgs)
+            tDPSymbol = CType(vArgs(4), DrasaDex.tSymbol)
+            oData = CType(vArgs(9), CRTData)
             Return CType(vRet, DrasaDex.IOTDP)
         End If
 
