@@ -342,8 +342,9 @@ Public Class CDSSManager
                 oSymbolObj.SetSymbol(atSymbols(nCount).sSymbol, "CDSSManager.RunAnalysisForList")
                 Try
                     oData.LoadData(oSymbolObj.PathName(), oSymbolObj.PathIndex())
-                Finally
+                Catch
                     oSymbolObj.Dispose()
+                    Throw
                 End Try
 
                 oAnalyze = goAnalyzeServer.GetReference(atSymbols(nCount).sSymbol, atSymbols(nCount).sCountry,
@@ -352,6 +353,7 @@ Public Class CDSSManager
                 ' Finally below would never release it.
                 If oAnalyze Is Nothing Then
                     goDataServer.FreeReference(oData, Nothing)
+                    oSymbolObj.Dispose()
                     Continue For
                 End If
 
@@ -466,6 +468,7 @@ Public Class CDSSManager
                     ' At this point, just pass in an empty string to run the signal ranking on
                     ' the the currently voted strategy.
                     AnalyzeStrategy(dPctDone, dTimeShare, atSymbols, colDataObjects, String.Empty, goVote.Period(nCount), oSignalRank, bForce, listMarketFilters)
+                    dPctDone += dTimeShare
 
                     oStopwatch.Stop()
                 Next nCount
@@ -479,6 +482,7 @@ Public Class CDSSManager
                 ' Otherwise, we will lose the real-time symbols from the analyze server forever.
             Finally
                 For Each oDataObj In colDataObjects.Values
+                    oDataObj.SymbolObj.Dispose()
                     goAnalyzeServer.FreeReference(oDataObj.AnalyzeObj, Nothing)
                     goDataServer.FreeReference(oDataObj.DataObj, Nothing)
                 Next
@@ -750,6 +754,11 @@ Public Class CDSSManager
                 listEntrySignalsLongs.Clear()
                 listEntrySignalsShorts.Clear()
             Next
+
+            If listMarketFilters.Count > 0 Then
+                FinalizeMarketFiltering(oPeriod, listSelectedEntrySignalsLongs)
+                FinalizeMarketFiltering(oPeriod, listSelectedEntrySignalsShorts)
+            End If
 
             dPrevDate = dAbsEntrySignalDate
             dAbsEntrySignalDate = oTradePeriod.NextTradeDate(dAbsEntrySignalDate)
