@@ -156,9 +156,8 @@ Public Class CProcessGlobals
         Set(ByVal Value As CSymbol)
             ' The previous symbol object is always disposed before it is replaced. Assigning
             ' Nothing disposes it and clears the global. The caller must not keep using the old
-            ' instance, and must not reassign the instance already held, because it would be
-            ' disposed and then stored again.
-            If modMain.goDataSymbolObject IsNot Nothing Then
+            ' instance. Reassigning the instance already held leaves it stored and not disposed.
+            If modMain.goDataSymbolObject IsNot Nothing AndAlso modMain.goDataSymbolObject IsNot Value Then
                 modMain.goDataSymbolObject.Dispose()
             End If
             modMain.goDataSymbolObject = Value
