@@ -439,6 +439,11 @@ Imports OTVotingEngine2016
 					If (dDPFinalDate > dUpdated) Then
 						goDataSymbolObject.SetField("Updated", dDPFinalDate)
 					ElseIf (dDPFinalDate = dUpdated) Then
+						eOpen = .oDP.ArrOpen(nDPFinalNumRec - 1)
+						eHigh = .oDP.ArrHigh(nDPFinalNumRec - 1)
+						eLow = .oDP.ArrLow(nDPFinalNumRec - 1)
+						ePrice = .oDP.ArrClose(nDPFinalNumRec - 1)
+						eVolumePrinted = .oDP.ArrVolume(nDPFinalNumRec - 1)
 						If Not (eOpen = goDataSymbolObject.GetFieldSingle("Open")) Or _
 							Not (eHigh = goDataSymbolObject.GetFieldSingle("High")) Or _
 							Not (eLow = goDataSymbolObject.GetFieldSingle("Low")) Or _
@@ -551,10 +556,12 @@ Imports OTVotingEngine2016
 		Dim oCRTdp1, oCRTdp2 As CRTData
 		Dim oD1, oDpW1, oD2, oDpW2 As CDP
 		oD1 = oDpD.PairDP1
+		If oD1 Is Nothing Then Exit Sub
 		oCRTdp1 = goDataServer.GetReference(oD1.Symbol, oD1.Country, oD1.Exchange, oD1.SymbolType, Nothing)
 		oDpW1 = oCRTdp1.DPObject(oDPW.Periodicity, oDPW.Compression)
 		oD2 = oDpD.PairDP2
 		goDataServer.FreeReference(oCRTdp1, Nothing)
+		If oD2 Is Nothing Then Exit Sub
 		oCRTdp2 = goDataServer.GetReference(oD2.Symbol, oD2.Country, oD2.Exchange, oD2.SymbolType, Nothing)
 		oDpW2 = oCRTdp2.DPObject(oDPW.Periodicity, oDPW.Compression)
 		goDataServer.FreeReference(oCRTdp2, Nothing)
@@ -711,6 +718,9 @@ Imports OTVotingEngine2016
 					Dim nOldNumRec As Integer
 					nNumRecs = .oDP.NumRec
 					nOldNumRec = nNumRecs
+					nResult = -1
+					bMustNotifyFormingBars = False
+					bMustNotifyPriorBarCompletion = False
 
 					If (.nTicks > 0) Then
 						'Do not call the routine that updates the ArrXXX arrays directly.
