@@ -251,7 +251,10 @@ Partial Public Class CSymbol
                     ' would be searched again.
                     mrsDatabase = Nothing
                     msTable = GetSymTable(sSymbol, manSymbolTypes(i))
+                    msSymbol = sSymbol
                     SetInDatabaseFlag()
+                    msCountry = GetDBFieldString("Country")
+                    msExchange = GetDBFieldString("ExchangeName")
                 Else
                     SetSymbolInternal(sSymbol, "CSymbol.LookupDBSymbol")
                 End If
@@ -1752,7 +1755,10 @@ Partial Public Class CSymbol
             INSSymbol_GetConfirmSymbol = oCurrent
             Exit Function
         Else
-            If bAdd = False Then Return Nothing
+            If bAdd = False Then
+                oInitCheck.Dispose()
+                Return Nothing
+            End If
             'Not there, add it
             If (mrsConfirmList Is Nothing) Then
                 ' The new row goes into this object's confirm list recordset, not into the one
