@@ -274,6 +274,9 @@ Partial Public Class CGeneticAlgorithm
                     ' Slots past the unique list get random genes and a reset so they are
                     ' scored afresh.
                     If i > UBound(matUniquePop) Then
+                        chrTmp = New CChromosome
+                        chrTmp.Initialize(matPopulation(i))
+                        matPopulation(i) = chrTmp
                         For nGene As Integer = 0 To nGenes - 1
                             RandomizeGene(i, nGene, bLong, nGenes, abRequired(nGene))
                         Next
@@ -504,7 +507,7 @@ Partial Public Class CGeneticAlgorithm
                     RescaleDataSet = True
                 End If
             Catch ex As OutOfMemoryException
-                MsgBox(TL("Try collecting fewer data samples (use a smaller data collection period and/or symbol list), " & TL("or decreasing the number of genes or discretization intervals.")), vbExclamation, TL("Insufficient memory"))
+                MsgBox(TL("Try collecting fewer data samples (use a smaller data collection period and/or symbol list), ") & TL("or decreasing the number of genes or discretization intervals."), vbExclamation, TL("Insufficient memory"))
                 ' This exception still passes through the outer filter below. If the filter
                 ' accepts it, the function returns False.
                 Throw New CException(Err.Number, Err.Description, ex)

@@ -60,4 +60,26 @@ Public Class GeneticAlgorithmTests
         Assert.Equal(10.0F, atRules(0).Profit)
     End Sub
 
+    <Fact>
+    Public Sub OrderByFitness_KeepsTheRuleBelowADuplicate()
+        Const nGenes As Integer = 2
+        Dim sPath As String = Path.Combine(Path.GetTempPath(), "ga-" & Guid.NewGuid().ToString("N") & ".kb")
+        Dim oGA As New CGeneticAlgorithm("GA2", nGenes, sPath)
+        oGA.PopulationSize = 2 : oGA.NoOfRules = 2
+        Dim abRequired(nGenes - 1) As Boolean
+        For g As Integer = 0 To nGenes - 1 : oGA.SetGeneType(g, 1, nGenes, True) : Next
+        oGA.InitializePopulation(True, nGenes, True, abRequired)
+
+        ' A scored population: the best rule twice, a second good rule, and a weak one.
+        Dim fnRule = Function(anGenes() As Integer, fProfit As Single) New CChromosome With {
+            .Genes = anGenes, .Fitness = fProfit, .Profit = fProfit, .Hits = 20, .HitRate = 60}
+        Dim atPopulation() As CChromosome = {fnRule({1, 0}, 5), fnRule({1, 0}, 5), fnRule({0, 1}, 3), fnRule({1, 1}, 1)}
+        GetType(CGeneticAlgorithm).GetField("matPopulation", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(oGA, atPopulation)
+
+        ' Both good rules pass the default constraints and are kept.
+        Dim fBest As Single, nRules As Integer
+        oGA.OrderByFitness(nRules, True, Date.MinValue, Date.MinValue, nGenes, fBest, abRequired)
+        Assert.Equal(2, nRules)
+    End Sub
+
 End Class
