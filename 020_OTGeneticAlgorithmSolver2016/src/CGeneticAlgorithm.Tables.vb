@@ -104,6 +104,7 @@ Partial Public Class CGeneticAlgorithm
         If (bOtherSideOnly) Then Return
 
         oConn.Open()
+        Try
 
         ' The prefix is sUniqueID as given, not passed through SQLFixup as msName is elsewhere. It
         ' must already match the prefix the info tables were created with.
@@ -131,9 +132,11 @@ Partial Public Class CGeneticAlgorithm
         Next
         dtInfo.Dispose()
         dtInfo = Nothing
+        Finally
         oConn.Close()
         oConn.Dispose()
         oConn = Nothing
+        End Try
 
     End Sub
 
@@ -344,9 +347,12 @@ Partial Public Class CGeneticAlgorithm
             sSQL = sSQL + "Primary Key ([Rec]))"
 
             oConn.Open()
-            oConn.ExecuteNonQuery(sSQL)
-            oConn.Close()
-            oConn.Dispose()
+            Try
+                oConn.ExecuteNonQuery(sSQL)
+            Finally
+                oConn.Close()
+                oConn.Dispose()
+            End Try
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sCallStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace + vbNewLine + vbNewLine + "NATIVE EXCEPTION INFO/STACK:" + vbNewLine + sCallStack, False)
