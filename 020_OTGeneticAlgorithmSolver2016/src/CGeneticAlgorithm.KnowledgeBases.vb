@@ -90,6 +90,7 @@ Partial Public Class CGeneticAlgorithm
             Return
         End If
         cn.Open()
+        Try
         sFieldNames = "ID, "
         If (mbDynamic = True) Then
             sFieldNames = sFieldNames & "[DATE], StartDate, "
@@ -133,8 +134,10 @@ Partial Public Class CGeneticAlgorithm
             cn.ExecuteNonQuery(sSQL)
             oChromosome = Nothing
         Next nRule
-        cn.Close()
-        cn.Dispose()
+        Finally
+            cn.Close()
+            cn.Dispose()
+        End Try
         cn = Nothing
 
     End Sub
@@ -263,7 +266,11 @@ Partial Public Class CGeneticAlgorithm
 
                 sSQL = "SELECT * FROM [" & sTable & "]"
                 data = cn.GetDataTable(sSQL, sTable)
-                If data Is Nothing Then Return
+                If data Is Nothing Then
+                    cn.Close()
+                    cn.Dispose()
+                    Return
+                End If
 
                 'Start from 1 because SignalType(0) falls in both categories
                 nVar = 1
@@ -334,7 +341,11 @@ Partial Public Class CGeneticAlgorithm
 
             cn.Open()
             data = cn.GetDataTable(sSQL, sTable)
-            If data Is Nothing Then Return
+            If data Is Nothing Then
+                cn.Close()
+                cn.Dispose()
+                Return
+            End If
 
             'The table only contains records per signal that was found
             '(i.e., some genes might be omitted if not used in a signal)
