@@ -109,6 +109,9 @@ Partial Public Class CGeneticAlgorithm
             ' rule passing the other filters means there is nothing to tune, so False is
             ' returned.
             If CInt(dt.Rows(0).Item("NumRecs")) <= 0 Then
+                dt.Dispose()
+                cn.Close()
+                cn.Dispose()
                 goMouse.Done()
                 Return False
             End If
@@ -132,7 +135,7 @@ Partial Public Class CGeneticAlgorithm
             ' The statement ends with the comparison operator, and each query appends the
             ' threshold being tried.
             sSQL &= sSQLWhere & IIf(sSQLWhere.Length > 0, " AND ", " WHERE ") & sColumn & IIf(bInverted, " <= ", " >= ")
-            dt = cn.GetDataTable(sSQL & IIf(bInverted, fHi, fLo), sTable)
+            dt = cn.GetDataTable(sSQL & NumericToUS(If(bInverted, fHi, fLo)), sTable)
 
             ' Signals are counted per 1000 training bars. For example, Sum(Hits) = 2500 over
             ' 5000 bars gives 500. With nTrainBarsCount at zero the count stays 0.
@@ -162,7 +165,7 @@ Partial Public Class CGeneticAlgorithm
                     fMid = System.Math.Round((fHi + fLo) / 2, 2)
                 End If
 
-                dt = cn.GetDataTable(sSQL & fMid.ToString, sTable)
+                dt = cn.GetDataTable(sSQL & NumericToUS(fMid), sTable)
                 nSigFound = CInt(CInt(dt.Rows(0).Item("NumSignals")) / nTrainBarsCount * 1000)
 
                 ' Counts are whole numbers, so the target is rounded for the equality test; a
@@ -209,6 +212,10 @@ Partial Public Class CGeneticAlgorithm
 
         Catch exception As System.Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeExceptionInfo)
             LogError(exception, Err.Number, Err.Description, exception.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
+            If Not cn Is Nothing Then
+                cn.Dispose()
+                goMouse.Done()
+            End If
         End Try
 
     End Function
@@ -249,7 +256,7 @@ Partial Public Class CGeneticAlgorithm
                 Next i
             End If
 
-            dt.Dispose()
+            If Not dt Is Nothing Then dt.Dispose()
             dt = Nothing
             cn.Close()
             cn.Dispose()
