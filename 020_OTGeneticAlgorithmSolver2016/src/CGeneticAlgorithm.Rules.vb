@@ -189,9 +189,9 @@ Partial Public Class CGeneticAlgorithm
       End If
 
       ' When no rule is kept, nRuleRow is 0 and this produces an empty array.
-      ReDim Preserve atRules(nRuleRow - 1)
+      If dt IsNot Nothing Then ReDim Preserve atRules(nRuleRow - 1)
 
-      dt.Dispose()
+      If dt IsNot Nothing Then dt.Dispose()
       dt = Nothing
       cn.Close()
       cn.Dispose()
@@ -242,7 +242,11 @@ Partial Public Class CGeneticAlgorithm
       ' Cleared first, so matGoodRules stays Nothing rather than an empty array when the query
       ' returns no table or no rows.
       matGoodRules = Nothing
-      If dt Is Nothing Then Return
+      If dt Is Nothing Then
+        cn.Close()
+        cn.Dispose()
+        Return
+      End If
       For nRow = 0 To dt.Rows.Count - 1
         ' Grows one element per row, so n rows produce n copies.
         ReDim Preserve matGoodRules(nRow)
@@ -293,6 +297,7 @@ Partial Public Class CGeneticAlgorithm
     Dim nSig As Integer
     Dim nGene As Integer
     Dim nValue As Integer
+    Dim cn As CADOConnection = Nothing
 
     Dim sError As String = String.Empty
     Try
@@ -311,7 +316,7 @@ Partial Public Class CGeneticAlgorithm
           "Mode=Share Deny None;" & _
           "Persist Security Info=False;" & _
           "Data Source="
-      Dim cn As New CADOConnection(sCOMPACT_BEFORE_JET & msPath)
+      cn = New CADOConnection(sCOMPACT_BEFORE_JET & msPath)
       Dim RulesReport As New CGARulesReport
       Dim sRulesTable As String = msName & "_Rules-" & CStr(IIf(bLong, "L", "S"))
       Dim sLS As String = CStr(IIf(bLong, "Long", "Short"))
@@ -369,7 +374,7 @@ Partial Public Class CGeneticAlgorithm
         End If
       Next nGene
       ' Strip off the trailing AND
-      sSQL = sSQL.Substring(0, sSQL.Length - 5)
+      If sSQL.Length > 0 Then sSQL = sSQL.Substring(0, sSQL.Length - 5) Else sSQL = "(1=1)"
 
       ' SignalType 0 applies to both sides, 1 to longs and 2 to shorts. Side-specific columns are
       ' aliased to common names so the report reads the same fields for either side.
@@ -397,6 +402,7 @@ Partial Public Class CGeneticAlgorithm
     Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sError)
       Call LogError(ex, Err.Number, Err.Description, _
                     ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
+      If cn IsNot Nothing Then cn.Close() : cn.Dispose()
     End Try
 
   End Sub
@@ -409,6 +415,8 @@ Partial Public Class CGeneticAlgorithm
                                  ByVal bGetAllSamples As Boolean) As Integer
     Dim nSize As Integer
     Dim bData As Boolean
+    Dim cn As OleDbConnection = Nothing
+    Dim co As OleDbCommand = Nothing
 
     Dim sError As String = String.Empty
     Try
@@ -427,8 +435,6 @@ Partial Public Class CGeneticAlgorithm
           "Mode=Share Deny None;" & _
           "Persist Security Info=False;" & _
           "Data Source="
-      Dim cn As OleDbConnection
-      Dim co As OleDbCommand
       Dim sSQL As String
       Dim sDataTable As String
       Dim nRecords As Integer
@@ -468,6 +474,9 @@ Partial Public Class CGeneticAlgorithm
     Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sError)
       Call LogError(ex, Err.Number, Err.Description, _
                     ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
+    Finally
+      If co IsNot Nothing Then co.Dispose()
+      If cn IsNot Nothing Then cn.Dispose()
     End Try
 
     Return nSize
