@@ -10,7 +10,7 @@ Partial Public Class CGeneticAlgorithm
         '===================================================
         'Save the specified data to the _Data table
         '===================================================
-        Dim oConn As CADOConnection
+        Dim oConn As CADOConnection = Nothing
         Dim nRec As Integer
         Dim nCol As Integer
         Dim nMaxCol As Integer
@@ -124,6 +124,8 @@ Partial Public Class CGeneticAlgorithm
             ' When FilterNativeException accepts the exception, it is logged and not rethrown,
             ' so the caller gets no sign that the save stopped partway.
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
+        Finally
+            If oConn IsNot Nothing Then oConn.Dispose()
         End Try
     End Sub
 
@@ -135,7 +137,7 @@ Partial Public Class CGeneticAlgorithm
         '===================================================
         'Creates / populates our KB tables
         '===================================================
-        Dim oConn As CADOConnection
+        Dim oConn As CADOConnection = Nothing
         Dim bLongKBSetup As Boolean
         Dim bShortKBSetup As Boolean
         Dim sSQL As String
@@ -212,9 +214,12 @@ Partial Public Class CGeneticAlgorithm
             'Close up
             oConn.Close()
             oConn.Dispose()
+            oConn = Nothing
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
+        Finally
+            If oConn IsNot Nothing Then oConn.Dispose()
         End Try
     End Sub
 
@@ -318,6 +323,7 @@ Partial Public Class CGeneticAlgorithm
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
+            Throw
         End Try
     End Sub
 
