@@ -466,9 +466,9 @@ Partial Public Class CGeneticAlgorithm
                 matPopulation(nSpecies + mnNoOfRules) = aNewSpecies(nSpecies)
             Next nSpecies
 
-            ' Only slots mnNoOfRules..mnPopulationSize-1 are visited. With the defaults that is
-            ' 100..999, so offspring in 1000..1099 are never mutated.
-            For nSpecies = mnNoOfRules To mnPopulationSize - 1
+            ' Slots mnNoOfRules..mnNoOfRules+mnPopulationSize-1 are visited, which are the slots
+            ' that hold the offspring. With the defaults that is 100..1099.
+            For nSpecies = mnNoOfRules To mnPopulationSize + mnNoOfRules - 1
                 ' Each visited chromosome mutates with probability mnMutationRate percent, which
                 ' is 20% by default. A mutation re-randomizes one gene.
                 If mnMutationRate > Rnd() * 100 Then
