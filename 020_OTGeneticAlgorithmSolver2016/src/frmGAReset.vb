@@ -40,7 +40,7 @@ Public Class frmGAReset
             End If
 
             If (chkResetKBs.Checked Or chkResetSamples.Checked) Then
-                If MsgBox(TL("You are about to delete the " & strTemp & TL(". Are you sure?")), MsgBoxStyle.YesNo, TL("Reset")) = MsgBoxResult.Yes Then
+                If MsgBox(TL("You are about to delete the ") & strTemp & TL(". Are you sure?"), MsgBoxStyle.YesNo, TL("Reset")) = MsgBoxResult.Yes Then
                     ' Set before closing so the caller of ShowDialog sees OK and can then read
                     ' GetValues.
                     DialogResult = Windows.Forms.DialogResult.OK
