@@ -582,6 +582,9 @@ Public Class frmGARun
                                  afSNRLong, afExcursionLong, afWildersRiskLong, afVBATargetLong, adDates, lNumShortRecs, False, nNumShorts, _
                                  bResume, anSigTypes, abShortRequired)
 
+                                ' As after the long pass, a plain Stop ends only this side.
+                                If mbQuit = False Then mbStop = False
+
                                 nLabel = 9
                             End If
                         End If
@@ -671,6 +674,7 @@ Public Class frmGARun
         Dim Connection1 As New CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" & oGeneticAlg.Path)
         Connection1.Open()
 
+        Try
         dtXResult = Connection1.GetDataTable(sSQL, sDataTable)
 
         ' With no table this branch ends without a Return, so the function yields 0.
@@ -718,6 +722,13 @@ Public Class frmGARun
             ' After the loop, lCounter equals the number of rows read.
             Return lCounter
         End If
+        Finally
+            If Connection1 IsNot Nothing Then
+                Connection1.Close()
+                Connection1.Dispose()
+                Connection1 = Nothing
+            End If
+        End Try
     End Function
 
     Private Sub RunGA(ByVal oGeneticAlg As CGeneticAlgorithm, ByVal dStartDate As Date, ByVal dEndDate As Date, ByRef anDataSet(,) As Single, _
