@@ -40,7 +40,7 @@ Friend Class CFile
 	''
 	''**************************************************************************************************
 	Friend Shared Sub Save(ByVal sPath As String, ByVal abData() As Byte)
-		Dim oStream As FileStream = File.OpenWrite(sPath)
+		Dim oStream As FileStream = File.Create(sPath)
 
 		oStream.Write(abData, 0, abData.Length)
 		oStream.Close()
