@@ -238,7 +238,7 @@ Partial Public Class CFormulaBuildingBlockOmniLanguage
         colBlocks.Add(oFatBlock.ShortName, oFatBlock)
 
         'PlotVolume (Name, value)
-        oFatBlock = New CFormulaBuildingBlockOmniLanguage(msPLOTCATEGORY, "PlotVolume(Name, Value", "PlotVolume( ""(line name)"", (value) )" & vbCrLf, "PlotVolume()" & vbCrLf)
+        oFatBlock = New CFormulaBuildingBlockOmniLanguage(msPLOTCATEGORY, "PlotVolume(Name, Value)", "PlotVolume( ""(line name)"", (value) )" & vbCrLf, "PlotVolume()" & vbCrLf)
         colBlocks.Add(oFatBlock.ShortName, oFatBlock)
 
         'PlotVolume (Name, value, Color)
