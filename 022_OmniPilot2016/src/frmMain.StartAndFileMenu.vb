@@ -476,14 +476,16 @@ Partial Public Class frmMain
             sPreviousData = moTextEditorControl.GetCurrentText
 
             ' The last loaded code is put back into the editor while the new file is created. The
-            ' edited text then goes into the new file. If CreateNewFile returns False, the editor
-            ' keeps msCode rather than the edited text.
+            ' edited text then goes into the new file. If CreateNewFile returns False, the edited
+            ' text is put back into the editor.
             moTextEditorControl.Text = msCode
 
             If CreateNewFile() Then
                 moTextEditorControl.Text = sPreviousData
                 Call SaveCode(True)
                 mbDirty = True
+            Else
+                moTextEditorControl.Text = sPreviousData
             End If
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeStack, True)
