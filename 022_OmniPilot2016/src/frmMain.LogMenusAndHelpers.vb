@@ -275,6 +275,7 @@ Partial Public Class frmMain
                     For Each oNewNode In oNode.Nodes
                         If StrComp(oNewNode.Text, sFile, CompareMethod.Text) = 0 Then Exit For
                     Next
+                    If Not oNewNode Is Nothing AndAlso StrComp(oNewNode.Text, sFile, CompareMethod.Text) <> 0 Then oNewNode = Nothing
                 End If
                 If bSelectNode And (Not oNewNode Is Nothing) Then TreeView1.SelectedNode = oNewNode
                 Exit For
