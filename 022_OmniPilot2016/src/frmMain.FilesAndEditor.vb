@@ -147,7 +147,7 @@ Partial Public Class frmMain
         If File.Exists(sFileFullPath) Then File.Delete(sFileFullPath)
 
         'Remove the file ini...
-        sTempFile = AppPath & "\VBA\OmniPilot\VBA\OmniPilot\Temp" & Path.GetFileNameWithoutExtension(sFileFullPath) & ".txt"
+        sTempFile = AppPath & "\VBA\OmniPilot\Temp\" & Path.GetFileNameWithoutExtension(sFileFullPath) & ".txt"
         ' The temp file name is the script name without extension plus ".txt".
         If File.Exists(sTempFile) Then File.Delete(sTempFile)
 
