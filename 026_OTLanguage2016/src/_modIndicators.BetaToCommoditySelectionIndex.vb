@@ -339,7 +339,7 @@ Partial Public Module _modIndicators
 		Dim sExceptionInfo As String = String.Empty
 		Try
 			Dim nStart As Integer = 0
-			Dim nNumPoints As Integer = afData.Length - 1
+			Dim nNumPoints As Integer = afData.Length
 
 			Dim afResult As Single()
 			If moIndicators.indChandeMomentumOscillator(nStart, nNumPoints, nPeriods, afData, afResult) Then
