@@ -48,6 +48,7 @@ Partial Public Module _modIndicators
             ' others propagate to the caller. After logging, no Return is reached, so the function
             ' hands back Nothing rather than an array.
             LogError(e, Err.Number, Err.Description, e.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & strNative, False)
+            If symbol IsNot Nothing Then symbol.Dispose()
         End Try
 
     End Function
