@@ -47,10 +47,10 @@ Partial Public Module _modIndicators
 			'	NOTE:  GrowthBar data arrays are 0 based
 			'----------------------------------------------------------------------------
 			nStart = 0
-			' The range is passed as first and last index, so 100 bars give 0 to 99. An empty
-			' afData gives 0 to -1. If afData is Nothing, this line throws before the indicator is
+			' The range is passed as start index and bar count, so 100 bars give 0 and 100. An empty
+			' afData gives 0 and 0. If afData is Nothing, this line throws before the indicator is
 			' reached.
-			nStop = afData.Length - 1
+			nStop = afData.Length
 
 			' afRetData is still Nothing when it is handed to the indicator. Its contents are used
 			' only after bSuccess has been checked.
