@@ -255,17 +255,17 @@ Public Class frmMain
         Try
             dlgGetFile.FileName = AppPath & "\Database\cot32.otd"
             dlgGetFile.Filter = "otd files (*.otd)|*.otd"
-            ' The dialog result is not checked. Cancel leaves FileName at the default path set
-            ' above.
-            dlgGetFile.ShowDialog()
+            ' Cancel leaves the current database open and does nothing more.
+            If dlgGetFile.ShowDialog() <> DialogResult.OK Then Exit Sub
 
             ' The match is case-insensitive and can be anywhere in the full path, so a folder name
             ' containing "cot" also passes.
             If InStr(dlgGetFile.FileName, "COT", CompareMethod.Text) Then
                 If goCOT.Initialize(dlgGetFile.FileName) Then
-                    ' Only the symbol list is rebound here. The history grid keeps its old rows
-                    ' until the selection changes.
+                    ' The symbol list is rebound first, then the history grid is reloaded for
+                    ' the current symbol.
                     LoadSymbolsGrid()
+                    LoadCOTGrid()
                 Else
                     MsgBox("Unable to initialize cot database, File is either missing or is Readonly. ", MsgBoxStyle.Critical, "COT Database")
                 End If
