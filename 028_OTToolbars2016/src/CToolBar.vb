@@ -378,13 +378,13 @@ Implements IDisposable
                     Dim bHidden As Boolean = False
                     mfrmTBBase.HideControl(.Ctrl, bHidden)
 
-                    If .SIZE = goToolBars.SIZE And .Orient = mnOrient And Not bHidden Then .Ctrl.Visible = True
+                    If .SIZE = goToolBars.SIZE And (.Orient = mnOrient Or (mnOrient = enuTB_Orientation.TB_FLOAT And .Orient = enuTB_Orientation.TB_HORIZ)) And Not bHidden Then .Ctrl.Visible = True
                 End With
             Next nCtrl
             mfrmTBBase.ResizeTB()
         End If
 
-        mnSize = goToolBars.SIZE
+        If mnSize <> goToolBars.SIZE Then ChangeOrientation(enuTB_Orientation.TB_REDRAW)
 
     End Sub
 
