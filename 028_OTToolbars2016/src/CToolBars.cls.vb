@@ -398,7 +398,7 @@ Public Class CToolBars
         Dim sProcLine As String = String.Empty
 
         Try
-            NotifyDrop(goFLToolBar, False)
+            NotifyDrop(goFLToolBar, bDelete)
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sProcLine)
             LogError(ex, Err.Number, Err.Description, $"{ex.StackTrace}{vbCrLf}{vbCrLf}NATIVE EXCEPTION INFO/STACK:{vbCrLf}{sProcLine}", False)
