@@ -120,7 +120,7 @@ Friend Class CToolPad
                 ' The right pad accepts the point within a band 24 wide and over its full height.
                 Overlap = (((nToolBarLeft >= nToolPadLeft) And (nToolBarLeft < (nToolPadLeft + 24))) And ((nToolBarTop >= nToolPadTop) And (nToolBarTop < nToolPadBottom)))
             Case enuTB_Align.TB_ALIGN_LEFT
-                Overlap = (((nToolBarLeft >= nToolPadLeft) And (nToolBarLeft < (nToolPadLeft + 24))) And ((nToolBarTop >= nToolPadTop) And (nToolBarTop < (nToolPadTop + 25))))
+                Overlap = (((nToolBarLeft >= nToolPadLeft) And (nToolBarLeft < (nToolPadLeft + 24))) And ((nToolBarTop >= nToolPadTop) And (nToolBarTop < nToolPadBottom)))
         End Select
 
     End Function
