@@ -143,9 +143,11 @@ Friend Class frmTBBrokerage
         Me.cmdLong.Tag = TL("Enter a long position in the active chart window.")
         Me.cmdShort.Tag = TL("Enter a short position in the active chart window.")
         Me.cmdNotifications.Tag = TL("Display the notifications window.")
-        ' Needs goBrokerManager, its DefaultBroker and that broker's DefaultAccount to exist
-        ' whenever the form is translated. The portfolio tooltip shows the account name.
-        Me.cmdPortfolio.Tag = TL(goBrokerManager.DefaultBroker.DefaultAccount.AccountName)     'portfolio button gets the broker's account name
+        ' Set only when goBrokerManager, its DefaultBroker and that broker's DefaultAccount
+        ' exist. The portfolio tooltip shows the account name.
+        If goBrokerManager IsNot Nothing AndAlso goBrokerManager.DefaultBroker IsNot Nothing AndAlso goBrokerManager.DefaultBroker.DefaultAccount IsNot Nothing Then
+            Me.cmdPortfolio.Tag = TL(goBrokerManager.DefaultBroker.DefaultAccount.AccountName)     'portfolio button gets the broker's account name
+        End If
         Me.cmdElite.Tag = TL("Elite Trader Server settings.")
     End Sub
 #End Region
@@ -237,11 +239,14 @@ Friend Class frmTBBrokerage
 
         'syncronizes the main toolbar image to the current one
         oBMP = New System.Drawing.Bitmap(oImage)
+        oImage.Dispose()
         ' Uses the same grey key colour that InitTBControls uses for this button, so the swapped
         ' icon matches.
         oBMP.MakeTransparent(System.Drawing.ColorTranslator.FromWin32(&HC0C0C0))
 
+        Dim oOldImage As System.Drawing.Image = cmdNotifications.Image
         cmdNotifications.Image = oBMP
+        If oOldImage IsNot Nothing Then oOldImage.Dispose()
 
 
     End Sub
