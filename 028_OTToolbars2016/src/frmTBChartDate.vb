@@ -156,6 +156,7 @@ Friend Class frmTBChartDate
             objDateForm.Location = New Point(Me.Left, Me.Top - objDateForm.Height)
 
             If objDateForm.ShowDialog() <> DialogResult.OK Then
+                objDateForm.Dispose()
                 Exit Sub
             End If
 
