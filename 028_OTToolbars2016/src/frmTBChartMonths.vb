@@ -154,7 +154,7 @@ Friend Class frmTBChartMonths
         Try
             ' Returning here while mbUser is set keeps a change made during ChartMonths or
             ' ChartMonthsReset from calling ChartMonths again.
-            If mbUser Then Exit Sub
+            If mbUser OrElse Not opt3.Checked Then Exit Sub
             Try
                 mbUser = True
                 modMain.goToolbarExecute.ChartMonths(3)
@@ -169,7 +169,7 @@ Friend Class frmTBChartMonths
     Private Sub opt6_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles opt6.CheckedChanged
         Dim sNativeInfo As String = String.Empty
         Try
-            If mbUser Then Exit Sub
+            If mbUser OrElse Not opt6.Checked Then Exit Sub
             Try
                 mbUser = True
                 modMain.goToolbarExecute.ChartMonths(6)
@@ -184,7 +184,7 @@ Friend Class frmTBChartMonths
     Private Sub opt9_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles opt9.CheckedChanged
         Dim sNativeInfo As String = String.Empty
         Try
-            If mbUser Then Exit Sub
+            If mbUser OrElse Not opt9.Checked Then Exit Sub
             Try
                 mbUser = True
                 modMain.goToolbarExecute.ChartMonths(9)
@@ -199,7 +199,7 @@ Friend Class frmTBChartMonths
     Private Sub opt12_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles opt12.CheckedChanged
         Dim sNativeInfo As String = String.Empty
         Try
-            If mbUser Then Exit Sub
+            If mbUser OrElse Not opt12.Checked Then Exit Sub
             Try
                 mbUser = True
                 modMain.goToolbarExecute.ChartMonths(12)
@@ -214,7 +214,7 @@ Friend Class frmTBChartMonths
     Private Sub optAll_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optAll.CheckedChanged
         Dim sNativeInfo As String = String.Empty
         Try
-            If mbUser Then Exit Sub
+            If mbUser OrElse Not optAll.Checked Then Exit Sub
             Try
                 mbUser = True
                 ' -1 is the value sent for all data.

@@ -78,4 +78,15 @@ Public Class ToolbarsTests
         Assert.False(ToolbarForm("frmTBWindows").Visible)
     End Sub
 
+    <Fact>
+    Public Sub ChartMonthsSendsOnlyThePeriodPicked()
+        SetMode(enuMode.LAB_MODE)
+        moToolBars.Activate("Chart Months", 400)
+        Dim oForm As Form = ToolbarForm("frmTBChartMonths")
+        CType(oForm.Controls.Find("opt3", True)(0), RadioButton).Checked = True
+        moHost.colCalls.Clear()
+        CType(oForm.Controls.Find("opt6", True)(0), RadioButton).Checked = True
+        Assert.Equal({"ChartMonths 6"}, moHost.colCalls)
+    End Sub
+
 End Class
