@@ -130,7 +130,7 @@ Friend Class frmTBChartPeriods
             With oFormInput
                 ' Places the dialog directly above the toolbar.
                 .Location = New Point(Me.Left, Me.Top - oFormInput.Height)
-                If .ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
+                If .ShowDialog() <> System.Windows.Forms.DialogResult.OK Then .Dispose() : Exit Sub
                 sData = oFormInput.GetData
                 .Close()
                 .Dispose()
