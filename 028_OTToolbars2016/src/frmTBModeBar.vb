@@ -225,8 +225,8 @@ Friend Class frmTBModeBar
         ' Upper clamp limits the slot to button plus label plus 20; the 96 above becomes 40 +
         ' 15 + 20 = 75.
         nButtonOffset = IIf(nButtonOffset < chkSimulationMode.Height + LBLHEIGHT + 20, nButtonOffset, chkSimulationMode.Height + LBLHEIGHT + 20)
-        ' Last slot index that fits, counted from the first shown slot; 509 \ 75 = 6 slots, so
-        ' nMaxPos is mnButtonPos + 6.
+        ' First slot index that no longer fits, counted from the first shown slot; 509 \ 75 = 6
+        ' slots fit, so nMaxPos is mnButtonPos + 6.
         nMaxPos = mnButtonPos + Fix((Me.Height - 18) \ nButtonOffset)
 
         nPosition = 0
@@ -275,9 +275,9 @@ Friend Class frmTBModeBar
         ' area; the third button with offset 75 sits at 2 * 75 + 23 = 173.
         Dim nTop As Integer = (nPosition - mnButtonPos) * nButtonOffset + nWelcomeOffset
 
-        ' Buttons before mnButtonPos or past nMaxPos + 1 are hidden together with their labels
+        ' Buttons before mnButtonPos or at or past nMaxPos are hidden together with their labels
         ' but still take a slot index.
-        oChk.Visible = nPosition >= mnButtonPos And nPosition <= nMaxPos + 1
+        oChk.Visible = nPosition >= mnButtonPos And nPosition < nMaxPos
         oLbl.Visible = oChk.Visible
 
         oChk.Location = New Point(nLeft, nTop)
