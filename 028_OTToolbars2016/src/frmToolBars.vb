@@ -105,7 +105,6 @@ Friend Class frmToolBars
                     mbUser = False
                 End Try
                 Me.BringToFront()
-                Exit For
             End If
         Next
     End Sub
