@@ -360,7 +360,7 @@ Public Class CExperiment
     ''' </summary>
     Public Sub SaveExperiment(ByVal bReSave As Boolean, ByVal sPath As String)
         Dim sProcName As String = "SaveExperiment"
-        Dim oConn As CADOConnection
+        Dim oConn As CADOConnection = Nothing
         Dim nCount As Integer
         Dim nCol As Integer
         Dim oIni As CIni
@@ -431,9 +431,12 @@ Public Class CExperiment
             End If
             oConn.Close()
             oConn.Dispose()
+            oConn = Nothing
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
+        Finally
+            If oConn IsNot Nothing Then oConn.Dispose()
         End Try
     End Sub
 
@@ -492,6 +495,7 @@ Public Class CExperiment
         ' profile files untouched.
         If maoParameters Is Nothing OrElse maoParameters.Length <= 0 Then
             MsgBox("No parameters were added for Strategy Wizard to search", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Strategy Wizard")
+            oIni.Dispose()
             Exit Sub
         End If
 
@@ -1154,7 +1158,7 @@ Public Class CExperiment
             If .moBTEquityStatistics.dblHR <> 0 Then oStatistics.mfDeviationHR = CSng((.moFTEquityStatistics.dblHR - .moBTEquityStatistics.dblHR) / Math.Abs(.moBTEquityStatistics.dblHR))
             If .moBTEquityStatistics.dblAvgWinDollar <> 0 Then oStatistics.mfDeviationAvgWin = CSng((.moFTEquityStatistics.dblAvgWinDollar - .moBTEquityStatistics.dblAvgWinDollar) / Math.Abs(.moBTEquityStatistics.dblAvgWinDollar))
             ' Each side divides by its own average loss, so both must be non-zero.
-            If .moFTEquityStatistics.dblAveLossDollar <> 0 AndAlso .moBTEquityStatistics.dblAveLossDollar <> 0 AndAlso .moBTEquityStatistics.dblAveLossDollar <> 0 Then oStatistics.mfDeviationAvgWinAvgLoss = CSng(((.moFTEquityStatistics.dblAvgWinDollar / .moFTEquityStatistics.dblAveLossDollar) - (.moBTEquityStatistics.dblAvgWinDollar / .moBTEquityStatistics.dblAveLossDollar)) / Math.Abs(.moBTEquityStatistics.dblAvgWinDollar / .moBTEquityStatistics.dblAveLossDollar))
+            If .moFTEquityStatistics.dblAveLossDollar <> 0 AndAlso .moBTEquityStatistics.dblAveLossDollar <> 0 AndAlso .moBTEquityStatistics.dblAvgWinDollar <> 0 Then oStatistics.mfDeviationAvgWinAvgLoss = CSng(((.moFTEquityStatistics.dblAvgWinDollar / .moFTEquityStatistics.dblAveLossDollar) - (.moBTEquityStatistics.dblAvgWinDollar / .moBTEquityStatistics.dblAveLossDollar)) / Math.Abs(.moBTEquityStatistics.dblAvgWinDollar / .moBTEquityStatistics.dblAveLossDollar))
             If msSimulationMethod.Length = 0 Then
                 ' Without a simulation method, profit factor is derived as |HR * avg win / ((1 -
                 ' HR) * avg loss)|. Example: HR 0.6, avg win 100 and avg loss -50 give |60 / -20|
@@ -1273,6 +1277,7 @@ Public Class CExperiment
             If goSecurity.AuthorizedStrategyWizard3() Then sBuffer &= "FT/BT Deviation Profit Factor, "
 
             For nCount = 0 To aoParam.Length - 1
+                If nCount > 0 Then sBuffer &= "; "
                 ' Example: parts A, B, C are written as A.BC.
                 For nParam = 0 To aoParam(nCount).asParam.Length - 1
                     'For each parameter, the first and last parts are not custom params; the middle ones are joined with a dot.

@@ -118,4 +118,12 @@ Public Class WizardTests
         Assert.Equal(enuPeriodicity.enuPeriodWeekly, oExperiment.maoPeriods.Single.Periodicity)
     End Sub
 
+    ' The CSV log's header names each swept parameter, separated by "; " as the rows' values are.
+    <Fact>
+    Public Sub LogHeaderSeparatesTheParameterNames()
+        Dim sPath As String = IO.Path.GetTempFileName()
+        CExperiment.LogStatisticsHeader(sPath, False, "Trend", False, {New CParam With {.asParam = {"Trend", "MA", "Period"}}, New CParam With {.asParam = {"Trend", "MA", "Weight"}}})
+        Assert.EndsWith("Trend.MAPeriod; Trend.MAWeight", IO.File.ReadAllLines(sPath)(1))
+    End Sub
+
 End Class
