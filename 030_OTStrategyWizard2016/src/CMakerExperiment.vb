@@ -157,6 +157,7 @@ Public Class CMakerExperiment
         CMakerOptimizerBase.ApplyBlocks(sStrategyFileName, oBlocks, oStrategyMgr, True)
 
         oStrategyMgr.RemoveStrategy(sStrategyPath)
+        CreateStrategy = True
       End If
 
     Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
@@ -243,6 +244,7 @@ Public Class CMakerExperiment
     Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf &
                     "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
+      If Not oConnection Is Nothing Then oConnection.Dispose()
     End Try
 
   End Sub
@@ -385,6 +387,7 @@ Public Class CMakerExperiment
     Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
       LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf &
                     "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
+      If Not oConnection Is Nothing Then oConnection.Dispose()
     End Try
 
   End Sub
@@ -446,6 +449,7 @@ Public Class CMakerExperiment
     ' These checks exit before any strategy file is touched.
     If maoBlocks Is Nothing OrElse maoBlocks.Length <= 0 Then
       MsgBox("No blocks were added for Strategy Maker to search", vbExclamation, "Strategy Maker")
+      oIni.Dispose()
       Exit Sub
     End If
 
