@@ -408,9 +408,7 @@ Public Class CMakerOptimizerFastSearch
             If mnMutationRate > Rnd() * 100 Then        'Mutation Probability
                 ' Rnd() * Length - 0.5 rounds to an index from 0 to Length - 1.
                 nCrossOverPoint = CShort(Rnd() * aoBlock.Length - 0.5)                         'Point to switch
-                If matPopulation(nIndividual).aoGenes(nCrossOverPoint) Is Nothing Then
-                    ResetIndividual(nIndividual, nCrossOverPoint, aoBlock(nCrossOverPoint))
-                End If
+                ResetIndividual(nIndividual, nCrossOverPoint, aoBlock(nCrossOverPoint))
 
                 nBlock = RandomizeBlock(aoBlock(nCrossOverPoint))
 
@@ -450,7 +448,7 @@ Public Class CMakerOptimizerFastSearch
                     For nBlock = 0 To aoBlock.Length - 1
                         ResetIndividual(nIndividual2, nBlock, aoBlock(nBlock))
                     Next
-                    matPopulation(nIndividual).fFitness = Single.MinValue
+                    matPopulation(nIndividual2).fFitness = Single.MinValue
 
                     nAttempts += 1
                     ' Gives up after 1001 redraws and leaves the duplicate in place, so the loop
