@@ -432,9 +432,7 @@ Public Class COptimizerFastSearch
                 'Changed to a random mutation rate so that complete population
                 'convergence becomes less likely.
                 nOrphan = CShort(Rnd() * aoParam.Length - 0.5)
-                ' Covers the gene-less last offspring of an odd population.
-                If matPopulation(i).aoGenes(nOrphan) Is Nothing Then ResetIndividual(i, nOrphan, aoParam(nOrphan))
-                matPopulation(i).aoGenes(nOrphan).fValue = RandomizeParameter(aoParam(nOrphan))
+                ResetIndividual(i, nOrphan, aoParam(nOrphan))
                 matPopulation(i).fFitness = Single.MinValue
             End If
         Next i
@@ -466,7 +464,7 @@ Public Class COptimizerFastSearch
                     For z = 0 To aoParam.Length - 1
                         ResetIndividual(j, z, aoParam(z))
                     Next z
-                    matPopulation(i).fFitness = Single.MinValue
+                    matPopulation(j).fFitness = Single.MinValue
 
                     'Discovered a quick fix for locked evolution.
                     'Try mutating the identical chromosome... if it's not right, 
