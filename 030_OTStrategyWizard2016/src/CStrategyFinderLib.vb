@@ -97,10 +97,11 @@ Public Class CStrategyFinderLib
         Dim sFilterNativeReturn As String = String.Empty
         Try
 
-            Dim frmStrategyFinder As New frmStrategyFinder
+            Using frmStrategyFinder As New frmStrategyFinder
             frmStrategyFinder.Initialize(bEOD)
             ' ShowDialog blocks the calling thread until the form closes.
             frmStrategyFinder.ShowDialog()
+            End Using
         Catch exception As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sFilterNativeReturn)
             LogError(exception, Err.Number, Err.Description, exception.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sFilterNativeReturn, False)
         End Try
@@ -110,9 +111,10 @@ Public Class CStrategyFinderLib
         Dim sFilterNativeReturn As String = String.Empty
         Try
 
-            Dim frmStrategyMaker As New frmStrategyMaker
+            Using frmStrategyMaker As New frmStrategyMaker
             frmStrategyMaker.Initialize(nNumSymbols)
             frmStrategyMaker.ShowDialog()
+            End Using
         Catch exception As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sFilterNativeReturn)
             LogError(exception, Err.Number, Err.Description, exception.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sFilterNativeReturn, False)
         End Try
