@@ -69,10 +69,10 @@ Public Class ctlFastSearchSettings
             End Select
         Next
 
-        ' Setting SelectedIndex to a stored value past the last item that was added throws, for
-        ' example a saved Profit Factor when the check above fails.
-        cmbFunction.SelectedIndex = tFastSearchSettings.nFitness
-        cmbDeviationFunction.SelectedIndex = tFastSearchSettings.nDeviationFunction
+        ' A stored value past the last item that was added (for example a saved Profit Factor when
+        ' the check above fails) selects the first item instead.
+        cmbFunction.SelectedIndex = If(CInt(tFastSearchSettings.nFitness) < cmbFunction.Items.Count, CInt(tFastSearchSettings.nFitness), 0)
+        cmbDeviationFunction.SelectedIndex = If(CInt(tFastSearchSettings.nDeviationFunction) < cmbDeviationFunction.Items.Count, CInt(tFastSearchSettings.nDeviationFunction), 0)
 
         txtCandidates.Text = tFastSearchSettings.nPopulationSize.ToString()
         txtRandomization.Text = tFastSearchSettings.nRandomization.ToString()
@@ -92,8 +92,7 @@ Public Class ctlFastSearchSettings
 
     ''' <summary>
     ''' Call ValidateUI first, because CType throws InvalidCastException on non-numeric text.
-    ''' ValidateUI does not check min trades, max drawdown or max deviation, so non-numeric text in
-    ''' those boxes throws here.
+    ''' ValidateUI checks that every box read here holds numeric text.
     ''' </summary>
     Friend Sub GetValues(ByRef tFastSearchSettings As TypeFastSearchSettings)
         tFastSearchSettings.nPopulationSize = CType(txtCandidates.Text, Integer)
@@ -192,6 +191,27 @@ Public Class ctlFastSearchSettings
             Return False
         End If
 
+        If IsNumeric(txtMinTrades.Text) = False Then
+            If bSilent = False Then
+                MsgBox(TL("The 'Min. Number of Trades' value needs to be a numeric value!"), MsgBoxStyle.Exclamation, msSection)
+            End If
+            Return False
+        End If
+
+        If IsNumeric(txtMaxDrawDown.Text) = False Then
+            If bSilent = False Then
+                MsgBox(TL("The 'Max. Draw Down' value needs to be a numeric value!"), MsgBoxStyle.Exclamation, msSection)
+            End If
+            Return False
+        End If
+
+        If IsNumeric(txtMaxDeviation.Text) = False Then
+            If bSilent = False Then
+                MsgBox(TL("The 'Max FT/BT Deviation' value needs to be a numeric value!"), MsgBoxStyle.Exclamation, msSection)
+            End If
+            Return False
+        End If
+
 
         Return True
     End Function
@@ -210,9 +230,8 @@ Public Class ctlFastSearchSettings
         lblReInitialize.Text = TL("Reinitialize Search every:")
         lblIterations.Text = TL("iterations.")
         lblStop.Text = TL("Stop")
-        ' This button means manual stop (see its tooltip and bManualStop), even though its caption
-        ' reads "Automatic".
-        optManual.Text = TL("Automatic")
+        ' This button means manual stop (see its tooltip and bManualStop).
+        optManual.Text = TL("Manually")
         optMaxIter.Text = TL("After")
         lblIter.Text = TL("iterations.")
 

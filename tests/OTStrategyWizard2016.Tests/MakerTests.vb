@@ -88,4 +88,13 @@ Public Class MakerTests
         Assert.DoesNotContain(moExperiment.mdtStatistics.Columns.Cast(Of DataColumn), Function(c) c.ColumnName.Contains("Profit Factor"))
     End Sub
 
+    ' Without the licence the search functions stop before Profit Factor, the Maker's default: the settings open on the first one.
+    <Fact>
+    Public Sub FastSearchSettingsOpenWhenTheStoredFunctionIsNotOffered()
+        Dim oCtl As New ctlFastSearchSettings
+        Dim tSettings As New ctlFastSearchSettings.TypeFastSearchSettings With {.nFitness = CStatistics.enuFitnessType.enuProfitFactor, .nDeviationFunction = CStatistics.enuFitnessType.enuProfitFactor}
+        GetType(ctlFastSearchSettings).GetMethod("Initialize", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oCtl, New Object() {"Strategy Maker", tSettings})
+        Assert.Equal(0, CType(oCtl.Controls.Find("cmbFunction", True)(0), ComboBox).SelectedIndex)
+    End Sub
+
 End Class
