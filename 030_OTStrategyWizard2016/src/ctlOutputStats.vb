@@ -59,6 +59,7 @@ Public Class ctlOutputStats
         Dim Equity As OTReportingEngine2016.CEquity
 
         iniSimulations = New CIni(goProfile.ProfileDatabase, "INI")
+        Try
 
         cmbPortfolioSimulation.Items.Clear()
 
@@ -73,7 +74,9 @@ Public Class ctlOutputStats
             End If
         Next Simulation
 
-        iniSimulations.Dispose()
+        Finally
+            iniSimulations.Dispose()
+        End Try
     End Sub
     Friend Function ValidateUI(bSilent As Boolean) As Boolean
         ' The list is checked only when Portfolio Simulation is chosen.
