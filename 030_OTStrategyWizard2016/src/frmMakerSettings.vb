@@ -27,8 +27,7 @@ Friend Class frmMakerSettings
         Try
             ' AndAlso stops at the first control that fails, so later controls are not checked
             ' until the earlier ones pass.
-            If ctlOutputStats.ValidateUI(False) AndAlso ctlFastSearchSettings.ValidateUI(False) AndAlso _
-                    ctlOutputSettings.ValidateUI(False) Then DialogResult = System.Windows.Forms.DialogResult.OK
+            If ValidateUI(False) Then DialogResult = System.Windows.Forms.DialogResult.OK
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             ' The filter runs before the stack unwinds, so the exception pointers it reads still
             ' describe the fault.
@@ -89,7 +88,7 @@ Friend Class frmMakerSettings
 
     Private Function ValidateUI(ByVal bSilent As Boolean) As Boolean
 
-        If CBool(IIf(ctlFastSearchSettings.Enabled, ctlFastSearchSettings.ValidateUI(bSilent), True)) AndAlso _
+        If CBool(If(ctlFastSearchSettings.Enabled, ctlFastSearchSettings.ValidateUI(bSilent), True)) AndAlso _
                 ctlOutputStats.ValidateUI(bSilent) AndAlso _
                 ctlOutputSettings.ValidateUI(bSilent) _
                                                                 Then
