@@ -14,6 +14,9 @@ Imports OTReportingEngine2016
 Friend Class frmParamValues
     Inherits System.Windows.Forms.Form
 
+    ' False once Initialize hides the custom choice; Visible cannot be read before the form is shown.
+    Private mbCustomShown As Boolean = True
+
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
         Const msDEFAULT_CATCH_STRING As String = vbNullString
         Dim sMessage As String = msDEFAULT_CATCH_STRING
@@ -96,7 +99,6 @@ Friend Class frmParamValues
         Dim bBoolean As Boolean
         bBoolean = (oParam.nType = enuFieldType.enuFieldTypeBoolean)
 
-        Me.Text = oParam.asParam(oParam.asParam.Length - 1)
         pnlOptimizeBool.Visible = bBoolean
         pnlBoolean.Visible = bBoolean
         txtDefault.Visible = (Not bBoolean)
@@ -151,8 +153,13 @@ Friend Class frmParamValues
         ' The form shrinks by the two hidden rows plus 5 px. With the designer sizes, that is 20 +
         ' 20 + 5 = 45 px.
         If bBoolean OrElse (Not goSecurity.AuthorizedStrategyWizard3()) Then
+            ' A stored custom choice falls back to linear so one option stays checked.
+            If optCustom.Checked Then
+                optOptimize.Checked = True
+            End If
             optCustom.Checked = False
             optCustom.Visible = False
+            mbCustomShown = False
             txtCustom.Visible = False
             ' shrink form
             Me.Height = Me.Height - (optCustom.Height + txtCustom.Height + 5)
@@ -160,6 +167,8 @@ Friend Class frmParamValues
 
         ' Bug 3847 - Translate Form
         TranslateForm()
+
+        Me.Text = oParam.asParam(oParam.asParam.Length - 1)
 
     End Sub
     '--------------------------------------------------------------------------------
@@ -302,7 +311,7 @@ Friend Class frmParamValues
         cmdCancel.Text = TL("&Cancel")
 
         ' "Linear" is used only when the custom choice is shown to contrast with it.
-        If goSecurity.AuthorizedStrategyWizard3() AndAlso optCustom.Visible Then
+        If goSecurity.AuthorizedStrategyWizard3() AndAlso mbCustomShown Then
             optOptimize.Text = TL("Linear Optimization:")
         Else
             optOptimize.Text = TL("Optimize Value:")
