@@ -350,9 +350,8 @@ Partial Friend Class frmStrategyFinder
         If oParam2.fIncrement <> 0 And CDbl(1 + (oParam2.fMax - oParam2.fMin) / oParam2.fIncrement) < 2147483647 Then
             j = 1 + CInt((oParam2.fMax - oParam2.fMin) / oParam2.fIncrement)
         Else
-            ' A zero increment here gives j = 0, so dblGrids is 0 and the size check never
-            ' rejects.
-            j = 0
+            ' A zero increment here gives a single row, so every point falls into row 0.
+            j = 1
         End If
 
         dblGrids = 1.0 * i * j
@@ -551,10 +550,10 @@ Partial Friend Class frmStrategyFinder
             ' Silent validation keeps closing free of message boxes. The UI is saved only when it
             ' is valid.
             If ValidateUI(True) Then SaveUI(moExperiment.Path)
+            ' A run still going (Pause is enabled only then) is marked paused before saving and
+            ' cancelling the process, so a run stopped by closing can be resumed.
+            If cmdPause.Enabled Then moExperiment.Paused = True
             moExperiment.SaveExperiment(False)
-            ' Marks the experiment paused before cancelling the process, so a run stopped by
-            ' closing can be resumed.
-            moExperiment.Paused = True
 
             goOTProcessCallback.CloseAllCharts()
             DirectCast(goMouse, IOTProcessStatus).CancelProcess()
