@@ -338,7 +338,7 @@ Partial Friend Class frmStrategyMaker
 				oTree.moBlock.BlockChecked = bCheck
 				Exit Sub
 			End If
-			If oTree.maoTree.Length > 0 Then CheckStrategysBlock(oTree.maoTree(0), sUniqueID, bCheck)
+			If oTree.maoTree IsNot Nothing AndAlso oTree.maoTree.Length > 0 Then CheckStrategysBlock(oTree.maoTree(0), sUniqueID, bCheck)
 		End If
 		
 	End Sub
