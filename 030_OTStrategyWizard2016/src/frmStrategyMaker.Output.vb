@@ -165,7 +165,7 @@ Partial Friend Class frmStrategyMaker
 			If moExperiment.mdtStatistics Is Nothing Then
 				Exit Sub
 			End If
-			If c1cOutput2D.ChartGroups(0).CoordToDataIndex(eventArgs.X, eventArgs.Y, C1.Win.C1Chart.CoordinateFocusEnum.YCoord, iSeries, iPtIdx, iDistance) Then
+			If c1cOutput2D.ChartGroups(0).CoordToDataIndex(eventArgs.X, eventArgs.Y, C1.Win.C1Chart.CoordinateFocusEnum.XandYCoord, iSeries, iPtIdx, iDistance) Then
 				' A read-out appears only for series 0 when the nearest point is at most 4 away
 				' and its index is a valid row. Otherwise the footer is reset to a single space.
 				If iDistance <= 4 Then
@@ -368,11 +368,13 @@ Partial Friend Class frmStrategyMaker
             DrasaDex.modMain.goProcess.PauseQueue(False)
 
             ' UI settings are written only when ValidateUI accepts them, but the experiment itself
-            ' is always saved and then paused.
+            ' is always saved and then paused. A run still going (Pause is enabled only then) is
+            ' marked paused before the save, so it can be resumed.
             If ValidateUI(True) Then
                 SaveUI(moExperiment.Path)
             End If
 
+            If cmdPause.Enabled Then moExperiment.Paused = True
             moExperiment.SaveExperiment(False)
             moExperiment.Paused = True
 
