@@ -331,7 +331,7 @@ Partial Class frmStrategyMaker
         'cmdConfigureGrid
         '
         Me.cmdConfigureGrid.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.cmdConfigureGrid.Location = New System.Drawing.Point(0, 636)
+        Me.cmdConfigureGrid.Location = New System.Drawing.Point(0, 549)
         Me.cmdConfigureGrid.Name = "cmdConfigureGrid"
         Me.cmdConfigureGrid.Size = New System.Drawing.Size(64, 24)
         Me.cmdConfigureGrid.TabIndex = 10
