@@ -203,10 +203,13 @@ Public Class Broker
             Dim sNames() As String
             ' GetNames fills sNames and returns how many names it holds. That count is the
             ' index of the first free slot after each ReDim below.
-            Dim nCount As Integer = tBSet.GetNames(sNames)
-
-            'release the db reference
-            tBSet.Dispose()
+            Dim nCount As Integer
+            Try
+                nCount = tBSet.GetNames(sNames)
+            Finally
+                'release the db reference
+                tBSet.Dispose()
+            End Try
 
             'add elite broker to the names array
             ReDim Preserve sNames(nCount)
@@ -1336,7 +1339,7 @@ Public Class Broker
             ' This is the only method here that passes Nothing as the symbol. The
             ' single-symbol overloads turn Nothing or empty symbols into a False return, so
             ' they never send Nothing.
-            Return CBool(goUserControl.Invoke(mdelCloseTradeplan, Nothing))
+            Return CBool(goUserControl.Invoke(mdelCloseTradeplan, New Object() {Nothing}))
 
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeStack)
