@@ -173,9 +173,9 @@ Public Class PositionObject
 
 
                 ' The sign is dropped, so -200 and 200 both come back as 200. Direction must be
-                ' read from IsLong or IsShort. Only CloseableQuantity feeds this value, not
-                ' AggregateQuantity.
-                Return Math.Abs(moPosition.CloseableQuantity) 'abs() will only have effect for short 'open' positions
+                ' read from IsLong or IsShort. AggregateQuantity and CloseableQuantity are summed
+                ' into this value.
+                Return Math.Abs(moPosition.AggregateQuantity + moPosition.CloseableQuantity) 'abs() will only have effect for short 'open' positions
 
 
             Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strNativeExceptionInfo)
@@ -541,7 +541,7 @@ Public Class PositionObject
             ' turned into text by & using the current culture, so a value like 1.5 appears as 1,5
             ' where the decimal separator is a comma.
             strReturn = Symbol & ", " & Country & ", " & Exchange & ", " & Shares & ", " & IsLong & ", " & IsShort & ", " & EntryDate & ", " & _
-                        EntryPrice & ", " & ExitDate & ", " & ExitPrice & ", " & ", " & LastPrice & ", " & RealizedProfit & ", " & UnRealizedProfit & ", " & CurrentCommission
+                        EntryPrice & ", " & ExitDate & ", " & ExitPrice & ", " & LastPrice & ", " & RealizedProfit & ", " & UnRealizedProfit & ", " & CurrentCommission
 
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), strNativeExceptionInfo)
