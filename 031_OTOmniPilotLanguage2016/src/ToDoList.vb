@@ -150,6 +150,7 @@ Public Class ToDoList
 
             While Not goSignalWatch Is Nothing AndAlso goSignalWatch.CommandCount > 0
                 System.Threading.Thread.Sleep(100)
+                System.Windows.Forms.Application.DoEvents()
             End While
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sStackTrace)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sStackTrace, False)
