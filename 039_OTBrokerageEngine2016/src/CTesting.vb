@@ -142,6 +142,7 @@ Public Class CTesting
 			If loClient.Connect(sUser, sPW, "Test", "", 0, 0, "", "", 60, 0.0F, "", "", String.Empty, String.Empty, False, sErrMsg) = False Then
 				lNumFailed = lNumFailed + 1
 				If bErrorOnFailure Then
+					loIni.Dispose()
 					Throw New Exception("Failed to connect to broker: " & loClient.Name)
 				End If
 			End If
@@ -173,6 +174,7 @@ Public Class CTesting
 			If loClient.Connect(sUser, sPW, "Test", "", 0, 0, "", "", 60, 0.0F, "", "", String.Empty, String.Empty, False, sErrMsg) = False Then
 				lNumFailed = lNumFailed + 1
 				If bErrorOnFailure Then
+					loIni.Dispose()
 					Throw New Exception("Failed to connect to broker: " & loClient.Name)
 				End If
 			Else
@@ -192,6 +194,8 @@ Public Class CTesting
 				If loClient.PlaceOrder(loPlaceOrderDetails, sOrderID, Nothing) = False Then
 					lNumFailed = lNumFailed + 1
 					If bErrorOnFailure Then
+						loClient.Disconnect()
+						loIni.Dispose()
 						Throw New Exception("Failed to place Market order for broker: " & loClient.Name)
 					End If
 				End If
@@ -298,11 +302,19 @@ Public Class CTesting
 	End Sub
 
 	Private Sub IBrokerEventsNotify_OnLogon(sBroker As String, bSucceeded As Boolean) Implements IBrokerEventsNotify.OnLogon
-		goProcess.ProcessMajor = TL("Successful login made to the '%1' Order Server.", sBroker)
+		If bSucceeded Then
+			goProcess.ProcessMajor = TL("Successful login made to the '%1' Order Server.", sBroker)
+		Else
+			goProcess.ProcessMajor = TL("Failed login to the '%1' Order Server.", sBroker)
+		End If
 	End Sub
 
 	Private Sub IBrokerEventsNotify_QuotesOnLogon(sBroker As String, bSucceeded As Boolean) Implements IBrokerEventsNotify.QuotesOnLogon
-		goProcess.ProcessMajor = TL("Successful login made to the '%1' Quote Server.", sBroker)
+		If bSucceeded Then
+			goProcess.ProcessMajor = TL("Successful login made to the '%1' Quote Server.", sBroker)
+		Else
+			goProcess.ProcessMajor = TL("Failed login to the '%1' Quote Server.", sBroker)
+		End If
 	End Sub
 	Private Sub IBrokerEventsNotify_QuotesOnConnect(sBroker As String) Implements IBrokerEventsNotify.QuotesOnConnect
 		goProcess.ProcessMajor = TL("Connection made to the '%1' Quote Server.", sBroker)
