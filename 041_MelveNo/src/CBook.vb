@@ -3,6 +3,7 @@ Option Explicit On
 
 Imports VB = Microsoft.VisualBasic
 Imports System.Runtime.InteropServices
+Imports System.Linq
 Imports MelveNo.modMain
 Imports DrasaDex
 Imports OTUtility2016
@@ -167,6 +168,8 @@ Imports OTToolbars2016
                 Call rs.MoveNext()
             Loop
 
+            Call rs.Close()
+
             ' SelectPage changes nothing when no tab has that caption.
             If sSelectPage = "" Then
                 Me.CurrentTab = 1
@@ -176,6 +179,7 @@ Imports OTToolbars2016
 
             LoadFromTable = True
         Else
+            Call rs.Close()
             ' An empty Pages table counts the same as a missing one.
             LoadFromTable = False
         End If
@@ -492,7 +496,7 @@ Imports OTToolbars2016
 
             Call RefreshTabs()
 
-            Me.CurrentTab = CurrentTab - 1
+            If sCaption <> "" Then Me.CurrentTab = CurrentTab - 1
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -757,6 +761,7 @@ Imports OTToolbars2016
         Dim nTab As Integer
         Dim nHighestTemplateNumber As Integer
         Dim sTempTableName As String
+        Dim rs As dao.Recordset = Nothing
         Dim sNativeInfo As String = String.Empty
 
         Try
@@ -775,7 +780,6 @@ Imports OTToolbars2016
             ' no gaps, and LoadFromTable uses them as slot numbers.
             Call CreatePagesTable()
 
-            Dim rs As dao.Recordset
             rs = goGlobals.gdbProfile.OpenRecordset("Pages", dao.RecordsetTypeEnum.dbOpenDynaset)
 
             ' Hide the current page before saving.
@@ -815,6 +819,8 @@ Imports OTToolbars2016
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
+        Finally
+            If rs IsNot Nothing Then rs.Close()
         End Try
 
     End Sub
@@ -1341,7 +1347,7 @@ Imports OTToolbars2016
 
         Try
 
-            For Each oForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms()
+            For Each oForm As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms().Cast(Of System.Windows.Forms.Form)().ToList()
                 If TypeOf oForm Is frmChart Then
                     oFrmChart = oForm
 
@@ -1354,14 +1360,13 @@ Imports OTToolbars2016
 
                     End If
 
-                    ' Page entries are removed inside the chart-window loop. They are removed once
-                    ' per chart window visited, whether or not that window matched, and not at all
-                    ' when no chart window is open.
-                    For nTab = 1 To NumTabs
-                        moPages(nTab).RemoveChart(sSymbol, sCountry, sExchange, nType)
-                    Next
-
                 End If
+            Next
+
+            ' Page entries are removed once, after the chart windows are visited, whether or not
+            ' any chart window is open.
+            For nTab = 1 To NumTabs
+                moPages(nTab).RemoveChart(sSymbol, sCountry, sExchange, nType)
             Next
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
