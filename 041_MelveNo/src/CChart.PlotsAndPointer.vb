@@ -31,6 +31,7 @@ Partial Public Class CChart
         Dim fMax As Single
         Dim fMin As Single
         Dim fParam As Single
+        Dim vSavedParam As Object
         Dim i As Integer
         Dim nBlue As Integer
         Dim nColor As Integer
@@ -112,6 +113,7 @@ Partial Public Class CChart
                                 ' out of the range.
                                 fMin = FLT_CEIL
                                 fMax = FLT_FLOOR
+                                vSavedParam = oIndicator.ParameterValue(oIndicator.HeatmapParameterIndex)
 
                                 ' calculate the indicator for each parameter value and find the value range
                                 Do
@@ -224,6 +226,7 @@ Partial Public Class CChart
                                     End If
                                 End If
 
+                                oIndicator.ParameterValue(oIndicator.HeatmapParameterIndex) = vSavedParam
                                 colHeatmap = Nothing
                             End If
                         Else
@@ -280,7 +283,7 @@ Partial Public Class CChart
                         If modUtilityMain.goGlobals.LabShowPatterns Then
                             oDPLab = moDP.Copy(moDP.FindRecordByDate(modUtilityMain.goGlobals.OT_Now()) + 1)
 
-                            If Not oDPLab Is Nothing And oDPLab.NumRec > 0 Then
+                            If Not oDPLab Is Nothing AndAlso oDPLab.NumRec > 0 Then
                                 OTPatternEngine2016.modMain.goPatternMgr.PlotPatterns(modUtilityMain.goProfile.Name, CType(oDPLab, COTDPBase), New OTIndi2016.CIndicatorLib, oSystemPlot, moTemplate.PatternPowerToolbar, oDPLab.Date(0), oDPLab.Date(oDPLab.NumRec - 1), "", "")
                             End If
                         End If
