@@ -65,11 +65,8 @@ Partial Public Class CChart
         Dim nFibMTWidth As Integer
         Dim nFibSTWidth As Integer
 
-        Dim nScaleWidth As Integer = CInt(DrawPriceScale(False, True, fHeight - nTitleHeight - nDateHeight - fHeight * matPlotInfo(3).fHeightPercent, fMinPrice, fMaxPrice, fClosePrice, True))
+        Dim nScaleWidth As Integer
         Dim nVolumeScaleWidth As Integer = CInt(DrawVolumeScale(False, fMaxVolume))
-        ' Price and volume scales share one column width, so the wider of the two is used for
-        ' both.
-        nScaleWidth = TIIf(nVolumeScaleWidth > nScaleWidth, nVolumeScaleWidth, nScaleWidth)
 
         nTitleHeight = CInt(DrawTitle(False))
         ' Title height never drops below 14 pixel units, even for small fonts.
@@ -82,6 +79,11 @@ Partial Public Class CChart
         nDateHeight = CInt(DrawDateScale(lStartTBO, lEndTBO, False, False, fWidth))
         ' Date strip never drops below 30 pixel units.
         nDateHeight = CInt(TIIf(nDateHeight < 30 * mfOnePixelSizeY, 30 * mfOnePixelSizeY, CSng(nDateHeight)))
+
+        nScaleWidth = CInt(DrawPriceScale(False, True, fHeight - nTitleHeight - nDateHeight - fHeight * matPlotInfo(3).fHeightPercent, fMinPrice, fMaxPrice, fClosePrice, True))
+        ' Price and volume scales share one column width, so the wider of the two is used for
+        ' both.
+        nScaleWidth = TIIf(nVolumeScaleWidth > nScaleWidth, nVolumeScaleWidth, nScaleWidth)
 
         ' The scale column must be at least wide enough for the window control buttons, which step
         ' by nTitleHeight - 2. For example, title 14 gives 3 * 12 + 1 = 37.
@@ -341,7 +343,7 @@ Partial Public Class CChart
         SetChartScale(enuChartArea.enuChartAreaSignals, True, False, lStartTBO - 0.5F, 0, lEndTBO - lStartTBO + 1, 1)
         ' Full plots use a fixed -1 to 1 vertical range (origin -1, height 2).
         SetChartScale(enuChartArea.enuChartAreaFullPlot, True, False, lStartTBO - 0.5F, -1, lEndTBO - lStartTBO + 1, 2)
-        SetChartScale(enuChartArea.enuChartAreaFullPlotScale, False, True, 0, -1, 1, 2)
+        SetChartScale(enuChartArea.enuChartAreaFullPlotScale, True, False, 0, -1, 1, 2)
         ' Button and label areas get a unit 0 to 1 range, so positions inside them are fractions
         ' of the area.
         SetChartScale(enuChartArea.enuChartAreaControlsMinimize, True, False, 0, 0, 1, 1)
