@@ -266,6 +266,8 @@ Partial Public Class CChart
                 oPlot.PlotFullScaleAuto(adblPlotLow, adblPlotHi)
 
             End If
+
+            frm.Dispose()
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
         End Try
@@ -310,6 +312,8 @@ Partial Public Class CChart
                 oPlot.PlotFullScaleAuto(adblPlotLow, adblPlotHi)
 
             End If
+
+            frm.Dispose()
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers, sError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError)
         End Try
