@@ -74,8 +74,8 @@ Public Class CDynamicTrendManager
 
             oOther = CType(obj, CDynamicTrendManager)
 
-            ' String.CompareTo is culture-sensitive and case-sensitive.
-            nResult = msDefaultTrend.CompareTo(oOther.DefaultTrend)
+            ' String.Compare is culture-sensitive and case-sensitive.
+            nResult = String.Compare(msDefaultTrend, oOther.DefaultTrend)
             If nResult <> 0 Then Return nResult
 
             nResult = Trends.Count.CompareTo(oOther.Trends.Count)
@@ -253,17 +253,16 @@ Public Class CDynamicTrendManager
         Try
             If Not TryGetTrend(sOldName, oTrend) Then Exit Sub
 
-            ' The default is switched to the new name before Remove runs, because Remove blanks
-            ' the default when it matches the name being removed. Updating it first keeps the
-            ' default attached to the renamed trend.
-            If String.Compare(sOldName, msDefaultTrend, True) = 0 Then
-                msDefaultTrend = sNewName
-            End If
+            ' Remove blanks the default when it matches the name being removed, so whether the
+            ' old name was the default is noted before Remove runs and the default is set to the
+            ' new name afterwards. This keeps the default attached to the renamed trend.
+            Dim bWasDefault As Boolean = (String.Compare(sOldName, msDefaultTrend, True) = 0)
 
             ' The list is keyed by name, so the entry is taken out and added back under the new
             ' name. sNewName must not already be in the list, since Add rejects a duplicate key.
             ' No file is renamed here; a later Save writes the trend under its new name.
             Call Remove(sOldName)
+            If bWasDefault Then msDefaultTrend = sNewName
 
             CType(oTrend, CDynamicTrend).Rename(sNewName)
 
@@ -300,12 +299,16 @@ Public Class CDynamicTrendManager
             Call oTrendManager.Load(CType(goDynamicTrendManager, CDynamicTrendManager).Path)
             Call oForm.Initialize(oTrendManager, CType(goDynamicTrendManager, CDynamicTrendManager))
 
-            If oForm.ShowDialog() <> DialogResult.OK Then
+            Dim nDialogResult As DialogResult = oForm.ShowDialog()
+            Call oForm.Dispose()
+            If nDialogResult <> DialogResult.OK Then
+                Call oTrendManager.Dispose()
                 Return False
             End If
 
             ' An unchanged result writes nothing, recompiles nothing and returns False.
             If oTrendManager.CompareTo(goDynamicTrendManager) = 0 Then
+                Call oTrendManager.Dispose()
                 Return False
             End If
 

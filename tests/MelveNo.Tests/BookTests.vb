@@ -128,4 +128,16 @@ Public Class BookTests
         Assert.Equal(7, nSegments)
     End Sub
 
+    ' The editor's check for changes in a ProfitView folder without a settings file yet (no default trend): the copy
+    ' with a trend added differs from the one without, so the edit is kept.
+    <Fact>
+    Public Sub DynamicTrendAddedInAFolderWithoutSettingsCountsAsAChange()
+        Dim sTemp As String = IO.Path.Combine(IO.Path.GetTempPath(), "pv_" & Guid.NewGuid.ToString("N"))
+        Dim oEdited As New CDynamicTrendManager, oLive As New CDynamicTrendManager
+        oEdited.Load(sTemp)
+        oLive.Load(sTemp)
+        oEdited.Add(New CDynamicTrend("Swing", "Close", "", 0, 1, 0, CIndicatorLibBase.enuDynamicTrendMethod.dtrRecent))
+        Assert.NotEqual(0, oEdited.CompareTo(oLive))
+    End Sub
+
 End Class
