@@ -404,6 +404,7 @@ Public Class CHotStrategyFinder
             mnLoadProgress = 0
             mnAnalysisProgress = 0
             mnCalculationProgress = 0
+            mnRankProgress = 0
 
             If (moProgress IsNot Nothing) Then
                 moProgress.Close()
@@ -476,7 +477,7 @@ Public Class CHotStrategyFinder
                 goVote.AddPeriod(oReportPeriod)
             Next nPeriodID
 
-            datePeriodEndDate = moSignalWatch.GetMarketDate(goTradePeriodMgr.DefaultTP(oReportPeriod.BasePeriodicity, oReportPeriod.BaseCompression))
+            datePeriodEndDate = moSignalWatch.GetMarketDate(goTradePeriodMgr.DefaultTP(oAnalyzePeriod.BasePeriodicity, oAnalyzePeriod.BaseCompression))
 
             mnLoadProgress = 100
             Call UpdateProgress()
