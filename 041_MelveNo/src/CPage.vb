@@ -135,10 +135,12 @@ Imports OTToolbars2016
 					matCharts(mnNumCharts).fLeft = rs.Fields("left").Value
 					matCharts(mnNumCharts).fWidth = rs.Fields("width").Value
 					matCharts(mnNumCharts).fHeight = rs.Fields("height").Value
+					matCharts(mnNumCharts).nWindowState = rs.Fields("windowstate").Value
 					matCharts(mnNumCharts).nChartDays = rs.Fields("chartdays").Value
 					rs.MoveNext()
 				Loop 
 			End If
+			rs.Close()
 			LoadGraphs(nTab)
 			
 		Catch ex As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), e)
@@ -215,6 +217,7 @@ Imports OTToolbars2016
 					End If
 					i = i + 1
 				Loop 
+				rsFocus.Close()
 				
 				' nWindowState holds a chart index here, not a window state.
 				' FormWindowState.Normal is 0 and chart indexes start at 1, so 0 means no
@@ -324,7 +327,7 @@ Imports OTToolbars2016
 		
 		i = mnNumCharts
 		' The walk runs backwards from the last entry. On a match the later entries shift down and
-		' the same index is checked again. The array is not shrunk, so only mnNumCharts marks the
+		' the walk moves to the previous index. The array is not shrunk, so only mnNumCharts marks the
 		' live entries. Chart forms are not closed here.
 		Do While i >= 1 And i <= mnNumCharts
 			
@@ -337,6 +340,7 @@ Imports OTToolbars2016
 					matCharts(p) = matCharts(p + 1)
 				Next 
 				mnNumCharts = mnNumCharts - 1
+				i = i - 1
 			Else
 				i = i - 1
 			End If
