@@ -32,8 +32,8 @@ Public Class CPlotTemplateCollectionCore
 			mnPlotIDCounter += 1
 			' Example: with the counter at 11 and a plottable named "RSI", this gives
 			' "0000012_RSI". The padding keeps the prefix seven digits wide up to 9999999. A
-			' non-null oPlottable is required here.
-			sKey = mnPlotIDCounter.ToString("0000000") & "_" & oPlottable.Name
+			' null oPlottable leaves the part after the underscore empty.
+			sKey = mnPlotIDCounter.ToString("0000000") & "_" & If(oPlottable Is Nothing, String.Empty, oPlottable.Name)
 		End If
 		
 		Return sKey
@@ -78,8 +78,8 @@ Public Class CPlotTemplateCollectionCore
 	End Sub
 	
 	''' <summary>
-	''' Passes no plottable, so only the three fixed-key types get a key without reading
-	''' oPlottable.Name.
+	''' Passes no plottable, so types other than the three fixed-key types get a numbered key
+	''' with no name after the underscore.
 	''' </summary>
 	Public Shadows Sub Add(ByVal nPlotType As enuPlotType)
 		

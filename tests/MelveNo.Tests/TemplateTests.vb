@@ -37,4 +37,26 @@ Public Class TemplateTests
         Assert.Null(New CChartTemplateMgr().GetTemplate(sName & "x", False))
     End Sub
 
+    ' A template saved with the broker plot, which a chart keeps by its type alone (as the stops), and opened again:
+    ' both plots are there, each with its pane.
+    <Fact>
+    Public Sub TemplateKeepsTheBrokerPlotStoredByItsType()
+        Dim sName As String = "T" & Guid.NewGuid.ToString("N")
+        Dim oTemplate As CChartTemplate = New CChartTemplateMgr().GetTemplate(sName, True)
+        Dim colPlots As New CPlotTemplateCollectionCore
+        colPlots.Add(enuPlotType.enuPlotTypeStops)
+        colPlots.Add(enuPlotType.enuPlotTypeBroker)
+        colPlots.Item(colPlots.Count - 1).PlotArea = enuPCDChartZone.enuChartZonePlot1
+        oTemplate.SetPlots(colPlots)
+        oTemplate.Save()
+
+        Dim colSaved As New CPlotTemplateCollectionCore
+        Call New CChartTemplateMgr().GetTemplate(sName, False).GetPlots(colSaved)
+        Assert.Equal(2, colSaved.Count)
+        Assert.Equal(enuPlotType.enuPlotTypeStops, colSaved.Item(0).Type)
+        Assert.Equal(enuPCDChartZone.enuChartZonePricePlot, colSaved.Item(0).PlotArea)
+        Assert.Equal(enuPlotType.enuPlotTypeBroker, colSaved.Item(1).Type)
+        Assert.Equal(enuPCDChartZone.enuChartZonePlot1, colSaved.Item(1).PlotArea)
+    End Sub
+
 End Class
