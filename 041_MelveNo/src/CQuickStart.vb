@@ -64,6 +64,7 @@ Public Class CQuickStart
             Dim oDialog As frmMsgBoxDontShowAgain
 
             oDialog = New frmMsgBoxDontShowAgain()
+            Try
 
             If goGlobals.goIni.LoadData("General", QUICKSTARTINIITEM, True) Then
                 'Q: always display quick start? - display it asking for don't show again
@@ -88,6 +89,9 @@ Public Class CQuickStart
                 oDialog.Dispose()
 
             End If
+            Finally
+                oDialog.Dispose()
+            End Try
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
