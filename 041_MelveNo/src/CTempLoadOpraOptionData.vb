@@ -164,6 +164,7 @@ Public Class CTempLoadOpraOptionData
 
         Dim sEx As String = String.Empty
 
+        Dim rdr As StreamReader = Nothing
         Try
 
             Dim afData(1) As Single
@@ -178,6 +179,8 @@ Public Class CTempLoadOpraOptionData
                 'symbol is not loaded yet.or underlying is different
                 mcolTradeplan.Clear()
                 msSymbol = sUnderLying
+                ' The daily cache belongs to the previous underlying, so it must not match now.
+                mdExpDate = Nothing
             End If
 
             If TradePlanContractExits(oContract, dCurDate, afData) Then
@@ -216,7 +219,7 @@ Public Class CTempLoadOpraOptionData
             If bCopyLocal Then
                 CopyToLocal(sFile, sLoadFile)
             End If
-            Dim rdr As StreamReader = New StreamReader(sLoadFile)
+            rdr = New StreamReader(sLoadFile)
 
             Dim bfound As Boolean
 
@@ -316,6 +319,8 @@ LoopEnd:
 
         Catch ex As Exception When FilterNativeException(GetExceptionPointers(), sEx)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sEx, False)
+        Finally
+            If rdr IsNot Nothing Then rdr.Close()
         End Try
 
     End Function
@@ -445,6 +450,7 @@ SymbolChaged:
                 Else
                     sLoadFile = sFile
                 End If
+                Dim colVol As New Dictionary(Of String, Single)
                 rdr = New StreamReader(sLoadFile)
                 While Not rdr.EndOfStream
                     'set this to zero for each loop
@@ -487,8 +493,10 @@ SymbolChaged:
                     ' is rebuilt from it.
                     fStr = ParseSingle(asLine(8))
                     Dim sSymbolOSIadd As String = modOptionsUtils.BuildOptionSymbolOSI(bLineCall, sUnderlying, dExp, fStr)
+                    colVol.TryGetValue(sSymbolOSIadd, nVol)
                     If nVol < ParseInt(asLine(7)) Then
                         nVol = ParseInt(asLine(7))
+                        colVol(sSymbolOSIadd) = nVol
                         fBid = ParseSingle(asLine(9))
                         fAsk = ParseSingle(asLine(10))
                         Dim sLineAdd As String = FormOutputline(dFileDate, sSymbolOSIadd, fBid, fAsk, nVol)
@@ -654,6 +662,7 @@ SymbolChaged:
                 fileStream = File.Create(sPath)
             Else
                 fileStream = New FileStream(sPath, FileMode.Open)
+                fileStream.Seek(0, SeekOrigin.End)
             End If
 
 
@@ -725,7 +734,7 @@ SymbolChaged:
 
         moReader.BaseStream.Position = 0
         Dim sline As String = moReader.ReadLine
-        While Not moReader.EndOfStream
+        While sline IsNot Nothing
             If sline.IndexOf(sOSI) >= 0 Then
                 scoll.Add(sline)
             End If
