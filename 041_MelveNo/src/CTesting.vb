@@ -291,6 +291,7 @@ Imports OTIndi2016
          lNumTests = lIndex
 
          'lets check the number of indis as well
+         oList = New CPlotTemplateCollectionCore
          oTemplate.GetPlots(oList)
          nEndPlots = oList.Count
          oList.Dispose()
@@ -430,8 +431,12 @@ Imports OTIndi2016
 
       Try
 
-         TestTranslation(bErrorOnFailure, lNumTests, lNumFailed, New frmPortfolioSimulation)
-         TestTranslation(bErrorOnFailure, lNumTests, lNumFailed, New frmPortfolioSimulationSettings)
+         Using oFrmSimulation As New frmPortfolioSimulation
+            TestTranslation(bErrorOnFailure, lNumTests, lNumFailed, oFrmSimulation)
+         End Using
+         Using oFrmSettings As New frmPortfolioSimulationSettings
+            TestTranslation(bErrorOnFailure, lNumTests, lNumFailed, oFrmSettings)
+         End Using
          TestPortfolioSimulationUI(bErrorOnFailure, lNumTests, lNumFailed)
          TestPortfolioSimulationUI2(bErrorOnFailure, lNumTests, lNumFailed)
 
@@ -716,7 +721,7 @@ Imports OTIndi2016
       '************************************************************************************
       'STATISTICS AND TRADES
       '************************************************************************************
-      For lPeriod = 0 To nPortfolio3.tabsMain.TabPages.Count
+      For lPeriod = 0 To nPortfolio3.tabsMain.TabPages.Count - 1
 
          nPortfolio3.tabsMain.SelectedIndex = lPeriod
          ' On the first tab a report is produced for each simulation method, selected one at a
