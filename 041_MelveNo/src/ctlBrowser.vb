@@ -48,7 +48,7 @@ Public Class ctlBrowser
 
             ' Host values are divided by 15 and rounded with CInt, which rounds halves to even, so
             ' 7470 becomes 498 and 7 becomes 0.
-            MyBase.SetPosition(CInt(nLeft / 15), 0, CInt(nWidth / 15), CInt(nHeight / 15))
+            MyBase.SetPosition(CInt(nLeft / 15), CInt(nTop / 15), CInt(nWidth / 15), CInt(nHeight / 15))
 
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
