@@ -125,6 +125,7 @@ Public Class ctlResearchTab
             Do While maoEditLinks.Count > 0
                 RemoveHandler maoEditLinks(0).Click, AddressOf EditLinkClicked
                 Me.Controls.Remove(maoEditLinks(0))
+                maoEditLinks(0).Dispose()
                 maoEditLinks.Remove(maoEditLinks(0))
             Loop
         End If
@@ -133,6 +134,8 @@ Public Class ctlResearchTab
             Do While maoDeleteButtons.Count > 0
                 RemoveHandler maoDeleteButtons(0).Click, AddressOf DeleteButtonClicked
                 Me.Controls.Remove(maoDeleteButtons(0))
+                maoDeleteButtons(0).Image.Dispose()
+                maoDeleteButtons(0).Dispose()
                 maoDeleteButtons.Remove(maoDeleteButtons(0))
             Loop
         End If
@@ -141,6 +144,8 @@ Public Class ctlResearchTab
             Do While maoWebButtons.Count > 0
                 RemoveHandler maoWebButtons(0).Click, AddressOf LinkButtonClicked
                 Me.Controls.Remove(maoWebButtons(0))
+                If maoWebButtons(0).Image IsNot Nothing Then maoWebButtons(0).Image.Dispose()
+                maoWebButtons(0).Dispose()
                 maoWebButtons.Remove(maoWebButtons(0))
             Loop
         End If
@@ -274,7 +279,9 @@ Public Class ctlResearchTab
                     sFileName = AppPath & "\bitmaps\News\" & sHostName & ".ico"
 
                     If System.IO.File.Exists(sFileName) Then
-                        oButton.Image = New System.Drawing.Bitmap(sFileName).GetThumbnailImage(IconSize, IconSize, Nothing, System.IntPtr.Zero)
+                        Using oIcon As New System.Drawing.Bitmap(sFileName)
+                            oButton.Image = oIcon.GetThumbnailImage(IconSize, IconSize, Nothing, System.IntPtr.Zero)
+                        End Using
                     Else
                         If mbDownloadEnabled Then
                             ' Assigning to the WithEvents field moves the completion handler onto
@@ -298,7 +305,9 @@ Public Class ctlResearchTab
         AddHandler oDeleteButton.Click, AddressOf DeleteButtonClicked
         ' The delete icon is read from the bitmaps folder under AppPath on every row. It sits
         ' outside the Try, so a missing file propagates to the caller.
-        oDeleteButton.Image = New System.Drawing.Bitmap(sImagePath).GetThumbnailImage(IconSize, IconSize, Nothing, System.IntPtr.Zero)
+        Using oXIcon As New System.Drawing.Bitmap(sImagePath)
+            oDeleteButton.Image = oXIcon.GetThumbnailImage(IconSize, IconSize, Nothing, System.IntPtr.Zero)
+        End Using
 
         Me.Controls.Add(oDeleteButton)
 
@@ -336,6 +345,7 @@ Public Class ctlResearchTab
                 goGlobals.goIni.SaveData(INI_SECT_WEB_CONTROLS, "Link_" & CStr(nNewControlNum), sLink)
                 LoadButtons()
             End If
+            oNewWebSource.Dispose()
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sErrorString)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorString, True)
@@ -448,6 +458,7 @@ Public Class ctlResearchTab
                 goGlobals.goIni.SaveData(INI_SECT_WEB_CONTROLS, "Link_" & CStr(nLinkNumber), masWebLinks(nLinkNumber))
                 LoadButtons()
             End If
+            oWebSourceForm.Dispose()
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sErrorString)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorString, True)
@@ -479,7 +490,7 @@ Public Class ctlResearchTab
             ' The flag is cleared before the rebuild so AddNewResearchSource may read the new icon
             ' and start the next download.
             mbDownloadIcon = False
-            LoadButtons()
+            If e.Error Is Nothing AndAlso Not e.Cancelled Then LoadButtons()
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers, sErrorString)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sErrorString, True)
         End Try
