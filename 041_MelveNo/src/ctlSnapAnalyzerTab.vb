@@ -121,7 +121,7 @@ Public Class ctlSnapAnalyzerTab
         'GROUP STRENGTH
         If Not (sGroup Is Nothing) AndAlso sGroup.Length > 0 Then
             oIndexChart = oDP.GetDPEx(sGroup, "US", "", DrasaDex.enuSymbolType.enuSymbolTypeIndex, oDP.Periodicity, oDP.Compression)
-            If oIndicators.indTrendIntensityIndex(0, oIndexChart.NumRec, oIndexChart.ArrClose, 30, 15, fTrendIntensityIndex) Then
+            If oIndexChart IsNot Nothing AndAlso oIndicators.indTrendIntensityIndex(0, oIndexChart.NumRec, oIndexChart.ArrClose, 30, 15, fTrendIntensityIndex) Then
                 fData1(1) = fTrendIntensityIndex(oIndexChart.NumRec - 1) - 50
             End If
         End If
@@ -382,6 +382,7 @@ Public Class ctlSnapAnalyzerTab
                 myPen = New System.Drawing.Pen(SnapColor(), 10)
                 myPen.EndCap = Drawing2D.LineCap.ArrowAnchor
                 e.Graphics.DrawLine(myPen, 20, 0, 20, picDownArrow.Height)
+                myPen.Dispose()
             End If
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeError)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, True)
@@ -400,6 +401,7 @@ Public Class ctlSnapAnalyzerTab
                 myPen.EndCap = Drawing2D.LineCap.ArrowAnchor
                 ' The line runs upward with its arrowhead at the top of the box.
                 e.Graphics.DrawLine(myPen, 20, CInt(picUpArrow.Bottom - ((c1cSnapPotential.Height / 2) - 16)), 20, 0)
+                myPen.Dispose()
             End If
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeError)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, True)
@@ -420,11 +422,15 @@ Public Class ctlSnapAnalyzerTab
             oBrush = New Drawing2D.LinearGradientBrush(New Point(0, 0), New Point(0, CInt(picMeter.Height / 2)), Color.Red, Color.Yellow)
             myPen = New System.Drawing.Pen(oBrush, nWidth)
             e.Graphics.DrawLine(myPen, New Point(0, 0), New Point(0, CInt(picMeter.Height / 2)))
+            myPen.Dispose()
+            oBrush.Dispose()
 
             'Bottom half: yellow to green
             oBrush = New Drawing2D.LinearGradientBrush(New Point(0, CInt(picMeter.Height / 2)), New Point(0, picMeter.Height), Color.Yellow, Color.Green)
             myPen = New System.Drawing.Pen(oBrush, nWidth)
             e.Graphics.DrawLine(myPen, New Point(0, CInt(picMeter.Height / 2)), New Point(0, picMeter.Height))
+            myPen.Dispose()
+            oBrush.Dispose()
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeError)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeError, True)
         End Try
