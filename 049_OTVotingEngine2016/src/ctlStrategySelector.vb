@@ -254,7 +254,14 @@ Public Class ctlStrategySelector
             End If
 
             If sStrategy <> "" Then
+                Dim oEnabled As New List(Of String)
+                For Each oRow As DataRow In moStrategyTable.Rows
+                    If CBool(oRow(0)) Then oEnabled.Add(CStr(oRow(1)))
+                Next
                 LoadStrategies(msProfilePath)
+                For Each sName As String In oEnabled
+                    EnableStrategy(sName, True)
+                Next
                 SelectStrategy(sStrategy)
             End If
             mbDirty = mbDirty Or bDirty
@@ -347,8 +354,8 @@ Public Class ctlStrategySelector
             If mbDirty Or mbSVDirty Then Return True
 
             For lIndex As Integer = 0 To moStrategyTable.Rows.Count - 1
-                bLoaded = moVote.StrategyLoaded(moStrategyTable.Rows(lIndex).Item("Strategy"))
-                bEnabled = moStrategyTable.Rows(lIndex)("Enabled")
+                bLoaded = moVote.StrategyLoaded(moStrategyTable.Rows(lIndex).Item(1))
+                bEnabled = moStrategyTable.Rows(lIndex)(0)
 
                 If bLoaded <> bEnabled Then
                     Return True
@@ -378,10 +385,10 @@ Public Class ctlStrategySelector
         If Dirty() Then moVote.StrategyManagerSettingsDate = Now()
 
         For lIndex As Integer = 0 To moStrategyTable.Rows.Count - 1
-            sStrategy = moStrategyTable.Rows(lIndex).Item("Strategy")
+            sStrategy = moStrategyTable.Rows(lIndex).Item(1)
             sStrategyFilePath = AppPath() & "\Strategies\" & sStrategy & ".ots"
             bLoaded = moVote.StrategyLoaded(sStrategy)
-            bEnabled = moStrategyTable.Rows(lIndex)("Enabled")
+            bEnabled = moStrategyTable.Rows(lIndex)(0)
 
             ' A newly enabled strategy is added, enabled and compiled; a strategy that is already
             ' loaded and still enabled is left untouched.
@@ -434,7 +441,7 @@ Public Class ctlStrategySelector
         ' Row numbers past the end return an empty name.
         If nRow >= moStrategyTable.Rows.Count Then Return ""
 
-        Return moStrategyTable.Rows.Item(nRow).Item("Strategy")
+        Return moStrategyTable.Rows.Item(nRow).Item(1)
     End Function
 
 End Class
