@@ -14,6 +14,10 @@ Partial Friend Class ctlTradeScopeSettings
 
 #Region "Private Declarations..."
     Private mbInitializing As Boolean
+    Private mfLowColorValue As Single
+    Private mfMiddleColorValue As Single
+    Private mfHighColorValue As Single
+    Private mnHorizontalMargin As Integer
 #End Region
 
 #Region "Public Methods..."
@@ -55,6 +59,10 @@ Partial Friend Class ctlTradeScopeSettings
         txtMiddleColorValue.Text = fMiddleColorValue.ToString
         txtHighColorValue.Text = fHighColorValue.ToString
         txtHorizontalProjection.Text = nHorizontalMargin.ToString
+        mfLowColorValue = fLowColorValue
+        mfMiddleColorValue = fMiddleColorValue
+        mfHighColorValue = fHighColorValue
+        mnHorizontalMargin = nHorizontalMargin
         chkAdjustVerticalScale.Checked = bAdjustVerticalScale
         chkPlotHistorical.Checked = bPlotHistorical
 
@@ -153,6 +161,14 @@ Partial Friend Class ctlTradeScopeSettings
 #End Region
 
 #Region "Private Methods..."
+    Private Function SingleOr(ByVal sText As String, ByRef fLast As Single) As Single
+        If IsNumeric(sText) Then fLast = CSng(sText)
+        Return fLast
+    End Function
+    Private Function IntegerOr(ByVal sText As String, ByRef nLast As Integer) As Integer
+        If IsNumeric(sText) Then nLast = CInt(sText)
+        Return nLast
+    End Function
     Private Sub txtLowColorValue_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtLowColorValue.Leave
         Dim sFunction As String = String.Empty
         Try
@@ -166,7 +182,7 @@ Partial Friend Class ctlTradeScopeSettings
                 ' nothing is raised. Only this field's relation to the other two is checked here,
                 ' not Middle < High.
                 If IsNumeric(txtMiddleColorValue.Text) AndAlso CSng(txtLowColorValue.Text) < CSng(txtMiddleColorValue.Text) AndAlso IsNumeric(txtHighColorValue.Text) AndAlso CSng(txtLowColorValue.Text) < CSng(txtHighColorValue.Text) Then
-                    RaiseEvent UpdateTradeScopeTab(cmbTradeScope.SelectedItem.ToString, optSymbol.Checked, lblPickedLowColor.BackColor.ToArgb, lblPickedMiddleColor.BackColor.ToArgb, lblPickedHighColor.BackColor.ToArgb, CSng(txtLowColorValue.Text), CSng(txtMiddleColorValue.Text), CSng(txtHighColorValue.Text), CInt(txtHorizontalProjection.Text), chkAdjustVerticalScale.Checked, chkPlotHistorical.Checked)
+                    RaiseEvent UpdateTradeScopeTab(cmbTradeScope.SelectedItem.ToString, optSymbol.Checked, lblPickedLowColor.BackColor.ToArgb, lblPickedMiddleColor.BackColor.ToArgb, lblPickedHighColor.BackColor.ToArgb, SingleOr(txtLowColorValue.Text, mfLowColorValue), SingleOr(txtMiddleColorValue.Text, mfMiddleColorValue), SingleOr(txtHighColorValue.Text, mfHighColorValue), IntegerOr(txtHorizontalProjection.Text, mnHorizontalMargin), chkAdjustVerticalScale.Checked, chkPlotHistorical.Checked)
                 Else
                     MsgBox("Low, Middle, and High Color Values must be in ascending numerical order.", MsgBoxStyle.OkOnly, "Invalid setting")
                 End If
@@ -186,7 +202,7 @@ Partial Friend Class ctlTradeScopeSettings
                 ' Middle must be strictly between Low and High. With Low 40 and High 100, 70
                 ' passes but 40 or 100 does not.
                 If IsNumeric(txtLowColorValue.Text) AndAlso CSng(txtLowColorValue.Text) < CSng(txtMiddleColorValue.Text) AndAlso IsNumeric(txtHighColorValue.Text) AndAlso CSng(txtMiddleColorValue.Text) < CSng(txtHighColorValue.Text) Then
-                    RaiseEvent UpdateTradeScopeTab(cmbTradeScope.SelectedItem.ToString, optSymbol.Checked, lblPickedLowColor.BackColor.ToArgb, lblPickedMiddleColor.BackColor.ToArgb, lblPickedHighColor.BackColor.ToArgb, CSng(txtLowColorValue.Text), CSng(txtMiddleColorValue.Text), CSng(txtHighColorValue.Text), CInt(txtHorizontalProjection.Text), chkAdjustVerticalScale.Checked, chkPlotHistorical.Checked)
+                    RaiseEvent UpdateTradeScopeTab(cmbTradeScope.SelectedItem.ToString, optSymbol.Checked, lblPickedLowColor.BackColor.ToArgb, lblPickedMiddleColor.BackColor.ToArgb, lblPickedHighColor.BackColor.ToArgb, SingleOr(txtLowColorValue.Text, mfLowColorValue), SingleOr(txtMiddleColorValue.Text, mfMiddleColorValue), SingleOr(txtHighColorValue.Text, mfHighColorValue), IntegerOr(txtHorizontalProjection.Text, mnHorizontalMargin), chkAdjustVerticalScale.Checked, chkPlotHistorical.Checked)
                 Else
                     MsgBox("Low, Middle, and High Color Values must be in ascending numerical order.", MsgBoxStyle.OkOnly, "Invalid setting")
                 End If
@@ -206,7 +222,7 @@ Partial Friend Class ctlTradeScopeSettings
                 ' High must exceed both others. Low and Middle are not compared with each other
                 ' here.
                 If IsNumeric(txtLowColorValue.Text) AndAlso CSng(txtLowColorValue.Text) < CSng(txtHighColorValue.Text) AndAlso IsNumeric(txtMiddleColorValue.Text) AndAlso (CSng(txtMiddleColorValue.Text)) < CSng(txtHighColorValue.Text) Then
-                    RaiseEvent UpdateTradeScopeTab(cmbTradeScope.SelectedItem.ToString, optSymbol.Checked, lblPickedLowColor.BackColor.ToArgb, lblPickedMiddleColor.BackColor.ToArgb, lblPickedHighColor.BackColor.ToArgb, CSng(txtLowColorValue.Text), CSng(txtMiddleColorValue.Text), CSng(txtHighColorValue.Text), CInt(txtHorizontalProjection.Text), chkAdjustVerticalScale.Checked, chkPlotHistorical.Checked)
+                    RaiseEvent UpdateTradeScopeTab(cmbTradeScope.SelectedItem.ToString, optSymbol.Checked, lblPickedLowColor.BackColor.ToArgb, lblPickedMiddleColor.BackColor.ToArgb, lblPickedHighColor.BackColor.ToArgb, SingleOr(txtLowColorValue.Text, mfLowColorValue), SingleOr(txtMiddleColorValue.Text, mfMiddleColorValue), SingleOr(txtHighColorValue.Text, mfHighColorValue), IntegerOr(txtHorizontalProjection.Text, mnHorizontalMargin), chkAdjustVerticalScale.Checked, chkPlotHistorical.Checked)
                 Else
                     MsgBox("Low, Middle, and High Color Values must be in ascending numerical order.", MsgBoxStyle.OkOnly, "Invalid setting")
                 End If
@@ -225,7 +241,7 @@ Partial Friend Class ctlTradeScopeSettings
             ' Zero is accepted despite the message. The value must only be numeric and not below
             ' 0.
             If IsNumeric(txtHorizontalProjection.Text) AndAlso CSng(txtHorizontalProjection.Text) >= 0 Then
-                RaiseEvent UpdateTradeScopeTab(cmbTradeScope.SelectedItem.ToString, optSymbol.Checked, lblPickedLowColor.BackColor.ToArgb, lblPickedMiddleColor.BackColor.ToArgb, lblPickedHighColor.BackColor.ToArgb, CSng(txtLowColorValue.Text), CSng(txtMiddleColorValue.Text), CSng(txtHighColorValue.Text), CInt(txtHorizontalProjection.Text), chkAdjustVerticalScale.Checked, chkPlotHistorical.Checked)
+                RaiseEvent UpdateTradeScopeTab(cmbTradeScope.SelectedItem.ToString, optSymbol.Checked, lblPickedLowColor.BackColor.ToArgb, lblPickedMiddleColor.BackColor.ToArgb, lblPickedHighColor.BackColor.ToArgb, SingleOr(txtLowColorValue.Text, mfLowColorValue), SingleOr(txtMiddleColorValue.Text, mfMiddleColorValue), SingleOr(txtHighColorValue.Text, mfHighColorValue), IntegerOr(txtHorizontalProjection.Text, mnHorizontalMargin), chkAdjustVerticalScale.Checked, chkPlotHistorical.Checked)
             Else
                 MsgBox("Horizontal Margin must be a positive number.", MsgBoxStyle.OkOnly, "Invalid setting")
             End If
@@ -242,7 +258,7 @@ Partial Friend Class ctlTradeScopeSettings
         Try
             If mbInitializing Then Exit Sub
 
-            RaiseEvent UpdateTradeScopeTab(cmbTradeScope.SelectedItem.ToString, optSymbol.Checked, lblPickedLowColor.BackColor.ToArgb, lblPickedMiddleColor.BackColor.ToArgb, lblPickedHighColor.BackColor.ToArgb, CSng(txtLowColorValue.Text), CSng(txtMiddleColorValue.Text), CSng(txtHighColorValue.Text), CInt(txtHorizontalProjection.Text), chkAdjustVerticalScale.Checked, chkPlotHistorical.Checked)
+            RaiseEvent UpdateTradeScopeTab(cmbTradeScope.SelectedItem.ToString, optSymbol.Checked, lblPickedLowColor.BackColor.ToArgb, lblPickedMiddleColor.BackColor.ToArgb, lblPickedHighColor.BackColor.ToArgb, SingleOr(txtLowColorValue.Text, mfLowColorValue), SingleOr(txtMiddleColorValue.Text, mfMiddleColorValue), SingleOr(txtHighColorValue.Text, mfHighColorValue), IntegerOr(txtHorizontalProjection.Text, mnHorizontalMargin), chkAdjustVerticalScale.Checked, chkPlotHistorical.Checked)
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sFunction)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sFunction, True)
         End Try
@@ -259,7 +275,7 @@ Partial Friend Class ctlTradeScopeSettings
 
             ' The event is raised before InitializeTradeScopes, so listeners see the new scope and
             ' basis first.
-            RaiseEvent UpdateTradeScopeTab(cmbTradeScope.SelectedItem.ToString, optSymbol.Checked, lblPickedLowColor.BackColor.ToArgb, lblPickedMiddleColor.BackColor.ToArgb, lblPickedHighColor.BackColor.ToArgb, CSng(txtLowColorValue.Text), CSng(txtMiddleColorValue.Text), CSng(txtHighColorValue.Text), CInt(txtHorizontalProjection.Text), chkAdjustVerticalScale.Checked, chkPlotHistorical.Checked)
+            RaiseEvent UpdateTradeScopeTab(cmbTradeScope.SelectedItem.ToString, optSymbol.Checked, lblPickedLowColor.BackColor.ToArgb, lblPickedMiddleColor.BackColor.ToArgb, lblPickedHighColor.BackColor.ToArgb, SingleOr(txtLowColorValue.Text, mfLowColorValue), SingleOr(txtMiddleColorValue.Text, mfMiddleColorValue), SingleOr(txtHighColorValue.Text, mfHighColorValue), IntegerOr(txtHorizontalProjection.Text, mnHorizontalMargin), chkAdjustVerticalScale.Checked, chkPlotHistorical.Checked)
 
             ' Only scope and basis changes reinitialize the scopes. Colour, threshold and margin
             ' changes only raise UpdateTradeScopeTab.
