@@ -80,6 +80,7 @@ Partial Class frmDynamicScanSymbols
         '
         'cmdPrevDate
         '
+        Me.cmdPrevDate.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.cmdPrevDate.Location = New System.Drawing.Point(238, 12)
         Me.cmdPrevDate.Name = "cmdPrevDate"
         Me.cmdPrevDate.Size = New System.Drawing.Size(67, 22)
@@ -89,7 +90,7 @@ Partial Class frmDynamicScanSymbols
         '
         'cmdNextDate
         '
-        Me.cmdNextDate.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.cmdNextDate.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.cmdNextDate.Location = New System.Drawing.Point(5, 12)
         Me.cmdNextDate.Name = "cmdNextDate"
         Me.cmdNextDate.Size = New System.Drawing.Size(67, 22)
