@@ -309,7 +309,7 @@ Partial Friend Class frmHotStrategyFinder
                 ' Example with fMax = 10 and fMin = 0, giving a centre of 5. A value of 8 gets
                 ' Green with alpha 255 * (1 - 2/5) = 153, and 10 gets full Green. A value of 2
                 ' gets Tomato with alpha 255 * (1 - 2/5) = 153, and 0 gets full Tomato.
-                fCenter = fMax / 2
+                fCenter = (fMax + fMin) / 2
                 If fValue > fCenter Then
                     nAlpha = CInt((255 * (1 - (System.Math.Abs((fMax - fValue) / (fMax - fCenter))))))
                     If nAlpha < 0 Then nAlpha = 0
@@ -389,14 +389,14 @@ Partial Friend Class frmHotStrategyFinder
 
     Private Sub PrintStats(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Dim sCallStackInfo As String = String.Empty
+        Dim oSF As StringFormat = Nothing
+        Dim oFont As Font = Nothing
 
         Try
             '*
             'tell the picbox to paint itself on ev.Graphics
             '*
             Dim aoPEA As PaintEventArgs
-            Dim oSF As StringFormat
-            Dim oFont As Font
             Dim nX As Integer
             Dim nX2 As Integer
             Dim oNSChart As INSChart
@@ -484,9 +484,11 @@ Partial Friend Class frmHotStrategyFinder
             e.Graphics.DrawString("OmniTrader 2016", oFont, Brushes.Black, e.MarginBounds.Right, e.MarginBounds.Bottom + 2, oSF)
 
             aoPEA.Dispose()
-            oFont.Dispose()
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sCallStackInfo)
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sCallStackInfo, True)
+        Finally
+            If oFont IsNot Nothing Then oFont.Dispose()
+            If oSF IsNot Nothing Then oSF.Dispose()
         End Try
     End Sub
 
@@ -1079,8 +1081,8 @@ Partial Friend Class frmHotStrategyFinder
                     For i = 0 To mtSettings.nNumBins - 1
                         dtemp(i) = mtRunResults.atResults(j).afBinStatValues(i)
                     Next i
-                    dmax = olib.indMinArray(0, mtRunResults.adDate.Length, dmax, dtemp)
-                    dmin = olib.indMaxArray(0, mtRunResults.adDate.Length, dmin, dtemp)
+                    dmax = olib.indMaxArray(0, mtRunResults.adDate.Length, dmax, dtemp)
+                    dmin = olib.indMinArray(0, mtRunResults.adDate.Length, dmin, dtemp)
                 Next j
                 oDP.SetPriceArr(mtRunResults.adDate.Length, dmax, dmin, dmax, dmin, dM, mtRunResults.adDate, dmax)
             Else
