@@ -298,11 +298,11 @@ Public Class frmPairTraderSettings
     ''' <summary>
     ''' Checks run in order and stop at the first failure, which shows a message and returns False.
     ''' MaxLength caps typed input at four digits or fewer, so CInt cannot overflow on typed values.
-    ''' Date boxes are checked only for emptiness, not for a date that parses.
+    ''' A date box in use is checked for a date that parses.
     ''' </summary>
     Private Function Validation() As Boolean
 
-        If optCorrDateFloat.Checked AndAlso txtCorrDateFloat.Text.Length = 0 Then
+        If optCorrDateFloat.Checked AndAlso Not IsDate(txtCorrDateFloat.Text) Then
             MsgBox(TL("Please enter a date"), MsgBoxStyle.Information, TL("Enter Date"))
             Return False
         End If
@@ -332,7 +332,7 @@ Public Class frmPairTraderSettings
         End If
 
         'ratio period validation
-        If optRatioDateFloat.Checked AndAlso txtRatioDateFloat.Text.Length = 0 Then
+        If optRatioDateFloat.Checked AndAlso Not IsDate(txtRatioDateFloat.Text) Then
             MsgBox(TL("Please enter a date"), MsgBoxStyle.Information, TL("Enter Date"))
             Return False
         End If
