@@ -226,6 +226,7 @@ Partial Friend Class frmPortfolioSimulation
                         If nSteps = Integer.MinValue Then
                             'parameters are wrong!
                             MsgBox(TL("The min,max and increment value of method '%1' are incorrect.", oMethod.Name), MsgBoxStyle.Exclamation, TL("Invalid optimization range"))
+                            dv.Dispose()
                             Return False
                         Else
                             ' At most 500 iterations per method. For example, min 1, max 100,
@@ -233,6 +234,7 @@ Partial Friend Class frmPortfolioSimulation
                             ' is over 500 and is rejected.
                             If nSteps > 500 Then
                                 MsgBox(TL("Method '%1' has more than 500 iterations. Reduce the number of iterations!", oMethod.Name), MsgBoxStyle.Exclamation, TL("Too many optimization iterations"))
+                                dv.Dispose()
                                 Return False
                             End If
                         End If
@@ -258,7 +260,7 @@ Partial Friend Class frmPortfolioSimulation
         Else
             'Only the summary is visible, the last tab is 
             'always a method with ALL trades
-            Return tabsMain.TabPages.Count - 1
+            Return tabsMain.TabPages.Count - 2
         End If
 
     End Function

@@ -160,6 +160,9 @@ Public Class PortfolioSimulationTests
         oSimulation.Initialize(IO.Path.Combine(IO.Path.GetTempPath(), sProfile & ".otp"), sProfile, New String() {}, New String() {}, New String() {}, New tSymbol() {}, New CPeriod() {New CPeriod(enuPeriodicity.enuPeriodDaily, 1)}, Nothing,
                                CType(New BackTest2015(GetType(IOTSignalWatch)).GetTransparentProxy(), IOTSignalWatch), aoChart, Nothing, Nothing, IntPtr.Zero, 0, 0, 800, 600, False)
         Dim oForm As Object = GetType(CPortfolioSimulation).GetProperty("GetForm", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(oSimulation)
+        ' On its summary tab the window hands out (for the user's chart view) the chart template of its last chart, the
+        ' one for all trades.
+        Assert.Same(CType(aoChart(aoChart.Length - 1), INSChart).Template, oSimulation.GetActiveChartTemplate())
         modOTError.ResetError()
         Assert.False(CBool(oForm.GetType.GetMethod("RunAnalysis", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oForm, New Object() {True, False})))
         Assert.True(modOTError.ErrorOccurred())
