@@ -260,6 +260,7 @@ nCompression As Short)
                 sField = asFields(i)
                 If sField.Contains("_") Then
                     sDescription = sField.Replace("_", "")
+                    bSigColumn2 = False
                 Else
                     sDescription = TranslateColumn(sField, nPeriodicity, nCompression, bSigColumn2)
                 End If
@@ -278,14 +279,14 @@ nCompression As Short)
             Next i
 
             ' "ORDER BY [Sig] DESC" gives msOrderBy "[Sig] DESC", since Mid from 9 skips the eight
-            ' characters of ORDER BY. msPrefix gets the trimmed text before it.
+            ' characters of ORDER BY. msPrefix gets the trimmed query text before the ORDER BY of sSQL.
             j = InStr(LCase(sSort), "order by ")
             If (j = 0) Then
                 msOrderBy = sSort
             Else
                 msOrderBy = Trim(Mid(sSort, j))
                 msOrderBy = Trim(Mid(msOrderBy, 9))
-                msPrefix = Trim(sSort.Substring(0, j - 1))
+                msPrefix = Trim(sSQL.Substring(0, InStrRev(LCase(sSQL), "order by ") - 1))
                 sOrderBy = msOrderBy
                 ' sOrderBy is shared ByRef and each call consumes its leading term, so this call
                 ' order maps the terms to rows 1 to 4.

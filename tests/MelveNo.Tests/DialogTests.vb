@@ -41,4 +41,22 @@ Public Class DialogTests
         Assert.Equal("", sName)
     End Sub
 
+    ' Sort: OK on the sort a query came with gives the whole query back with that ORDER BY, not the ORDER BY alone.
+    <Fact>
+    Public Sub SortKeepsTheQueryBeforeItsOrderBy()
+        Dim oForm As New frmSort
+        oForm.Initialize("SELECT [Symbol], [Close] FROM [Quotes] WHERE [Close] > 5 ORDER BY [Symbol] ASC", {"Symbol", "Close"}, enuPeriodicity.enuPeriodDaily, 1)
+        Dim oTimer As New Timer With {.Interval = 100}
+        AddHandler oTimer.Tick,
+            Sub()
+                If Not oForm.Visible Then Exit Sub
+                oTimer.Stop()
+                CType(oForm.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+            End Sub
+        oTimer.Start()
+        Assert.Equal(DialogResult.OK, oForm.ShowDialog())
+        oTimer.Dispose()
+        Assert.Equal("SELECT [Symbol], [Close] FROM [Quotes] WHERE [Close] > 5 ORDER BY [Symbol] ASC", oForm.SQL)
+    End Sub
+
 End Class
