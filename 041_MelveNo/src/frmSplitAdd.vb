@@ -180,12 +180,19 @@ Public Class frmSplitAdd
     End Function
 
     ''' <summary>
-    ''' Tests run in order and the first match wins, so overlapping bands resolve to the earlier
-    ''' entry. Example: 0.55 is within 0.1 of 0.5 and within 0.15 of 0.6, and returns "2:1". Values
+    ''' Tests run in order and the first match wins. The 5:3, 8:3 and 4:1 tests come first and match
+    ''' only where that value is nearer than its neighbours; other overlapping bands resolve to the earlier
+    ''' entry. Example: 0.52 is within 0.1 of 0.5 and within 0.15 of 0.6, and returns "2:1". Values
     ''' that match no band come back as plain numeric text.
     ''' </summary>
     Private Function GetColonRatio(ByVal fRatio As Single) As String
-        If Math.Abs(fRatio - 0.5) < 0.1 Then
+        If Math.Abs(fRatio - 0.6) < Math.Abs(fRatio - 0.5) AndAlso Math.Abs(fRatio - 0.6) < Math.Abs(fRatio - 0.666) Then
+            Return "5:3"
+        ElseIf Math.Abs(fRatio - 0.375) < Math.Abs(fRatio - 0.333) AndAlso Math.Abs(fRatio - 0.375) < Math.Abs(fRatio - 0.5) Then
+            Return "8:3"
+        ElseIf Math.Abs(fRatio - 0.25) < Math.Abs(fRatio - 0.333) AndAlso Math.Abs(fRatio - 0.25) < 0.15 Then
+            Return "4:1"
+        ElseIf Math.Abs(fRatio - 0.5) < 0.1 Then
             Return "2:1"
         ElseIf Math.Abs(fRatio - 0.333) < 0.1 Then
             Return "3:1"

@@ -59,4 +59,31 @@ Public Class DialogTests
         Assert.Equal("SELECT [Symbol], [Close] FROM [Quotes] WHERE [Close] > 5 ORDER BY [Symbol] ASC", oForm.SQL)
     End Sub
 
+    ' Edit Split, confirmed unchanged: a 5-for-3 split (0.6) and a 4-for-1 split (0.25) keep their ratios.
+    <Theory>
+    <InlineData(0.6F, "5:3")>
+    <InlineData(0.25F, "4:1")>
+    Public Sub EditSplitKeepsItsRatio(ByVal fStored As Single, ByVal sShown As String)
+        Dim ad(9) As Date, af(9) As Single
+        For i As Integer = 0 To 9 : ad(i) = #3/2/2015#.AddDays(i) : af(i) = 100 : Next
+        Dim oBars As New OTVotingEngine2016.CDP
+        oBars.Initialize("ABC", "US", "NYSE", enuSymbolType.enuSymbolTypeStock, 0.01, New OTUtility2016.CPeriod(enuPeriodicity.enuPeriodDaily, 1), Nothing, Nothing, Nothing, Nothing)
+        oBars.SetPriceArr(10, af, af, af, af, af, ad, Nothing)
+        Dim oForm As New frmSplitAdd
+        Dim dSplit As Date = ad(5), fRatio As Single = fStored, fPrevClose As Single = 60, fClose As Single = 100, sText As String = Nothing
+        Dim oTimer As New Timer With {.Interval = 100}
+        AddHandler oTimer.Tick,
+            Sub()
+                If Not oForm.Visible Then Exit Sub
+                oTimer.Stop()
+                sText = oForm.Controls.Find("txtRatio", True)(0).Text
+                CType(oForm.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+            End Sub
+        oTimer.Start()
+        Assert.True(oForm.AddEditSplit(oBars, True, dSplit, fRatio, fPrevClose, fClose))
+        oTimer.Dispose()
+        Assert.Equal(sShown, sText)
+        Assert.Equal(fStored, fRatio)
+    End Sub
+
 End Class
