@@ -69,20 +69,23 @@ Public Class frmTempOptionValidation
         Dim sMsg As String = String.Empty
 
         Try
-            ' Files are loaded and the write stream is opened before either branch. Each branch
-            ' closes the stream itself.
+            ' Files are loaded and the write stream is opened before either branch. The stream
+            ' is closed once the branch has finished, on every path.
             moLoadoption.LoadOptionFiles(moDp)
             moLoadoption.OpenWriteStream(moDp.Symbol)
-            If mbTradePlan = True Then
-                moTradeplan = goBrokerManager.TradePlanManager.TradePlanTemplate(CStr(cmbTradeplan.Items(mnSelectedPlan))).LongPlan
-                ProcessPlan()
-            Else
-                ' mnBars and mdEndDate must be set here before CalculateOption reads them.
-                mnBars = CTempLoadOpraOptionData.ParseInt(txtBars.Text)
-                mafReal = moLoadoption.LoadOptionDataEX(moDp.Symbol, GetExpDate, CSng(txtStrike.Text), chkCall.Checked, mnBars, chkCopyLocal.Checked, mdEndDate)
+            Try
+                If mbTradePlan = True Then
+                    moTradeplan = goBrokerManager.TradePlanManager.TradePlanTemplate(CStr(cmbTradeplan.Items(mnSelectedPlan))).LongPlan
+                    ProcessPlan()
+                Else
+                    ' mnBars and mdEndDate must be set here before CalculateOption reads them.
+                    mnBars = CTempLoadOpraOptionData.ParseInt(txtBars.Text)
+                    mafReal = moLoadoption.LoadOptionDataEX(moDp.Symbol, GetExpDate, CSng(txtStrike.Text), chkCall.Checked, mnBars, chkCopyLocal.Checked, mdEndDate)
+                    mafCalc = CalculateOption()
+                End If
+            Finally
                 moLoadoption.CloseStream()
-                mafCalc = CalculateOption()
-            End If
+            End Try
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sMsg)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sMsg, True)
         End Try
@@ -124,7 +127,7 @@ Public Class frmTempOptionValidation
                     afRBid(nRec) = mafReal(0)(mafReal(0).Length - 1 - nBar)
                     afrAsk(nRec) = mafReal(1)(mafReal(1).Length - 1 - nBar)
                     nClose = Math.Max(afRBid(nRec), afrAsk(nRec))
-                    afRCalc(nRec) = mafCalc(nBar)
+                    afRCalc(nRec) = mafCalc(nBar + Math.Max(0, mnBars - mnEnd))
                     ' fMax starts at 0, so it stays 0 when every value in the window is negative.
                     If fRmax < Math.Max(nClose, afRCalc(nRec)) Then
                         fRmax = Math.Max(nClose, afRCalc(nRec))
@@ -318,7 +321,7 @@ Public Class frmTempOptionValidation
                                 End If
                             Next
                         End If
-                        If blNewCycle Then
+                        If blNewCycle AndAlso nRec > 0 Then
                             ' The next cycle is taken from the month after the current bar's date.
                             dtThirdSat = MakeMonthThirdSaturday(moDp.Date(nRec).AddMonths(1))
                             dtCycleClose = dtThirdSat.AddDays(-nRoll)
@@ -335,7 +338,6 @@ Public Class frmTempOptionValidation
                 Next
                 mafReal = afReal
                 mafCalc = afCalc
-                moLoadoption.CloseStream()
 
             End If
 
