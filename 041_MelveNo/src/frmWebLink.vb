@@ -54,13 +54,13 @@ Public Class frmWebLink
     Private Function ValidData() As Boolean
 
         ' check name
-        If txtLinkName.Text.Length = 0 Then
+        If txtLinkName.Text.Trim.Length = 0 Then
             MsgBox(TL("Please, enter a valid name!"), MsgBoxStyle.Exclamation, TL("Invalid Name"))
             Return False
         End If
 
         ' check URL
-        If txtLinkURL.Text.Length = 0 Then
+        If txtLinkURL.Text.Trim.Length = 0 Then
             MsgBox(TL("Please, enter a valid Link URL!"), MsgBoxStyle.Exclamation, TL("Invalid LInk URL"))
             Return False
         End If
