@@ -58,6 +58,7 @@ Partial Public Class mdiMain
 
             goMouse.Busy()
 
+            Try
             ProcessMajor = "Importing Data From File"
 
             ' The return value is used as the number of periods loaded. Only a positive count
@@ -80,11 +81,13 @@ Partial Public Class mdiMain
             ' failed or empty load still refreshes every view.
             goDataServer.ReloadAllData(False, False)
             goOTProcessCallback.ChartBookReload(True, "")
+            Finally
             goMouse.Done()
 
             ' Cleared after the reloads, so the status text stays up for the whole import and
             ' refresh.
             ProcessMajor = ""
+            End Try
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeCrashInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeCrashInfo, True)
