@@ -192,14 +192,14 @@ Partial Public Class mdiMain
             End If
 
             ' fix up where the processMajor should go, etc.
-            If lIndex < mnProcessMajorID Then
-                ' Tracked indices strictly greater than the new panel's index move up one so
+            If lIndex <= mnProcessMajorID Then
+                ' Tracked indices at or above the new panel's index move up one so
                 ' they still point at the same panel. For example, mnProcessMajorID = 4
-                ' becomes 5 when the new panel lands at index 2. An equal index is left
-                ' unchanged.
+                ' becomes 5 when the new panel lands at index 2. An equal index also moves
+                ' up, because the panel in that slot is pushed one slot along.
                 mnProcessMajorID = mnProcessMajorID + 1
             End If
-            If lIndex < mnProcessMajorPercentID Then
+            If lIndex <= mnProcessMajorPercentID Then
                 mnProcessMajorPercentID = mnProcessMajorPercentID + 1
             End If
 
@@ -234,7 +234,7 @@ Partial Public Class mdiMain
 
                 sbStatus.Items.Remove(moPanel)
 
-                If sbStatus.Items.Count > 0 Then
+                If sbStatus.Items.Count > 1 Then
                     ' After a removal, the item at index 1 is set to Spring so it takes up the
                     ' width freed on the bar.
                     CType(sbStatus.Items(1), ToolStripStatusLabel).Spring = True
