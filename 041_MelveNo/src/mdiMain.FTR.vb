@@ -273,7 +273,7 @@ Private Sub tmrPeriodicTasks_Timer(ByVal eventSender As System.Object, ByVal eve
 				
 				' Runs only for an RT profile when both goProfile and goAnalyzeServer exist, and
 				' at most about once per second because the gap must exceed 1 second.
-				If DateAndTime.Timer - dwLastTime > 1 Then
+				If DateAndTime.Timer - dwLastTime > 1 Or DateAndTime.Timer < dwLastTime Then
 					
 					goAnalyzeServer.CheckAnalyzeStatus(-100, -1) 'do this periodically instead of once a second to check for UI updates.
 					dwLastTime = DateAndTime.Timer
@@ -284,7 +284,7 @@ Private Sub tmrPeriodicTasks_Timer(ByVal eventSender As System.Object, ByVal eve
 		'this should fix the Task Manager memory size issue by for the less than needed motherboard memory configurations..
 		'once every ten seconds or so, at least.
 		
-		If DateAndTime.Timer - dwLastGCTime >= 10 Then
+		If DateAndTime.Timer - dwLastGCTime >= 10 Or DateAndTime.Timer < dwLastGCTime Then
 			goVotingEngineLib.ForceGC()
 			dwLastGCTime = DateAndTime.Timer
 		End If
