@@ -37,7 +37,7 @@ Module modGUIDs
     ''' <summary>
     ''' Holds 13 entries in the same order as the two lists above, running from 2006 to 90.
     ''' </summary>
-    Friend masProjectEnds() As String = {"2006.", "2007.", "2008.", "2009.", "2010.", "2011.", "2012.", "30.", "40.", ".50", ".70", "80", "90"}
+    Friend masProjectEnds() As String = {"2006.", "2007.", "2008.", "2009.", "2010.", "2011.", "2012.", "30.", "40.", "50.", "70.", "80.", "90."}
     ''' <summary>
     ''' A Public Const is copied into every assembly that uses it when that assembly compiles. A new
     ''' value reaches those assemblies only after they are rebuilt.
