@@ -213,7 +213,7 @@ Public Class COmniScans
         Try
             If Not mbInitialized Then Exit Sub
 
-
+            mbInitialized = False
             TerminateOmniScans()
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
@@ -1851,7 +1851,7 @@ Public Class COmniScans
                     nLastBar += 1
                     Application.DoEvents()
                 Next
-                goProfile.DynamicScanLastRunDate(sScanId) = Now()
+                If Not mfrmStatus.Cancelled Then goProfile.DynamicScanLastRunDate(sScanId) = Now()
             Finally
                 ' The form is torn down only when there are no errors. With errors it stays open
                 ' to show the compile message.
