@@ -315,16 +315,15 @@ Partial Public Class CGlobals
 		
 		Try
 			
-			' Only the sign of nMinutesFrequency matters here. Zero or a negative value always
-			' resets, with no check of the last reset time.
+			' Zero or a negative nMinutesFrequency always resets, with no check of the last
+			' reset time.
 			If nMinutesFrequency > 0 Then
 				Dim dtCurrent As System.DateTime = System.DateTime.Now
-				' Only a reset less than about a minute old is checked, not nMinutesFrequency. For
-				' example, a reset at 10:00:00 followed by a call at 10:00:50 gives 0.83 minutes
-				' and the call returns without clearing; a call at 10:01:30 gives 1.5 minutes and
-				' the counters clear. Both values are times of day, so a call just after midnight
-				' following a late-evening reset gives a negative difference and is also skipped.
-				If dtCurrent.TimeOfDay.Subtract(modUtilityMain.goGlobals.StatisticsResetTime).TotalMinutes <= 1 Then
+				' A reset less than nMinutesFrequency minutes old is skipped. Both values are
+				' times of day, so a negative difference after midnight is wrapped by one day.
+				Dim dMinutesSince As Double = dtCurrent.TimeOfDay.Subtract(modUtilityMain.goGlobals.StatisticsResetTime).TotalMinutes
+				If dMinutesSince < 0 Then dMinutesSince += TimeSpan.FromDays(1).TotalMinutes
+				If dMinutesSince < nMinutesFrequency Then
 					Exit Sub
 				End If
 			End If
@@ -339,7 +338,7 @@ Partial Public Class CGlobals
 			mdTotalTimeAnalysis = 0
 			mnNumAnalysis = 0
 			' This is stored as a time of day with no date. Setting it after the counters are
-			' cleared makes the one-minute check on the next call measure from this reset.
+			' cleared makes the frequency check on the next call measure from this reset.
 			mTStatisticsResetTime = System.DateTime.Now.TimeOfDay
 			
 		Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), nativeExceptionInfo)
