@@ -68,6 +68,7 @@ Imports DrasaDex.modOTError
 				Dim ptr As IntPtr = New IntPtr(oWindow.Handle)
 				' Blocks until closed. The box's first activation runs the hook before it appears.
 				MessageBox = MessageBox(ptr, sPrompt, sTitle, lStyle)
+				GC.KeepAlive(pCallBack)
 				
 			Else 'show 'Desktop center'
 				
