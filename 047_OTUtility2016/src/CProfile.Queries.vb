@@ -397,6 +397,8 @@ Partial Public Class CProfile : Implements IWorld, IDisposable
 
                         ' The added ", " keeps the trailing separator that callers trim.
                         sQuery = sQuery & GetMasterSignalCount_SQL(nPeriodicity, nCompression, sPrefixTable, rsSignals, bQueryParameter) & ", "
+                        rsSignals.Close()
+                        dbProfile.Close()
                     End If
                 End If
 
