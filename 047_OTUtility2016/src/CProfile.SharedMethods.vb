@@ -420,7 +420,7 @@ Partial Public Class CProfile
             mcolDynamicScanSymbols.Add(sList, oDSSymbols)
         Else
             ''Check to see if we need to reload
-            dLastRun = DynamicScanLastRunDate(sList & "_LastRunDate")
+            dLastRun = DynamicScanLastRunDate(sList)
             ' Reload only when the stored last-run date has changed. LoadSymbols clears and
             ' refills the same dictionary, so callers still holding an earlier result see the new
             ' contents.
