@@ -263,7 +263,7 @@ Implements DrasaDex.IWorld
             End Try
         End Get
         Set(ByVal value As Date)
-            moIni.SaveData("DynamicScan", sScanId & "_LastRunDate", Date.Now)
+            moIni.SaveData("DynamicScan", sScanId & "_LastRunDate", value)
         End Set
     End Property
 
