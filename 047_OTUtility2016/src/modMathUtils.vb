@@ -300,7 +300,7 @@ Public Module modMathUtils
         Try
 
             Dim nDecimals As Integer
-            Do While nDecimals < 8 And Math.Abs(fNumber - CSng(Math.Floor(fNumber))) > 0.00000001
+            Do While nDecimals < 8 And Math.Abs(fNumber - Math.Floor(fNumber)) > 0.00000001
                 fNumber *= 10
                 nDecimals += 1
             Loop
