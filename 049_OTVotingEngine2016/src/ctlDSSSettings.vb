@@ -96,7 +96,10 @@ Public Class ctlDSSSettings
                         goProfile.DSSSettings.SignalRank = CStr(oDataView.Item(0)("Name"))
                     End If
                 Else
-                    mbIsDirty = (goProfile.DSSSettings.SignalRank <> String.Empty)
+                    If goProfile.DSSSettings.SignalRank <> String.Empty Then
+                        mbIsDirty = True
+                        goProfile.DSSSettings.SignalRank = String.Empty
+                    End If
                 End If
             End Using
 
@@ -219,7 +222,7 @@ Public Class ctlDSSSettings
             CDSSSignalRankManager.Instance.Compile()
 
             ' The RowCount test is evaluated before the new row is added.
-            AddSignalRankRow(oSignalRank, tdbSignalRanks.RowCount = 1)
+            AddSignalRankRow(oSignalRank, mdtSignalRanks.Rows.Count = 0)
 
             Call UpdateUI()
         Catch ex As Exception When DrasaDex.modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sProcName)
