@@ -259,7 +259,7 @@ Public Class frmDSSSignalRank
                 Exit Sub
             End If
 
-            If CDSSMarketFilterManager.Instance.ContainsMarketFilter(sNewName) Then
+            If CDSSSignalRankManager.Instance.ContainsSignalRank(sNewName) Then
                 MsgBox(TL("Signal rank %1 already exists.", sNewName),
                       MsgBoxStyle.Exclamation,
                       TL("Existing Signal Rank"))
@@ -331,6 +331,7 @@ Public Class frmDSSSignalRank
             Call InitializeFormulaBuilder(oFrm, sender Is btnEditTrueRankingFormula)
 
             oFrm.ShowDialog()
+            oFrm.Dispose()
             oFrm = Nothing
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
