@@ -354,7 +354,7 @@ Public Module modMathUtils
 
         Try
 
-            Do While n < 8 And Abs(fNumber - CSng(Math.Floor(fNumber))) > 0.00000001
+            Do While n < 8 And Abs(fNumber - Math.Floor(fNumber)) > 0.00000001
                 fNumber = fNumber * 10.0#
                 n = n + 1
             Loop
