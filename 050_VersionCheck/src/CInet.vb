@@ -21,6 +21,7 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
     Private mbErrorsOccurred As Boolean
     Private mnTimeout As Int32
     Private mbEncoding As Boolean
+    Private mbReadFailed As Boolean
 
     Private mbDisableDSLCertificate As Boolean
 
@@ -37,6 +38,9 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
         Dim sNativeInfo As String = String.Empty
         Try
             moCookies = Nothing
+            If Not moResetEvent Is Nothing Then
+                moResetEvent.Close()
+            End If
             moResetEvent = Nothing
             mcolParamValues = Nothing
             GC.SuppressFinalize(Me)
@@ -54,6 +58,7 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
             Dim nTimeout As Integer = Math.Max(mnTimeout, gnInternetTimeout)
 
             msResponse = Nothing
+            mbReadFailed = False
             AddHandler wc.DownloadStringCompleted, AddressOf DownloadStringAsyncCallback
 
             If mbDisableDSLCertificate = True Then
@@ -68,7 +73,7 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
                         wc.CancelAsync()
                     End If
                 End While
-                bError = False
+                bError = mbReadFailed
             Catch ex As Exception
                 Call Log("ReadURL failed: " & ex.Message + vbCrLf + "Error URL=" + sURL)
                 bError = True
@@ -93,10 +98,12 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
         Dim sNativeInfo As String = String.Empty
         Try
             If e.Cancelled Then
+                mbReadFailed = True
                 msResponse = ""
                 Return
             End If
             If e.Error IsNot Nothing Then
+                mbReadFailed = True
                 msResponse = ""
                 Return
             End If
@@ -139,9 +146,18 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
                 oIO = oReq.BeginGetResponse(New AsyncCallback(AddressOf GetResponseCallback), oState)
                 ThreadPool.RegisterWaitForSingleObject(oIO.AsyncWaitHandle, New WaitOrTimerCallback(AddressOf ResponseTimeoutCallback), oReq, (mnTimeout * 1000), True)
                 moResetEvent.WaitOne()
+                Dim dtStartdate As DateTime = Now()
+                Dim nLastLength As Int32 = 0
                 While msResponse Is Nothing
                     System.Windows.Forms.Application.DoEvents()
                     System.Threading.Thread.Sleep(1)
+                    If oState.RequestData.Length <> nLastLength Then
+                        nLastLength = oState.RequestData.Length
+                        dtStartdate = Now()
+                    ElseIf TimeSpan.FromSeconds(mnTimeout) < Date.Now.Subtract(dtStartdate) Then
+                        msResponse = ""
+                        oReq.Abort()
+                    End If
                 End While
                 If Not oState.WebResponse Is Nothing Then
                     oState.WebResponse.Close()
@@ -245,10 +261,11 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
             oReadStream = oState.ResponseStream
             nCount = oReadStream.EndRead(oResult)
             If nCount > 0 Then
-                oState.RequestData.Append(Encoding.ASCII.GetString(oState.ReadBuffer, 0, nCount))
+                Dim achChars As Char() = New Char(Encoding.UTF8.GetMaxCharCount(nCount) - 1) {}
+                oState.RequestData.Append(achChars, 0, oState.TextDecoder.GetChars(oState.ReadBuffer, 0, nCount, achChars, 0))
                 oIO = oReadStream.BeginRead(oState.ReadBuffer, oState.Offset, oState.BufferSize, New AsyncCallback(AddressOf ReadResponseCallback), oState)
             Else
-                If oState.RequestData.Length > 1 Then
+                If oState.RequestData.Length > 0 Then
                     msResponse = oState.RequestData.ToString()
                 Else
                     msResponse = ""
@@ -403,7 +420,7 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
             Dim wr As WebRequest = WebRequest.Create(sURL)
 
             wr.Method = "HEAD"
-            wr.Timeout = nTimeout * 5000
+            wr.Timeout = nTimeout * 1000
             Dim wd As WebResponse = wr.GetResponse()
             Try
                 If Int64.TryParse(wd.Headers.Get("Content-Length"), nFileSize) Then
@@ -426,6 +443,7 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
         Private moWebRequest As WebRequest
         Private moWebResponse As WebResponse
         Private moResponseStream As Stream
+        Private moTextDecoder As Decoder = Encoding.UTF8.GetDecoder()
 
         Public Sub New()
             ReDim mabReadBuffer(BUFFER_SIZE)
@@ -482,6 +500,12 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
         Public ReadOnly Property BufferSize() As Int32
             Get
                 Return BUFFER_SIZE
+            End Get
+        End Property
+
+        Public ReadOnly Property TextDecoder() As Decoder
+            Get
+                Return moTextDecoder
             End Get
         End Property
 
