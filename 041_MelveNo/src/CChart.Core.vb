@@ -670,7 +670,7 @@ Partial Public Class CChart
 
   ' Delete removes the selected drawing tool.
   Public Function KeyDown(ByVal nKeyCode As Short, ByVal nShift As enuKeyMasks) As Boolean Implements IOTGraph.KeyDown
-    If moActiveGraph IsNot Nothing AndAlso moActiveGraph.KeyDown(nKeyCode, nShift) Then Draw() : Return True
+    If moActiveGraph IsNot Nothing AndAlso moActiveGraph.KeyDown(nKeyCode, nShift) Then DeleteGraph() : Return True
     If nKeyCode = System.Windows.Forms.Keys.Delete AndAlso moActiveGraph IsNot Nothing Then DeleteGraph() : Return True
     Return False
   End Function

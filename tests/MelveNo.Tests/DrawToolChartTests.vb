@@ -43,7 +43,7 @@ Public Class DrawToolChartTests
     End Sub
 
     ' The chart menu's Add Text: the next press places the label, its release asks the label's text (answered in the
-    ' program's input box); a press on its text selects it, a drag moves it.
+    ' program's input box); a press on its text selects it, a drag moves it, and the Delete key removes it.
     <Fact>
     Public Sub TextLabelAddedFromTheMenuAsksItsTextAndIsSelectedAndMoved()
         Dim oCtl As ctlChart = NewChart()
@@ -64,6 +64,9 @@ Public Class DrawToolChartTests
         Assert.Null(oCtl.Chart.SelectedGraph)
         oCtl.Chart.MouseDown(L, 0, x + 5, y + 65)
         Assert.Same(oLabel, oCtl.Chart.SelectedGraph)
+        oCtl.Chart.MouseUp(L, 0, x + 5, y + 65)
+        oCtl.Chart.KeyDown(CShort(Windows.Forms.Keys.Delete), 0)
+        Assert.Empty(oCtl.Chart.Graphs)
     End Sub
 
 End Class
