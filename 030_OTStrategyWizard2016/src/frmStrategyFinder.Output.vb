@@ -500,7 +500,7 @@ Partial Friend Class frmStrategyFinder
             ' The last out value is the distance to the nearest point. A footer appears only
             ' within 4 of a point on series 0. nPoint is used as a row index into mdtStatistics,
             ' so chart points must follow table row order.
-            If c1cOutput2D.ChartGroups(0).CoordToDataIndex(e.X, e.Y, C1.Win.C1Chart.CoordinateFocusEnum.YCoord, nSeries, nPoint, nIndex) Then
+            If c1cOutput2D.ChartGroups(0).CoordToDataIndex(e.X, e.Y, C1.Win.C1Chart.CoordinateFocusEnum.XandYCoord, nSeries, nPoint, nIndex) Then
                 If nIndex <= 4 AndAlso nSeries = 0 AndAlso nPoint >= 0 AndAlso nPoint < moExperiment.mdtStatistics.Rows.Count Then
                     ' Above five parameters the joined Parameters text keeps the footer short.
                     ' nIndex is reused below as the loop counter once the hit test has used it.
