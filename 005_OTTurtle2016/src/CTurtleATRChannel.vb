@@ -125,7 +125,7 @@ Public Class CTurtleATRChannel
         End If
 
         ' For each volatility, get upper and lower channel
-        For lRec = lWarmupPeriod To nEndRec
+        For lRec = nStartRec + lWarmupPeriod To nEndRec
             ' Example: SMA 100, volatility 2, fUpper 1.5 and fLower 1 give an upper band of 103
             ' and a lower band of 98.
             afUATRC(lRec) = afSMA(lRec) + (fUpper * afWVolatility(lRec))
