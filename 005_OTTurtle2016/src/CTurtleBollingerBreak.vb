@@ -110,7 +110,7 @@ Public Class CTurtleBollingerBreak
         End If
 
         ' For each volatility, get upper and lower channel
-        For lRec = lWarmupPeriod To nEndRec
+        For lRec = nStartRec + lWarmupPeriod To nEndRec
             ' Example: SMA 50, standard deviation 2 and band width 2 give an upper band of 54 and
             ' a lower band of 46.
             afUBand(lRec) = afSMA(lRec) + (fBandWidth * afSTDV(lRec))
