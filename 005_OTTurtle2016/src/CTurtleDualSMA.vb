@@ -107,9 +107,9 @@ Public Class CTurtleDualSMA
             Exit Sub
         End If
 
-        ' The loop reads lRec - 1, so it must start above 0. Starting at lWarmupPeriod keeps both
+        ' The loop reads lRec - 1, so it must start above 0. Starting at nStartRec + lWarmupPeriod keeps both
         ' averages past their lookback.
-        For lRec = lWarmupPeriod To nEndRec
+        For lRec = nStartRec + lWarmupPeriod To nEndRec
             ' A cross needs the previous bar on or below the other line and the current bar
             ' strictly past it. Equal averages on the current bar give no signal, and one crossing
             ' gives exactly one signal. Both sides of each And are always evaluated.
