@@ -582,10 +582,7 @@ Public Overrides Property Selected() As Boolean
    Get
       Dim sNativeInfo As String = String.Empty
       Try
-         ' This reports whether a drag target is set, not the flag the setter stores. After
-         ' MouseUp it returns False, while mbSelected, which Draw uses for the markers, can still
-         ' be True.
-         Selected = (mnSelect <> enuSelect.enuSelectNone)
+         Selected = mbSelected
       Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
          Call modOTError.LogError(ex, Err.Number, Err.Description, _
                                   ex.StackTrace & ControlChars.CrLf & _
@@ -736,6 +733,7 @@ Public Overrides Function DoSettings(ByVal oParent As Object) As Boolean
       frmSettings.Text = TL("Fibonacci Arc Study Settings")
       frmSettings.ShowDialog()
       DoSettings = frmSettings.SettingsChanged
+      frmSettings.Dispose()
    Catch ex As Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sNativeInfo)
       Call modOTError.LogError(ex, Err.Number, Err.Description, _
                                ex.StackTrace & ControlChars.CrLf & _
