@@ -438,9 +438,7 @@ Public Class CDrawFulcrum
 
             Try
 
-                ' This reports the drag selection in mnSelect, while the setter updates
-                ' mbSelected.
-                Selected = (mnSelect <> enuSelect.enuSelectNone)
+                Selected = mbSelected
 
             Catch ex As Exception When FilterNativeException( _
                     Marshal.GetExceptionPointers, sNativeExceptionInfo)
@@ -1038,6 +1036,7 @@ Public Class CDrawFulcrum
             frmDialog.ShowDialog()
             ' Reports whether the dialog changed anything.
             DoSettings = frmDialog.SettingsChanged
+            frmDialog.Dispose()
 
         Catch ex As Exception When FilterNativeException( _
                 Marshal.GetExceptionPointers, sNativeExceptionInfo)
