@@ -228,6 +228,7 @@ Public Class CDrawText
             oFrmSet.Text = TL("Text Settings")
             oFrmSet.ShowDialog()
             DoSettings = oFrmSet.SettingsChanged
+            oFrmSet.Dispose()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
