@@ -275,9 +275,7 @@ Public Class CDrawTrendline
         Get
             Dim sNativeInfo As String = String.Empty
             Try
-                ' Reports whether a drag target is active (mnSelect). The setter changes
-                ' mbSelected, which Draw and IsEmpty read.
-                Selected = (mnSelect <> enuSelect.enuSelectNone)
+                Selected = mbSelected
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
             End Try
@@ -721,6 +719,7 @@ Public Class CDrawTrendline
 
             'let the caller know if there was a change to settings in the dialog
             DoSettings = frmT.SettingsChanged
+            frmT.Dispose()
 
         Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sNativeInfo)
             LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeInfo, False)
