@@ -180,9 +180,7 @@ Public Class CDrawSignal
         Get
             Dim sTemp As String = String.Empty
             Try
-                ' Reports whether a part of the marker is currently hit, which is not the same as
-                ' the mbSelected flag written by the setter.
-                Selected = mnSelect <> enuSelect.enuSelectNone
+                Selected = mbSelected
             Catch ex As Exception When FilterNativeException(Marshal.GetExceptionPointers(), sTemp)
                 LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sTemp, False)
             End Try
