@@ -42,7 +42,7 @@ Public Class ScriptTests
     <Fact>
     Public Sub QueuedOnTimeFires()
         Assert.Equal("started;time", Run("Sub OnStartup()" & vbLf & "IO.File.WriteAllText(""OUT"", ""started"")" & vbLf &
-            "OmniPilot.OnTime(Now.AddSeconds(1).ToString(""HH:mm:ss""), AddressOf MyOnTime)" & vbLf & "End Sub" & vbLf & "Sub MyOnTime()" & vbLf & "IO.File.AppendAllText(""OUT"", "";time"")" & vbLf & "End Sub", "time"))
+            "OmniPilot.OnTime(Now.AddSeconds(2).ToString(""HH:mm:ss""), AddressOf MyOnTime)" & vbLf & "End Sub" & vbLf & "Sub MyOnTime()" & vbLf & "IO.File.AppendAllText(""OUT"", "";time"")" & vbLf & "End Sub", "time"))
     End Sub
 
     <Fact>
