@@ -46,16 +46,10 @@ Public Class DialogTests
     Public Sub SortKeepsTheQueryBeforeItsOrderBy()
         Dim oForm As New frmSort
         oForm.Initialize("SELECT [Symbol], [Close] FROM [Quotes] WHERE [Close] > 5 ORDER BY [Symbol] ASC", {"Symbol", "Close"}, enuPeriodicity.enuPeriodDaily, 1)
-        Dim oTimer As New Timer With {.Interval = 100}
-        AddHandler oTimer.Tick,
-            Sub()
-                If Not oForm.Visible Then Exit Sub
-                oTimer.Stop()
-                CType(oForm.Controls.Find("cmdOK", True)(0), Button).PerformClick()
-            End Sub
-        oTimer.Start()
-        Assert.Equal(DialogResult.OK, oForm.ShowDialog())
-        oTimer.Dispose()
+        Dim nResult As DialogResult
+        EditMenuTests.Answering(New Dictionary(Of String, Action(Of Form)) From {{"", Sub(f) CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()}},
+                                Sub() nResult = oForm.ShowDialog())
+        Assert.Equal(DialogResult.OK, nResult)
         Assert.Equal("SELECT [Symbol], [Close] FROM [Quotes] WHERE [Close] > 5 ORDER BY [Symbol] ASC", oForm.SQL)
     End Sub
 
@@ -71,17 +65,13 @@ Public Class DialogTests
         oBars.SetPriceArr(10, af, af, af, af, af, ad, Nothing)
         Dim oForm As New frmSplitAdd
         Dim dSplit As Date = ad(5), fRatio As Single = fStored, fPrevClose As Single = 60, fClose As Single = 100, sText As String = Nothing
-        Dim oTimer As New Timer With {.Interval = 100}
-        AddHandler oTimer.Tick,
-            Sub()
-                If Not oForm.Visible Then Exit Sub
-                oTimer.Stop()
-                sText = oForm.Controls.Find("txtRatio", True)(0).Text
-                CType(oForm.Controls.Find("cmdOK", True)(0), Button).PerformClick()
-            End Sub
-        oTimer.Start()
-        Assert.True(oForm.AddEditSplit(oBars, True, dSplit, fRatio, fPrevClose, fClose))
-        oTimer.Dispose()
+        Dim bSaved As Boolean
+        EditMenuTests.Answering(New Dictionary(Of String, Action(Of Form)) From {{"Add Split", Sub(f)
+                                                                                                   sText = f.Controls.Find("txtRatio", True)(0).Text
+                                                                                                   CType(f.Controls.Find("cmdOK", True)(0), Button).PerformClick()
+                                                                                               End Sub}},
+                                Sub() bSaved = oForm.AddEditSplit(oBars, True, dSplit, fRatio, fPrevClose, fClose))
+        Assert.True(bSaved)
         Assert.Equal(sShown, sText)
         Assert.Equal(fStored, fRatio)
     End Sub
