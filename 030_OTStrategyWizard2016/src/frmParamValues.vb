@@ -165,7 +165,6 @@ Friend Class frmParamValues
             Me.Height = Me.Height - (optCustom.Height + txtCustom.Height + 5)
         End If
 
-        ' Bug 3847 - Translate Form
         TranslateForm()
 
         Me.Text = oParam.asParam(oParam.asParam.Length - 1)
@@ -296,9 +295,6 @@ Friend Class frmParamValues
 
     End Function
 
-    '--------------------------------------------------------------------------------
-    ' Added to support Bug #3847: Localization - BIG WORK ITEM!
-    '--------------------------------------------------------------------------------
     Private Sub TranslateForm()
 
         Me.Text = TL("Parameter Values")

@@ -3,7 +3,6 @@ Option Explicit On
 
 Imports VB = Microsoft.VisualBasic
 Imports System.Runtime.InteropServices
-Imports System.Linq
 Imports MelveNo.modMain
 Imports DrasaDex
 Imports OTUtility2016

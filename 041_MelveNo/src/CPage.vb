@@ -340,10 +340,8 @@ Imports OTToolbars2016
 					matCharts(p) = matCharts(p + 1)
 				Next 
 				mnNumCharts = mnNumCharts - 1
-				i = i - 1
-			Else
-				i = i - 1
 			End If
+			i = i - 1
 		Loop 
 		
 	End Sub

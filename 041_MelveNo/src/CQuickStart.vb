@@ -86,8 +86,6 @@ Public Class CQuickStart
                 End With
                 GetDisplayQuickStart = (nResult = frmMsgBoxDontShowAgain.enumQuestionResult.enuYes)
 
-                oDialog.Dispose()
-
             End If
             Finally
                 oDialog.Dispose()

@@ -221,7 +221,7 @@ Public Class ctlDSSSettings
             CDSSSignalRankManager.Instance.AddSignalRank(oSignalRank)
             CDSSSignalRankManager.Instance.Compile()
 
-            ' The RowCount test is evaluated before the new row is added.
+            ' The row count is read before the new row is added.
             AddSignalRankRow(oSignalRank, mdtSignalRanks.Rows.Count = 0)
 
             Call UpdateUI()
