@@ -52,7 +52,7 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
     Public Function ReadURL(ByVal sURL As String, ByRef bError As Boolean) As String
         Dim sNativeInfo As String = String.Empty
         Try
-            Dim wc As New System.Net.WebClient
+            Dim wc As New CCertWebClient
             Dim dtStartdate As DateTime = Now()
 
             Dim nTimeout As Integer = Math.Max(mnTimeout, gnInternetTimeout)
@@ -62,7 +62,7 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
             AddHandler wc.DownloadStringCompleted, AddressOf DownloadStringAsyncCallback
 
             If mbDisableDSLCertificate = True Then
-                System.Net.ServicePointManager.ServerCertificateValidationCallback = sslFailureCallback
+                wc.CertificateCallback = sslFailureCallback
             End If
             Try
                 wc.DownloadStringAsync(New Uri(sURL))
@@ -77,10 +77,6 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
             Catch ex As Exception
                 Call Log("ReadURL failed: " & ex.Message + vbCrLf + "Error URL=" + sURL)
                 bError = True
-            Finally
-                If mbDisableDSLCertificate = True Then
-                    System.Net.ServicePointManager.ServerCertificateValidationCallback = Nothing
-                End If
             End Try
 
             wc.Dispose()
@@ -434,6 +430,18 @@ Public Delegate Sub StatusUpdateEventHandler(ByVal sMsg As String)
             Call LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbNewLine & vbNewLine & "NATIVE EXCEPTION INFO/STACK:" & vbNewLine & sNativeInfo, False)
         End Try
     End Function
+
+    ' A WebClient whose requests take CertificateCallback as their own certificate check; other connections keep theirs.
+    Private Class CCertWebClient
+        Inherits System.Net.WebClient
+        Public CertificateCallback As System.Net.Security.RemoteCertificateValidationCallback
+
+        Protected Overrides Function GetWebRequest(ByVal oAddress As Uri) As WebRequest
+            Dim oReq As WebRequest = MyBase.GetWebRequest(oAddress)
+            If TypeOf oReq Is HttpWebRequest Then CType(oReq, HttpWebRequest).ServerCertificateValidationCallback = CertificateCallback
+            Return oReq
+        End Function
+    End Class
 
     Private Class CRequestState
 

@@ -64,4 +64,22 @@ Public Class VersionCheckTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ReadURL_WithDisableDSLCertificate_LeavesTheProcessCertificateCheck()
+        Dim sFile As String = Path.Combine(Path.GetTempPath(), "vcheck" & Guid.NewGuid.ToString("N") & ".txt")
+        Dim oCheck As New System.Net.Security.RemoteCertificateValidationCallback(Function(oSender, oCert, oChain, nErrors) False)
+        File.WriteAllText(sFile, "page")
+        System.Net.ServicePointManager.ServerCertificateValidationCallback = oCheck
+        Try
+            Dim oInet As New CInet With {.DisableDSLCertificate = True, .ConnectionTimeout = 30}
+            Dim bError As Boolean
+            Assert.Equal("page", oInet.ReadURL(New Uri(sFile).AbsoluteUri, bError))
+            Assert.False(bError)
+            Assert.Same(oCheck, System.Net.ServicePointManager.ServerCertificateValidationCallback)
+        Finally
+            System.Net.ServicePointManager.ServerCertificateValidationCallback = Nothing
+            File.Delete(sFile)
+        End Try
+    End Sub
+
 End Class
