@@ -5,7 +5,7 @@ Imports DrasaDex
 ''' order or signatures of public members, breaks clients already registered against this class.
 ''' </summary>
 <System.Runtime.InteropServices.ProgId("OT2016.CCtrlSignalWatch")>
-<ComClass("20A54545-6A32-4038-AE17-6782C88CE33C", "20A54545-6A32-4038-AE17-6782C88CE33C")>
+<ComClass("20A54545-6A32-4038-AE17-6782C88CE33C", "FD186EEF-2B8E-4EA7-AF38-B6C2AEE40773")>
 Public Class CCTRLSignalWatch
     Implements IDisposable
     Implements IOTSignalWatch
