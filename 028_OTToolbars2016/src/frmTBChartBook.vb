@@ -213,7 +213,7 @@ Friend Class frmTBChartBook
                 nValue = 1
             End If
             If nValue > tabHorizontal.TabCount Then
-                nValue = tabHorizontal.TabCount - 1
+                nValue = tabHorizontal.TabCount
             End If
             ' Suppresses the selection-changed handler for this programmatic change; Finally
             ' clears the flag even if setting an index throws.

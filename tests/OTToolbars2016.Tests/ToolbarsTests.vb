@@ -89,4 +89,16 @@ Public Class ToolbarsTests
         Assert.Equal({"ChartMonths 6"}, moHost.colCalls)
     End Sub
 
+    <Fact>
+    Public Sub ChartBookPageNumberPastTheEndSelectsTheLastPage()
+        SetMode(enuMode.LAB_MODE)
+        moToolBars.Activate("Chart Book", 400)
+        moToolBars.ChartBookSetNumTabs(3)
+        moToolBars.ChartBookCurrentTab = 5
+        Assert.Equal(3, moToolBars.ChartBookCurrentTab)
+        modOTError.ResetError()
+        moToolBars.ChartBookSetNumTabs(0)
+        Assert.False(modOTError.ErrorOccurred())
+    End Sub
+
 End Class
