@@ -90,14 +90,17 @@ Friend Class frmTBDynamicTarget
     End Sub
 
     ''' <summary>
-    ''' This is the path for changes made by the program. It checks only the box for nTargetMode and
-    ''' leaves the others as they are. Setting Checked raises no Click, so no handler runs and
-    ''' DrawDynamicTarget is not called. For enuNone or any unlisted value no box changes, but
+    ''' This is the path for changes made by the program. It clears the boxes and checks only the
+    ''' box for nTargetMode. Setting Checked raises no Click, so no handler runs and
+    ''' DrawDynamicTarget is not called. For enuNone or any unlisted value all boxes stay clear, and
     ''' mnTargetMode still takes the value.
     ''' </summary>
     Private Sub UpdateUI(ByVal nTargetMode As enuTargetMode)
         mnTargetMode = nTargetMode
         Try
+            Me.chkTargetLong.Checked = False
+            Me.chkTargetShort.Checked = False
+            Me.chkTargetAuto.Checked = False
             Select Case nTargetMode
                 Case enuTargetMode.enuLong : Me.chkTargetLong.Checked = True
                 Case enuTargetMode.enuShort : Me.chkTargetShort.Checked = True
