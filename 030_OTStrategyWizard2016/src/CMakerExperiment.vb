@@ -552,7 +552,10 @@ Public Class CMakerExperiment
       End If
 
     Finally
-      ' The SM_ copy is deleted whether the loop ends normally or through an exception.
+      ' The SM_ copy is put back over the strategy and reloaded, then deleted, whether the loop ends
+      ' normally or through an exception.
+      FileCopy(sSavedPath, sStrategyPath)
+      oStrategyMgr.AddStrategy(sStrategyPath)
       File.Delete(sSavedPath)
     End Try
 

@@ -80,6 +80,40 @@ Public Class MakerTests
         Assert.Equal("1/2", Values(moMgr, msBase))
     End Sub
 
+    ' The walk-forward engine (its automation object, missing here): the user stops the Maker during its analysis run.
+    Private Class WalkForward
+        Inherits Runtime.Remoting.Proxies.RealProxy
+        Private ReadOnly moExperiment As CMakerExperiment
+        Public Sub New(ByVal oExperiment As CMakerExperiment)
+            MyBase.New(GetType(IOTWalkForward))
+            moExperiment = oExperiment
+        End Sub
+        Public Overrides Function Invoke(ByVal oMsg As Runtime.Remoting.Messaging.IMessage) As Runtime.Remoting.Messaging.IMessage
+            Dim oCall As Runtime.Remoting.Messaging.IMethodCallMessage = CType(oMsg, Runtime.Remoting.Messaging.IMethodCallMessage)
+            Dim oRet As Object = Nothing
+            If oCall.MethodName = "get_ProfileDBPath" Then oRet = IO.Path.GetTempFileName()
+            If oCall.MethodName = "RunToDo" Then moExperiment.Stopped = True
+            Return New Runtime.Remoting.Messaging.ReturnMessage(oRet, oCall.Args, oCall.ArgCount, oCall.LogicalCallContext, oCall)
+        End Function
+    End Class
+
+    ' A run stopped by the user: the strategy it searched is the user's own again, on file and in the manager, not the
+    ' Maker's base strategy (here the user's with the Osc parameter 5) that stood in for it during the run.
+    <Fact>
+    Public Sub StoppedRunGivesTheUsersStrategyBack()
+        Dim oVote As OTUtility2016.IStrategyManager = OTUtility2016.modUtilityMain.goVote
+        MakeStrategy(msBase, "A", 1, "B", 5).SaveSettings(OTUtility2016.modAppUtils.AppPath() & CMakerExperiment.SMDIR & "\Strategies\" & msBase & ".ots", False)
+        DrasaDex.modMain.goProcess = New OTUtility2016.CBusy
+        OTUtility2016.modUtilityMain.goVote = moMgr
+        GetType(CMakerExperiment).GetMethod("Execute", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(moExperiment, New Object() {moMgr, New WalkForward(moExperiment).GetTransparentProxy(), Nothing, "P", New TypeAnalyzeSettings, enuTradeTypes.enuBoth})
+        OTUtility2016.modUtilityMain.goVote = oVote
+
+        Dim oCheck As New CStrategyManager
+        oCheck.AddStrategy(IO.Path.Combine(CStrategyManager.StrategyFolder, msBase & ".ots"))
+        Assert.Equal("1/2", Values(oCheck, msBase))
+        Assert.Equal("1/2", Values(moMgr, msBase))
+    End Sub
+
     ' The licence check refuses, so the results table of the Maker has no Profit Factor columns.
     <Fact>
     Public Sub ProfitFactorStaysBehindTheLicence()
