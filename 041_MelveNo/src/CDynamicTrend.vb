@@ -858,8 +858,8 @@ Public Class CDynamicTrend
                     .WriteAttributeString("AutomaticScaling", mbAutomaticScaling.ToString)
                     .WriteAttributeString("AutomaticBars", mnAutomaticBars.ToString)
 
-                    .WriteAttributeString("MinimumValue", mfMinimumValue.ToString)
-                    .WriteAttributeString("MaximumValue", mfMaximumValue.ToString)
+                    .WriteAttributeString("MinimumValue", mfMinimumValue.ToString(Globalization.CultureInfo.InvariantCulture))
+                    .WriteAttributeString("MaximumValue", mfMaximumValue.ToString(Globalization.CultureInfo.InvariantCulture))
 
                     .WriteEndElement()
                     XMLNewLine(loWriter, 0)

@@ -140,4 +140,24 @@ Public Class BookTests
         Assert.NotEqual(0, oEdited.CompareTo(oLive))
     End Sub
 
+    ' A ProfitView with its own scale (a fractional minimum and maximum) saved where numbers take a decimal comma: the
+    ' folder loaded again gives the same scale.
+    <Fact>
+    Public Sub DynamicTrendScaleSavedUnderADecimalCommaIsReloaded()
+        Dim sTemp As String = IO.Path.Combine(IO.Path.GetTempPath(), "pv_" & Guid.NewGuid.ToString("N"))
+        Dim oSaved As New CDynamicTrendManager, oLoaded As New CDynamicTrendManager
+        Dim oCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        oSaved.Load(sTemp)
+        oSaved.Add(New CDynamicTrend("Swing", "Close", "", 0, 1, 0, CIndicatorLibBase.enuDynamicTrendMethod.dtrRecent) With {.AutomaticScaling = False, .MinimumValue = 0.5!, .MaximumValue = 2.5!})
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            oSaved.Save()
+            oLoaded.Load(sTemp)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = oCulture
+        End Try
+        Assert.Equal(0.5!, oLoaded.Trend("Swing").MinimumValue)
+        Assert.Equal(2.5!, oLoaded.Trend("Swing").MaximumValue)
+    End Sub
+
 End Class
