@@ -39,7 +39,7 @@ Public Class ctlFLField
         End Try
     End Sub
 
-    Private Sub HandlesMouseDownEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
+    Private Sub HandlesMouseDownEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         Dim strStack As String = String.Empty
 
         Try
@@ -53,7 +53,7 @@ Public Class ctlFLField
         End Try
     End Sub
 
-    Private Sub HandlesMouseUpEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
+    Private Sub HandlesMouseUpEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         Dim strStack As String = String.Empty
 
         Try
@@ -67,7 +67,7 @@ Public Class ctlFLField
         End Try
     End Sub
 
-    Private Sub HandlesMouseMoveEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
+    Private Sub HandlesMouseMoveEvent(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         Dim strStack As String = String.Empty
 
         Try

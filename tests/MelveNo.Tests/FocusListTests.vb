@@ -115,6 +115,25 @@ Public Class FocusListTests
         Assert.Equal("QQH" & vbTab & "Long", ListBox(frm).Items(0))
     End Sub
 
+    ' A press, a move and a release on a focus list field, beside its label: the host hears each once
+    <Fact>
+    Public Sub AFieldsMouseActionsReachTheHostOnceEach()
+        Dim nDown, nMove, nUp As Integer
+        Using frm As New Form
+            Dim oField As New ctlFLField
+            AddHandler oField.FieldMouseDown, Sub(s, a) nDown += 1
+            AddHandler oField.FieldMouseMove, Sub(s, a) nMove += 1
+            AddHandler oField.FieldMouseUp, Sub(s, a) nUp += 1
+            frm.Controls.Add(oField)
+            frm.Show()
+            Dim e As New MouseEventArgs(MouseButtons.Left, 1, 2, 1, 0)
+            For Each sOnEvent As String In {"OnMouseDown", "OnMouseMove", "OnMouseUp"}
+                GetType(Control).GetMethod(sOnEvent, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oField, {e})
+            Next
+        End Using
+        Assert.Equal({1, 1, 1}, {nDown, nMove, nUp})
+    End Sub
+
     ' View > Focus List opens the window below the main window's menus, which it leaves within reach
     <Fact>
     Public Sub ViewFocusListOpensTheWindowBelowTheMenus()
