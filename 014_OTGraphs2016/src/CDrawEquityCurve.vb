@@ -382,8 +382,8 @@ Public Class CDrawEquityCurve
 
             If moPicture Is Nothing Or moDP Is Nothing Then Exit Sub
 
-            ' pcdNotCopyPen is used for all curves drawn in this pass.
-            moPicture.DrawMode = enuPCDDrawMode.enuDrawNotCopyPen
+            ' The copy pen is used for all curves drawn in this pass, so each shows in its own colour.
+            moPicture.DrawMode = enuPCDDrawMode.enuDrawCopyPen
 
             ' All-methods mode: every curve is drawn and its caption is placed to the right of the
             ' previous one.

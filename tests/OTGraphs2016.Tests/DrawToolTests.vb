@@ -99,6 +99,20 @@ Public Class DrawToolTests
         AssertLine(oCanvas.Solid().Last(), 5, 30, 25, 50)
     End Sub
 
+    ' A shown equity curve (method 1, its equity 50 + bar) is drawn with the copy pen, so in its own colour.
+    <Fact>
+    Public Sub EquityCurve_DrawnInItsColour()
+        Dim oDP As COTDPBase = MakeDP(), oCanvas As New CCanvas, oGraph As IOTGraph = New CDrawEquityCurve
+        With oDP.GetDPCalculation(enuDPCalculationType.enuDPCalculationEquityCurve, enuTerm.enuTermNone, New Single() {1})
+            .BooleanValue(0) = True : .BooleanValue(1) = True : .StringValue(0) = "Method 1"
+            .SetArraySingleData(1, oDP.ArrClose) : .SetArraySingleData(2, oDP.ArrClose)
+        End With
+        oGraph.Initialize(oCanvas, Nothing, oDP)
+        oGraph.SetProperties(0, 1)
+        oGraph.Draw(0, 0, 400, 200, 0, 39)
+        Assert.Equal(2 * 39, oCanvas.Solid().Count)
+    End Sub
+
     ' A regression channel dragged right to left is fitted over the closes between its ends, 50 + bar; highs and
     ' lows equal the closes, so its three lines lie on the fitted one.
     <Fact>
