@@ -205,10 +205,9 @@ Public Overrides Function GetSettings() As Byte()
       End If
 
       If Not (moDP Is Nothing) Then
-           ' Stored dates are rewritten only when the chart timeframe differs from the one
-           ' recorded in settings, while prices are always copied. Without a data provider neither
-           ' is updated.
-           If moDP.Periodicity <> moSettings.nPeriod Or moDP.Compression <> moSettings.nCompression Then
+           ' Stored dates are rewritten only when the chart shows the timeframe recorded in
+           ' settings, while prices are always copied. Without a data provider neither is updated.
+           If moDP.Periodicity = moSettings.nPeriod And moDP.Compression = moSettings.nCompression Then
                moSettings.dX1 = ConvertTBOToDate(mfX1, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
                moSettings.dX2 = ConvertTBOToDate(mfX2, moDP, moSettings.bShowAcrossTimeframes, moSettings.nPeriod, moSettings.nCompression)
            End If

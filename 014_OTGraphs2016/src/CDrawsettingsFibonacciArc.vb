@@ -4,8 +4,7 @@ Imports DrasaDex
 Imports OTUtility2016
 
 ''' <summary>
-''' Fibonacci arc settings. No constructor here sets mnGraphType, so CheckGraphType passes only
-''' once it holds FibonacciArc.
+''' Fibonacci arc settings.
 ''' </summary>
 Public Class CDrawsettingsFibonacciArc
 	Inherits CDrawSettingsLineBase
@@ -30,6 +29,13 @@ Public Class CDrawsettingsFibonacciArc
        ''' Defaults to False here, unlike the arrow class.
        ''' </summary>
        Friend bShowAcrossTimeframes As Boolean
+
+       Public Sub New()
+
+           MyBase.mnGraphType = enuGraphType.enuGraphTypeFibonacciArc
+           MyBase.mnVersion = CURRENT_VERSION
+
+       End Sub
 
        ''' <summary>
        ''' Same field layout as the arrow and cycle line classes. The order must mirror ToBinary.

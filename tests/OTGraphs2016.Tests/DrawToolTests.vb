@@ -99,6 +99,17 @@ Public Class DrawToolTests
         AssertLine(oCanvas.Solid().Last(), 5, 30, 25, 50)
     End Sub
 
+    ' A Fibonacci arc saved in the timeframe it was placed in comes back at its points.
+    <Fact>
+    Public Sub FibonacciArc_SettingsSavedAndLoaded()
+        Dim oDP As COTDPBase = MakeDP()
+        Dim oSaved As IOTGraph = Place(New CDrawFibonacciArc, New CCanvas, oDP, 50, 100, 250, 60)
+        Dim oCanvas As New CCanvas
+        Load(oSaved, New CDrawFibonacciArc, oCanvas, oDP)
+        ' the dashed base line from bar 5 / price 50 to bar 25 / price 70
+        AssertLine(oCanvas.Solid().Last(), 5, 50, 25, 70)
+    End Sub
+
     ' A shown equity curve (method 1, its equity 50 + bar) is drawn with the copy pen, so in its own colour.
     <Fact>
     Public Sub EquityCurve_DrawnInItsColour()
