@@ -669,8 +669,8 @@ Public Class CDrawFulcrum
 
             nRedBlueMode = moPCD.DrawMode
 
-            ' The draw mode follows mbMouseIn. Merge is used during a drag and invert at other
-            ' times.
+            ' The draw mode follows mbMouseIn. XOR is used during a drag, so a second Draw erases
+            ' the first, and the copy pen at other times.
             moPCD.DrawMode = IIf(mbMouseIn, enuPCDDrawMode.enuDrawXorPen, enuPCDDrawMode.enuDrawCopyPen)
             moPCD.DrawScale = mlScale
             moPCD.LineStyle = moSettings.lLineStyle
