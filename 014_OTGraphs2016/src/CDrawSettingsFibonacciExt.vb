@@ -41,6 +41,13 @@ Public Class CDrawSettingsFibonacciExt
 
     Friend bShowAcrossTimeframes As Boolean
 
+    Public Sub New()
+
+        Me.mnGraphType = enuGraphType.enuGraphTypeFibonacciExt
+        Me.mnVersion = CURRENT_VERSION
+
+    End Sub
+
     ''' <summary>
     ''' Layout: shared header, line attributes, three X dates, three Y values, then the flag.
     ''' ToBinary must keep the same order.
@@ -103,8 +110,6 @@ Public Class CDrawSettingsFibonacciExt
     End Sub
 
     Protected Overrides Function CheckGraphType() As Boolean
-        ' No constructor here sets mnGraphType, so this passes only once it is set to
-        ' FibonacciExtension.
         Return (Me.mnGraphType = enuGraphType.enuGraphTypeFibonacciExt)
     End Function
 

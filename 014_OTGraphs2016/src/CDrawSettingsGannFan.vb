@@ -19,6 +19,11 @@ Public Class CDrawSettingsGannFan
     Friend sTPExchange As String
     Friend bShowAcrossTimeframes As Boolean
 
+    Public Sub New()
+        mnGraphType = enuGraphType.enuGraphTypeGannFan
+        mnVersion = CURRENT_VERSION
+    End Sub
+
     Protected Overrides Sub FromBinary(ByVal oReader As BinaryReader)
         MyBase.FromBinary(oReader)
         ' Periodicity takes one byte, through PeriodicityToByte and ByteToPeriodicity.

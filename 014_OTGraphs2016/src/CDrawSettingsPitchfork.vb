@@ -28,6 +28,11 @@ Public Class CDrawSettingsPitchfork
     Friend nWidth As Int16
     Friend bShowAcrossTimeframes As Boolean
 
+    Public Sub New()
+        mnGraphType = enuGraphType.enuGraphTypePitchfork
+        mnVersion = CURRENT_VERSION
+    End Sub
+
     Protected Overrides Sub FromBinary(ByVal oReader As BinaryReader)
         MyBase.FromBinary(oReader)
         nPeriod = ByteToPeriodicity(oReader.ReadByte)

@@ -24,6 +24,11 @@ Public Class CDrawSettingsSineWave
     Friend nWidth As Int16
     Friend bShowAcrossTimeframes As Boolean
 
+    Public Sub New()
+        mnGraphType = enuGraphType.enuGraphTypeSineWave
+        mnVersion = CURRENT_VERSION
+    End Sub
+
     Protected Overrides Sub FromBinary(ByVal oReader As BinaryReader)
         MyBase.FromBinary(oReader)
         nPeriod = ByteToPeriodicity(oReader.ReadByte)

@@ -105,6 +105,8 @@ Public Class CCanvas
     Public Sub Ellipse(a As Single, b As Single, c As Single, d As Single, nColor As Integer, nFillColor As Integer, nFillStyle As Integer, nLineStyle As Integer, nIndex As Integer) Implements IOTPicture.Ellipse
     End Sub
     Public Sub SineWave(a As Single, b As Single, c As Single, d As Single, e As Single, f As Single, nLineStyle As Integer, nColor As Integer, nFillColor As Integer, nFillStyle As Integer, nIndex As Integer) Implements IOTPicture.SineWave
+        ' kept as the line between its two ends
+        Line(0, a, b, c, d, nColor)
     End Sub
     Public ReadOnly Texts As New List(Of String)
     Public Sub Text(sText As String, fX As Single, fY As Single, fWidth As Single, fHeight As Single, oColor As Object, Optional oFont As Drawing.Font = Nothing, Optional nFormat As enuTextFormat = 0) Implements IOTPicture.Text

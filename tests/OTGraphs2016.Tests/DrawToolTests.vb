@@ -110,6 +110,26 @@ Public Class DrawToolTests
         AssertLine(oCanvas.Solid().Last(), 5, 50, 25, 70)
     End Sub
 
+    ' A Fibonacci extension, Gann fan, pitchfork or sine wave saved with the chart comes back drawn where it was.
+    <Theory>
+    <InlineData(GetType(CDrawFibonacciExt))>
+    <InlineData(GetType(CDrawGannFan))>
+    <InlineData(GetType(CDrawPitchfork))>
+    <InlineData(GetType(CDrawSineWave))>
+    Public Sub ExtensionFanPitchforkAndSineWave_SettingsSavedAndLoaded(tTool As Type)
+        Dim oDP As COTDPBase = MakeDP(), oPlaced As New CCanvas
+        Dim oSaved As IOTGraph = Place(CType(Activator.CreateInstance(tTool), IOTGraph), oPlaced, oDP, 50, 100, 250, 60)
+        ' the exchange a chart's data gives the tool (the tests' data has no trade period)
+        oSaved.SetProperties(enuGraphProp.enuGraphTPExchange, "")
+        oSaved.Selected = False
+        oPlaced.Lines.Clear()
+        oSaved.Draw(0, 0, 400, 200, 0, 39)
+        Dim oCanvas As New CCanvas
+        Load(oSaved, CType(Activator.CreateInstance(tTool), IOTGraph), oCanvas, oDP)
+        Assert.NotEmpty(oPlaced.Solid())
+        Assert.Equal(oPlaced.Solid(), oCanvas.Solid())
+    End Sub
+
     ' A shown equity curve (method 1, its equity 50 + bar) is drawn with the copy pen, so in its own colour.
     <Fact>
     Public Sub EquityCurve_DrawnInItsColour()
