@@ -1667,8 +1667,8 @@ Partial Public Class ctlSID
 #Region "TreeView Methods"
 
     ''' <summary>
-    ''' Looks for sKey in oNode, its later siblings and their descendants, ignoring case. The
-    ''' search goes no deeper than the children of level 2 nodes.
+    ''' Looks for sKey in oNode, its descendants and, for the first root, the later roots and
+    ''' theirs, ignoring case. The search goes no deeper than the children of level 2 nodes.
     ''' </summary>
     Private Function NodeInTreeView(ByVal oNode As TreeNode, ByVal sKey As String) As Boolean
 
@@ -1707,7 +1707,8 @@ Partial Public Class ctlSID
             End If
 
         End If
-        oNodeFind = oNode.NextNode
+        ' Only the first root scans the roots after it (the parent's loop covers nested siblings).
+        If oNode.Level = 0 AndAlso oNode.PrevNode Is Nothing Then oNodeFind = oNode.NextNode
         Do While Not oNodeFind Is Nothing
             If NodeInTreeView(oNodeFind, sKey) Then
                 NodeInTreeView = True
@@ -1756,7 +1757,7 @@ Partial Public Class ctlSID
 
         End If
 
-        oNodeCompare = oNode.NextNode
+        If oNode.Level = 0 AndAlso oNode.PrevNode Is Nothing Then oNodeCompare = oNode.NextNode
 
         Do While oNodeCompare Is Nothing = False
 
@@ -2041,8 +2042,8 @@ BlocksSignal_exit:
     End Sub
 
     ''' <summary>
-    ''' Gives the widest item over oNode, its later siblings and all descendants. A node with
-    ''' children counts its widest child plus its own sign width, not its own caption.
+    ''' Gives the widest item over oNode, all descendants and, for the first root, its later
+    ''' siblings. A node with children counts its widest child plus its own sign width, not its own caption.
     ''' </summary>
     Private Function MaxTreeItemWidth(ByVal oNode As TreeNode) As Integer
 
@@ -2057,7 +2058,7 @@ BlocksSignal_exit:
             lMaxItemWidth = CInt(CalculateItemWidth(oNode))
 
             ' A nested leaf returns at once because the parent's loop covers its siblings; a
-            ' root leaf goes on to scan its siblings.
+            ' root leaf goes on to the sibling scan below.
             If oNode.Level > 0 Then
 
                 MaxTreeItemWidth = lMaxItemWidth
@@ -2085,7 +2086,9 @@ BlocksSignal_exit:
 
         End If
 
-        oSibling = oNode.NextNode
+        ' Only the first root scans the roots after it; a later root scanning them again would
+        ' make the work double with each root.
+        If oNode.Level = 0 AndAlso oNode.PrevNode Is Nothing Then oSibling = oNode.NextNode
 
         Do While Not oSibling Is Nothing
 

@@ -25,7 +25,7 @@ Public Class FinderTests
         modOTError.InitError(IO.Path.GetTempPath(), "melveno_tests.log")
     End Sub
 
-    Private Shared Function Bars(ByVal nBars As Integer) As CNSDPBase
+    Friend Shared Function Bars(ByVal nBars As Integer) As CNSDPBase
         Dim ad(nBars - 1) As Date, af(nBars - 1) As Single
         For i As Integer = 0 To nBars - 1 : ad(i) = #1/5/2015#.AddDays(i) : af(i) = 10 + i : Next
         Dim oDP As New CNSDPBase

@@ -47,6 +47,30 @@ Public Class SignalStripTests
         End Try
     End Sub
 
+    ' With the tree's margin fitted to its captions, a profile of 26 strategies is listed at once, a row each, and a
+    ' system goes under the last of them at once too
+    <Fact>
+    Public Sub StripFitsItsMarginToManyStrategiesAtOnce()
+        Dim sFolder As String = OTVotingEngine2016.CStrategyManager.StrategyFolder, oVote As New OTVotingEngine2016.CStrategyManager
+        OTVotingEngine2016.CStrategyManager.StrategyFolder = IO.Path.Combine(IO.Path.GetTempPath(), "sid-" & Guid.NewGuid.ToString("N"))
+        For i As Integer = 1 To 26 : oVote.AddStrategy(FinderTests.Strategy("Swing" & i)) : Next
+        Dim oProgramVote As OTUtility2016.IStrategyManager = goVote
+        goVote = oVote
+        Using frm As New Form With {.Width = 400, .Height = 300}
+            frm.Show()
+            Dim oSID As New ctlSID
+            oSID.Initialize(frm.Handle, Nothing) : oSID.AddSIDToGraph() : oSID.Dock = DockStyle.Fill
+            oSID.AutoAdjustMargin = True
+            Dim oWatch As Stopwatch = Stopwatch.StartNew()
+            oSID.ListStrategies(FinderTests.Bars(12), 11)
+            oSID.AddSystem("L3S8", "L3S8", "Swing26", "A", 0, New Integer() {}, New Integer() {}, DrasaDex.enuPeriodicity.enuPeriodDaily, 1, Drawing.Color.White)
+            Assert.Equal(27, oSID.ItemCount)
+            Assert.True(oWatch.Elapsed.TotalSeconds < 5)
+        End Using
+        goVote = oProgramVote
+        OTVotingEngine2016.CStrategyManager.StrategyFolder = sFolder
+    End Sub
+
     ' A chart opened in a lab session is drawn up to the lab date, not to its latest bar; its strip ends there too
     <Fact>
     Public Sub ChartOpenedInLabModeEndsAtTheLabDate()
