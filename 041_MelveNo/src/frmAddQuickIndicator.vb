@@ -11,6 +11,7 @@ Public Class frmAddQuickIndicator
     Private moTextEditorControl As Editor.TextEditorControl
     Private msIndicatorName As String
     Private mbEditMode As Boolean
+    Private msOrigScript As String
 
     Public Sub New()
         InitializeComponent()
@@ -126,6 +127,7 @@ Public Class frmAddQuickIndicator
             Using oReader As New StreamReader(AppPath() & "\VBA" & OTVBA2016.CIDE.GetScriptDirectory(DrasaDex.enumVBAScriptType.enuQuickIndicator, String.Empty) & "\" & sIndicatorName & ".txt")
                 orig = oReader.ReadToEnd
             End Using
+            msOrigScript = orig
 
             ' The formula is the text after "fValue = " up to the line break, plus one more
             ' character. With the marker at index 40 and the break at 60, Substring(49, 12) also
@@ -185,9 +187,13 @@ Public Class frmAddQuickIndicator
 
             MsgBox(TL("The following files have compiling errors: " & vbNewLine & sErrMsg), MsgBoxStyle.Exclamation, TL("Compile errors"))
 
-            ' A script that fails to compile is deleted, so it is not left in the indicator
-            ' folder.
-            OTVBA2016.modGlobals.goIDE.DeleteScript(msIndicatorName, DrasaDex.enumVBAScriptType.enuQuickIndicator, String.Empty, True)
+            ' A script that fails to compile is not left in the indicator folder: a new one is
+            ' deleted, an edited one gets its saved text back.
+            If mbEditMode Then
+                OTVBA2016.CIDE.SaveScript(DrasaDex.enumVBAScriptType.enuQuickIndicator, String.Empty, msIndicatorName, msOrigScript, True)
+            Else
+                OTVBA2016.modGlobals.goIDE.DeleteScript(msIndicatorName, DrasaDex.enumVBAScriptType.enuQuickIndicator, String.Empty, True)
+            End If
             Return False
         End If
         Return True ' seems everything worked out

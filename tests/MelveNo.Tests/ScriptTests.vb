@@ -53,6 +53,30 @@ Public Class ScriptTests
         Assert.Equal({20.0F, 24, 28, 24, 20, 24, 28}, oItem.afValues)
     End Sub
 
+    ' A quick indicator opened again for editing: a formula that does not compile is refused (its errors shown), and
+    ' the indicator keeps the script it had.
+    <Fact>
+    Public Sub EditedQuickIndicatorThatDoesNotCompileKeepsItsScript()
+        Dim sScript As String = OTVBA2016.CIDE.SaveScript(enumVBAScriptType.enuQuickIndicator, String.Empty, "KeptOnError", "#Indicator" & vbNewLine & vbNewLine & "Dim fValue As Single" & vbNewLine & vbNewLine & "fValue = Close * 2" & vbNewLine & "Plot(""Value"", fValue)" & vbNewLine & vbNewLine & "Return fValue", True)
+        Dim sFile As String = OTUtility2016.AppPath() & "\VBA\QuickIndicator\KeptOnError.txt", bSaved As Boolean = True
+        Dim colAnswers As New Dictionary(Of String, Action(Of Form))
+        colAnswers("Edit Quick Indicator") = Sub(f)
+                                                 f.Controls.Find("grpIndicatorFormula", True)(0).Controls.Cast(Of Control).First(Function(c) c.GetType().Name = "TextEditorControl").Text = "Close *"
+                                                 f.BeginInvoke(New MethodInvoker(AddressOf CType(f.Controls.Find("cmdAdd", True)(0), Button).PerformClick))
+                                             End Sub
+        colAnswers("Compile errors") = Sub(f)
+                                           f.DialogResult = DialogResult.OK
+                                           colAnswers("Edit Quick Indicator") = Sub(g) g.DialogResult = DialogResult.Cancel
+                                       End Sub
+        Try
+            EditMenuTests.Answering(colAnswers, Sub() bSaved = New frmAddQuickIndicator().EditIndicator("KeptOnError"))
+            Assert.False(bSaved)
+            Assert.Equal(sScript, IO.File.ReadAllText(sFile))
+        Finally
+            IO.File.Delete(sFile)
+        End Try
+    End Sub
+
     ' Edit > OmniLanguage opens the script window; without the PRO edition its scripts cannot be saved or compiled.
     <Fact>
     Public Sub EditOmniLanguageOpensTheScriptWindowReadOnlyWithoutPro()
