@@ -31,6 +31,7 @@ Public Class frmDSSMarketFilter
         Dim sFilter As String = String.Empty
 
         Try
+            Call AddEditorControl()
             Call FillTimeframeCombo()
 
             If Not MarketFilterEdit Is Nothing Then

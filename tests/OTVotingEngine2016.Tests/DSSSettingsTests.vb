@@ -1,10 +1,12 @@
 Imports System.IO
+Imports System.Windows.Forms
 Imports DrasaDex
 Imports OTVotingEngine2016
 Imports Xunit
 
 ' The DSS signal ranks as the settings control keeps them: loaded from their folder (with its settings
-' file and an installed read-only rank), a new rank added and saved, and read back from its file.
+' file and an installed read-only rank), a new rank added and saved, and read back from its file; the
+' market filter edit dialog.
 Public Class DSSSettingsTests
 
     Public Sub New()
@@ -40,6 +42,15 @@ Public Class DSSSettingsTests
         Assert.IsType(Of CDSSSignalRankConditionAPR)(oCondition)
         Assert.Equal(12.5F, oCondition.CompareValue)
         Assert.True(oManager.Compile())
+    End Sub
+
+    <Fact>
+    Public Sub MarketFilter_EditDialog_ShowsAndReturnsTheFormula()
+        Dim oFilter As New CDSSMarketFilter("Trend") With {.Symbol = "SPY", .Formula = "Close > Open"}
+        Using oForm As New frmDSSMarketFilter With {.MarketFilterEdit = oFilter}
+            oForm.Show()
+            Assert.Equal("Close > Open", oForm.GetMarketFilterFromUI().Formula)
+        End Using
     End Sub
 
 End Class
