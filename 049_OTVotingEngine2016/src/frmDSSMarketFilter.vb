@@ -174,7 +174,7 @@ Public Class frmDSSMarketFilter
 
                 ' This recompile runs only when the last Save attempt failed validation or
                 ' compilation.
-                Call CDSSSignalRankManager.Instance.Compile()
+                Call CDSSMarketFilterManager.Instance.Compile()
             End If
 
 

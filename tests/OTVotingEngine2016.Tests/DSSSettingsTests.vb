@@ -53,4 +53,34 @@ Public Class DSSSettingsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub MarketFilter_CancelAfterAFailedSave_RecompilesTheMarketFilters()
+        Dim sPath As String = Path.Combine(Path.GetTempPath(), "dss-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sPath)
+        File.WriteAllText(Path.Combine(sPath, "Trend.mf.txt"), "<MarketFilter Symbol=""SPY"" Formula=""Close &gt; Open"" Timeframe=""0"" MaxLongs=""5"" MaxShorts=""5"" MaxLongsPerc=""1"" MinLongsPerc=""0"" />")
+        Dim oManager As CDSSMarketFilterManager = CDSSMarketFilterManager.Instance
+        oManager.Load(sPath)
+        Dim oFilter As CDSSMarketFilter = Nothing
+        Assert.True(oManager.TryGetMarketFilter("Trend", oFilter))
+
+        ' Save with a formula that does not compile (its message answered), then Cancel; shown modeless, the
+        ' Click handlers run before any close, in the order of the modal dialog under .NET
+        Dim oForm As New frmDSSMarketFilter With {.MarketFilterEdit = oFilter}
+        oForm.Show()
+        Dim oTimer As New Timer With {.Interval = 200}
+        AddHandler oTimer.Tick, Sub()
+                                    Dim oBox As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
+                                    If oBox IsNot Nothing Then oBox.BeginInvoke(Sub() oBox.Controls.OfType(Of Button).First().PerformClick())
+                                End Sub
+        oTimer.Start()
+        oForm.Controls.Find("pnlVBAFormula", True)(0).Controls(0).Text = "Close >"
+        CType(oForm.Controls.Find("btnOK", True)(0), Button).PerformClick()
+        CType(oForm.Controls.Find("btnCancel", True)(0), Button).PerformClick()
+        oTimer.Dispose()
+        oForm.Dispose()
+
+        Dim sErr As String = Nothing
+        Assert.True(OTVBA2016.CIDE.GetInstance.Compile(enuVBACompileProject.enuCompileDSSMarketFilters, "", False, False, False, False, Date.Now, sErr), sErr)
+    End Sub
+
 End Class
