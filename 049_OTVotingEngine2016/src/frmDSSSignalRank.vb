@@ -12,7 +12,7 @@ Public Class frmDSSSignalRank
 
     Private mbErrors As Boolean
 
-    Private Sub frmDSSSignalRank_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub frmDSSSignalRank_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim sNativeInfo As String = String.Empty
 
         Try
@@ -27,10 +27,11 @@ Public Class frmDSSSignalRank
 
     End Sub
 
-    Private Sub frmDSSSignalRank_Load(sender As System.Object, e As System.EventArgs)
+    Private Sub frmDSSSignalRank_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         Dim sNativeInfo As String = String.Empty
 
         Try
+            Call AddEditorControls()
             If SignalRankEdit Is Nothing = False Then
                 Me.Text = TL("Edit " & SignalRankEdit.Name)
 
@@ -58,7 +59,7 @@ Public Class frmDSSSignalRank
 
     End Sub
 
-    Private Sub frmDSSSignalRank_Activated(sender As Object, e As System.EventArgs)
+    Private Sub frmDSSSignalRank_Activated(sender As Object, e As System.EventArgs) Handles MyBase.Activated
         Dim sNativeInfo As String = String.Empty
 
         Try

@@ -6,7 +6,7 @@ Imports Xunit
 
 ' The DSS signal ranks as the settings control keeps them: loaded from their folder (with its settings
 ' file and an installed read-only rank), a new rank added and saved, and read back from its file; the
-' market filter edit dialog.
+' market filter and signal rank edit dialogs.
 Public Class DSSSettingsTests
 
     Public Sub New()
@@ -50,6 +50,16 @@ Public Class DSSSettingsTests
         Using oForm As New frmDSSMarketFilter With {.MarketFilterEdit = oFilter}
             oForm.Show()
             Assert.Equal("Close > Open", oForm.GetMarketFilterFromUI().Formula)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SignalRank_EditDialog_KeepsTheFormulas()
+        Dim oRank As New CDSSSignalRank("Momentum") With {.LongsFormula = "Close > Open", .ShortsFormula = "Close < Open"}
+        Using oForm As New frmDSSSignalRank With {.SignalRankEdit = oRank}
+            oForm.Show()
+            oForm.FillSignalRankFromUI(oForm.SignalRankEdit)
+            Assert.Equal({"Close > Open", "Close < Open"}, {oRank.LongsFormula, oRank.ShortsFormula})
         End Using
     End Sub
 
