@@ -78,10 +78,8 @@ Public Class DSSSettingsTests
         Dim oForm As New frmDSSMarketFilter With {.MarketFilterEdit = oFilter}
         oForm.Show()
         Dim oTimer As New Timer With {.Interval = 200}
-        AddHandler oTimer.Tick, Sub()
-                                    Dim oBox As Form = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
-                                    If oBox IsNot Nothing Then oBox.BeginInvoke(Sub() oBox.Controls.OfType(Of Button).First().PerformClick())
-                                End Sub
+        Dim fAnswer As Func(Of Boolean) = StrategyDialogTests.Clicks("MessageBoxForm", Function(f) f.Controls.OfType(Of Button).First())
+        AddHandler oTimer.Tick, Sub() fAnswer()
         oTimer.Start()
         oForm.Controls.Find("pnlVBAFormula", True)(0).Controls(0).Text = "Close >"
         CType(oForm.Controls.Find("btnOK", True)(0), Button).PerformClick()

@@ -18,7 +18,7 @@ Public Class StrategyDialogTests
     End Function
 
     ' A button of the window clicked once the window shows
-    Private Shared Function Clicks(ByVal sType As String, ByVal fButton As Func(Of Form, Button), Optional ByVal fBefore As Action(Of Form) = Nothing) As Func(Of Boolean)
+    Friend Shared Function Clicks(ByVal sType As String, ByVal fButton As Func(Of Form, Button), Optional ByVal fBefore As Action(Of Form) = Nothing) As Func(Of Boolean)
         Return Function()
                    Dim oForm As Form = Shown(sType)
                    If oForm Is Nothing Then Return False
