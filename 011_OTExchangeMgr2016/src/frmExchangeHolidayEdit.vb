@@ -378,7 +378,7 @@ Friend Class frmExchangeHolidayEdit
 		End If
 		
 		eTimeZoneID = GetExchangeTimeZone(msCountry, msExchange)
-		sSQL = "Select * From Holidays Where [Country] = '" & msCountry & "' And [Exchange] = '" & sDBExchange & "' Order By [Start Time] ASC"
+		sSQL = "Select * From Holidays Where [Country] = '" & SQLFixup(msCountry) & "' And [Exchange] = '" & SQLFixup(sDBExchange) & "' Order By [Start Time] ASC"
 		rs = gdbExchanges.GetDataReader(sSQL)
 		
 		Try
