@@ -40,7 +40,7 @@ Friend Class frmExchangeEdit
         tdbExchanges.SelectedRows.Add(0)
 		
 		' get the assigned exchange
-        mdvExchanges.RowFilter = String.Format("Exchange='{0}'", moTPMgr.DefaultExchange)
+        mdvExchanges.RowFilter = String.Format("Exchange='{0}'", Replace(moTPMgr.DefaultExchange, "'", "''"))
         If mdvExchanges.Count = 1 Then
             lblCountry.Text = CStr(mdvExchanges(0).Item("Country"))
             lblExchangeName.Text = moTPMgr.DefaultExchange

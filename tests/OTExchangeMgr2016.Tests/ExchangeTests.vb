@@ -48,15 +48,34 @@ Partial Public Class TradePeriodTests
         oTimer.Dispose()
     End Sub
 
+    ' A manager over a new exchanges database that holds the exchange O'Hare too
+    Private Shared Function ManagerWithOHare(ByVal sDB As String, ByVal sDefaultExchange As String) As CTradePeriodMgr
+        Dim oMgr As New CTradePeriodMgr
+        oMgr.Initialize(sDB, "US", sDefaultExchange, "")
+        Dim oNew As New CExchange With {.Country = "US", .Name = "O'Hare", .Description = "Test", .TimeZone = enuNSTimeZone.enuTZEastern}
+        oNew.AddSession(vbMonday, 9, 30, vbMonday, 16, 0, "Mon")
+        oNew.Save()
+        Return oMgr
+    End Function
+
+    ' Edit > Exchange Information opens and shows a default exchange whose name holds an apostrophe
+    <Fact>
+    Public Sub ExchangeDialogShowsADefaultExchangeWithAnApostrophe()
+        Dim oMgr As CTradePeriodMgr = ManagerWithOHare(IO.Path.Combine(IO.Path.GetTempPath(), "exch_" & Guid.NewGuid.ToString("N") & ".otd"), "O'Hare")
+        Dim sShown As String = Nothing
+        WhileShown("frmExchangeEdit", Sub() oMgr.DoExchangeSettings(False), Sub(f)
+                                                                          sShown = f.Controls.Find("lblExchangeName", True)(0).Text
+                                                                          CType(f.Controls.Find("cmdClose", True)(0), Button).PerformClick()
+                                                                      End Sub)
+        Assert.Equal("O'Hare", sShown)
+        oMgr.Terminate()
+    End Sub
+
     ' Edit > Holiday Information: Remove takes off the holiday of an exchange whose name holds an apostrophe
     <Fact>
     Public Sub HolidayOfAnExchangeWithAnApostropheIsRemoved()
         Dim sDB As String = IO.Path.Combine(IO.Path.GetTempPath(), "exch_" & Guid.NewGuid.ToString("N") & ".otd")
-        Dim oMgr As New CTradePeriodMgr
-        oMgr.Initialize(sDB, "US", "NYSE", "")
-        Dim oNew As New CExchange With {.Country = "US", .Name = "O'Hare", .Description = "Test", .TimeZone = enuNSTimeZone.enuTZEastern}
-        oNew.AddSession(vbMonday, 9, 30, vbMonday, 16, 0, "Mon")
-        oNew.Save()
+        Dim oMgr As CTradePeriodMgr = ManagerWithOHare(sDB, "NYSE")
         Dim oDB As New CADOConnection("Data Source=" & sDB)
         oDB.Execute("PARAMETERS pName Text, pStart DateTime, pEnd DateTime; INSERT INTO [Holidays] ([Country], [Exchange], [Start Time], [End Time], [Fenvelio]) VALUES ('US', pName, pStart, pEnd, 0)", "O'Hare", #12/24/2021 5:00:00 AM#, #12/25/2021 4:59:00 AM#)
 
