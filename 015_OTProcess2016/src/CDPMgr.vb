@@ -49,7 +49,7 @@ Imports OTUtility2016
                 Case "AMEX"
                     sSymbol = "$XAX"
                 Case "NASDAQ"
-                    sSymbol = "$INDU"
+                    sSymbol = "$COMPQ"
                 Case "NYSE"
                     sSymbol = "$NYA"
                 Case Else

@@ -37,4 +37,12 @@ Public Class DataServerTests
         oTPMgr.Terminate()
     End Sub
 
+    <Fact>
+    Public Sub DPMgr_ConfirmsANasdaqSymbolWithoutIndexFieldByTheNasdaqComposite()
+        Dim sSymbol As String = "", sCountry As String = "", sExchange As String = "", nType As enuSymbolType
+        CType(New CDPMgr, IOTDPMgr).GetConfirmingSymbolOT(enuDPConfirmation.enuDPConfirmationIndex, "ABC", "US", "NASDAQ", enuSymbolType.enuSymbolTypeStock, sSymbol, sCountry, sExchange, nType)
+        Assert.Equal("$COMPQ", sSymbol)
+        Assert.Equal(enuSymbolType.enuSymbolTypeIndex, nType)
+    End Sub
+
 End Class
