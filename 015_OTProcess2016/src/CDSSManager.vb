@@ -742,10 +742,10 @@ Public Class CDSSManager
                     For Each oCurrentRankData In listEntrySignalsLongs
                         ' Accepted entries count as in trade until GetExitOrderByDate reports
                         ' their exit.
-                        dictLongExitSignals.Add(oCurrentRankData.SignalData.SymbolKey, oCurrentRankData.Order)
+                        dictLongExitSignals(oCurrentRankData.SignalData.SymbolKey) = oCurrentRankData.Order
                     Next
                     For Each oCurrentRankData In listEntrySignalsShorts
-                        dictShortExitSignals.Add(oCurrentRankData.SignalData.SymbolKey, oCurrentRankData.Order)
+                        dictShortExitSignals(oCurrentRankData.SignalData.SymbolKey) = oCurrentRankData.Order
                     Next
                 End If
 
