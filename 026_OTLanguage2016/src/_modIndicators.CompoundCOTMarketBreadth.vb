@@ -74,8 +74,8 @@ Partial Public Module _modIndicators
 
         Try
 
-            ' The one-argument form runs on ArrClose of the current symbol.
-            Maximum = Maximum(SymbolData.ArrClose, nDaysBack)
+            ' The one-argument form runs on ArrHigh of the current symbol.
+            Maximum = Maximum(SymbolData.ArrHigh, nDaysBack)
 
         Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)
@@ -125,8 +125,8 @@ Partial Public Module _modIndicators
 
         Try
 
-            ' The one-argument form runs on ArrClose of the current symbol.
-            Minimum = Minimum(SymbolData.ArrClose, nDaysBack)
+            ' The one-argument form runs on ArrLow of the current symbol.
+            Minimum = Minimum(SymbolData.ArrLow, nDaysBack)
 
         Catch exc As Exception When FilterNativeException(Runtime.InteropServices.Marshal.GetExceptionPointers, sNativeExceptionInfo)
             LogError(exc, Err.Number, Err.Description, exc.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sNativeExceptionInfo, False)

@@ -8,12 +8,12 @@ Public Class FormulaTests
         modOTError.InitError(IO.Path.GetTempPath(), "otlanguage_tests.log")
     End Sub
 
-    ' Seven daily stock bars closing 10 12 14 12 10 12 14.
-    Private Shared Function MakeDP() As CNSDPBase
+    ' Seven daily stock bars closing 10 12 14 12 10 12 14, each fRange above and below the close.
+    Private Shared Function MakeDP(Optional ByVal fRange As Single = 0) As CNSDPBase
         Dim afC() As Single = {10, 12, 14, 12, 10, 12, 14}
         Dim oDP As New CNSDPBase
         oDP.Initialize("TEST", "", "", enuSymbolType.enuSymbolTypeStock, 0.01, Nothing, Nothing, Nothing, Nothing, Nothing)
-        oDP.SetPriceArr(7, afC, afC, afC, afC, New Single() {1, 1, 1, 1, 1, 1, 1}, Enumerable.Range(0, 7).Select(Function(i) #1/5/2015#.AddDays(i)).ToArray(), Nothing)
+        oDP.SetPriceArr(7, afC, afC.Select(Function(f) f + fRange).ToArray(), afC.Select(Function(f) f - fRange).ToArray(), afC, New Single() {1, 1, 1, 1, 1, 1, 1}, Enumerable.Range(0, 7).Select(Function(i) #1/5/2015#.AddDays(i)).ToArray(), Nothing)
         Return oDP
     End Function
 
@@ -26,6 +26,16 @@ Public Class FormulaTests
         Assert.True(oFormula.GetEntryFilterData(MakeDP(), New OTIndi2016.CIndicatorLib, afLong, afShort, False))
         Assert.Equal(2.0F, afLong(5))
         Assert.Equal(1.0F, afLong(6))
+    End Sub
+
+    <Fact>
+    Public Sub Formula_MaximumAndMinimumReadTheHighsAndLows()
+        ' Over bars 0 to 2 the highest high is 14 + 1 and the lowest low 10 - 1.
+        Dim afLong(), afShort() As Single
+        Assert.True(New CVBAIndicator("Maximum(3)", True).GetEntryFilterData(MakeDP(1), New OTIndi2016.CIndicatorLib, afLong, afShort, False))
+        Assert.Equal(15.0F, afLong(2))
+        Assert.True(New CVBAIndicator("Minimum(3)", True).GetEntryFilterData(MakeDP(1), New OTIndi2016.CIndicatorLib, afLong, afShort, False))
+        Assert.Equal(9.0F, afLong(2))
     End Sub
 
     <Fact>
