@@ -121,9 +121,10 @@ Partial Public Class CGeneticAlgorithm
             oConn = Nothing
 
         Catch ex As Exception When FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sError)
-            ' When FilterNativeException accepts the exception, it is logged and not rethrown,
-            ' so the caller gets no sign that the save stopped partway.
+            ' When FilterNativeException accepts the exception, it is logged and rethrown, so the
+            ' caller learns that the save stopped partway.
             DrasaDex.modOTError.LogError(ex, Err.Number, Err.Description, ex.StackTrace & vbCrLf & vbCrLf & "NATIVE EXCEPTION INFO/STACK:" & vbCrLf & sError, False)
+            Throw
         Finally
             If oConn IsNot Nothing Then oConn.Dispose()
         End Try

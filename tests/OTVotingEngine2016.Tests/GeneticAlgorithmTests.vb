@@ -82,4 +82,16 @@ Public Class GeneticAlgorithmTests
         Assert.Equal(2, nRules)
     End Sub
 
+    <Fact>
+    Public Sub SaveDataToTable_ReportsAnInsertThatFails()
+        Dim sPath As String = Path.Combine(Path.GetTempPath(), "ga-" & Guid.NewGuid().ToString("N") & ".kb")
+        Dim oGA As New CGeneticAlgorithm("GA3", 1, sPath)
+        ' Two samples of one gene sent after DeleteSamples, with no samples table made again: every
+        ' INSERT fails. (Under Mono only a save without the table avoids GetDataSetSize's OleDb.)
+        oGA.DeleteSamples()
+        Dim afData(1, 1) As Single, abFilter(1) As Boolean, asInfo(3, 1) As String, afLong(6, 1) As Single, afShort(6, 1) As Single, anTypes(1) As Integer
+        For r As Integer = 0 To 1 : asInfo(0, r) = "ABC" : asInfo(1, r) = "01/05/2015" : asInfo(2, r) = "01/06/2015" : asInfo(3, r) = "01/06/2015" : Next
+        Assert.ThrowsAny(Of Exception)(Sub() oGA.SaveDataToTable(afData, abFilter, abFilter, asInfo, afLong, afShort, anTypes))
+    End Sub
+
 End Class
