@@ -98,10 +98,11 @@ Partial Public Class CGeneticAlgorithm
 
         Dim oConn As New OTUtility2016.CADOConnection("Provider=""Microsoft.Jet.OLEDB.4.0"";Jet OLEDB:Engine Type=5;Jet OLEDB:Compact Without Replica Repair=False;Jet OLEDB:Create System Database=False;Jet OLEDB:Database Locking Mode=1;Jet OLEDB:Don't Copy Locale on Compact=False;Jet OLEDB:Encrypt Database=False;Jet OLEDB:Global Bulk Transactions=1;Jet OLEDB:Global Partial Bulk Ops=2;Jet OLEDB:Registry Path=;Jet OLEDB:SFP=False;Jet OLEDB:System database=;Extended Properties=;Mode=Share Deny None;Persist Security Info=False;Data Source=" + sPath)
         ' Skips the side the analysis is not running for. A long lookup returns at once when
-        ' running shorts only, and a short lookup returns when running longs only. In both cases
-        ' adDates is left as passed in.
+        ' running shorts only, and a short lookup returns when running longs only. A static run
+        ' returns too, as its info tables have no Date column. In these cases adDates is left as
+        ' passed in.
         Dim bOtherSideOnly As Boolean = IIf(bLong, mnRunFor = enuRunFor.enuShorts, mnRunFor = enuRunFor.enuLongs)
-        If (bOtherSideOnly) Then Return
+        If (bOtherSideOnly) OrElse (Not mbDynamic) Then Return
 
         oConn.Open()
         Try

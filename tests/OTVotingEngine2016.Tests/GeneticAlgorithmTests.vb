@@ -94,4 +94,19 @@ Public Class GeneticAlgorithmTests
         Assert.ThrowsAny(Of Exception)(Sub() oGA.SaveDataToTable(afData, abFilter, abFilter, asInfo, afLong, afShort, anTypes))
     End Sub
 
+    <Fact>
+    Public Sub GetTrainedDates_StaticRunLogsNoError()
+        Dim sPath As String = Path.Combine(Path.GetTempPath(), "ga-" & Guid.NewGuid().ToString("N") & ".kb")
+        Dim oGA As New CGeneticAlgorithm("GA4", 1, sPath)
+        ' A static run's long knowledge base: its grid and one iteration's info row, which has no date.
+        Dim dtInfo As New DataTable
+        dtInfo.Columns.Add("Iteration", GetType(Integer)) : dtInfo.Columns.Add("AvgFitness", GetType(Double)) : dtInfo.Columns.Add("RulesFound", GetType(Integer))
+        dtInfo.Rows.Add(1, 5.0, 3)
+        oGA.CreateGridTable(True)
+        oGA.CopyKBs(Nothing, Nothing, dtInfo, Nothing, Nothing, Nothing, 1, 1)
+        Dim adDates() As Date = Nothing
+        Assert.False(oGA.GetTrainedDates("GA4", adDates))
+        Assert.False(modOTError.ErrorOccurred())
+    End Sub
+
 End Class
