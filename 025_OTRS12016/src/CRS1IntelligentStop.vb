@@ -323,6 +323,8 @@ Public Class CRS1IntelligentStop
             ' The loop ends when no trade is left or a trade reports entry bar 0.
             bHaveTrade = oSignals.GetNextTrade(0, nEntryTradeBar, nExitTradeBar, nEntryBar, nExitBar, fEntryValue, bLong)
             While bHaveTrade And nEntryTradeBar > 0
+                ' Each trade anchors its own levels on its first bar.
+                bHaveEntry = False
                 If bLong Then
                     'Plot exit
                     For nTrade = nEntryTradeBar To nExitTradeBar

@@ -57,6 +57,21 @@ Public Class PluginTests
         Assert.Equal(enuStops.enuStopSystemDefined, tExit.nSigExit)
     End Sub
 
+    ' 025: a short trade after a long one anchors its own levels: its fixed stop runs from its entry bar
+    ' above the price (101 + 8), not on from the long's threshold (101 - 8) broken at bar 20.
+    <Fact>
+    Public Sub RS1_IntelligentStop_PlotsEachTradeFromItsOwnEntry()
+        Dim afClose(99) As Single
+        For i As Integer = 0 To 99 : afClose(i) = 100 + (i Mod 2) : Next
+        afClose(20) = 90
+        Dim oDP As CNSDPBase = MakeDP(afClose)
+        Dim oSignals As New CSignalsBase With {.DP = oDP}
+        oSignals.AddSignal(enuSignals.enuSignalsLong, 10) : oSignals.AddSignal(enuSignals.enuSignalsShort, 40)
+        Dim oPlot As New CSystemPlotBase
+        Call New OTRS12016.CRS1IntelligentStop().Plot(oDP, oSignals, New OTIndi2016.CIndicatorLib, oPlot, Nothing, Nothing)
+        Assert.Equal({"11-20 93", "41-99 109"}, oPlot.Items.Where(Function(o) o.nColor = &HFF).Select(Function(o) o.nStartRec & "-" & o.nEndRec & " " & o.fY1).ToArray)
+    End Sub
+
     ' 025: the profit target exits a long on the first close above the average of the last 3 highs,
     ' which the series works out as its calculation (GetDPCalculation).
     <Fact>
