@@ -89,9 +89,11 @@ Public Class COptimizerExhaustive
             If aoParam Is Nothing Then Exit Sub
             For i = 0 To aoParam.Length - 1
                 ' A missing key loads as 0, the first step. The value is rebuilt from the step,
-                ' e.g. fMin 10, fIncrement 5, multiplier 3 gives 25.
+                ' e.g. fMin 10, fIncrement 5, multiplier 3 gives 25; for a custom list that number
+                ' picks the list entry, as in IncrementParam.
                 aoParam(i).nMultiplier = oIni.LoadData("Strategy Wizard", "Param " & i & " Multiplier", 0)
                 aoParam(i).fValue = aoParam(i).fMin + aoParam(i).fIncrement * aoParam(i).nMultiplier
+                If aoParam(i).nMethod = enuOptimizationMethod.enuCustom Then aoParam(i).fValue = CSng(aoParam(i).sCustomValues.Split(",".ToCharArray())(CInt(aoParam(i).fValue)))
             Next i
 
         Catch ex As System.Exception When modOTError.FilterNativeException(System.Runtime.InteropServices.Marshal.GetExceptionPointers(), sProjectStack)

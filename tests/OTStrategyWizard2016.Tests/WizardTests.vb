@@ -25,6 +25,18 @@ Public Class WizardTests
         Assert.Equal({"5/1", "7/1", "9/1", "5/2", "7/2", "9/2"}, colSeen.ToArray)
     End Sub
 
+    ' A paused search resumes on the saved step: for a custom list that is the list's entry, not its position.
+    <Fact>
+    Public Sub ExhaustiveSearchResumesOnTheSavedListEntry()
+        Dim aoParam() As CParam = {New CParam With {.nMethod = enuOptimizationMethod.enuCustom, .sCustomValues = "5,7,9", .fMin = 0, .fMax = 2, .fIncrement = 1, .nMultiplier = 1}}
+        Dim oIni As New OTUtility2016.CIni(IO.Path.GetTempFileName(), "Ini")
+        Dim oSearch As New COptimizerExhaustive
+        oSearch.SaveSettings(oIni, aoParam, 1)
+        aoParam(0).nMultiplier = 0
+        oSearch.LoadSettings(oIni, aoParam, 1)
+        Assert.Equal(7.0F, aoParam(0).fValue)
+    End Sub
+
     ' The licence check refuses, so the option to name the output file automatically is not offered.
     <Fact>
     Public Sub AutoNameOptionStaysBehindTheLicence()
