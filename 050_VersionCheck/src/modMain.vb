@@ -360,15 +360,14 @@ Public Module modMain
               ' check.
               If IsNumeric(aVer(j)) Then
 
-                ' Each part is converted to Int16, so a part above 32767 fails the conversion
-                ' instead of being compared.
-                If CType(aVer(j), Int16) < CType(aFInfo(j), Int16) Then
+                ' Each part is compared as a number; build numbers can exceed 32767.
+                If CType(aVer(j), Int32) < CType(aFInfo(j), Int32) Then
 
                   sStatus = "*error*"
                   Exit For
                 Else
 
-                  If CType(aVer(j), Int16) > CType(aFInfo(j), Int16) Then
+                  If CType(aVer(j), Int32) > CType(aFInfo(j), Int32) Then
 
                     sStatus = "newer:"
                     Exit For

@@ -49,6 +49,21 @@ Public Class VersionCheckTests
         Assert.Contains(asRows, Function(s) s.StartsWith("*error*") AndAlso s.Contains("c.dll") AndAlso s.Contains("N/A") AndAlso Not s.Contains("Yes"))
     End Sub
 
+    ' A required build number above 32767 is compared like any other part: the older file is reported.
+    <Fact>
+    Public Sub CompareFileVersions_ComparesBuildNumbersAbove32767()
+        DrasaDex.modOTError.InitError(msRoot, "VCheck.log")
+        Dim sProduct As String = Path.Combine(msRoot, "Product")
+        Dim sSource As String = GetType(Assert).Assembly.Location
+        Dim oVer As Version = AssemblyName.GetAssemblyName(sSource).Version
+        Directory.CreateDirectory(sProduct)
+        File.Copy(sSource, Path.Combine(sProduct, "a.dll"))
+        SetGlobal("gsProductDir", sProduct)
+        Dim sLog As String = RunCheck("[OTDIR]" & vbCrLf & "a.dll=" & New Version(oVer.Major, oVer.Minor, 40000, 0).ToString & vbCrLf,
+                                      Sub() CompareFileVersions("OTDIR", False, New frmMain))
+        Assert.Contains("*error*".PadRight(12) & vbTab & "a.dll", sLog)
+    End Sub
+
     <Fact>
     Public Sub GetRegistryValues_LogsTheEntrysValue()
         Dim sKey As String = "Software\VCheckTest" & Guid.NewGuid.ToString("N")
