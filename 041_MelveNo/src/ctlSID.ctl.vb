@@ -2439,6 +2439,7 @@ BlocksSignal_exit:
             Erase malTBO
             msOldStrategy = goToolBars.TB.StrategiesStrategy
 
+            DestroyTreeNodesBuffers()
             TreeView.Nodes.Clear()
 
             ' After the clear, the next crosshair draw must not try to erase a line from

@@ -96,4 +96,36 @@ Public Class SignalStripTests
         Assert.Equal(frm.Chart.DP.TBO(frm.Chart.StartRec), frm.oSID.RightTBO - CInt(frm.oSID.NumDays))
     End Sub
 
+    ' A strip listing nStrategies strategies (each a row) in a form of its own, as StripFitsItsMarginToManyStrategiesAtOnce
+    Private Shared Sub WithStrip(ByVal nStrategies As Integer, ByVal oTest As Action(Of ctlSID))
+        Dim sFolder As String = OTVotingEngine2016.CStrategyManager.StrategyFolder, oVote As New OTVotingEngine2016.CStrategyManager
+        OTVotingEngine2016.CStrategyManager.StrategyFolder = IO.Path.Combine(IO.Path.GetTempPath(), "sid-" & Guid.NewGuid.ToString("N"))
+        For i As Integer = 1 To nStrategies : oVote.AddStrategy(FinderTests.Strategy("Swing" & i)) : Next
+        Dim oProgramVote As OTUtility2016.IStrategyManager = goVote
+        goVote = oVote
+        Try
+            Using frm As New Form With {.Width = 400, .Height = 300}
+                frm.Show()
+                Dim oSID As New ctlSID
+                oSID.Initialize(frm.Handle, Nothing) : oSID.AddSIDToGraph() : oSID.Dock = DockStyle.Fill
+                oSID.ListStrategies(FinderTests.Bars(12), 11)
+                oTest(oSID)
+            End Using
+        Finally
+            goVote = oProgramVote
+            OTVotingEngine2016.CStrategyManager.StrategyFolder = sFolder
+        End Try
+    End Sub
+
+    ' Listing the strategies again (as each chart redraw does) gives back the picture buffers of the rows it replaces
+    <Fact>
+    Public Sub ListingTheStrategiesAgainKeepsOneBufferARow()
+        WithStrip(2, Sub(oSID)
+                         Dim oBuffers As IDictionary = CType(GetType(OTUtility2016.CGDIPlus).GetField("moBuffers", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(CType(oSID, DrasaDex.IOTGraph).PictureObject), IDictionary)
+                         Dim nBuffers As Integer = oBuffers.Count
+                         oSID.ListStrategies(FinderTests.Bars(12), 11)
+                         Assert.Equal(nBuffers, oBuffers.Count)
+                     End Sub)
+    End Sub
+
 End Class
