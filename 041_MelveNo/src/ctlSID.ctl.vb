@@ -2408,6 +2408,7 @@ BlocksSignal_exit:
             End If
 
             TreeView.Refresh()
+            mbHighLightPrint = False
 
             SelectObject(hdc, hOldFont)
 

@@ -128,4 +128,19 @@ Public Class SignalStripTests
                      End Sub)
     End Sub
 
+    ' A highlighted print bands every other row gray; the strip drawn on screen after it (twice, a row each time) is not
+    <Fact>
+    Public Sub StripOnScreenIsNotBandedAfterAHighlightedPrint()
+        WithStrip(1, Sub(oSID)
+                         oSID.PrintSIDItems(0, True)
+                         Dim tv As TreeView = oSID.Controls.OfType(Of TreeView).Single()
+                         For i As Integer = 1 To 2
+                             Using bmp As New Drawing.Bitmap(tv.Width, tv.Height)
+                                 tv.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, tv.Width, tv.Height))
+                                 Assert.NotEqual(Drawing.Color.Gray.ToArgb, bmp.GetPixel(2, 2).ToArgb)
+                             End Using
+                         Next
+                     End Sub)
+    End Sub
+
 End Class
