@@ -4012,15 +4012,15 @@ BlocksSignal_exit:
                     End If
 
                     'the confirm duration is longer than the period comp
-                    Dim n As Integer = nSystemCompression / oDP.Compression
+                    Dim n As Integer = nSystemCompression \ oDP.Compression
 
                     If (nSystemCompression Mod oDP.Compression) Then 'need the extra one to cover the remainder
                         n = n + 1
                     End If
 
-                    ' For example, system compression 10 on chart compression 3: 10 / 3
-                    ' converts to 3, and the remainder adds 1, giving 4. oDP.Compression must
-                    ' not be 0 here, since it is the divisor for both / and Mod.
+                    ' For example, system compression 10 on chart compression 3: 10 \ 3
+                    ' gives 3, and the remainder adds 1, giving 4. oDP.Compression must
+                    ' not be 0 here, since it is the divisor for both \ and Mod.
                     GetConfirmTBOs = n
 
                     Exit Function

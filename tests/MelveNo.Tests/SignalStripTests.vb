@@ -143,4 +143,14 @@ Public Class SignalStripTests
                      End Sub)
     End Sub
 
+    ' A system of 5-minute bars on a chart of 3-minute bars is confirmed 2 chart bars on (6 minutes cover its 5), not 3
+    <Fact>
+    Public Sub ConfirmBarCoversTheSystemsBarInWholeChartBars()
+        Dim oDP As DrasaDex.CNSDPBase = FinderTests.Bars(3)
+        oDP.SetPeriod(DrasaDex.enuPeriodicity.enuPeriodMinutes, 3)
+        Using oSID As New ctlSID
+            Assert.Equal(2, CInt(GetType(ctlSID).GetMethod("GetConfirmTBOs", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oSID, {oDP, CInt(DrasaDex.enuPeriodicity.enuPeriodMinutes), 5})))
+        End Using
+    End Sub
+
 End Class
