@@ -2853,7 +2853,7 @@ BlocksSignal_exit:
                 fX(0) = fX2
 
                 ConvertCoordinates(enuSIDArea.SIDTreeView, False, CSng(lBarRect.Right), 0.0F, fX2, 0.0F)
-                fX(1) = lBarRect.Right
+                fX(1) = fX2
 
                 fX(2) = fX(1)
                 fX(3) = fX(0)
