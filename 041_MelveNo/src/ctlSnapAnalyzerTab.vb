@@ -254,10 +254,10 @@ Public Class ctlSnapAnalyzerTab
                     For k = i + 1 To j
                         If bDownTrend Then
                             fEndPrice = Math.Max(Math.Max((oDP.Close(k - 1) - oDP.High(k)) / oDP.Close(k - 1), (oDP.High(k) - oDP.Low(k)) / oDP.Low(k)), fEndPrice)
-                            fEndBar = Math.Max(Math.Max(oDP.Close(k - 1) - oDP.High(k), oDP.High(k) - oDP.Low(i)), fEndBar)
+                            fEndBar = Math.Max(Math.Max(oDP.Close(k - 1) - oDP.High(k), oDP.High(k) - oDP.Low(k)), fEndBar)
                         Else
-                            fEndPrice = Math.Max(Math.Max((oDP.Close(k - 1) - oDP.Low(k)) / oDP.Close(k - 1), (oDP.High(i) - oDP.Low(k)) / oDP.High(k)), fEndPrice)
-                            fEndBar = Math.Max(Math.Max(oDP.Close(k - 1) - oDP.Low(i), oDP.High(k) - oDP.Low(k)), fEndBar)
+                            fEndPrice = Math.Max(Math.Max((oDP.Close(k - 1) - oDP.Low(k)) / oDP.Close(k - 1), (oDP.High(k) - oDP.Low(k)) / oDP.High(k)), fEndPrice)
+                            fEndBar = Math.Max(Math.Max(oDP.Close(k - 1) - oDP.Low(k), oDP.High(k) - oDP.Low(k)), fEndBar)
                         End If
                     Next k
                     fAdverseExcursionDollar = fAdverseExcursionDollar + fEndBar

@@ -44,4 +44,23 @@ Public Class ChartTests
         Assert.Equal(7, Hits(oChart, 150, 125, nBack))
     End Sub
 
+    ' The snap analyzer's statistics over flat bars (high 10.5, low 9.5, close 10) where bar 6 and the last bar close at
+    ' 11.5 (bearish) or 8.5 (bullish), high 12 and low 8: bar 6 is the one sample, its adverse excursion taken from the
+    ' bars after it, in dollars as in percent
+    <Theory>
+    <InlineData(11.5F, "Adverse Excursion ($): 1", "Adverse Excursion (%): 10.53")>
+    <InlineData(8.5F, "Adverse Excursion ($): 1", "Adverse Excursion (%): 9.52")>
+    Public Sub SnapAnalyzerAdverseExcursionIsOfTheBarsAfterTheSample(fClose As Single, sDollar As String, sPercent As String)
+        Dim ad(19) As Date, afClose(19) As Single, afHigh(19) As Single, afLow(19) As Single
+        For i As Integer = 0 To 19 : ad(i) = #1/5/2015#.AddDays(i) : afClose(i) = 10 : afHigh(i) = 10.5F : afLow(i) = 9.5F : Next
+        For Each i As Integer In {6, 19} : afClose(i) = fClose : afHigh(i) = 12 : afLow(i) = 8 : Next
+        Dim oDP As New CNSDPBase
+        oDP.SetPriceArr(20, afClose, afHigh, afLow, afClose, afClose, ad, Nothing)
+        Dim oTab As New ctlSnapAnalyzerTab
+        GetType(ctlSnapAnalyzerTab).GetMethod("CalculateStats", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oTab, {oDP, New OTIndi2016.CIndicatorLib})
+        Assert.Equal("Number of Samples: 1", oTab.Controls.Find("lblNumTrades", True)(0).Text)
+        Assert.Equal(sDollar, oTab.Controls.Find("lblAdverseExcursionDollar", True)(0).Text)
+        Assert.Equal(sPercent, oTab.Controls.Find("lblAdvExcursionPercent", True)(0).Text)
+    End Sub
+
 End Class
