@@ -463,18 +463,16 @@ Public Class CFLDynamic
         Dim nSourceColKey As Integer
         Dim nColCntr As Integer
 
+        'Remove field from its current location
+        Call RemoveField(oField)
+
         If nColInsert < oRowInsertTo.Count Then
-            ' The target key is read before RemoveField. When the field comes from this same row,
-            ' that removal renumbers the row's keys.
             nTargetColKey = oRowInsertTo.Keys(nColInsert)
         ElseIf oRowInsertTo.Count > 0 Then
             nTargetColKey = oRowInsertTo.Keys(oRowInsertTo.Count - 1) + 1
         Else
             nTargetColKey = 0
         End If
-
-        'Remove field from its current location
-        Call RemoveField(oField)
 
         ' The shift runs from the last position down, so each key + 1 is already free when it is
         ' added. When nColInsert equals Count, nothing shifts and the field is appended.

@@ -134,6 +134,21 @@ Public Class FocusListTests
         Assert.Equal({1, 1, 1}, {nDown, nMove, nUp})
     End Sub
 
+    ' The first field of the built-in layout dragged past the end of its own row goes last, the row's keys kept 0 to 3
+    <Fact>
+    Public Sub AFieldDraggedToTheEndOfItsRowKeepsTheRowsKeys()
+        Dim f As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic
+        Dim oLayout As New CFLDynamic
+        GetType(CFLDynamic).GetMethod("ResetToDefaultConfig", f).Invoke(oLayout, Nothing)
+        Dim oSymbol As CFLField = oLayout.GetField(0, 0)
+        Using oPnl As New Panel
+            GetType(CFLDynamic).GetMethod("MoveField", f).Invoke(oLayout, {oPnl, oSymbol, 1000.0F, 0.0F, 16})
+        End Using
+        Dim oRows = CType(GetType(CFLDynamic).GetProperty("Rows", f).GetValue(oLayout), SortedList(Of Integer, SortedList(Of Integer, CFLField)))
+        Assert.Same(oSymbol, oLayout.GetField(0, 3))
+        Assert.Equal({0, 1, 2, 3}, oRows(0).Keys)
+    End Sub
+
     ' View > Focus List opens the window below the main window's menus, which it leaves within reach
     <Fact>
     Public Sub ViewFocusListOpensTheWindowBelowTheMenus()
